@@ -1,0 +1,402 @@
+Imports Hk1IWL3jQT3IJnGgUst
+
+Partial Public Class frmExplorer
+    Inherits System.Windows.Forms.Form
+
+    Private KxSS3AqWFC As iIbRBUC4YkHr3yLTlh9
+
+    Private Sub lstUserMaps_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstUserMaps.SelectedIndexChanged
+
+        If (lstUserMaps.SelectedItems.Count < 1) Then Me.propMaps.SelectedObject = Nothing : SetUserMapToolbar() : Exit Sub
+
+        Dim lstMapsSel As New ArrayList
+        Dim CurrentMap As cUserMap = Nothing
+
+        For Counter As Integer = 0 To lstUserMaps.SelectedItems.Count - 1
+            CurrentMap = CType(lstUserMaps.SelectedItems(Counter), cUserMap)
+            lstMapsSel.Add(CurrentMap)
+        Next
+        ' With several maps selected, the property grid gets all of them and shows only the
+        ' properties they have in common.
+        Me.propMaps.SelectedObjects = lstMapsSel.ToArray
+        SetUserMapToolbar()
+
+    End Sub
+
+    Private Sub btnUserMapsImport_Click(sender As Object, e As EventArgs) Handles btnUserMapsImport.Click
+
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.ImportMapImage()
+
+    End Sub
+
+    Private Sub btnUserMapsCenter_Click(sender As Object, e As EventArgs) Handles btnUserMapsCenter.Click
+
+        If (lstUserMaps.SelectedItems.Count < 1) Then Exit Sub
+        Me.Cursor = Cursors.WaitCursor
+        Dim TheMap As cUserMap = CType(lstUserMaps.SelectedItems(0), cUserMap)
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CenterMap(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.CrdSysId, TheMap.LocalXc, TheMap.LocalYc, True)
+        Me.Cursor = Cursors.Default
+
+    End Sub
+
+    Private Sub btnUserMapsUnload_Click(sender As Object, e As EventArgs) Handles btnUserMapsUnload.Click
+
+        If (lstUserMaps.SelectedItems.Count < 1) Then Exit Sub
+        ' The default button is No, so pressing Enter does not unload anything.
+        Dim Answer As DialogResult = MessageBox.Show(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(1125, "", "", "", "", "", "", ""), Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Script.Title + Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(1126, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+        If Not (Answer = System.Windows.Forms.DialogResult.Yes) Then Exit Sub
+        Me.Cursor = Cursors.WaitCursor
+
+        ' Removal is from UserMaps, not from the list control, so SelectedItems stays stable while
+        ' this loop runs. Each map is disposed only after it leaves the collection.
+        For Counter As Integer = 0 To lstUserMaps.SelectedItems.Count - 1
+            Dim TheMap As cUserMap = CType(lstUserMaps.SelectedItems(Counter), cUserMap)
+            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.Remove(TheMap)
+            TheMap.Dispose()
+        Next
+
+        ' The list still shows the disposed maps until it is rebuilt here.
+        PopulateUserMaps(-1)
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, False, False, False, True)
+        Me.Cursor = Cursors.Default
+
+    End Sub
+
+    ''' <summary>
+    ''' One handler serves both move buttons and dispatches on the sender's Tag, so each button's
+    ''' Tag must be exactly "MoveUp" or "MoveDown". Only the first selected map moves. There is no
+    ''' bounds check here: SetUserMapToolbar enables Up only when the index is above 0, and Down
+    ''' only when it is below Count - 1.
+    ''' </summary>
+    Private Sub btnUserMapsMoveUp_Click(sender As Object, e As EventArgs) Handles btnUserMapsMoveUp.Click, btnUserMapsMoveDown.Click
+
+        If (lstUserMaps.SelectedItems.Count < 1) Then Exit Sub
+        Me.Cursor = Cursors.WaitCursor
+        Dim TheMap As cUserMap = CType(lstUserMaps.SelectedItems(0), cUserMap)
+        Dim CurrPos As Integer = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.IndexOf(TheMap)
+        Dim CurrPosNum As Integer = -1
+        Dim CurrPosAdjNum As Integer = -1
+        Dim CurrMap As cUserMap = Nothing
+        Dim CurrAdjMap As cUserMap = Nothing
+
+        ' If the Tag matches neither case, nothing is swapped, but the list is still repopulated
+        ' and the screen redrawn at the unchanged position.
+        Select Case sender.Tag
+            Case "MoveUp"
+                ' Manage Up
+                CurrPosNum = CurrPos
+                CurrPosAdjNum = CurrPos - 1
+                CurrMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum), cUserMap)
+                CurrAdjMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum), cUserMap)
+                ' Swaps the map with its neighbour in UserMaps. For example, with the map at index
+                ' 2, moving up swaps indexes 2 and 1 and passes 1 on to PopulateUserMaps.
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum) = CurrAdjMap
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum) = CurrMap
+                CurrPos = CurrPos - 1
+            Case "MoveDown"
+                ' Manage Down
+                CurrPosNum = CurrPos
+                CurrPosAdjNum = CurrPos + 1
+                CurrMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum), cUserMap)
+                CurrAdjMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum), cUserMap)
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum) = CurrAdjMap
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum) = CurrMap
+                CurrPos = CurrPos + 1
+        End Select
+
+        PopulateUserMaps(CurrPos)
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, False, False, False, True)
+        Me.Cursor = Cursors.Default
+
+    End Sub
+
+    Private Sub btnCalibrationTool_Click(sender As Object, e As EventArgs) Handles btnCalibrationTool.Click
+
+        Me.Cursor = Cursors.WaitCursor
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(1274, "", "", "", "", "", "", ""), False)
+
+        ' Only one calibration tool form is kept. If it is already active, it is made visible and
+        ' focused instead of created again.
+        If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolActive) Then
+            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm = New frmCalibrationTool
+            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Tag = "CalibrationTool"
+            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Show(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetMainForm())
+        Else
+            If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Visible) Then Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Visible = True
+            My.Forms.frmMain.PrepareLoadedFormsMenu()
+            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Focus()
+        End If
+
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
+        Me.Cursor = Cursors.Default
+
+    End Sub
+
+    Private Sub SetUserMapToolbar()
+
+        If (lstUserMaps.SelectedItems.Count < 1) Then
+            btnUserMapsCenter.Enabled = False
+            btnUserMapsUnload.Enabled = False
+            btnUserMapsMoveUp.Enabled = False
+            btnUserMapsMoveDown.Enabled = False
+            Exit Sub
+        End If
+
+        btnUserMapsCenter.Enabled = False
+        ' Centering uses only SelectedItems(0), so it is offered only for a single selection.
+        If (lstUserMaps.SelectedItems.Count = 1) Then btnUserMapsCenter.Enabled = True
+        btnUserMapsUnload.Enabled = True
+        btnUserMapsMoveUp.Enabled = False
+        btnUserMapsMoveDown.Enabled = False
+
+        If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.Count > 1 And lstUserMaps.SelectedItems.Count = 1) Then
+
+            Dim CurrentMap As cUserMap = CType(lstUserMaps.SelectedItems(0), cUserMap)
+            Dim iPos As Integer = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.IndexOf(CurrentMap)
+
+            ' Example with three maps: index 0 enables only Down, index 2 only Up, and index 1
+            ' both. The Count > 1 check keeps cases 0 and Count - 1 from being the same index.
+            Select Case (iPos)
+                Case (0)
+                    btnUserMapsMoveDown.Enabled = True
+                Case (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.Count - 1)
+                    btnUserMapsMoveUp.Enabled = True
+                Case Else
+                    btnUserMapsMoveUp.Enabled = True
+                    btnUserMapsMoveDown.Enabled = True
+            End Select
+
+        End If
+
+    End Sub
+
+    ' Mini Maps
+    Public Sub PopulateMiniMapsMenu()
+
+        Me.Cursor = Cursors.WaitCursor
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(163, "", "", "", "", "", "", ""), False)
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetProgressBar(0, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count - 1, 0, False)
+        Dim cmnd As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+        ' The menu is cleared first so that repeated calls do not add duplicate items.
+        BWCbbU6GjNV.MenuCommands.Clear()
+
+        If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count > 0) Then
+            Dim CurrentMap As cMap = Nothing
+            ' first populate values for all Loaded Maps
+            For Counter As Integer = (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count - 1) To 0 Step -1
+                CurrentMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps(Counter), cMap)
+                If (CurrentMap.HasMiniMap) Then
+                    cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(CurrentMap.Name, AddressOf Me.MiniMapsMenu_Click)
+                    ' Description holds the map key. CheckMiniMapMenu and MiniMapsMenu_Click match
+                    ' on it, so Name is only the display text.
+                    cmnd.Description = CurrentMap.Key
+                    cmnd.Checked = False
+                    BWCbbU6GjNV.MenuCommands.Add(cmnd)
+                End If
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Progress.Value = Counter
+            Next
+        End If
+
+        ' The menu was just rebuilt with every item unchecked. If the saved key matches no item,
+        ' the key becomes "None", which makes the overview ignore the mouse.
+        If Not Me.CheckMiniMapMenu(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey) Then Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = "None"
+
+        If (BWCbbU6GjNV.MenuCommands.Count > 0) Then
+            ' The map menu stays disabled while Dynamic display is on; MiniMapOptionsMenu_Click
+            ' keeps the same rule.
+            BWCbbU6GjNV.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+        Else
+            BWCbbU6GjNV.Enabled = False
+        End If
+
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetProgressBar(0, 0, 0, True)
+        Me.Cursor = Cursors.Default
+
+    End Sub
+
+    ''' <summary>
+    ''' Stops at the first item whose Description equals Key, so if keys are duplicated only the
+    ''' first is checked. Without UncheckAll, items that were already checked stay checked.
+    ''' </summary>
+    Public Function CheckMiniMapMenu(ByVal Key As String, Optional ByVal UncheckAll As Boolean = False) As Boolean
+        If (UncheckAll) Then
+            For Counter As Integer = 0 To BWCbbU6GjNV.MenuCommands.Count - 1
+                BWCbbU6GjNV.MenuCommands(Counter).Checked = False
+            Next
+        End If
+        For Counter As Integer = 0 To BWCbbU6GjNV.MenuCommands.Count - 1
+            If (BWCbbU6GjNV.MenuCommands(Counter).Description = Key) Then
+                BWCbbU6GjNV.MenuCommands(Counter).Checked = True
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    Private Sub MiniMapsMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Clicking the map that is already checked does nothing, which avoids reloading the same
+        ' image.
+        If (sender.Checked = True) Then Exit Sub
+        For Counter As Integer = 0 To BWCbbU6GjNV.MenuCommands.Count - 1
+            BWCbbU6GjNV.MenuCommands(Counter).Checked = False
+        Next
+        sender.Checked = True
+        Me.LoadMiniMap(sender.Description)
+    End Sub
+
+    ''' <summary>
+    ''' An unknown key returns before anything changes. Once found, the key and the coordinate
+    ''' system id are stored before the image is built. If GetNavigator returns Nothing, the
+    ''' previous bitmap stays in place.
+    ''' </summary>
+    Public Sub LoadMiniMap(ByVal Key As String)
+
+        Dim cMiniMap As cMap = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.FindLoadedMap(Key)
+        If (cMiniMap Is Nothing) Then Exit Sub
+
+        Me.Cursor = Cursors.WaitCursor
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(164, "", "", "", "", "", "", ""), False)
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = Key
+        ' This id is the source system that picMiniMap_MouseMove passes to DisplayConvert.
+        Me.KxSS3AqWFC.w4vCgmC2Tm = cMiniMap.CrdSysId
+
+        Dim cMiniMapImage As Image = cMiniMap.GetNavigator(Me.KxSS3AqWFC.MuTCMNxrJJ, Me.KxSS3AqWFC.WFxCwVO6Op, Me.KxSS3AqWFC.y8UCD4FeiA, Me.KxSS3AqWFC.KPACnRmUkH)
+
+        If Not (cMiniMapImage Is Nothing) Then
+            If (Me.KxSS3AqWFC.LDlCGriXul IsNot Nothing) Then Me.KxSS3AqWFC.LDlCGriXul.Dispose()
+            ' The navigator image is copied into a new premultiplied 32bpp bitmap, so the source
+            ' can be disposed right after drawing. The old bitmap is disposed before it is
+            ' replaced.
+            Me.KxSS3AqWFC.LDlCGriXul = New Bitmap(cMiniMapImage.Width, cMiniMapImage.Height, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
+            Dim g As Graphics = Graphics.FromImage(Me.KxSS3AqWFC.LDlCGriXul)
+            g.DrawImage(cMiniMapImage, 0, 0, cMiniMapImage.Width, cMiniMapImage.Height)
+            g.Dispose()
+            cMiniMapImage.Dispose()
+        End If
+
+        picMiniMap.Refresh()
+
+        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
+        Me.Cursor = Cursors.Default
+
+    End Sub
+
+    Private Sub PopulateMiniMapOptionsMenu()
+
+        Dim cmnd As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
+
+        ' The order of these MenuCommands cannot be changed
+        ' In MiniMapOptionsMenu_Click the first two MenuCommands are addressed by index
+
+        ' First Mode
+        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(83, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
+        cmnd.Description = "Normal"
+        cmnd.Checked = False
+        Ol2bbhMq4qP.MenuCommands.Add(cmnd)
+        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(84, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
+        cmnd.Description = "Stretched"
+        cmnd.Checked = False
+        Ol2bbhMq4qP.MenuCommands.Add(cmnd)
+
+        ' Separator
+        Ol2bbhMq4qP.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand("-"))
+
+        ' Dynamic Display
+        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(85, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
+        cmnd.Description = "Dynamic"
+        cmnd.Checked = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+        Ol2bbhMq4qP.MenuCommands.Add(cmnd)
+
+        If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch) Then
+            Ol2bbhMq4qP.MenuCommands(0).Checked = True
+            Ol2bbhMq4qP.MenuCommands(1).Checked = False
+        Else
+            Ol2bbhMq4qP.MenuCommands(0).Checked = False
+            Ol2bbhMq4qP.MenuCommands(1).Checked = True
+        End If
+
+    End Sub
+
+    Private Sub MiniMapOptionsMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Select Case sender.Description
+            Case "Normal"
+                ' Clicking the mode that is already checked exits with no change and no repaint.
+                If (sender.Checked = True) Then Exit Sub
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch = False
+            Case "Stretched"
+                If (sender.Checked = True) Then Exit Sub
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch = True
+            Case "Dynamic"
+                ' Dynamic toggles on every click, redraws all layers, and exits before the
+                ' Normal/Stretched check update below.
+                If (sender.Checked = True) Then
+                    sender.Checked = False
+                Else
+                    sender.Checked = True
+                End If
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic = sender.Checked
+                BWCbbU6GjNV.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, True, True, True, True)
+                Exit Sub
+        End Select
+
+        If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch) Then
+            Ol2bbhMq4qP.MenuCommands(0).Checked = True
+            Ol2bbhMq4qP.MenuCommands(1).Checked = False
+        Else
+            Ol2bbhMq4qP.MenuCommands(0).Checked = False
+            Ol2bbhMq4qP.MenuCommands(1).Checked = True
+        End If
+
+        picMiniMap.Refresh()
+
+    End Sub
+
+    Private Sub picMiniMap_Click(sender As Object, e As EventArgs) Handles picMiniMap.Click
+    End Sub
+
+    Private Sub picMiniMap_MouseMove(sender As Object, e As MouseEventArgs) Handles picMiniMap.MouseMove
+
+        ' The overview ignores the mouse while the form is hidden, while its tab is not selected,
+        ' or while no mini-map is chosen.
+        If Not (Me.Visible) Then Exit Sub
+        If Not (tabMiniMaps.Selected) Then Exit Sub
+        If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = "None") Then Exit Sub
+
+        Dim WorldX As Double
+        Dim WorldY As Double
+
+        Me.c47OwPT28F(e.X, e.Y, WorldX, WorldY)
+
+        Select Case e.Button
+            Case System.Windows.Forms.MouseButtons.None
+                ' Coordinates go to the status bar only while no drag is in progress.
+                If Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.DragMapActive Then
+                    Dim xStr As String = ""
+                    Dim yStr As String = ""
+                    Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.WorldConverter.DisplayConvert(Me.KxSS3AqWFC.w4vCgmC2Tm, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.DisplayCrdSysId, WorldX, WorldY, xStr, yStr)
+                    My.Forms.frmMain.sbarX.Text = " " + xStr + " "
+                    My.Forms.frmMain.sbarY.Text = " " + yStr + " "
+                    My.Forms.frmMain.sbarX.Refresh()
+                    My.Forms.frmMain.sbarY.Refresh()
+                End If
+            Case System.Windows.Forms.MouseButtons.Left, System.Windows.Forms.MouseButtons.Right
+                ' Either button drags. The main map centre follows the pointer in the mini-map's
+                ' world coordinates.
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.DragMapActive = True
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.Xc = WorldX
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.Yc = WorldY
+                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalculateMapScreenCoordinates()
+                ' Without smooth panning, only the overview repaints during the drag. With it, the
+                ' main screen redraws on every move.
+                If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.SmoothPan) Then
+                    picMiniMap.Refresh()
+                Else
+                    Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, False, False, False, False)
+                End If
+        End Select
+
+    End Sub
+
+End Class

@@ -1,0 +1,269 @@
+''' <summary>
+''' Drop-down icon picker. The chosen icon is returned through ImageProperty, Form1.ImageBytes and
+''' Form1.ImagePropertyTag.
+''' </summary>
+Public Class frmGpsIcons
+    Public ImageProperty As Image = Nothing
+    Public wfes As System.Windows.Forms.Design.IWindowsFormsEditorService
+
+    Private bLoading As Boolean = False
+
+    Private Sub ReloadIcons()
+        Cursor.Current = Cursors.WaitCursor
+        bLoading = True
+        lstvIconsInternal.BeginUpdate()
+
+        ' Internal System Icons
+        lstvIconsInternal.Items.Clear()
+        lstvIconsInternal.SmallImageList = Form1.QResources.GetIcons(16)
+        ' Image index i matches the key at position i, so each item shows its own icon.
+        For i As Integer = 0 To lstvIconsInternal.SmallImageList.Images.Count - 1
+            Dim sKey As String = lstvIconsInternal.SmallImageList.Images.Keys(i)
+            ' Only the display text is shortened, for example "icons16x16.arrow.png" becomes
+            ' "arrow". Tag keeps the full key for GetInternalIconFromKey.
+            Dim lvi As New ListViewItem(sKey.Replace("icons16x16.", q_EMPTY_STRING).Replace(".png", ""), i)
+            lvi.Tag = sKey
+            lstvIconsInternal.Items.Add(lvi)
+        Next
+        lstvIconsInternal.EndUpdate()
+        lstvIconsInternal.Refresh()
+
+        ' Custom Device icons
+        lstvIconsCustom.BeginUpdate()
+        lstvIconsCustom.Items.Clear()
+        lstvIconsCustom.SmallImageList = Form1.QResources.GetIcons(-1)
+        For i As Integer = 0 To lstvIconsCustom.SmallImageList.Images.Count - 1
+            Dim sKey As String = lstvIconsCustom.SmallImageList.Images.Keys(i)
+            Dim lvi As New ListViewItem(IO.Path.GetFileNameWithoutExtension(sKey), i)
+            lvi.Tag = sKey
+            lstvIconsCustom.Items.Add(lvi)
+        Next
+        lstvIconsCustom.EndUpdate()
+        lstvIconsCustom.Refresh()
+
+        bLoading = False
+        Cursor.Current = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' TopLevel is False so the form can be hosted inside another control as a drop-down.
+    ''' </summary>
+    Sub New()
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+        TopLevel = False
+        tabInternal.BackColor = Color.FromKnownColor(KnownColor.Control)
+        tabCustom.BackColor = Color.FromKnownColor(KnownColor.Control)
+    End Sub
+
+    Private Sub frmIcons1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        tabInternal.Text = Form1.GetLanguageValue(CInt(1634))
+        tabCustom.Text = Form1.GetLanguageValue(CInt(1635))
+
+        btnBrowse.Text = Form1.GetLanguageValue(CInt(663))
+        btnClear.Text = Form1.GetLanguageValue(CInt(1331))
+        btnClose.Text = Form1.GetLanguageValue(CInt(CInt(215)))
+
+        rbSmall.Text = Form1.GetLanguageValue(CInt(1384))
+        rbMedium.Text = Form1.GetLanguageValue(CInt(1385))
+        rbLarge.Text = Form1.GetLanguageValue(CInt(1386))
+
+        ' Only 16, 32 and 48 map to a size. Any other saved value falls back to small.
+        Select Case Form1.Settings.DefaultGpsIconSize
+            Case 16
+                rbSmall.Checked = True
+            Case 32
+                rbMedium.Checked = True
+            Case 48
+                rbLarge.Checked = True
+            Case Else
+                rbSmall.Checked = True
+        End Select
+        ' A saved index outside the tab range throws, so the first tab is used instead. A change
+        ' of SelectedIndex writes the index back to the settings.
+        Try
+            tabMain.SelectedIndex = Form1.Settings.GpsIconsSelectedTabIndex
+        Catch ex As Exception
+            ' reset
+            tabMain.SelectedIndex = 0
+        End Try
+
+        If Not ImageProperty Is Nothing Then
+            lbImage.Image = ImageProperty
+            btnClear.Enabled = True
+        Else
+            btnClear.Enabled = False
+        End If
+
+        ReloadIcons()
+    End Sub
+
+    Private Sub frmGpsIcons_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ' wfes must be assigned before the form closes. Closing the form, including by
+        ' double-click, also closes the editor drop-down.
+        wfes.CloseDropDown()
+    End Sub
+
+    Private Sub tabMain_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabMain.SelectedIndexChanged
+        Form1.Settings.GpsIconsSelectedTabIndex = tabMain.SelectedIndex
+    End Sub
+
+    Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
+        Dim ofd As New OpenFileDialog()
+        ofd.Title = Form1.GetLanguageValue(CInt(664))
+        ofd.Filter = Form1.GetLanguageValue(CInt(665))
+        ofd.FilterIndex = 1
+        ofd.InitialDirectory = Form1.Settings.LastFolderBrowseGpsIcon
+        ' RestoreDirectory is set only when the saved folder no longer exists.
+        ofd.RestoreDirectory = Not IO.Directory.Exists(Form1.Settings.LastFolderBrowseGpsIcon)
+        If ofd.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            Form1.Settings.LastFolderBrowseGpsIcon = IO.Path.GetDirectoryName(ofd.FileName)
+
+            Me.Cursor = Cursors.WaitCursor
+
+            ' Both are cleared before reading, so a failed read or decode never leaves the
+            ' previous icon's bytes or tag behind.
+            Form1.ImagePropertyTag = Nothing ' Since the browse button is here to load a NEW image with a NEW tag
+            Form1.ImageBytes = Nothing ' reset the image buffer
+
+            Try
+                Dim fs As New IO.FileStream(ofd.FileName, IO.FileMode.Open, IO.FileAccess.Read)
+                ' CType throws for files longer than Integer.MaxValue bytes, which lands in the
+                ' Catch below and reports the error.
+                ReDim Form1.ImageBytes(CType(fs.Length, Integer))
+                fs.Read(Form1.ImageBytes, 0, Form1.ImageBytes.Length)
+
+                fs.Close()
+                fs.Dispose()
+                fs = Nothing
+            Catch ex As Exception
+                Form1.LogError(Form1.Script.TryingReadXml(), Form1.Script.FromFolder(), Nothing, q_UNDEFINED_INTEGER, q_FORM_GPS_ICONS, ex.Message, ofd.FileName, False)
+
+                MessageBox.Show(Form1.GetLanguageValue(666), Form1.Script.ErrorReadingIconsFolder() + Form1.GetLanguageValue(1332), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Form1.ImagePropertyTag = Nothing
+                Form1.ImageBytes = Nothing
+                ' This skips decoding but still disposes the dialog and restores the cursor.
+                GoTo DISPOSE_EXIT
+            End Try
+
+            ' Nothing here means the bytes were not a readable image. Tag and bytes are then
+            ' cleared so callers see no selection.
+            ImageProperty = Form1.ByteArrayToImageEx(Form1.ImageBytes)
+            If ImageProperty Is Nothing Then
+                MessageBox.Show(Form1.GetLanguageValue(666), Form1.Script.ErrorReadingIconsFolder() + Form1.GetLanguageValue(1332), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Form1.ImagePropertyTag = Nothing
+                Form1.ImageBytes = Nothing
+            Else
+                Form1.ImagePropertyTag = IO.Path.GetFileNameWithoutExtension(ofd.FileName)
+                lbImage.Image = ImageProperty
+                btnClear.Enabled = True
+            End If
+        End If
+DISPOSE_EXIT:
+        ofd.Dispose()
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
+        If Not Me.ImageProperty Is Nothing Then
+            ' The label still refers to this image, so it is cleared in the same block.
+            Me.ImageProperty.Dispose()
+            Me.ImageProperty = Nothing
+            Form1.ImagePropertyTag = Nothing
+            Form1.ImageBytes = Nothing
+            lbImage.Image = Nothing
+            btnClear.Enabled = False
+        End If
+    End Sub
+
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Despite the name, this handles Click rather than CheckedChanged, so the Checked assignments
+    ''' in Load neither rewrite the saved size nor re-pick an icon. It reloads the selected internal
+    ''' icon at the new size and does nothing when no item is selected.
+    ''' </summary>
+    Private Sub rbSmall_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbSmall.Click, rbMedium.Click, rbLarge.Click
+        If rbSmall.Checked Then
+            Form1.Settings.DefaultGpsIconSize = 16
+        End If
+        If rbMedium.Checked Then
+            Form1.Settings.DefaultGpsIconSize = 32
+        End If
+        If rbLarge.Checked Then
+            Form1.Settings.DefaultGpsIconSize = 48
+        End If
+        lstvIconsInternal_SelectedIndexChanged(sender, e)
+    End Sub
+
+    Private Sub lstvIconsInternal_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstvIconsInternal.DoubleClick
+        lstvIconsInternal_SelectedIndexChanged(sender, e)
+        Me.Close()
+    End Sub
+
+    Private Sub lstvIconsInternal_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstvIconsInternal.SelectedIndexChanged
+        ' An empty selection, as during deselection, keeps the current image.
+        If lstvIconsInternal.SelectedItems.Count < 1 Then Exit Sub
+        Cursor.Current = Cursors.WaitCursor
+
+        Dim lvi As ListViewItem = lstvIconsInternal.SelectedItems.Item(0)
+
+        ' 16 stays the size if no radio button is checked.
+        Dim nSize As Integer = 16
+        If rbSmall.Checked Then nSize = 16
+        If rbMedium.Checked Then nSize = 32
+        If rbLarge.Checked Then nSize = 48
+
+        Form1.ImagePropertyTag = Nothing ' clear the tag
+        Form1.ImageBytes = Nothing ' reset the image buffer
+        ImageProperty = Form1.QResources.GetInternalIconFromKey(nSize, CType(lvi.Tag, String))
+
+        ' The icon is re-encoded as PNG so ImageBytes is filled the same way as for custom and
+        ' browsed icons.
+        If Not ImageProperty Is Nothing Then ' convert image to bytes
+            Dim StreamImage As New IO.MemoryStream
+            ImageProperty.Save(StreamImage, Drawing.Imaging.ImageFormat.Png)
+            Form1.ImageBytes = StreamImage.ToArray() ' convert back to bytes
+            StreamImage.Close()
+            StreamImage.Dispose()
+            StreamImage = Nothing
+        End If
+        lbImage.Image = ImageProperty
+
+        ' The tag is set only when an image was found. Otherwise tag and bytes stay Nothing.
+        If Not ImageProperty Is Nothing Then
+            Form1.ImagePropertyTag = lvi.Text ' image tag
+            btnClear.Enabled = True
+        End If
+
+        Cursor.Current = Cursors.Default
+    End Sub
+
+    Private Sub lstvIconsCustom_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstvIconsCustom.DoubleClick
+        lstvIconsCustom_SelectedIndexChanged(sender, e)
+        Me.Close()
+    End Sub
+
+    Private Sub lstvIconsCustom_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstvIconsCustom.SelectedIndexChanged
+        If lstvIconsCustom.SelectedItems.Count < 1 Then Exit Sub
+        Cursor.Current = Cursors.WaitCursor
+
+        Dim lvi As ListViewItem = lstvIconsCustom.SelectedItems.Item(0)
+
+        Form1.ImagePropertyTag = Nothing ' clear the tag
+        Form1.ImageBytes = Nothing ' reset the image buffer
+        Form1.ImageBytes = Form1.QResources.GetCustomIconBytesFromKey(CType(lvi.Tag, String))
+        ImageProperty = Form1.ByteArrayToImageEx(Form1.ImageBytes)
+        lbImage.Image = ImageProperty
+
+        If Not ImageProperty Is Nothing Then
+            Form1.ImagePropertyTag = lvi.Text ' image tag
+            btnClear.Enabled = True
+        End If
+
+        Cursor.Current = Cursors.Default
+    End Sub
+End Class

@@ -1,0 +1,512 @@
+Imports Microsoft.Web.WebView2.Core
+Imports Microsoft.Web.WebView2.WinForms
+Imports VeldaRix
+Imports System.Web.Script.Serialization
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Private KgA0oLVU3s As Boolean
+    Private wMt00uiYvO As String
+
+    Private FyM04JSynE As Cursor
+    Private klU0M4T6oE As Cursor
+    Private mCs0wAp66a As Cursor
+    Private Q8S0DCtS0F As Cursor
+    Private irk0njfiCQ As Cursor
+    Private Fb80GfDPWl As Cursor
+    Private hd90gJu3Ra As Cursor
+    Private SGF0XnoxQX As Cursor
+    Private Ar60JIEyqp As Cursor
+    Private LVw0Et8vil As Bitmap
+    Private vXi0BV18Tf As Bitmap
+    Private Elp0s0AcMr As Single
+    Private yOS08TRb75 As Single
+    Private F3E06f2wmU As Single
+    Private ovZ0tixPT1 As Single
+    Private S46096p0Dl As Integer
+    Private jAD0rLRIqE As Integer
+    Private OqZ021eSbS As Integer
+    Private fVL0YCxQOh As Boolean
+
+    Private Sub frmMain_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs)
+
+
+        If Pub.CheckSave() = False Then
+
+            e.Cancel = True
+
+        Else
+
+            ' UnloadingApplication is set only if no other handler has already cancelled the
+            ' close.
+            If e.Cancel = False Then Pub.UnloadingApplication = True
+
+        End If
+
+    End Sub
+
+    Private Sub frmMain_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs)
+
+        Dim frm As Form
+        Dim i As Integer
+        Dim dmt As cQuoDmt
+
+        If Pub.AutomaticActivationActive = False And Pub.ApplicationRestarting = False And Pub.Script.LicenseCheckForRentalEnd = True And Pub.Settings.ShowSpecialOffersScreenOnExit = True Then
+            Pub.Script.ShowSpecialOffers()
+        End If
+
+        If Pub.NetworkActivationMode = True Then
+            Pub.Script.NetworkLogoff()
+        End If
+
+        Pub.DeleteProjectsBackupFiles()
+
+        ' Loaded maps are saved before they are unloaded, and user maps likewise, so nothing is
+        ' dropped unsaved.
+        Pub.MapScreen.SaveLoadedMaps()
+        Pub.MapScreen.UnloadLoadedMaps()
+        Pub.SaveUserMaps()
+        Pub.UnloadUserMaps()
+        Pub.MapScreen.Save()
+        Pub.Settings.Save()
+        Pub.Edit.Dispose()
+
+        frm = Nothing
+
+        For i = 0 To LoadedForms.Count - 1
+            ' Each form has its own Try, so a failing form does not stop the others from closing.
+            Try
+                frm = CType(LoadedForms.Item(i), Form)
+                frm.Close()
+                frm.Dispose()
+            Catch ex As Exception
+
+            End Try
+        Next
+
+        For Each dmt In Pub.LoadedDmts
+            dmt.Unload()
+        Next
+
+        ' One Try covers all five disposals; an exception in one skips the ones after it.
+        Try
+            fExplorer.Dispose()
+            fSearch.Dispose()
+            fSyncMouseToColor.Dispose()
+            Pub.FontRegular.Dispose()
+            Pub.FontBold.Dispose()
+        Catch ex As Exception
+
+        End Try
+
+        Pub.QResources.Dispose()
+        Pub.QResources = Nothing
+
+        ' Cleared last, after all saving and unloading is done.
+        Pub.UnloadingApplication = False
+
+    End Sub
+
+    Private Sub frmMain_Resize(sender As Object, e As EventArgs)
+
+        If WindowState = FormWindowState.Minimized Then
+            KgA0oLVU3s = True
+            Exit Sub
+        End If
+
+        ' The first resize after leaving the minimized state is skipped; the flag is set on the
+        ' minimizing resize and cleared here.
+        If KgA0oLVU3s = True Then
+            KgA0oLVU3s = False
+            Exit Sub
+        End If
+
+        Pub.MapScreen.Xpix = picMap.ClientSize.Width
+        Pub.MapScreen.Ypix = picMap.ClientSize.Height
+
+        ' Sizes are kept at least 1 so the coordinate calculation never sees a zero-sized map
+        ' area.
+        If Pub.MapScreen.Xpix < 1 Then Pub.MapScreen.Xpix = 1
+        If Pub.MapScreen.Ypix < 1 Then Pub.MapScreen.Ypix = 1
+
+        Pub.CalculateMapScreenCoordinates()
+
+        ' During startup the sizes are updated but nothing is redrawn.
+        If Pub.LoadingApplication = True Then Exit Sub
+
+        If WindowState = FormWindowState.Maximized And Pub.MapScreen.FormState <> FormWindowState.Maximized Then
+            Pub.MapScreen.FormState = WindowState
+            Pub.RedrawScreen(True, True, True, True, True)
+        End If
+        ' FormState 0 is FormWindowState.Normal, so like the maximized case this redraws only when
+        ' the state actually changes.
+        If WindowState = FormWindowState.Normal And Pub.MapScreen.FormState <> 0 Then
+            Pub.MapScreen.FormState = WindowState
+            Pub.RedrawScreen(True, True, True, True, True)
+        End If
+
+        Pub.RedrawLicensesOnMap()
+
+    End Sub
+
+    Private Sub RedrawScreenHandler(sender As Object, e As System.EventArgs)
+
+        If Pub.LoadingApplication = True Then Exit Sub
+
+        Pub.RedrawScreen(True, True, True, True, True)
+
+    End Sub
+
+    Private Sub numMapScale_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles numMapScale.KeyDown
+
+        If e.KeyCode = Keys.Enter Then
+            Pub.SetMapScale(CInt(numMapScale.Value))
+
+        End If
+
+    End Sub
+
+    Private Sub tmrExecuteScriptFile_Tick(sender As Object, e As EventArgs)
+
+        ' The timer is turned off first, so each enable gives a single run.
+        tmrExecuteScriptFile.Enabled = False
+        Pub.SetInfoText("", True)
+        Cursor = Cursors.Default
+        ' An empty path skips running the script.
+        If wMt00uiYvO <> "" Then Pub.RunScriptFile(wMt00uiYvO)
+
+    End Sub
+
+    Private Sub tmrAutomaticActivation_Tick(sender As Object, e As EventArgs)
+
+        Dim AAfile As String = ""
+        Dim User As String = ""
+        Dim Password As String = ""
+        Dim UnloadApp As Object
+
+        ' One-shot timer; it does nothing unless automatic activation is active.
+        tmrAutomaticActivation.Enabled = False
+
+        If Pub.AutomaticActivationActive = False Then Exit Sub
+
+        Pub.SetInfoText("", True)
+        Cursor = Cursors.Default
+
+        If ReadAutoActFile(AAfile, User, Password) = True Then
+            UnloadApp = Pub.Script.ChangeUserAutomaticActivation(AAfile, User, Password, "", True)
+            If UnloadApp = True Then
+                DeleteAutoActFile()
+                Pub.ExitApplication()
+            End If
+        End If
+
+    End Sub
+
+    Private Sub tmrSendXYMessage_Tick(sender As Object, e As EventArgs)
+
+        ' One-shot: redraws once, then sends the CURSOR message.
+        tmrSendXYMessage.Enabled = False
+
+        Pub.RedrawScreen(True, True, True, True, True)
+
+        SendSystemMessage("CURSOR", "", Nothing)
+
+    End Sub
+
+    Public Sub SetPluginMenuCheckedState(Key As String, Value As Boolean)
+
+        Dim i As Integer
+
+        For i = 0 To dpv.MenuCommands.Count - 1
+            ' Every menu command with this text is updated, not only the first.
+            If dpv.MenuCommands.Item(i).Text = Key Then dpv.MenuCommands.Item(i).Checked = Value
+        Next
+
+    End Sub
+
+    Public Sub SetMapScreenMouseCursor()
+
+        ' Modes are checked in priority order; the MouseCursor setting applies only when no mode
+        ' is active.
+        If Pub.DragMapActive = True Then
+            picMap.Cursor = CursorDragMap
+        ElseIf Pub.CustomZoom = True Then
+            picMap.Cursor = FyM04JSynE
+        ElseIf Pub.PickColorFromMap = True Then
+            picMap.Cursor = irk0njfiCQ
+        ElseIf Pub.MovingMapObjects = True Then
+            picMap.Cursor = mCs0wAp66a
+        ElseIf Pub.SyncMouseToColorActive = True Then
+            picMap.Cursor = Q8S0DCtS0F
+        Else
+            ' The setting is matched against language strings, so a value matching none of them
+            ' gives the default cursor.
+            Select Case Pub.MapScreen.MouseCursor
+                Case Pub.GetLanguageValue(137, "", "", "", "", "", "", "")
+                    picMap.Cursor = Cursors.Default
+                Case Pub.GetLanguageValue(138, "", "", "", "", "", "", "")
+                    picMap.Cursor = Cursors.Cross
+                Case Pub.GetLanguageValue(139, "", "", "", "", "", "", "")
+                    picMap.Cursor = klU0M4T6oE
+                Case Else
+                    picMap.Cursor = Cursors.Default
+            End Select
+        End If
+
+    End Sub
+
+    Public Sub DisableCustomZoom(bCancelMouseUp As Boolean)
+
+        Pub.CustomZoom = False
+        btnCustomZoom.Checked = False
+        SetMapScreenMouseCursor()
+        fVL0YCxQOh = bCancelMouseUp
+
+        ' Sent after CustomZoom is cleared, so the message carries False.
+        SendSystemMessage("CUSTOMZOOM", "", Pub.CustomZoom)
+
+    End Sub
+
+    Private Function CheckMapEdgeCursor(ByVal e As MouseEventArgs) As Boolean
+
+        If Pub.DragMapActive = True OrElse Pub.CustomZoom = True Then
+            OqZ021eSbS = 0
+            SetMapScreenMouseCursor()
+            Return False
+        End If
+
+        ' Tests run left, right, top, bottom, so in a corner the left or right band wins. Example:
+        ' width 800 and margin 20 give left for X<20 and right for X>780.
+        If e.X < jAD0rLRIqE Then
+            OqZ021eSbS = 1
+            picMap.Cursor = Fb80GfDPWl
+            Return True
+        End If
+        If e.X > picMap.ClientSize.Width - jAD0rLRIqE Then
+            OqZ021eSbS = 2
+            picMap.Cursor = hd90gJu3Ra
+            Return True
+        End If
+        If e.Y < jAD0rLRIqE Then
+            OqZ021eSbS = 3
+            picMap.Cursor = SGF0XnoxQX
+            Return True
+        End If
+        If e.Y > picMap.ClientSize.Height - jAD0rLRIqE Then
+            OqZ021eSbS = 4
+            picMap.Cursor = Ar60JIEyqp
+            Return True
+        End If
+
+        OqZ021eSbS = 0
+        SetMapScreenMouseCursor()
+
+        Return False
+
+    End Function
+
+    Private Function MoveMapAtEdge() As Boolean
+
+        ' Direction codes 1 to 4 come from CheckMapEdgeCursor; 0 means the cursor is outside the
+        ' edge bands and the map does not move.
+        Select Case OqZ021eSbS
+            Case 1, 2, 3, 4
+                Pub.MoveMap(OqZ021eSbS)
+                Return True
+        End Select
+
+        Return False
+
+    End Function
+
+    Private Sub DrawMagnifier(sender As Object, e As MouseEventArgs)
+
+        Dim CurrentCursorPos As System.Drawing.Point
+        Dim SrcRectMap As System.Drawing.Rectangle
+        Dim Rct As System.Drawing.Rectangle
+        Dim gr2 As Graphics
+        Dim pn5 As Pen
+
+        If Pub.MapScreen.UseMagnifier = True Then
+
+            SrcRectMap = New System.Drawing.Rectangle(CInt(e.X - picMagnifier.ClientSize.Width / 2), CInt(e.Y - picMagnifier.ClientSize.Height / 2), picMagnifier.ClientSize.Width, picMagnifier.ClientSize.Height)
+            ' The destination is three times the magnifier size and starts one size up and left,
+            ' so the bitmap shows only its middle third. That gives 3x magnification centred on
+            ' the cursor. Example: size 100x100 and cursor (400,300) give source (350,250,100,100)
+            ' and destination (-100,-100,300,300); source point (400,300) lands at bitmap (50,50).
+            Rct = New System.Drawing.Rectangle(0 - picMagnifier.ClientSize.Width, 0 - picMagnifier.ClientSize.Height, picMagnifier.ClientSize.Width * 3, picMagnifier.ClientSize.Height * 3)
+            gr2 = System.Drawing.Graphics.FromImage(LVw0Et8vil)
+            gr2.Clear(Pub.MapScreen.MapBackgroundColor)
+
+            gr2.InterpolationMode = CType(Pub.Settings.MapInterpolation, System.Drawing.Drawing2D.InterpolationMode)
+
+            Select Case Pub.MapScreen.MagnifierType
+                Case Pub.GetLanguageValue(140, "", "", "", "", "", "", "")
+                    gr2.DrawImage(Pub.Img.Maps, Rct, SrcRectMap, GraphicsUnit.Pixel)
+                Case Pub.GetLanguageValue(141, "", "", "", "", "", "", "")
+                    gr2.DrawImage(Pub.Img.All, Rct, SrcRectMap, GraphicsUnit.Pixel)
+                Case Else
+                    gr2.DrawImage(Pub.Img.All, Rct, SrcRectMap, GraphicsUnit.Pixel)
+            End Select
+
+            pn5 = New System.Drawing.Pen(System.Drawing.Color.Red)
+            pn5.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+            gr2.DrawLine(pn5, CSng(picMagnifier.ClientSize.Width / 2), 0, CSng(picMagnifier.ClientSize.Width / 2), CSng(picMagnifier.ClientSize.Height))
+            gr2.DrawLine(pn5, 0, CSng(picMagnifier.ClientSize.Height / 2), CSng(picMagnifier.ClientSize.Width), CSng(picMagnifier.ClientSize.Height / 2))
+            gr2.Dispose()
+            pn5.Dispose()
+
+            ' The magnifier goes 20 pixels right of and 30 pixels below the cursor, in form
+            ' coordinates.
+            CurrentCursorPos = New System.Drawing.Point(picMap.Left + e.X + 10, picMap.Top + e.Y + 10)
+            picMagnifier.Left = CurrentCursorPos.X + 10
+            picMagnifier.Top = CurrentCursorPos.Y + 20
+            If picMagnifier.Visible = False Then picMagnifier.Visible = True
+            picMagnifier.Refresh()
+
+        Else
+            If picMagnifier.Visible = True Then picMagnifier.Visible = False
+        End If
+
+    End Sub
+
+    Private Sub DrawInPicture(sender As Object, e As MouseEventArgs, MapX As Double, MapY As Double)
+
+        Dim i As Integer
+        Dim MapIndex As Integer
+        Dim m As cMap
+        Dim MinX As Double
+        Dim MaxX As Double
+        Dim MinY As Double
+        Dim MaxY As Double
+        Dim gr2 As Graphics
+        Dim pn5 As Pen
+        Dim LoopX As Integer
+        Dim CurrentCursorPos As System.Drawing.Point
+        Dim s As String
+
+        If Pub.MapScreen.UseInPicture = True Then
+
+            MapIndex = -1
+            ' Only the first loaded map with UseInPicture set is shown.
+            For i = 0 To Pub.LoadedMaps.Count - 1
+                m = CType(Pub.LoadedMaps.Item(i), cMap)
+                If m.UseInPicture = True Then
+                    MapIndex = i
+                    Exit For
+                End If
+            Next i
+
+            ' With no such map the preview shows language text 86 instead.
+            If MapIndex < 0 Then
+
+                gr2 = System.Drawing.Graphics.FromImage(vXi0BV18Tf)
+                gr2.Clear(System.Drawing.Color.White)
+
+                Dim fnt As New System.Drawing.Font("", 8, System.Drawing.FontStyle.Regular)
+                Dim brs As New System.Drawing.SolidBrush(System.Drawing.Color.Red)
+                s = Pub.GetLanguageValue(86, "", "", "", "", "", "", "")
+                gr2.DrawString(s, fnt, brs, 5, 5)
+                gr2.Dispose()
+                fnt.Dispose()
+                brs.Dispose()
+
+            Else
+
+                m = CType(Pub.LoadedMaps.Item(MapIndex), cMap)
+
+                LoopX = picInPicture.ClientSize.Width
+                Dim LoopY As Integer = picInPicture.ClientSize.Height
+
+                ' The extent is half the preview size times the map zoom on each side of the
+                ' cursor. Example: width 200, ZoomFactor 5, MapX 1000 give 500 to 1500. Y is also
+                ' divided by ZoomCorrectionY.
+                MinX = MapX - LoopX / 2 * m.ZoomFactor
+                MaxX = MapX + LoopX / 2 * m.ZoomFactor
+                MinY = MapY - LoopY / 2 * (m.ZoomFactor / Pub.MapScreen.ZoomCorrectionY)
+                MaxY = MapY + LoopY / 2 * (m.ZoomFactor / Pub.MapScreen.ZoomCorrectionY)
+
+                gr2 = System.Drawing.Graphics.FromImage(vXi0BV18Tf)
+                gr2.Clear(Pub.MapScreen.MapBackgroundColor)
+                m.DrawMap("", m.ZoomFactor, MinX, MinY, MaxX, MaxY, LoopX, LoopY, gr2, False, True, False, 0)
+
+                pn5 = New System.Drawing.Pen(System.Drawing.Color.Red)
+                pn5.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+                gr2.DrawLine(pn5, CSng(LoopX / 2), 0, CSng(LoopX / 2), CSng(LoopY))
+                gr2.DrawLine(pn5, 0, CSng(LoopY / 2), CSng(LoopX), CSng(LoopY / 2))
+                gr2.Dispose()
+                pn5.Dispose()
+
+            End If
+
+            CurrentCursorPos = New System.Drawing.Point(picMap.Left + e.X + 10, picMap.Top + e.Y + 10)
+            If Pub.MapScreen.UseMagnifier = True Then
+                ' With the magnifier shown, the preview's right edge sits at the cursor and the
+                ' magnifier starts 20 pixels to its right, so the two do not overlap.
+                picInPicture.Left = CurrentCursorPos.X - (picInPicture.Width + 10)
+                picInPicture.Top = CurrentCursorPos.Y + 20
+            Else
+                picInPicture.Left = CurrentCursorPos.X + 10
+                picInPicture.Top = CurrentCursorPos.Y + 20
+            End If
+            If picInPicture.Visible = False Then picInPicture.Visible = True
+            picInPicture.Refresh()
+
+        Else
+            If picInPicture.Visible = True Then picInPicture.Visible = False
+        End If
+
+    End Sub
+
+    Private Sub StartDragMap(e As MouseEventArgs)
+
+        ' Start and current points both begin at the press point; DragMapRequest only arms a drag
+        ' that DoDragMap starts.
+        Elp0s0AcMr = e.X
+        yOS08TRb75 = e.Y
+        F3E06f2wmU = e.X
+        ovZ0tixPT1 = e.Y
+
+        DragMapRequest = True
+
+    End Sub
+
+    Private Sub DoDragMap(e As MouseEventArgs)
+
+        If DragMapRequest = True Then
+            ' Dragging begins only after the mouse leaves a square of S46096p0Dl pixels around the
+            ' press point. Example: with 3 and a press at X=100, X=104 starts a drag and X=103
+            ' does not.
+            If e.X < Pub.MouseInfo.DownXpix - S46096p0Dl Then Pub.DragMapActive = True
+            If e.X > Pub.MouseInfo.DownXpix + S46096p0Dl Then Pub.DragMapActive = True
+            If e.Y < Pub.MouseInfo.DownYpix - S46096p0Dl Then Pub.DragMapActive = True
+            If e.Y > Pub.MouseInfo.DownYpix + S46096p0Dl Then Pub.DragMapActive = True
+            If Pub.DragMapActive = True Then
+                SetMapScreenMouseCursor()
+                DragMapRequest = False
+                ' Runs once per drag, when the drag starts, so the view from before the drag is
+                ' kept.
+                Pub.MapScreen.SetPreviousMapView()
+
+            End If
+        End If
+        If Pub.DragMapActive = True Then
+            F3E06f2wmU = e.X
+            ovZ0tixPT1 = e.Y
+            Pub.DragMap(2, Elp0s0AcMr, yOS08TRb75, CInt(F3E06f2wmU), CInt(ovZ0tixPT1))
+        End If
+
+    End Sub
+
+    Private Sub picMap_Click(sender As Object, e As System.EventArgs) Handles picMap.Click
+        ' Focus is taken so that leaving the map raises LostFocus.
+        picMap.Focus()
+    End Sub
+
+    Private Sub picMap_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles picMap.LostFocus
+        ' Losing focus ends custom zoom without cancelling the mouse-up.
+        If Pub.CustomZoom = True Then DisableCustomZoom(False)
+    End Sub
+
+End Class

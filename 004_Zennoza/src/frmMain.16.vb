@@ -1,0 +1,457 @@
+Imports System.CodeDom.Compiler
+Imports System.Xml.XPath
+Imports System.Math
+Imports System.Web
+Imports System.Drawing.Drawing2D
+Imports System.Runtime.InteropServices
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports Crownwood.DotNetMagic.Common
+Imports Crownwood.DotNetMagic.Controls
+Imports Crownwood.DotNetMagic.Docking
+Imports Crownwood.DotNetMagic.Menus
+Imports Engine3D
+Imports GeoMag70.Enums
+Imports GeoMag70.Enums.PoleTypes
+Imports GeoMag70.Enums.WorldMagneticModels
+Imports PixTwixLib.Windows
+Imports QuareRo
+Imports DravaRex
+Imports OpenNETCF.Desktop.Communication
+Imports OpenNETCF.IO.Ports
+Imports System.Security.Cryptography
+
+Imports TOF = DravaRex.ToolsFunctions
+Imports FF = DravaRex.FileFunctions
+Imports SF = DravaRex.SpatialFunctions
+Imports UF = DravaRex.UnitsFunctions
+Imports P = QuoScript.Parser
+Imports ChilkatX64 = Chilkat
+Imports GeoMagWmmType = GeoMag70.Enums.WorldMagneticModels
+Imports AbsolutePoint = System.Web.UI.WebControls.Unit
+
+
+Partial Public Class frmMain
+   Inherits System.Windows.Forms.Form
+
+   Private bmIn As Bitmap
+   Private bmOut As Bitmap
+   Private LastMouseDownX, LastMouseDownY As Single
+   Private LastMouseX, LastMouseY As Single
+   Private xOffsetToCenter As Integer
+   Private frmActionMenusIsActive As Boolean
+
+
+#Region " MAP "
+
+   Private Sub picMap_MouseUp(sender As Object, e As MouseEventArgs) Handles picMap.MouseUp
+
+      ' While a stoppable action is running, mouse-up is ignored entirely, so no drag, zoom, move
+      ' or menu can start on top of it.
+      If StopButtonActionMain.Enabled Then Exit Sub
+
+      ' Close any open map popup first, so a release never leaves a stale menu on screen, even
+      ' when the rest of the handler exits early.
+      If (Not Ktm.MapPopupMenu Is Nothing) Then
+         Ktm.MapPopupMenu.Dismiss()
+         Ktm.MapPopupMenuIsShown = False
+      End If
+
+      If CheckIfScriptIsRunningOrRecording(e) Then Exit Sub
+
+      ' This flag swallows exactly one mouse-up and is reset here, so the next release is handled
+      ' normally.
+      If frmActionMenusIsActive Then
+         frmActionMenusIsActive = False
+         Exit Sub
+      End If
+
+      Ktm.SetMouseInfo(e.X, e.Y, False, Nothing)
+      ' Clear the pending drag and move requests before branching, so none of them carries over to
+      ' the next press.
+      DragMapRequest = False
+      MoveMapObjectsRequest = False
+
+      ' The branches are exclusive and checked in order: map drag, custom zoom, object move, then
+      ' plain click. Only a plain click sends the MouseUp map message.
+      If Ktm.DragMapActive Then
+
+         Ktm.DragMapActive = False
+         LastMouseX = e.X
+         LastMouseY = e.Y
+
+         Ktm.DragMap(MapInitial.All, LastMouseDownX, LastMouseDownY, LastMouseX, LastMouseY)
+
+         SetMapScreenMouseCursor()
+
+      ElseIf Ktm.CustomZoom Then
+
+         LastMouseX = e.X
+         LastMouseY = e.Y
+         Ktm.DrawCustomZoom(MapInitial.All, LastMouseDownX, LastMouseDownY, LastMouseX, LastMouseY)
+
+      ElseIf Ktm.MovingMapObjects Then
+
+         ' Ghost objects are counted so that a move made only of ghosts changes nothing in the
+         ' project state.
+         Dim ObjectGhostCount As Integer = 0
+         For Each MapObj As cMapObject In Ktm.MoveActionMapObjects
+            MapObj.MoveMouseUp(Ktm.MouseInfo.LocalX, Ktm.MouseInfo.LocalY)
+            If MapObj.IsGhost Then ObjectGhostCount += 1
+         Next
+
+         Ktm.MovingMapObjects = False
+         SetMapScreenMouseCursor()
+
+         ' redraw map
+         Ktm.RedrawScreen(False, True, True, False, True)
+
+         ' The explorer refresh, profile redraw, unsaved flag and history entry happen only if at
+         ' least one moved object is not a ghost. With an empty move list, 0 < 0 is false, so
+         ' nothing is recorded.
+         If ObjectGhostCount < Ktm.MoveActionMapObjects.Count Then
+            ' redraw explorer
+            fExplorer.RefreshContent()
+
+            Ktm.RedrawProfile(-1, False)
+
+            Ktm.ProjectSaved = False
+            Ktm.ProjectDefault = False
+            Ktm.Edit.RecordHistory(Ktm.GetLanguageValue(DisplayTextType.History_MovingObjects, "", "", "", "", "", "", ""))
+         End If
+
+
+      Else
+
+         Select Case e.Button
+            Case MouseButtons.Left
+               If Ktm.DrawingActive Then
+                  Ktm.ActiveMapObject.ActiveMouseUp(Nothing, Nothing, e)
+               End If
+
+            Case MouseButtons.Right
+
+               sbarXY.SetToolTip(picMap, "")
+
+               Dim Pnt As New cPoint(Ktm.MouseInfo.LocalX, Ktm.MouseInfo.LocalY,
+                                     Ktm.MouseInfo.Altitude, True)
+
+               If Ktm.DrawingActive Then
+
+                  ' show the menu of the active object
+                  Ktm.MapPopupMenu.MenuCommands.Clear()
+                  Ktm.ActiveMapObject.ActiveMouseUp(Ktm.MapPopupMenu, Pnt, e)
+                  If Ktm.MapPopupMenu.MenuCommands.Count > 0 Then Ktm.MapPopupMenu.TrackPopup(sender.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+
+               Else
+
+                  ' Menu priority: active child menus first, then objects under the cursor, and
+                  ' the main menu only when common functions are enabled. Otherwise a right-click
+                  ' shows nothing.
+                  Dim Children As ArrayList = GetActiveRightClickMenuChildren()
+                  If Children.Count > 0 Then
+                     CreateChildRightClickMenu(Children, sender, e)
+
+                  ElseIf Ktm.MapObjectsOnMouse.Count > 0 Then
+
+                     Ktm.CreateMapObjectsRightClickMenu(Ktm.MapObjectsOnMouse, True, sender, e)
+
+                  ElseIf Ktm.CommonFunctionsEnabled Then
+
+                     Ktm.CreateMainRightClickMenu(sender, e)
+                  End If
+               End If
+         End Select
+
+         SendMapMessage(SystemMessageType.MouseUp, e.Button, Nothing)
+      End If
+
+   End Sub
+
+   Private Sub picMap_MouseLeave(sender As Object, e As EventArgs) Handles picMap.MouseLeave
+      xOffsetToCenter = 0
+      If picMagnifier.Visible Then picMagnifier.Visible = False
+      If picInPicture.Visible Then picInPicture.Visible = False
+      Ktm.ClearRealTimeGraphics()
+   End Sub
+
+
+   Private Sub picMap_MouseWheel(sender As Object, e As MouseEventArgs) Handles picMap.MouseWheel
+      ' During a drag the wheel is ignored unless smooth pan is on.
+      If Ktm.DragMapActive And Not Ktm.MapScreen.SmoothPan Then Exit Sub
+
+      Dim Delta As Integer
+      ' One wheel notch is 120 units, so a delta of 240 zooms 2 steps. Assigning the Double to an
+      ' Integer rounds it, so 180 gives 1.5, which becomes 2.
+      Delta = Abs(e.Delta / 120)
+
+      Select Case e.Delta
+         Case Is > 0
+            ' zoom in
+            If btnZoomIn.Enabled = False Then Exit Sub
+            ' The previous view is stored only when no action is running. Later wheel steps, while
+            ' the stop button stays enabled, keep that first saved view.
+            If StopButtonActionMain.Enabled = False Then Ktm.MapScreen.SetPreviousMapView()
+
+            StopButtonActionMain.Enabled = False
+            StopButtonActionMain.Enabled = True
+            ' ZoomIn returns whether further zooming in is possible, so the button turns off at
+            ' the limit. Zooming in always makes zooming out possible again.
+            btnZoomIn.Enabled = Ktm.ZoomIn(Ktm.MouseInfo.Xpix, Ktm.MouseInfo.Ypix, Delta, True)
+            btnZoomOut.Enabled = True
+
+         Case Else
+            ' zoom out
+            If btnZoomOut.Enabled = False Then Exit Sub
+            If StopButtonActionMain.Enabled = False Then Ktm.MapScreen.SetPreviousMapView()
+
+            StopButtonActionMain.Enabled = False
+            StopButtonActionMain.Enabled = True
+            btnZoomOut.Enabled = Ktm.ZoomOut(Ktm.MouseInfo.Xpix, Ktm.MouseInfo.Ypix, Delta, True)
+            btnZoomIn.Enabled = True
+
+      End Select
+
+   End Sub
+
+   Private Sub picMap_Paint(sender As Object, e As PaintEventArgs) Handles picMap.Paint
+      ' While the map is being drawn without smooth pan, only the base map and its brightness are
+      ' painted.
+      If Not Ktm.MapScreen.SmoothPan And Ktm.DrawingMap Then
+         e.Graphics.DrawImage(Ktm.Img.Maps, 0, 0)
+         Ktm.DrawBrightness(e.Graphics, Ktm.MapScreen.MapBrightness, Ktm.MapScreen.Xpix, Ktm.MapScreen.Ypix)
+      Else
+         ' Overlays are painted only when not dragging and no action is running. Drawing order
+         ' puts RealTime on top of Drawing, which sits on top of All.
+         If Not Ktm.DragMapActive And Not StopButtonActionMain.Enabled Then
+
+            e.Graphics.DrawImage(Ktm.Img.All, 0, 0)
+            e.Graphics.DrawImage(Ktm.Img.Drawing, 0, 0)
+            e.Graphics.DrawImage(Ktm.Img.RealTime, 0, 0)
+
+         Else
+            e.Graphics.DrawImage(Ktm.Img.Maps, 0, 0)
+         End If
+
+      End If
+   End Sub
+
+#End Region
+
+#Region " MAGNIFIER "
+
+   Private Sub picMagnifier_Paint(sender As Object, e As PaintEventArgs) Handles picMagnifier.Paint
+      ' bmIn must be assigned before the magnifier becomes visible, because DrawImage throws on
+      ' Nothing.
+      e.Graphics.DrawImage(bmIn, 0, 0)
+   End Sub
+
+#End Region
+
+#Region " IN PICTURE "
+
+   Private Sub picInPicture_Paint(sender As Object, e As PaintEventArgs) Handles picInPicture.Paint
+      ' bmOut must be assigned before the in-picture box becomes visible, for the same reason.
+      e.Graphics.DrawImage(bmOut, 0, 0)
+   End Sub
+
+#End Region
+
+
+#Region " MAP FUNCTIONS MENU "
+
+   Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
+      Ktm.PrepareNew(True, True)
+   End Sub
+
+   Private Sub btnOpen_Click(sender As Object, e As EventArgs) Handles btnOpen.Click
+      Ktm.PrepareOpen(False)
+   End Sub
+
+   Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
+      Ktm.PrepareSave(ProjectSaveAsType.Save)
+   End Sub
+
+   Private Sub btnSaveAs_Click(sender As Object, e As EventArgs) Handles btnSaveAs.Click
+      Ktm.PrepareSave(ProjectSaveAsType.SaveAsNew)
+   End Sub
+
+   Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
+      Ktm.PrepareImport()
+   End Sub
+
+   Private Sub btnExport_Click(sender As Object, e As EventArgs) Handles btnExport.Click
+      Ktm.PrepareExport()
+   End Sub
+
+   Private Sub btnPrint_Click(sender As Object, e As EventArgs) Handles btnPrint.Click
+      Ktm.PreparePrint(Ktm.SelectionProject)
+   End Sub
+
+   Private Sub btnPrintAdvanced_Click(sender As Object, e As EventArgs)
+      Ktm.PrepareAdvancedPrint()
+   End Sub
+
+   Private Sub btnUndo_Click(sender As Object, e As EventArgs) Handles btnUndo.Click
+      Ktm.Edit.Action("undo")
+   End Sub
+
+   Private Sub btnRedo_Click(sender As Object, e As EventArgs) Handles btnRedo.Click
+      Ktm.Edit.Action("redo")
+   End Sub
+
+   Private Sub btnExplorer_Click(sender As Object, e As EventArgs) Handles btnExplorer.Click
+      ' The command is found by its caption. If that text changes, the button silently does
+      ' nothing.
+      Dim mc As MenuCommand = Ktm.FindMenuCommand(mnuView, "Explorer")
+      If mc Is Nothing Then Exit Sub
+
+      ChildFormShowHide(mc, fExplorer, False)
+      ' Store the checked state only after toggling, so the setting matches the visible state.
+      Ktm.Settings.FormExplorerVisible = mc.Checked
+   End Sub
+
+   Private Sub btnSearch_Click(sender As Object, e As EventArgs)
+      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuView, "Search")
+      If MenuCommand Is Nothing Then Exit Sub
+
+      ChildFormShowHide(MenuCommand, fSearch, False)
+      Ktm.Settings.FormSearchVisible = MenuCommand.Checked
+
+      If Ktm.Settings.FormSearchVisible Then
+         ' A failure to focus the search box is ignored. Showing the form is what matters.
+         Try
+            fSearch.txtSearchName.Focus()
+         Catch ex As Exception
+         End Try
+      End If
+   End Sub
+
+   Private Sub btnFiles_Click(sender As Object, e As EventArgs)
+   End Sub
+
+   Private Sub btnGoogleEarth_Click(sender As Object, e As EventArgs)
+      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuView, "Google Maps")
+      If MenuCommand Is Nothing Then Exit Sub
+
+      ChildFormShowHide(MenuCommand, fGoogleMaps, False)
+      Ktm.Settings.FormGoogleEarthVisible = MenuCommand.Checked
+   End Sub
+
+
+#End Region
+
+#Region " MAP OBJECTS FUNCTIONS MENU "
+
+   Private Sub btnMapObjTools_Click(sender As Object, e As EventArgs) Handles btnWpts.Click, btnRoute.Click, btnTrack.Click, btnArea.Click
+      ' The button's Name picks the drawing tool, so renaming a button changes which tool is
+      ' activated.
+      Ktm.MapObjectTools.ActivateDrawing(sender.Name)
+   End Sub
+
+
+#End Region
+
+#Region " MOVE MAP FUNCTION "
+
+   Private Sub btnMoveMap_Click(sender As Object, e As EventArgs) Handles btnMoveRight.Click, btnMoveLeft.Click
+      ' Tag holds the move amount. A non-numeric Tag makes Val return 0.
+      Ktm.MoveMap(Val(sender.Tag))
+   End Sub
+
+
+#End Region
+
+#Region " ZOOM MENU "
+
+   Private Sub btnCustomZoom_Click(sender As Object, e As EventArgs)
+      btnCustomZoom.Checked = Not btnCustomZoom.Checked
+      Ktm.CustomZoom = btnCustomZoom.Checked
+      SetMapScreenMouseCursor()
+      SendSystemMessage("customzoom", "", Ktm.CustomZoom)
+   End Sub
+
+   Private Sub btnZoomIn_Click(sender As Object, e As EventArgs)
+      btnZoomIn.Enabled = Ktm.ZoomIn(-1, -1, 0, False)
+      btnZoomOut.Enabled = True
+      SendSystemMessage("zoomin", "", Nothing)
+   End Sub
+
+   Private Sub btnZoomOut_Click(sender As Object, e As EventArgs)
+      btnZoomOut.Enabled = Ktm.ZoomOut(-1, -1, 0, False)
+      btnZoomIn.Enabled = True
+      SendSystemMessage("zoomout", "", Nothing)
+   End Sub
+
+
+#End Region
+
+#Region " CARTOGRAPHY AND TECHNICAL MENU "
+
+   Private Sub btnLayoutMode_Click(sender As Object, e As EventArgs)
+      Ktm.Script.StartScript()
+   End Sub
+   Private Sub btnZoomAreaDrawing_Click(sender As Object, e As EventArgs)
+      Ktm.Script.RecordScript()
+   End Sub
+#End Region
+
+#Region " REDRAW MAP "
+
+   Private Sub ZoomMapToolBarMenu_SelectClicked(sender As Object, e As EventArgs)
+      ' Tag must hold the caption of a command in mnuMainView.
+      ExecuteMenuCommand(Ktm.FindMenuCommand(mnuMainView, CStr(sender.Tag)), e)
+   End Sub
+
+
+#End Region
+
+#Region " OPTIONS MENU "
+
+   ''' <summary>
+   ''' Call this after any of these settings changes, so the panel colours keep matching the current
+   ''' state.
+   ''' </summary>
+   Public Sub SetStatusBarShortcuts()
+      SetStatusPanelColor(sbarARP, Ktm.Settings.AutoRenamePointsAfterEdit)
+      SetStatusPanelColor(sbarCL, Ktm.MapScreen.CrossLines)
+      SetStatusPanelColor(sbarMAG, Ktm.MapScreen.UseMagnifier)
+      SetStatusPanelColor(sbarPP, Ktm.MapScreen.UseInPicture)
+      SetStatusPanelColor(sbarSMC, Ktm.MapScreen.SyncMouseToColor)
+      SetStatusPanelColor(sbarMR, Ktm.MapScreen.MapRulerEnabled)
+      SetStatusPanelColor(sbarRF, Ktm.MapScreen.ReliefEnabled)
+      SetStatusPanelColor(sbarOSG, Ktm.MapScreen.OSGridEnabled)
+   End Sub
+
+   ''' <summary>
+   ''' Enabled options use normal text colour, and disabled ones are dimmed.
+   ''' </summary>
+   Private Sub SetStatusPanelColor(Panel As StatusPanel, Enabled As Boolean)
+      If Enabled Then
+         Panel.ForeColor = Color.FromKnownColor(KnownColor.ControlText)
+      Else
+         Panel.ForeColor = Color.FromKnownColor(KnownColor.ControlDark)
+      End If
+   End Sub
+
+   Private Sub sbarXY_MouseUp(sender As Object, e As MouseEventArgs) Handles sbarX.MouseUp, sbarY.MouseUp
+      If e.Button = MouseButtons.Right Then mnuDispCrdSys.TrackPopup(sender.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+   End Sub
+
+   Private Sub sbarAltitude_MouseUp(sender As Object, e As MouseEventArgs) Handles sbarZ.MouseUp
+      If e.Button = MouseButtons.Right Then mnuDisplayAltitude.TrackPopup(sender.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+   End Sub
+
+   Private Sub sbarARP_Click(sender As Object, e As EventArgs)
+      Ktm.Settings.AutoRenamePointsAfterEdit = Not Ktm.Settings.AutoRenamePointsAfterEdit
+      SetStatusBarShortcuts()
+   End Sub
+
+   Private Sub sbarCL_Click(sender As Object, e As EventArgs)
+      Ktm.MapScreen.CrossLines = Not Ktm.MapScreen.CrossLines
+      SetStatusBarShortcuts()
+   End Sub
+
+#End Region
+
+End Class

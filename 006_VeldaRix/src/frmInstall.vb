@@ -1,0 +1,378 @@
+Imports System.IO
+
+Public Class frmInstall
+
+#Region "Declarations"
+    Public ScriptFile As String = ""
+    Public ScriptType As String = ""
+    Public ScriptData As New ArrayList
+    Public ProcessData As New ArrayList
+    Public IncludesQuoMobileXTFiles As Boolean = False
+
+    Private _Result As DialogResult = Windows.Forms.DialogResult.Cancel
+    Private _bInstallRunning As Boolean = False
+    Private _bCancelRequest As Boolean = False
+    Private _bNewListView As Boolean = False
+
+    Private WithEvents Downloader As WebFileDownloader
+    Private dlThreadDownload As New System.Threading.Thread(AddressOf Me.Download)
+    Private dlThreadCopy As New System.Threading.Thread(AddressOf Me.Copy)
+
+#End Region
+
+#Region "Form Functions"
+    Private Sub SetTexts()
+        Me.Text = qApp.GetText(1055, qApp.Info.Name) + " (" + Path.GetFileName(ScriptFile) + ")"
+        lbInfo.Text = qApp.GetText(1057)
+        colFile.Text = qApp.GetText(1066)
+        colStatus.Text = qApp.GetText(1067)
+        btnInstall.Text = qApp.GetText(1053)
+        btnCancel.Text = qApp.GetText(374)
+        chkOverwrite.Text = qApp.GetText(1169)
+    End Sub
+#End Region
+#Region "Form Events"
+    Private Sub frmInstall_Load(sender As Object, e As EventArgs) Handles Me.Load
+        SetTexts()
+        FillListView()
+
+        Select Case ScriptType
+            Case cScript.TYPE_COPY_DOWNLOAD
+                ProgressOne.Visible = True
+            Case cScript.TYPE_INSTALL_COMPONENTS
+                ProgressOne.Visible = False
+                ProgressAll.Width = lstResult.Width
+        End Select
+        _bInstallRunning = False
+        _bCancelRequest = False
+        _Result = Windows.Forms.DialogResult.Cancel
+        qApp.Disconnect(Me)
+        qApp.LogEvent("", True)
+        qApp.SetMouseCursor(Cursors.Default)
+    End Sub
+
+    Private Sub frmInstall_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        If e.KeyCode = Keys.Escape Then
+            btnCancel_Click(sender, e)
+        End If
+    End Sub
+
+    Private Sub frmInstall_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.DialogResult = _Result
+    End Sub
+    Private Sub btnInstall_Click(sender As Object, e As EventArgs) Handles btnInstall.Click
+        Control.CheckForIllegalCrossThreadCalls = False
+        If IsAdministrator() = False Then
+            Dim R As DialogResult = MessageBox.Show(qApp.GetText(1290),
+                                                    qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If R <> Windows.Forms.DialogResult.Yes Then
+                _bInstallRunning = False
+                btnCancel_Click(sender, e)
+                Exit Sub
+            End If
+        End If
+
+        If IncludesQuoMobileXTFiles = True Then
+            Dim sPassword As String = qApp.Password
+            If sPassword = "" Then
+                MessageBox.Show(qApp.GetText(596), qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "btnInstall_Click", "Error", "No password defined", "", False)
+                Exit Sub
+            End If
+        End If
+
+        btnInstall.Enabled = False
+        _bInstallRunning = True
+        _bCancelRequest = False
+        qApp.SetText(qApp.GetText(1054))
+
+        Select Case ScriptType
+            Case cScript.TYPE_COPY_DOWNLOAD
+                dlThreadDownload.Start()
+            Case cScript.TYPE_INSTALL_COMPONENTS
+                dlThreadCopy.Start()
+        End Select
+
+    End Sub
+
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        If _bInstallRunning = True Then
+            'User wants to close, but the process is still running, ask for confirmation
+            lbInfo.Text = qApp.GetText(1062)
+            lbInfo.Refresh()
+            _bCancelRequest = True
+        Else
+            _Result = Windows.Forms.DialogResult.Cancel
+            Me.Close()
+        End If
+    End Sub
+
+    Private Sub btnCancel_MouseEnter(sender As Object, e As EventArgs) Handles btnCancel.MouseEnter
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    Private Sub btnCancel_MouseLeave(sender As Object, e As EventArgs) Handles btnCancel.MouseLeave
+        If (_bInstallRunning = True) Then Me.Cursor = Cursors.WaitCursor
+    End Sub
+
+    Private Sub lstResult_ColumnWidthChanging(sender As Object, e As ColumnWidthChangingEventArgs) Handles lstResult.ColumnWidthChanging
+        'Prevent column width changes
+        e.Cancel = True
+    End Sub
+
+    Private Sub lstResult_ItemChecked(sender As Object, e As ItemCheckedEventArgs) Handles lstResult.ItemChecked
+        If _bNewListView = True Then
+            Exit Sub
+        End If
+        If _bInstallRunning = True Then Exit Sub
+
+        Me.Cursor = Cursors.WaitCursor
+        Dim i As cScript.sScriptData = ScriptData.Item(e.Item.Index)
+        i.Install = e.Item.Checked
+        ScriptData.Item(e.Item.Index) = i
+
+        'Enable/Disable Install button
+        Dim bCheckedItemExists As Boolean = False
+        For x As Integer = 0 To ScriptData.Count - 1
+            i = ScriptData.Item(x)
+            If i.Install = True Then
+                bCheckedItemExists = True
+                Exit For
+            End If
+        Next
+        btnInstall.Enabled = bCheckedItemExists
+        Me.Cursor = Cursors.Default
+    End Sub
+
+#End Region
+
+#Region " Form Functions"
+    Public Sub Download()
+        Me.Cursor = Cursors.WaitCursor
+        Me.ControlBox = False
+
+        ProgressAll.Minimum = 0
+        ProgressAll.Maximum = ScriptData.Count
+        ProgressAll.Value = 0
+
+        Dim Result As DialogResult = Windows.Forms.DialogResult.None
+        Dim i As New cScript.sScriptData
+        Dim iErrorCount As Integer = 0
+        For x As Integer = 0 To ScriptData.Count - 1
+            i = ScriptData.Item(x)
+
+            'Add the status object to be used in install later
+            If i.Action = cScript.ACTION_RUN_FILE Then
+                ProcessData.Add(i)
+            End If
+
+            lstResult_UpdateItemStatus(x, qApp.GetText(1054), False)
+            If i.Install = True Then
+
+                lbInfo.Text = qApp.GetText(1056, i.Name)
+                lbInfo.Refresh()
+
+                If CheckFileExists(i.Destination) = True Then
+                    Dim bCheckDestination As Boolean = CheckDestinationFolder(i.Destination)
+                    If bCheckDestination = False Then
+                        iErrorCount += 1
+                        lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                    Else
+RetryDownload:
+                        Me.Downloader = New WebFileDownloader
+                        Dim bAdded As Boolean = Me.Downloader.DownloadFileWithProgress(i.Source, i.Destination)
+                        If bAdded = True Then
+                            Dim bSetFileProp As Boolean = SetFileProperties(i.Destination, Now())
+                            If bSetFileProp = True Then
+                                lstResult_UpdateItemStatus(x, qApp.GetText(1068), False)
+                            Else
+                                iErrorCount += 1
+                                lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                            End If
+                        Else
+                            Result = MessageBox.Show(qApp.GetText(1059, i.Name),
+                                                     qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                            If Result = Windows.Forms.DialogResult.Yes Then
+                                GoTo RetryDownload
+                            Else
+                                iErrorCount += 1
+                                lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                            End If
+                        End If
+                    End If
+                Else
+                    lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+                End If
+            Else
+                lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+            End If
+
+            If _bCancelRequest = True Then
+                _bCancelRequest = False
+                Result = MessageBox.Show(qApp.GetText(1061),
+                                         qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                If Result = Windows.Forms.DialogResult.Yes Then
+                    _Result = Windows.Forms.DialogResult.Cancel
+                    Me.Close()
+                    Exit Sub
+                End If
+            End If
+
+            ProgressAll.Value = x + 1
+            ProgressAll.Refresh()
+
+        Next
+        'Execute the programs (ex: xps)
+        For x As Integer = 0 To ProcessData.Count - 1
+            i = ProcessData.Item(x)
+            MessageBox.Show("Start " + i.Name, "Run """ + i.Name,
+                            MessageBoxButtons.OK)
+            Dim p As Process = Process.Start(i.Destination)
+            p.WaitForExit()
+        Next
+
+        _bInstallRunning = False
+        _bCancelRequest = False
+
+        btnCancel.Enabled = False
+        lbInfo.Text = qApp.GetText(1071)
+        Me.Cursor = Cursors.Default
+        If iErrorCount < 1 Then
+            _Result = Windows.Forms.DialogResult.OK
+            MessageBox.Show(qApp.GetText(1063),
+                            qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Else
+            _Result = Windows.Forms.DialogResult.Cancel
+            MessageBox.Show(qApp.GetText(1064),
+                            qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End If
+
+        Me.Close()
+    End Sub
+    Private Sub Downloader_FileDownloadSizeObtained(ByVal e As Long) Handles Downloader.FileDownloadSizeObtained
+        'set up your progressbar here. 
+        ProgressOne.Minimum = 0
+        ProgressOne.Maximum = Convert.ToInt64(e)
+        ProgressOne.Value = 0
+    End Sub
+    Private Sub Downloader_AmountDownloadedChanged(ByVal e As Long) Handles Downloader.AmountDownloadedChanged
+        ProgressOne.Value = Convert.ToInt32(e)
+        Application.DoEvents()
+    End Sub
+    Private Sub Downloader_FileDownloadComplete() Handles Downloader.FileDownloadComplete
+        ProgressOne.Value = ProgressOne.Maximum
+    End Sub
+    Private Sub Downloader_FileDownloadFailed(ByVal ex As System.Exception) Handles Downloader.FileDownloadFailed
+        qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "Downloader_FileDownloadFailed", "Error", ex.Message, "", False)
+    End Sub
+    Private Function SetFileProperties(ByVal Path As String, ByVal CreationDate As Date) As Boolean
+        Try
+            Dim attributes As System.IO.FileAttributes =
+           System.IO.File.GetAttributes(Path)
+            If (attributes And System.IO.FileAttributes.ReadOnly) =
+                System.IO.FileAttributes.ReadOnly Then
+                System.IO.File.SetAttributes(Path, System.IO.FileAttributes.Normal)
+            End If
+        Catch ex As Exception
+            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "SetFileProperties", "Error", ex.Message, Path, False)
+        End Try
+        Try
+            Dim t As New System.IO.FileInfo(Path)
+            t.CreationTime = CreationDate
+        Catch ex As Exception
+            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "SetFileProperties", "Warning", ex.Message, Path, False)
+        End Try
+        Return True
+    End Function
+    Private Function SetFileProperties(ByVal Path As String) As Boolean
+        Try
+            Dim attributes As System.IO.FileAttributes =
+           System.IO.File.GetAttributes(Path)
+            If (attributes And System.IO.FileAttributes.ReadOnly) =
+                System.IO.FileAttributes.ReadOnly Then
+                System.IO.File.SetAttributes(Path, System.IO.FileAttributes.Normal)
+            End If
+        Catch ex As Exception
+            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "SetFileProperties", "Info", ex.Message, Path, False)
+        End Try
+
+        Return True
+    End Function
+
+    Private Function CheckFileExists(ByVal e As String) As Boolean
+        'File doesn't exist, so it can be downloaded
+        If System.IO.File.Exists(e) = False Then Return True
+
+        'File exists, set attributes
+        SetFileProperties(e)
+
+        'File exists, ask user for confirmation
+        If chkOverwrite.Checked = True Then Return True
+        Dim R As DialogResult = MessageBox.Show(qApp.GetText(1065, e),
+                                                qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        If R = Windows.Forms.DialogResult.Yes Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+
+    Private Function CheckDestinationFolder(ByVal Destination As String) As Boolean
+        Try
+            Dim S As String = System.IO.Path.GetDirectoryName(Destination)
+            If System.IO.Directory.Exists(S) = False Then
+                'Creates all directories and subdirectories in the specified path unless they already exist
+                System.IO.Directory.CreateDirectory(S)
+            End If
+            Return True
+        Catch ex As Exception
+            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "CheckDestinationFolder", "Error", ex.Message, Destination, False)
+            Return False
+        End Try
+    End Function
+
+    Private Sub lstResult_UpdateItemStatus(ByVal e As Integer, ByVal txt As String, Optional ByVal UseErrorColor As Boolean = False)
+        With lstResult.Items(e)
+            If .SubItems.Count < 2 Then
+                .SubItems.Add(txt)
+            Else
+                .SubItems(1).Text = txt
+            End If
+            If UseErrorColor = True Then .ForeColor = Color.Red
+            .EnsureVisible()
+            .Selected = True
+        End With
+        lstResult.Refresh()
+    End Sub
+    Private Sub FillListView()
+        _bNewListView = True
+        lstResult.Items.Clear()
+
+        Dim i As New cScript.sScriptData
+        Dim l As ListViewItem = Nothing
+        For x As Integer = 0 To ScriptData.Count - 1
+            i = ScriptData.Item(x)
+            l = lstResult.Items.Add(i.Name)
+            l.Checked = i.Install
+        Next
+        _bNewListView = False
+    End Sub
+    Private Function IsAdministrator() As Boolean
+        Try
+            If My.User.IsAuthenticated Then
+                If My.User.IsInRole("Administrators") Then
+                    Return True
+                Else
+                    Return False
+                End If
+            Else
+                Return False
+            End If
+        Catch ex As Exception
+            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "IsAdministrator", "Error", ex.Message, "", False)
+            Return False
+        End Try
+    End Function
+#End Region
+
+End Class
