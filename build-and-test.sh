@@ -1,0 +1,25 @@
+#!/usr/bin/env bash
+# Builds every part in All.sln for net48 and runs each test assembly under Mono with the xunit console runner.
+# Prints "N passed, N failed" and exits non-zero when the build, or any test, fails.
+set -u
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build All.sln -v q -nologo || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
+
+RUNNER="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+passed=0; failed=0; errors=0
+for dll in tests/*.Tests/bin/Debug/*.Tests.dll; do
+  log=$(mktemp)
+  # Tests that open windows need a display: run them under Xvfb.
+  xvfb-run -a mono "$RUNNER" "$dll" -noshadow 2>&1 | tee "$log"
+  line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$log" | tail -1)
+  if [ -z "$line" ]; then errors=$((errors + 1)); echo "no result from $dll"; continue; fi
+  t=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line")
+  e=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
+  f=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line")
+  s=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$line")
+  passed=$((passed + t - f - s)); failed=$((failed + f)); errors=$((errors + e))
+  rm -f "$log"
+done
+echo "$passed passed, $((failed + errors)) failed"
+[ "$failed" -eq 0 ] && [ "$errors" -eq 0 ]
