@@ -5,6 +5,7 @@ namespace AreaCalculator
   /// </summary>
   public class CNode : CPoint2D
   {
+    public const double m_fEarthMeanRadius = ConstantValue.EARTH_RADIUS;
     private int m_ix;
 
     public CNode(CPoint2D vec, int ix)

@@ -786,7 +786,7 @@ Partial Public Class cArea
         <LocalDescription(1474)> _
     Public ReadOnly Property AreaValue() As String
         Get
-            Return Me.CalculateAreaValue()
+            Return Me.CalculateArea()
         End Get
     End Property
 
