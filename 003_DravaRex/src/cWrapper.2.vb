@@ -55,11 +55,11 @@ Partial Public Class cWrapper
     ''' No return type is declared, so this returns Object holding whatever the plugin returns.
     ''' </summary>
     Public Function ConvertCoordinate(InType As Integer, OutType As Integer, InX As Object, InY As Object, ByRef OutX As Double, ByRef OutY As Double)
-        Return _pluginInstance.CoordinateConverter.ConvertCoordinate(InType, OutType, InX, InY, OutX, OutY)
+        Return _pluginInstance.WorldConverter.MathConvert(InType, OutType, InX, InY, OutX, OutY)
     End Function
 
     Public Function ConvertCoordinateToString(InType As Integer, OutType As Integer, InX As Object, InY As Object, ByRef OutX As String, ByRef OutY As String)
-        Return _pluginInstance.CoordinateConverter.ConvertCoordinateToString(InType, OutType, InX, InY, OutX, OutY)
+        Return _pluginInstance.WorldConverter.DisplayConvert(InType, OutType, InX, InY, OutX, OutY)
     End Function
 
     Public Function ConvertDistance(iMeters As Double, mOutputId As Integer) As Double
@@ -108,7 +108,7 @@ Partial Public Class cWrapper
     End Function
 
     Public Sub DisableEdit()
-        _pluginInstance.EditTools.DisableEdit(False, False, False, False)
+        _pluginInstance.Edit.EnableEdit(False, False, False, False)
     End Sub
 
     Public Sub Dispose()

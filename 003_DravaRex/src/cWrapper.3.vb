@@ -27,12 +27,13 @@ Partial Public Class cWrapper
     End Function
 
     ''' <summary>
-    ''' The Graphics draws into the map image itself and is not disposed here, so the caller owns it
-    ''' and must Dispose it. It is returned As Object, so callers must cast.
+    ''' The Graphics draws into the host's drawing layer, which is painted over the map, and is not
+    ''' disposed here, so the caller owns it and must Dispose it. It is returned As Object, so
+    ''' callers must cast.
     ''' </summary>
     Public Function GetDrawingGraphics() As Object
-        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(_pluginInstance.GetMapPicBox.Image)
-        gr.SmoothingMode = _pluginInstance.Settings.smoothMode
+        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(_pluginInstance.Img.Drawing)
+        gr.SmoothingMode = _pluginInstance.Settings.DrawingSmoothing
         gr.TextRenderingHint = TextRenderingHint.AntiAliasGridFit
         Return gr
     End Function
@@ -75,10 +76,10 @@ Partial Public Class cWrapper
     ''' </summary>
     Public Sub GetMapScreenBounds(ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double)
         'new in Version 2.5.6
-        X1 = _pluginInstance.MapViewer.GetMapScreenBoundX1()
-        Y1 = _pluginInstance.MapViewer.GetMapScreenBoundY1()
-        X2 = _pluginInstance.MapViewer.GetMapScreenBoundX2()
-        Y2 = _pluginInstance.MapViewer.GetMapScreenBoundY2()
+        X1 = _pluginInstance.MapScreen.X1
+        Y1 = _pluginInstance.MapScreen.Y1
+        X2 = _pluginInstance.MapScreen.X2
+        Y2 = _pluginInstance.MapScreen.Y2
     End Sub
 
     ''' <summary>
@@ -89,10 +90,10 @@ Partial Public Class cWrapper
     ''' </summary>
     Public Sub GetMapScreenBounds(ByVal OutCrdSysId As Integer, ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double)
         Dim xx1, xx2, xx3, xx4, yy1, yy2, yy3, yy4, xLeftUp, yLeftUp, xRightBottom, yRightBottom As Double
-        xLeftUp = _pluginInstance.MapViewer.GetMapScreenBoundX1
-        yLeftUp = _pluginInstance.MapViewer.GetMapScreenBoundY1
-        xRightBottom = _pluginInstance.MapViewer.GetMapScreenBoundX2
-        yRightBottom = _pluginInstance.MapViewer.GetMapScreenBoundY2
+        xLeftUp = _pluginInstance.MapScreen.X1
+        yLeftUp = _pluginInstance.MapScreen.Y1
+        xRightBottom = _pluginInstance.MapScreen.X2
+        yRightBottom = _pluginInstance.MapScreen.Y2
         ' Source system is CoordinateSystemId; corners go top-left, top-right, bottom-right,
         ' bottom-left, matching the xx/yy indices compared below.
         ConvertCoordinate(CoordinateSystemId, OutCrdSysId, xLeftUp, yLeftUp, xx1, yy1)
@@ -131,7 +132,7 @@ Partial Public Class cWrapper
     End Function
 
     Public Sub GetPreviousMapView()
-        _pluginInstance.MapViewer.GetPreviousMapView()
+        _pluginInstance.MapScreen.GetPreviousMapView()
     End Sub
 
     Public Function GetProxy() As System.Net.WebProxy

@@ -4,10 +4,10 @@ Imports DravaRex.gpx11
 Partial Public Class cWrapper
 
     Public Function GetScreenImage() As Image
-        If (_pluginInstance.Canvas.BackgroundImage Is Nothing) = False Then
+        If (_pluginInstance.Img.All Is Nothing) = False Then
             ' Hands out a copy, so the caller may change or dispose it without touching the
             ' canvas.
-            Return _pluginInstance.Canvas.BackgroundImage.Clone()
+            Return _pluginInstance.Img.All.Clone()
         Else
             Return Nothing
         End If
@@ -15,7 +15,7 @@ Partial Public Class cWrapper
 
     Public Function GetSelectedRoute() As String
 
-        Return _pluginInstance.Route
+        Return _pluginInstance.GetSelectedRoute()
 
     End Function
 
@@ -26,17 +26,17 @@ Partial Public Class cWrapper
 
         ' Buffered symbols come first; the resource lookup runs when the set has no buffer or the
         ' buffer does not decode to an image.
-        b = _pluginInstance.SymbolSet.Symbol(Sym)
+        b = _pluginInstance.QResources.GetCustomIconBytesFromSymbolName(Sym)
 
         If b Is Nothing = False Then
 
-            res = _pluginInstance.BitmapFromBuffer(b)
+            res = _pluginInstance.ByteArrayToImageEx(b)
 
         End If
 
         If res Is Nothing Then
 
-            res = _pluginInstance.SymbolSet.SymbolFromResources(_pluginInstance.Resources.ResourceManager, Sym)
+            res = _pluginInstance.QResources.GetInternalIconFromSymbolName(_pluginInstance.Settings.DefaultGpsIconSize, Sym)
 
         End If
 
@@ -67,13 +67,13 @@ Partial Public Class cWrapper
 
     Public Function GetZoomCorrectionY() As Double
 
-        Return _pluginInstance.Map.ZoomCorrectionY
+        Return _pluginInstance.MapScreen.ZoomCorrectionY
 
     End Function
 
     Public Function GetZoomFactor() As Double
 
-        Return _pluginInstance.Map.ZoomFactor
+        Return _pluginInstance.MapScreen.ZoomFactor
 
     End Function
 
@@ -94,7 +94,7 @@ Partial Public Class cWrapper
 
     Public Function ImportQT2ToProject(Path As String) As Boolean
 
-        Return _pluginInstance.ImportQt2(Path)
+        Return _pluginInstance.ImportQT2ToProject(Path)
 
     End Function
 
@@ -119,7 +119,7 @@ Partial Public Class cWrapper
 
     Public Function LoadFormSettings(f As Form, ByRef Left As Integer, ByRef Top As Integer, ByRef Width As Integer, ByRef Height As Integer) As Boolean
 
-        Return _pluginInstance.FormSettings.LoadFormSettings(f, Left, Top, Width, Height)
+        Return _pluginInstance.Settings.LoadFormSettings(f, Left, Top, Width, Height)
 
     End Function
 

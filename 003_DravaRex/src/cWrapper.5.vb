@@ -95,7 +95,7 @@ Partial Public Class cWrapper
     End Sub
 
     Public Function PreviousMapViewEnabled() As Boolean
-        Return _pluginInstance.oUIObjectsTiertue.PreviousMapViewEnabled
+        Return _pluginInstance.MapScreen.PreviousMapView
     End Function
 
 
@@ -107,7 +107,7 @@ Partial Public Class cWrapper
         ' Keyboard and window messages go to the main form rather than to the plugin instance.
         Dim oMainForm As Object = GetMainForm()
 
-        oMainForm.ProcessKeyboard(f, msg, KeyData)
+        oMainForm.ProcessKeyborad(f, msg, KeyData)
     End Sub
 
     Public Sub ProcessWindowMessage(ByVal f As System.Windows.Forms.Form, ByRef m As System.Windows.Forms.Message)
@@ -151,7 +151,7 @@ Partial Public Class cWrapper
     End Function
 
     Public Sub RunActivation()
-        _pluginInstance.oProtectionTiertue.Activation()
+        _pluginInstance.Script.RunActivation()
     End Sub
 
 End Class

@@ -79,9 +79,7 @@ Partial Public Class cWrapper
 
     Public Sub SetPluginMenuCheckedState(ByVal Key As String, Value As Boolean)
 
-        ' The host member is named SetMenuState, not SetPluginMenuCheckedState; rename both sides
-        ' together.
-        _pluginInstance.SetMenuState(Key, Value)
+        _pluginInstance.SetPluginMenuCheckedState(Key, Value)
 
     End Sub
 
@@ -153,8 +151,7 @@ Partial Public Class cWrapper
 
     Public Function UnloadPlugin(ByVal Key As String) As Boolean
 
-        ' The host member is named RemovePluginAssembly; the Key is passed through unchanged.
-        Return _pluginInstance.RemovePluginAssembly(Key)
+        Return _pluginInstance.UnloadPlugin(Key)
 
     End Function
 
@@ -181,8 +178,7 @@ Partial Public Class cWrapper
 
     Public Sub WriteDebugLog(ByVal Value As String)
 
-        ' The host member is named WriteLog.
-        _pluginInstance.WriteLog(Value)
+        _pluginInstance.WriteDebugLog(Value)
 
     End Sub
 
@@ -191,7 +187,7 @@ Partial Public Class cWrapper
         Dim result As Boolean = _pluginInstance.ZoomIn(-1, -1)
         ' The zoom-in result sets the first flag and the second is always True; ZoomOut does the
         ' reverse.
-        _pluginInstance.SetZoomButtonsEnabled(result, True)
+        _pluginInstance.SetZoomButtonsStatus(result, True)
         Return result
 
     End Function
@@ -200,7 +196,7 @@ Partial Public Class cWrapper
 
         Dim result As Boolean = _pluginInstance.ZoomOut(-1, -1)
         ' The zoom-out result sets the second flag and the first is always True.
-        _pluginInstance.SetZoomButtonsEnabled(True, result)
+        _pluginInstance.SetZoomButtonsStatus(True, result)
         Return result
 
     End Function

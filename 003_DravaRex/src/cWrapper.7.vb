@@ -12,34 +12,33 @@ Partial Public Class cWrapper
     ''' </summary>
     Public ReadOnly Property CountryCode() As String
         Get
-            CountryCode = _pluginInstance.DbosSession.CountryCode
+            CountryCode = _pluginInstance.Settings.CountryCode
         End Get
     End Property
 
     ''' <summary>
-    ''' Reads the same CoordTypeId as DisplayCrdSysId, so the two always agree.
+    ''' The map screen's own coordinate system; DisplayCrdSysId is the one coordinates are shown in.
     ''' </summary>
     Public ReadOnly Property CoordinateSystemId() As Integer
         Get
-            CoordinateSystemId = _pluginInstance.DbosSession.CoordTypeId
+            CoordinateSystemId = _pluginInstance.MapScreen.CrdSysId
         End Get
     End Property
 
     Public Property CustomZoomEnabled() As Boolean
         Get
-            CustomZoomEnabled = _pluginInstance.CustomZoomEnabled
+            CustomZoomEnabled = _pluginInstance.CustomZoom
         End Get
         Set(ByVal Value As Boolean)
-            _pluginInstance.CustomZoomEnabled = Value
-            ' Runs after the assignment so the saved profile holds the new value. Each set writes
-            ' the profile.
-            _pluginInstance.SaveUserProfile()
+            _pluginInstance.CustomZoom = Value
+            ' Runs after the assignment so the zoom button and the map cursor show the new value.
+            _pluginInstance.PrepareCustomZoom()
         End Set
     End Property
 
     Public ReadOnly Property DecimalSeparator() As String
         Get
-            DecimalSeparator = _pluginInstance.DecSeparatorSymbol
+            DecimalSeparator = _pluginInstance.DecimalSeparator
         End Get
     End Property
 
@@ -51,37 +50,37 @@ Partial Public Class cWrapper
 
     Public ReadOnly Property DisplayAltitudeId() As Integer
         Get
-            DisplayAltitudeId = _pluginInstance.DbosSession.AltitudeTypeId
+            DisplayAltitudeId = _pluginInstance.Settings.DisplayAltitudeId
         End Get
     End Property
 
     Public ReadOnly Property DisplayAreaValueId() As Integer
         Get
-            DisplayAreaValueId = _pluginInstance.DbosSession.AreaTypeId
+            DisplayAreaValueId = _pluginInstance.Settings.DisplayAreaValueId
         End Get
     End Property
 
     Public ReadOnly Property DisplayCrdSysId() As Integer
         Get
-            DisplayCrdSysId = _pluginInstance.DbosSession.CoordTypeId
+            DisplayCrdSysId = _pluginInstance.MapScreen.DisplayCrdSysId
         End Get
     End Property
 
     Public ReadOnly Property DisplayDistanceId() As Integer
         Get
-            DisplayDistanceId = _pluginInstance.DbosSession.DistanceTypeId
+            DisplayDistanceId = _pluginInstance.Settings.DisplayDistanceId
         End Get
     End Property
 
     Public ReadOnly Property DisplaySpeedId() As Integer
         Get
-            DisplaySpeedId = _pluginInstance.DbosSession.SpeedTypeId
+            DisplaySpeedId = _pluginInstance.Settings.DisplaySpeedId
         End Get
     End Property
 
     Public ReadOnly Property Language() As String
         Get
-            Language = _pluginInstance.DbosSession.language
+            Language = _pluginInstance.Settings.Language
         End Get
     End Property
 
@@ -96,7 +95,8 @@ Partial Public Class cWrapper
             MapTooltipText = _pluginInstance.MapTooltipText
         End Get
         Set(ByVal Value As String)
-            ' No profile save follows here, unlike CustomZoomEnabled.
+            ' No follow-up call here, unlike CustomZoomEnabled: the host shows the text on the next
+            ' mouse move.
             _pluginInstance.MapTooltipText = Value
         End Set
     End Property

@@ -24,10 +24,10 @@ Partial Public Class cWrapper
     End Function
 
     ''' <summary>
-    ''' This forwards to the host's AddToProfile. With no As clause the result is typed Object.
+    ''' This forwards to the host's AddToProfileEx. With no As clause the result is typed Object.
     ''' </summary>
     Public Function AddToProfileEx(Name As String, FillColor As System.Drawing.Color, FillTransparency As Integer, SimplePoints As ArrayList)
-        Return _pluginInstance.AddToProfile(Name, FillColor, FillTransparency, SimplePoints)
+        Return _pluginInstance.AddToProfileEx(Name, FillColor, FillTransparency, SimplePoints)
     End Function
 
     Public Function ApplicationDataFolder() As String

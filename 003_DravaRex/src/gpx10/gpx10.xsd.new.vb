@@ -9,7 +9,7 @@ Namespace gpx10
  Global.System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://www.topografix.com/GPX/1/0"),  _
  Global.System.ComponentModel.DesignerCategoryAttribute("code"),  _
  Global.System.Diagnostics.DebuggerStepThroughAttribute(),  _
- Global.System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.topografix.com/GPX/1/0", IsNullable:=false)>  _
+ Global.System.Xml.Serialization.XmlRootAttribute("gpx", [Namespace]:="http://www.topografix.com/GPX/1/0", IsNullable:=false)>  _
 Public Class gpxType
     
     Private nameField As String
