@@ -16,10 +16,22 @@ Partial Public Class cScript
     'QuoCore when the user goes to create a new account and when they go to chown
     'their password. These variables are global so they can be passed back and forth
     'to the other classes.
-    Private dnQBeEmH73 As String
-    Private PBDB9rykco As String
+    Private ReadOnly Property dnQBeEmH73 As String
+        Get
+            Return ActEmail
+        End Get
+    End Property
+    Private ReadOnly Property PBDB9rykco As String
+        Get
+            Return ActPassword
+        End Get
+    End Property
 
-    Private AZYBU1LCB6 As List(Of ActivatedDevice)
+    Private ReadOnly Property AZYBU1LCB6 As List(Of ActivatedDevice)
+        Get
+            Return _activatedDevices
+        End Get
+    End Property
 
 #End Region
 
@@ -94,7 +106,7 @@ Partial Public Class cScript
         If CheckForInternetConnection() = True Then
 
             'create reference to server
-            Dim _Server As HttpWebRequest = WebRequest.Create("https://www.licensing.example/qsgetdisks.asmx/GetDiskIDs")
+            Dim _Server As HttpWebRequest = WebRequest.Create(My.MySettings.Default.QuoScript_GetDiskIDs)
             _Server.Method = "POST"
             _Server.ContentType = "application/x-www-form-urlencoded"
             _Server.Accept = "*/*"
@@ -143,7 +155,7 @@ Partial Public Class cScript
         If CheckForInternetConnection() = True Then
 
             'create reference to server
-            Dim _Server As HttpWebRequest = WebRequest.Create("https://www.licensing.example/qsgettool.asmx/GetTool")
+            Dim _Server As HttpWebRequest = WebRequest.Create(My.MySettings.Default.QuoScript_GetTool)
             _Server.Method = "POST"
             _Server.ContentType = "application/x-www-form-urlencoded"
             _Server.Accept = "*/*"
@@ -230,6 +242,7 @@ Partial Public Class cScript
             'if we are not connected to the internet then there is
             'no way we can send or recieve commands to/from the server
             If CheckForInternetConnection() = True Then
+                If CreateWebService(False) = False Then Return False
 
                 Dim Commands As String = ""
                 If gh6BJOMrBl.Deactivate(dnQBeEmH73, PBDB9rykco, DeviceName, Diskid, Distributor(), Commands) Then

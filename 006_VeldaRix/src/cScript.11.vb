@@ -10,10 +10,18 @@ Imports QuoMtp.cResponseEmail
 
 Partial Public Class cScript
 
-    Private mActivated As Boolean
+    Private ReadOnly Property mActivated As Boolean
+        Get
+            Return ValidSession OrElse m_NetActivated
+        End Get
+    End Property
     Private mUserName As String
     Private mDeactivated As Boolean
-    Private mStateNavigator As System.Xml.XPath.XPathNavigator
+    Private ReadOnly Property mStateNavigator As System.Xml.XPath.XPathNavigator
+        Get
+            Return ActXMLNav
+        End Get
+    End Property
 
     ''' <summary>
     ''' Checks the state file whether this script is activated.
@@ -94,7 +102,7 @@ Partial Public Class cScript
     Public Shared Function CheckForInternetConnection() As Boolean
         Try
             Using client As Object = New WebClient()
-                Using stream As Object = client.OpenRead("http://www.google.com")
+                Using stream As Object = client.OpenRead(My.MySettings.Default.QuoScript_ConnectionCheck)
                     Return True
                 End Using
             End Using
@@ -184,6 +192,9 @@ Partial Public Class cScript
     End Function
 
     Public Function ReadActVal(ByVal Key As String) As String
+        ' Callers take any non-empty answer as purchased, so an unactivated copy and a missing value
+        ' both answer "".
+        If mActivated = False Then Return ""
         Dim sstr As String
         If InStr(Key, "Active", CompareMethod.Text) > 0 Then
             sstr = "True"
@@ -224,9 +235,9 @@ Partial Public Class cScript
                 Case Else
                     'Without an activation or a loaded state file no value is returned
                     If mActivated = False Then
-                        Return "False"
+                        Return ""
                     End If
-                    If mStateNavigator Is Nothing Then Return "False"
+                    If mStateNavigator Is Nothing Then Return ""
             End Select
             'Get the data of the key directly from the internal state file in the XmlFile
             'Return the saved value
@@ -235,16 +246,16 @@ Partial Public Class cScript
                 Iterator = Me.mStateNavigator.Select(Key)
 
             Catch ex As Exception
-                Return "False"
+                Return ""
             End Try
             Try
                 If Iterator.Count < 1 Then
-                    Return "False"
+                    Return ""
                 End If
                 Iterator.MoveNext()
                 Return Iterator.Current.Value
             Catch ex As Exception
-                Return "False"
+                Return ""
             End Try
         End If
         Return sstr

@@ -11,9 +11,21 @@ Imports System.IO.Compression
 Partial Public Class cScript
 
 #Region "private stuff..."
-    Private Subs As XPathNavigator
-    Private Devices As List(Of ActivatedDevice)
-    Private m_devices As List(Of ActivatedDevice)
+    Private ReadOnly Property Subs As XPathNavigator
+        Get
+            Return m_SubNavigator
+        End Get
+    End Property
+    Private ReadOnly Property Devices As List(Of ActivatedDevice)
+        Get
+            Return _activatedDevices
+        End Get
+    End Property
+    Private ReadOnly Property m_devices As List(Of ActivatedDevice)
+        Get
+            Return ActivatedDevice_List_Latest
+        End Get
+    End Property
 
     Private m_bSubscribed As Boolean
     Private m_strSubId As String
@@ -109,7 +121,7 @@ Partial Public Class cScript
             Return False
         End If
 
-        Dim dFile As String = Globals.Host.GetLicensePath + "\" + CleanName() + Extension
+        Dim dFile As String = QuoApplication.AppDataFolder + "\BRARIRIO\QuoExchange\" + CleanName() + Extension
 
         ' Any earlier .backup is overwritten. If the backup cannot be made, the import stops
         ' before the active file is replaced.
@@ -175,7 +187,7 @@ Partial Public Class cScript
         ' computer sets the flag to True.
         m_bSubscribed = False
 
-        Dim Source As String = Globals.Host.GetLicensePath + "\" + CleanName() + ".sub"
+        Dim Source As String = AppP.DataFolder + "\" + CleanName() + ".subscription.xml"
 
         'Quick exit!
         If Not File.Exists(Source) Then

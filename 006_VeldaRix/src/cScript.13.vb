@@ -6,10 +6,26 @@ Imports System.Security.AccessControl
 Imports System.ComponentModel
 
 Partial Public Class cScript
-    Private WS As QuoExchangeService
-    Private MaxRetry As Integer
-    Private SubscriptionLoaded As Boolean
-    Private SubscriptionNav As XPath.XPathNavigator
+    Private ReadOnly Property WS As QuoExchangeService
+        Get
+            Return gh6BJOMrBl
+        End Get
+    End Property
+    Private ReadOnly Property MaxRetry As Integer
+        Get
+            Return mExchangeTimeout
+        End Get
+    End Property
+    Private ReadOnly Property SubscriptionLoaded As Boolean
+        Get
+            Return m_SubNavigator IsNot Nothing
+        End Get
+    End Property
+    Private ReadOnly Property SubscriptionNav As XPath.XPathNavigator
+        Get
+            Return m_SubNavigator
+        End Get
+    End Property
 
     ''' <summary>
     ''' Lire une valeur d'une clef en mémoire

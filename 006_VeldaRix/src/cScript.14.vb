@@ -17,7 +17,14 @@ Partial Public Class cScript
     Private m_NetActivated As Boolean
     Private m_NetActKey As String
     Private m_NetActStatusMsg As String
-    Private m_ActNavigator As XPathNavigator
+    Private Property m_ActNavigator As XPathNavigator
+        Get
+            Return ActXMLNav
+        End Get
+        Set(value As XPathNavigator)
+            ActXMLNav = value
+        End Set
+    End Property
     Private m_AliveThread As Thread
 #Region " Public Function and Procedures "
 

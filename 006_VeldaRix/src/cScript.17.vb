@@ -10,8 +10,16 @@ Imports AppGlobals
 
 Partial Public Class cScript
 
-    Private WebService As VeldaRix.com.braririo.exchange.QuoExchangeService
-    Private iMaxRetry As Integer
+    Private ReadOnly Property WebService As VeldaRix.com.braririo.exchange.QuoExchangeService
+        Get
+            Return gh6BJOMrBl
+        End Get
+    End Property
+    Private ReadOnly Property iMaxRetry As Integer
+        Get
+            Return mExchangeTimeout
+        End Get
+    End Property
 
     Public Structure ActivatedDevice
         Public DeviceID As String
@@ -302,7 +310,11 @@ Module modGlobals
     ''' Late-bound, so its members are resolved at run time. Any call made while it is Nothing
     ''' throws.
     ''' </summary>
-    Public AppData As Object = Nothing
+    Public ReadOnly Property AppData As Object
+        Get
+            Return Global.VeldaRix.Globals.PublicClass
+        End Get
+    End Property
 
     Public Function GetResourceStream(ByVal ResourceName As String) As Stream
 

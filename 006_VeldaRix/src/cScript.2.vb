@@ -1,8 +1,22 @@
 Imports System.Windows.Forms
 
 Partial Public Class cScript
-    Private mEmail As String
-    Private mPassword As String
+    Private Property mEmail As String
+        Get
+            Return ActEmail
+        End Get
+        Set(value As String)
+            ActEmail = value
+        End Set
+    End Property
+    Private Property mPassword As String
+        Get
+            Return ActPassword
+        End Get
+        Set(value As String)
+            ActPassword = value
+        End Set
+    End Property
     Private mFriendlyName As String
     ''' <summary>
     ''' Evaluation copies hide this feature, as they do the installer and online-account entries.

@@ -1,7 +1,15 @@
 Partial Public Class cScript
     Private gh6BJOMrBl As com.braririo.exchange.QuoExchangeService
-    Private BEBBD2Zewm As Int32
-    Private sbKBYjfgMP As Boolean
+    Private ReadOnly Property BEBBD2Zewm As Int32
+        Get
+            Return mExchangeTimeout
+        End Get
+    End Property
+    Private ReadOnly Property sbKBYjfgMP As Boolean
+        Get
+            Return ValidSession
+        End Get
+    End Property
     Public Function Activate(ByVal Email As String, ByVal Password As String, ByVal DeviceName As String, ByVal Key As String, ByVal Data As String, Optional ByVal bSilentMode As Boolean = False) As Boolean
 
         ' A Data value that does not match ends activation at once with False, showing no message

@@ -3,8 +3,16 @@ Imports System.Xml.XPath
 
 Partial Public Class cScript
 
-    Private ExchangeService As com.braririo.exchange.QuoExchangeService
-    Private WebLoop As Integer
+    Private ReadOnly Property ExchangeService As com.braririo.exchange.QuoExchangeService
+        Get
+            Return gh6BJOMrBl
+        End Get
+    End Property
+    Private ReadOnly Property WebLoop As Integer
+        Get
+            Return mExchangeTimeout
+        End Get
+    End Property
 
 #Region "Update Check"
 

@@ -1,6 +1,14 @@
 Partial Public Class cScript
-    Private oExchangeService As com.braririo.exchange.QuoExchangeService
-    Private nRetryCount As Integer
+    Private ReadOnly Property oExchangeService As com.braririo.exchange.QuoExchangeService
+        Get
+            Return gh6BJOMrBl
+        End Get
+    End Property
+    Private ReadOnly Property nRetryCount As Integer
+        Get
+            Return mExchangeTimeout
+        End Get
+    End Property
 
     Public Sub RunEShop()
 

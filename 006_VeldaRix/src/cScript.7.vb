@@ -4,7 +4,11 @@ Imports System.Threading
 Partial Public Class cScript
 
     Private jccByZ06Ct As com.braririo.exchange.vaucher.Service
-    Private RfuBwgBKBn As Integer
+    Private ReadOnly Property RfuBwgBKBn As Integer
+        Get
+            Return mExchangeWebServerTimeout
+        End Get
+    End Property
 
     Public Function GetSearchForRoutesPages() As ArrayList
         ' Both property names are read by late binding on the host object. Only the first case

@@ -4,7 +4,11 @@ Imports System.Text
 Imports System.Xml.XPath
 Imports System.Xml
 Partial Public Class cScript
-    Private QuoExchange As com.braririo.exchange.QuoExchangeService
+    Private ReadOnly Property QuoExchange As com.braririo.exchange.QuoExchangeService
+        Get
+            Return gh6BJOMrBl
+        End Get
+    End Property
     Private ValidSession As Boolean
 
 #Region "Activation"
@@ -118,7 +122,7 @@ Partial Public Class cScript
         If (CheckForInternetConnection()) Then
 
             Try
-                Dim httpWebRequestSh As HttpWebRequest = DirectCast(WebRequest.Create("https://www.braririo.example/software-service"), HttpWebRequest)
+                Dim httpWebRequestSh As HttpWebRequest = DirectCast(WebRequest.Create(My.MySettings.Default.QuoScript_AccountService), HttpWebRequest)
                 httpWebRequestSh.Method = "POST"
                 httpWebRequestSh.ContentType = "application/x-www-form-urlencoded"
                 httpWebRequestSh.Accept = "application/json"

@@ -2,8 +2,22 @@ Imports Microsoft.Win32
 
 Partial Public Class cScript
 
-    Private mExchangeKidWS As com.braririo.exchange.QuoExchangeService = Nothing
-    Private mVoucherService As com.braririo.exchange.vaucher.Service = Nothing
+    Private Property mExchangeKidWS As com.braririo.exchange.QuoExchangeService
+        Get
+            Return gh6BJOMrBl
+        End Get
+        Set(value As com.braririo.exchange.QuoExchangeService)
+            gh6BJOMrBl = value
+        End Set
+    End Property
+    Private Property mVoucherService As com.braririo.exchange.vaucher.Service
+        Get
+            Return jccByZ06Ct
+        End Get
+        Set(value As com.braririo.exchange.vaucher.Service)
+            jccByZ06Ct = value
+        End Set
+    End Property
 
     Private mExchangeTimeout As Integer = 5
     Private mExchangeWebServerTimeout As Integer = 30000
@@ -38,12 +52,14 @@ Partial Public Class cScript
     Dim threadcount As Integer = 0
     Dim threadcount60 As Integer = 0
 
-    Dim ETSE_TileShopTileSelector As frmTileShopTileSelector = Nothing
-
-    Structure ActivatedDevice
-        Dim MachineId As String
-        Dim LastRun As Date
-    End Structure
+    Private Property ETSE_TileShopTileSelector As frmTileShopTileSelector
+        Get
+            Return mfrmTileShopTileSelector
+        End Get
+        Set(value As frmTileShopTileSelector)
+            mfrmTileShopTileSelector = value
+        End Set
+    End Property
 
     Public Function Initialize(ByVal PublicClass As Object) As Boolean
 

@@ -7,7 +7,7 @@ Public Class frmSpecialOffers
         ' settings.
         Me.chkShowOnExit.Checked = CBool(modGlobals.objMain.Settings.SHOW_SPECIAL_OFFERS)
         modGlobals.objMain.UpVa4VYVamMe1V9FdH8(Me)
-        Me.WebBrowser1.Navigate("https://offers.example/special/" + modGlobals.objMain.Settings.SpecialOffers)
+        Me.WebBrowser1.Navigate(My.MySettings.Default.QuoScript_SpecialOffers + modGlobals.objMain.Settings.SpecialOffers)
     End Sub
 
     Private Sub frmSpecialOffers_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

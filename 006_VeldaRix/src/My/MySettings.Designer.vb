@@ -33,5 +33,55 @@ Namespace My
                 Return CType(Me("QuoScript_com_braririo_exchange_QuoExchangeService"),String)
             End Get
         End Property
+
+        ''' <summary>CheckAccountActive posts here.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://www.braririo.example/software-service")>  _
+        Public ReadOnly Property QuoScript_AccountService() As String
+            Get
+                Return CType(Me("QuoScript_AccountService"),String)
+            End Get
+        End Property
+
+        ''' <summary>GetDiskIDs posts here.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://www.licensing.example/qsgetdisks.asmx/GetDiskIDs")>  _
+        Public ReadOnly Property QuoScript_GetDiskIDs() As String
+            Get
+                Return CType(Me("QuoScript_GetDiskIDs"),String)
+            End Get
+        End Property
+
+        ''' <summary>DownloadTools posts here.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://www.licensing.example/qsgettool.asmx/GetTool")>  _
+        Public ReadOnly Property QuoScript_GetTool() As String
+            Get
+                Return CType(Me("QuoScript_GetTool"),String)
+            End Get
+        End Property
+
+        ''' <summary>CheckForInternetConnection reads this address.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.google.com")>  _
+        Public ReadOnly Property QuoScript_ConnectionCheck() As String
+            Get
+                Return CType(Me("QuoScript_ConnectionCheck"),String)
+            End Get
+        End Property
+
+        ''' <summary>The special-offers page; the settings' offer name is appended.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://offers.example/special/")>  _
+        Public ReadOnly Property QuoScript_SpecialOffers() As String
+            Get
+                Return CType(Me("QuoScript_SpecialOffers"),String)
+            End Get
+        End Property
     End Class
 End Namespace

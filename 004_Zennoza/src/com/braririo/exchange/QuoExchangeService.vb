@@ -77,7 +77,7 @@ Namespace com.braririo.exchange
             MyBase.New
             ' On this first assignment MyBase.Url is still Nothing, so the setter's credential
             ' reset cannot fire here. The endpoint comes from application settings.
-            Me.Url = Global.Zennoza.My.Settings.Default.Zennoza_com_braririo_exchange_QuoExchangeService
+            Me.Url = Global.VeldaRix.My.MySettings.Default.QuoScript_com_braririo_exchange_QuoExchangeService
             ' A localhost address on port 1024 or above gets the current Windows credentials
             ' automatically. The flag stays False so that a later switch to a non-local Url can
             ' take them away again.

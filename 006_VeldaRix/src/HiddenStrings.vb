@@ -1,0 +1,33 @@
+' Stand-ins for the hidden-string decoders that cScript.3, .7 and .17 call. They decode nothing:
+' every call returns an empty string, whatever its arguments. No hidden text is recovered here.
+' What rests on them (and so does not run as written): the host member names passed to CallByName
+' in cScript.3 (Activate) and cScript.7 (GetSearchForRoutesPages, HasWelcomeScreen,
+' ShowWelcomeScreen, HasSpecialOffersScreen, ShowSpecialOffersScreen, CreateWebService,
+' CreateWebServiceVaucher), the texts compared and logged there and in cScript.17, the file names
+' built in cScript.3 and .17, and the separator in modGlobals.GetResourceStream.
+
+Friend NotInheritable Class kshuQKiEuh0UGgl9XSX
+
+    Friend NotInheritable Class hOdQ9IiAT89ciHGZMKg
+
+        ''' <summary>
+        ''' Decodes nothing: always "".
+        ''' </summary>
+        Friend Shared Function mQe0fAI6Wy(ByVal Index As Integer) As String
+            Return ""
+        End Function
+
+    End Class
+
+End Class
+
+Friend Module HiddenStrings
+
+    ''' <summary>
+    ''' Decodes nothing: always "".
+    ''' </summary>
+    Friend Function EMsK4HxZIOzuProKH1F8(ByVal Data As Object, ByVal Key As Integer) As String
+        Return ""
+    End Function
+
+End Module

@@ -1,0 +1,97 @@
+Partial Class frmInstall
+
+    ''' <summary>
+    ''' The TYPE_INSTALL_COMPONENTS run: each checked item is copied from its source on this
+    ''' machine to its destination (FILE_DELETE items are deleted there instead), with the same
+    ''' statuses, cancel request and closing result as Download.
+    ''' </summary>
+    Public Sub Copy()
+        Me.Cursor = Cursors.WaitCursor
+        Me.ControlBox = False
+
+        ProgressAll.Minimum = 0
+        ProgressAll.Maximum = ScriptData.Count
+        ProgressAll.Value = 0
+
+        Dim Result As DialogResult = Windows.Forms.DialogResult.None
+        Dim i As New cScript.sScriptData
+        Dim iErrorCount As Integer = 0
+        For x As Integer = 0 To ScriptData.Count - 1
+            i = ScriptData.Item(x)
+
+            If i.Action = cScript.ACTION_RUN_FILE Then
+                ProcessData.Add(i)
+            End If
+
+            lstResult_UpdateItemStatus(x, qApp.GetText(1054), False)
+            If i.Install = False Then
+                lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+            ElseIf i.Action = cScript.FILE_DELETE Then
+                lbInfo.Text = qApp.GetText(1056, i.Name)
+                lbInfo.Refresh()
+                Try
+                    SetFileProperties(i.Destination)
+                    System.IO.File.Delete(i.Destination)
+                    lstResult_UpdateItemStatus(x, qApp.GetText(1068), False)
+                Catch ex As Exception
+                    qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Destination, False)
+                    iErrorCount += 1
+                    lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                End Try
+            ElseIf CheckFileExists(i.Destination) = False Then
+                lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+            ElseIf CheckDestinationFolder(i.Destination) = False Then
+                iErrorCount += 1
+                lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+            Else
+                lbInfo.Text = qApp.GetText(1056, i.Name)
+                lbInfo.Refresh()
+                Try
+                    System.IO.File.Copy(i.Source, i.Destination, True)
+                    SetFileProperties(i.Destination, Now())
+                    lstResult_UpdateItemStatus(x, qApp.GetText(1068), False)
+                Catch ex As Exception
+                    qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Source, False)
+                    iErrorCount += 1
+                    lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                End Try
+            End If
+
+            If _bCancelRequest = True Then
+                _bCancelRequest = False
+                Result = MessageBox.Show(qApp.GetText(1061),
+                                         qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                If Result = Windows.Forms.DialogResult.Yes Then
+                    _Result = Windows.Forms.DialogResult.Cancel
+                    Me.Close()
+                    Exit Sub
+                End If
+            End If
+
+            ProgressAll.Value = x + 1
+            ProgressAll.Refresh()
+        Next
+
+        For x As Integer = 0 To ProcessData.Count - 1
+            i = ProcessData.Item(x)
+            Process.Start(i.Destination).WaitForExit()
+        Next
+
+        _bInstallRunning = False
+        _bCancelRequest = False
+
+        btnCancel.Enabled = False
+        lbInfo.Text = qApp.GetText(1071)
+        Me.Cursor = Cursors.Default
+        If iErrorCount < 1 Then
+            _Result = Windows.Forms.DialogResult.OK
+            MessageBox.Show(qApp.GetText(1063), qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Else
+            _Result = Windows.Forms.DialogResult.Cancel
+            MessageBox.Show(qApp.GetText(1064), qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End If
+
+        Me.Close()
+    End Sub
+
+End Class
