@@ -292,9 +292,9 @@ Partial Public Class cPublic
                 Altitude = GetAltitude(MapScreen.CrdSysId, X, Y, True, "")
                 ' Cells without elevation data are written as height 0, so the grid has no gaps.
                 If Altitude = DefaultEmptyValue Then Altitude = 0
-                ' Fields are separated by '#' and always use '.' as the decimal point, whatever
-                ' the locale, e.g. "1200#5000#312.5".
-                w.WriteLine(X.ToString.Replace(DecimalSeparator, ".") & "#" & Y.ToString.Replace(DecimalSeparator, ".") & "#" & Altitude.ToString.Replace(DecimalSeparator, "."))
+                ' Fields are separated by tabs, as ReliefShading's loader reads them, and always use
+                ' '.' as the decimal point, whatever the locale, e.g. "1200<tab>5000<tab>312.5".
+                w.WriteLine(X.ToString.Replace(DecimalSeparator, ".") & vbTab & Y.ToString.Replace(DecimalSeparator, ".") & vbTab & Altitude.ToString.Replace(DecimalSeparator, "."))
             Next
         Next
         ' The file must be closed before GenerateReliefShading reads it.

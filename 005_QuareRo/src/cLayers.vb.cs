@@ -6,6 +6,26 @@ namespace QuareRo
 {
     public class cLayers
     {
+        // Keys stored in the layer files: entity draw types (eDrawType), entity styles (eStyle) and
+        // plug keys (sLayer.PlugKey). Each group is matched by plain string equality.
+        public const string KEY_POINT_POINT = "POINT";
+        public const string KEY_POINT_WPTS = "WPTS";
+        public const string KEY_POINT_SEGMENT = "SEGMENT";
+        public const string KEY_POINT_ROUTE = "ROUTE";
+        public const string KEY_POINT_AREA = "AREA";
+        public const string KEY_POINT_AREA_EX = "AREA_EX";
+        public const string KEY_POINT_RECTANGLE = "RECTANGLE";
+        public const string KEY_POINT_ROUNDRECT = "ROUNDRECT";
+        public const string KEY_POINT_CIRCLE = "CIRCLE";
+        public const string KEY_POINT_ELLIPSE = "ELLIPSE";
+        public const string KEY_POINT_POLYGON = "POLYGON";
+        public const string KEY_STYLE_WPTS = "WPTS";
+        public const string KEY_STYLE_SEGMENT = "SEGMENT";
+        public const string KEY_STYLE_ROUTE = "ROUTE";
+        public const string KEY_STYLE_AREA = "AREA";
+        public const string KEY_PLUG_ROUTE = "ROUTE";
+        public const string KEY_PLUG_LANG = "LANG";
+
         /// <summary>
         /// Anchor of a drawn item or label relative to its point. Values start at 1, so a
         /// default-initialised field (0) matches no named member.
@@ -38,7 +58,16 @@ namespace QuareRo
             aSingle = 5,
             aDouble = 6,
             aString = 7,
-            aByteArray = 8
+            aByteArray = 8,
+            // The same values under the names that the Visual Basic readers use.
+            Boolean = aBoolean,
+            Byte = aByte,
+            Integer = aInteger,
+            Long = aLong,
+            Single = aSingle,
+            Double = aDouble,
+            String = aString,
+            Byte_Array = aByteArray
         }
 
         [Serializable]
