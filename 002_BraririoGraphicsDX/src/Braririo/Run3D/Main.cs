@@ -369,9 +369,11 @@ namespace Braririo.Run3D
             switch (type)
             {
                 case "DTED1":
+                case "short":
                     vecSize = 2;
                     break;
                 case "DTED2":
+                case "float":
                     vecSize = 4;
                     break;
             }
@@ -448,9 +450,11 @@ namespace Braririo.Run3D
                                 switch (type)
                                 {
                                     case "DTED1":
+                                    case "short":
                                         alt = br.ReadInt16();
                                         break;
                                     case "DTED2":
+                                    case "float":
                                         alt = br.ReadSingle();
                                         break;
                                 }
