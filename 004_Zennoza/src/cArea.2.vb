@@ -246,4 +246,28 @@ Partial Public Class cArea
 
     End Function
 
+
+    ''' <summary>
+    ''' The texts of the menus above in the current language, each read by its name
+    ''' (cPublic.GetLanguageValue(name)).
+    ''' </summary>
+    Private ReadOnly Property CurrentLanguage As cMenuTexts
+        Get
+            Return New cMenuTexts
+        End Get
+    End Property
+
+    Private Class cMenuTexts
+        Public ReadOnly Property layertree As String = goPublic.GetLanguageValue("layertree")
+        Public ReadOnly Property addvertex As String = goPublic.GetLanguageValue("addvertex")
+        Public ReadOnly Property removevertex As String = goPublic.GetLanguageValue("removevertex")
+        Public ReadOnly Property removeandconnect As String = goPublic.GetLanguageValue("removeandconnect")
+        Public ReadOnly Property setareacolor As String = goPublic.GetLanguageValue("setareacolor")
+        Public ReadOnly Property descriptionnewarea As String = goPublic.GetLanguageValue("descriptionnewarea")
+        Public ReadOnly Property descriptionnewpointongps As String = goPublic.GetLanguageValue("descriptionnewpointongps")
+        Public ReadOnly Property descriptionaddarea As String = goPublic.GetLanguageValue("descriptionaddarea")
+        Public ReadOnly Property descriptionremovearea As String = goPublic.GetLanguageValue("descriptionremovearea")
+        Public ReadOnly Property descriptionremovepoint As String = goPublic.GetLanguageValue("descriptionremovepoint")
+    End Class
+
 End Class

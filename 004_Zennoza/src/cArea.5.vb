@@ -71,7 +71,7 @@ Partial Public Class cArea
             Case F.TXT1178
                 LoadPropertiesFromMemory(0, False)
             Case F.TXT1157
-                SaveDefaultProperties(0)
+                SaveDefaultProperties("")
             Case F.TXT560
                 HQ.ManageContent(Me, Name, Content)
             Case F.TXT1250
@@ -249,5 +249,36 @@ Partial Public Class cArea
 
 #End Region
 
+
+    ''' <summary>
+    ''' The names of the right-click commands that OnRightClickMenuClick dispatches on; each
+    ''' name is its own value. TXT1350 also stands between the two point names of an inserted
+    ''' point.
+    ''' </summary>
+    Private NotInheritable Class F
+        Public Const TXT2882 As String = "TXT2882"
+        Public Const TXT733 As String = "TXT733"
+        Public Const TXT1251 As String = "TXT1251"
+        Public Const TXT1327 As String = "TXT1327"
+        Public Const TXT1178 As String = "TXT1178"
+        Public Const TXT1157 As String = "TXT1157"
+        Public Const TXT560 As String = "TXT560"
+        Public Const TXT1250 As String = "TXT1250"
+        Public Const TXT565 As String = "TXT565"
+        Public Const TXT299 As String = "TXT299"
+        Public Const TXT1349 As String = "TXT1349"
+        Public Const TXT1350 As String = "TXT1350"
+        Public Const TXT2608 As String = "TXT2608"
+        Public Const TXT1304 As String = "TXT1304"
+        Public Const TXT1227 As String = "TXT1227"
+        Public Const TXT557 As String = "TXT557"
+        Public Const TXT2876 As String = "TXT2876"
+        Public Const TXT2758 As String = "TXT2758"
+        Public Const MenuShowInGoogleMaps As String = "MenuShowInGoogleMaps"
+        Public Const MenuShowPointInExplorer As String = "MenuShowPointInExplorer"
+        Public Const MenuPointContent As String = "MenuPointContent"
+        ' The Description of frmMain's View menu command that shows the explorer.
+        Public Const MenuExplorer As String = "Explorer"
+    End Class
 
 End Class

@@ -106,7 +106,7 @@ Public Class cContent
     Public Function Show() As Boolean
         ' Writes to the temporary folder under the stored name, replacing any earlier copy with
         ' the same name.
-        Dim FileToRun As String = My.Forms.MainForm.TemporaryFolder() & StoredFileName()
+        Dim FileToRun As String = goPublic.TemporaryFolder() & StoredFileName()
         Try
             ' A failed delete is ignored. The FileMode.Create write below then either overwrites
             ' the file or fails, and the failure is logged.
@@ -126,11 +126,11 @@ Public Class cContent
             FS.Close()
             FS.Dispose()
         Catch ex As Exception
-            My.Forms.MainForm.LogError(CStr(My.Forms.MainForm.Script.ReadLangText(1919)), CStr(My.Forms.MainForm.Script.ReadLangText(403)), "cContent", "Show", "", ex.Message, FileToRun, False)
+            goPublic.LogError(CStr(goPublic.Script.ReadLangText(1919)), CStr(goPublic.Script.ReadLangText(403)), "cContent", "Show", "", ex.Message, FileToRun, False)
             Return False
         End Try
         ' The result is whatever RunFile reports for launching the file.
-        Return My.Forms.MainForm.RunFile(FileToRun, "")
+        Return goPublic.RunFile(FileToRun, "")
     End Function
 
     ''' <summary>
@@ -156,7 +156,7 @@ Public Class cContent
             FS.Close()
             FS.Dispose()
         Catch ex As Exception
-            My.Forms.MainForm.LogError(CStr(My.Forms.MainForm.Script.ReadLangText(404)), CStr(My.Forms.MainForm.Script.ReadLangText(405)), "cContent", "ExportToFile", "", ex.Message, FileToRun, False)
+            goPublic.LogError(CStr(goPublic.Script.ReadLangText(404)), CStr(goPublic.Script.ReadLangText(405)), "cContent", "ExportToFile", "", ex.Message, FileToRun, False)
             Return False
         End Try
         Return True
@@ -220,7 +220,7 @@ Public Class cContent
             If mo_Data Is Nothing Then
                 Return ""
             Else
-                Return My.Forms.MainForm.ConvertFileSizeToString(mo_Data.Length)
+                Return goPublic.ConvertFileSizeToString(mo_Data.Length)
             End If
         End Get
     End Property

@@ -756,4 +756,9 @@ Imports DravaRex
     End Property
 
 #End Region
+
+    ' The first value a saved group writes: the language of the program that saved it.
+    Private Function GetLanguageID() As String
+        Return Zennoza.ShellForm.Settings.Language
+    End Function
 End Class

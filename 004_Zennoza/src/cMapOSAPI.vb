@@ -10,6 +10,11 @@ Imports Crownwood.DotNetMagic2005.Controls
 Public Class cMapOSAPI
   Inherits cMap
   Private DiskCache As String = ""
+  ''' <summary>
+  ''' The second list of GetTilesInArea: per zoom level (comma-separated, as DataFolder's), the text that stands
+  ''' for the level's resolution in the tiles' URL. Read from the map's definition (DiskDataFolder).
+  ''' </summary>
+  Public DiskDataFolder As String = ""
   Private WebClient As Net.WebClient = Nothing
 
   Private QualitySmoothPan As Boolean = False
@@ -19,6 +24,11 @@ Public Class cMapOSAPI
 
   End Sub
 #Region "cMap Base Methods"
+
+  Public Overrides Sub ReadQPFile(ByVal QPFilePath As String, ByVal MapFolder As String, ByVal xpathDoc As System.Xml.XPath.XPathDocument, ByVal xmlNav As System.Xml.XPath.XPathNavigator)
+    MyBase.ReadQPFile(QPFilePath, MapFolder, xpathDoc, xmlNav)
+    DiskDataFolder = ReadValueFromXml(xmlNav, "DiskDataFolder")
+  End Sub
 
 
 
@@ -117,7 +127,7 @@ Public Class cMapOSAPI
       If IgnoreEscapeKey = False Then
         ' A negative result is taken as Escape being held. Tiles already drawn stay on screen and
         ' the method still returns True.
-        If IsKeyPressed(Keys.Escape) < 0 Then Exit For
+        If GetAsyncKeyState(Keys.Escape) < 0 Then Exit For
       End If
       Dim IsVisible As Boolean = True
       Dim IsInRedCache As Boolean = False

@@ -8,6 +8,20 @@ Public Class cMapOSM
     Dim ForceSmoothPanValue As Boolean = False
     '---------------------------------------------------
 
+    ' The tiles' folder under the temporary download folder.
+    Private Const GC_OSM_Subfolder As String = "\OSM"
+    ' DrawMap's Source values (as cMapOSAPI's): no status text while tiles are fetched, and a refresh of the
+    ' map once a fetched tile is drawn.
+    Private Const LNG_FROM_BUFFER_ONLY As String = "DONTSET"
+    Private Const LNG_FROM_FILES_ONLY_AND_SAVE_EXTERNALLY As String = "APPLYCHANGES"
+    ' The texts of the log entries.
+    Private Const LNG_FOLDER_NOT_CREATED As String = "Folder not created"
+    Private Const LNG_ERROR_CREATING_TEMP_FOLDER As String = "Error creating the temporary folder"
+    Private Const LNG_FILE_CORRUPTED As String = "File corrupted"
+    Private Const LNG_NOT_POSSIBLE_TO_OPEN_THIS_FILE As String = "This file cannot be opened"
+    Private Const LNG_CANT_DOWNLOAD_FILE_FROM_WEB As String = "The file cannot be downloaded"
+    Private Const LNG_CHECK_INTERNET_CONNECTION As String = "Check the internet connection"
+
     Public Sub New()
         MyBase.New()
     End Sub

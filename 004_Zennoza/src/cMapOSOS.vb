@@ -130,7 +130,7 @@ Public Class cMapOSOS
 
             ' Escape stops drawing early. The loop still falls through, so DrawingMap is reset and
             ' True is returned.
-            If Not IgnoreEscapeKey Then If PressingAnyKey(Keys.Escape) < 0 Then Exit For
+            If Not IgnoreEscapeKey Then If GetAsyncKeyState(Keys.Escape) < 0 Then Exit For
 
             Dim DrawTile As Boolean = True
             Dim ReDrawNeeded As Boolean = False

@@ -37,6 +37,8 @@ Public MustInherit Class cMapObject
     Protected mo_SegmentIndexOnPosition As Integer
     Protected mo_MoveActionSegmentIndex As Integer
     Protected mo_ProfileIndex As Integer
+    ''' <summary>The error number that this class's LogError calls pass.</summary>
+    Private Const c1 As String = "Error"
     ''' <summary>
     ''' Disposed together with this object; Simplify needs it to locate the object in the project.
     ''' </summary>

@@ -64,6 +64,60 @@ Public Class cMapScreen
     Private _OSGridTextBgndColor As Color
     Private _OSGridTextBgndTransparency As Integer
 
+    ' Names of the settings files and of their XML elements (Load's XPaths: /Quo/MapScreen/...).
+    Private Const msModuleName As String = "Quo"
+    Private Const msCfgFileMapScreen As String = "\MapScreen.xml"
+    Private Const msCfgFileLoadedMaps As String = "\LoadedMaps.xml"
+    Private Const msCfgEleMapScreen As String = "MapScreen"
+    Private Const msCfgEleScreenXc As String = "Xc"
+    Private Const msCfgEleScreenYc As String = "Yc"
+    Private Const msCfgEleScreenZoomFactor As String = "ZoomFactor"
+    Private Const msCfgEleScreenZoomCorrectionY As String = "ZoomCorrectionY"
+    Private Const msCfgEleScreenCrdSysId As String = "CrdSysId"
+    Private Const msCfgEleScreenDisplayCrdSysId As String = "DisplayCrdSysId"
+    Private Const msCfgEleMiscSmoothPan As String = "SmoothPan"
+    Private Const msCfgEleMouseAndCursorMouseCursor As String = "MouseCursor"
+    Private Const msCfgEleMouseAndCursorCrossLines As String = "CrossLines"
+    Private Const msCfgEleMouseAndCursorCrossLinesColor As String = "CrossLinesColor"
+    Private Const msCfgEleMagnifierUseMagnifier As String = "UseMagnifier"
+    Private Const msCfgEleMagnifierMagnifierType As String = "MagnifierType"
+    Private Const msCfgEleMagnifierUseInPicture As String = "UseInPicture"
+    Private Const msCfgEleMiscMapBackgroundColor As String = "MapBackgroundColor"
+    Private Const msCfgEleMiscMapBrightness As String = "MapBrightness"
+    Private Const msCfgEleSyncSyncMouseToColor As String = "SyncMouseToColor"
+    Private Const msCfgEleSyncSyncType As String = "SyncType"
+    Private Const msCfgEleSyncSyncHueMin As String = "SyncHueMin"
+    Private Const msCfgEleSyncSyncHueMax As String = "SyncHueMax"
+    Private Const msCfgEleMapRulerEnabled As String = "MapRulerEnabled"
+    Private Const msCfgEleMapRulerValue As String = "MapRulerValue"
+    Private Const msCfgEleMapRulerColor As String = "MapRulerColor"
+    Private Const msCfgEleMapRulerTransparency As String = "MapRulerTransparency"
+    Private Const msCfgEleReliefShadingEnabled As String = "ReliefShadingEnabled"
+    Private Const msCfgEleReliefShadingIntensity As String = "ReliefShadingIntensity"
+    Private Const msCfgEleOSGridEnabled As String = "OSGridEnabled"
+    Private Const msCfgEleOSGridLineWidthL As String = "OSGridLineWidthL"
+    Private Const msCfgEleOSGridLineColorL As String = "OSGridLineColorL"
+    Private Const msCfgEleOSGridLineWidthS As String = "OSGridLineWidthS"
+    Private Const msCfgEleOSGridLineColorS As String = "OSGridLineColorS"
+    Private Const msCfgEleOSGridTextFontName As String = "OSGridTextFontName"
+    Private Const msCfgEleOSGridTextFontSize As String = "OSGridTextFontSize"
+    Private Const msCfgEleOSGridTextFontStyle As String = "OSGridTextFontStyle"
+    Private Const msCfgEleOSGridTextColor As String = "OSGridTextColor"
+    Private Const msCfgEleOSGridTextBgndColor As String = "OSGridTextBgndColor"
+    Private Const msCfgEleOSGridTextBgndTransparency As String = "OSGridTextBgndTransparency"
+    Private Const msCfgEleLoadedMapsRoot As String = "Map"
+    Private Const msCfgEleLoadedMapsMapKey As String = "Key"
+    Private Const msCfgEleLoadedMapsVisible As String = "Visible"
+    Private Const msCfgEleLoadedMapsUseInPicture As String = "UseInPicture"
+    Private Const msCfgEleLoadedMapsForceZoomIn As String = "ForceZoomIn"
+    Private Const msCfgEleLoadedMapsForceZoomOut As String = "ForceZoomOut"
+    Private Const msCfgEleLoadedMapsOpacity As String = "Opacity"
+    Private Const msCfgEleLoadedMapsDrawTiles As String = "DrawTiles"
+    Private Const msCfgEleLoadedMapsOfflineMode As String = "OfflineMode"
+    ' The first string of a loaded-maps scenario file (*.mps), and the log text for another one.
+    Private Const mnQuoVersion As String = "QUOMAPSCENARIO35"
+    Private Const gnScript_Err204_Txt As String = "Not a loaded maps scenario file of this version"
+
     Public Sub Dispose()
     End Sub
 
@@ -350,6 +404,7 @@ Public Class cMapScreen
             xTextWriter.Formatting = Xml.Formatting.Indented
             xTextWriter.WriteStartDocument()
             xTextWriter.WriteStartElement(msModuleName)
+            xTextWriter.WriteStartElement(msCfgEleMapScreen)
 
             'AutoSave Section 
             xTextWriter.WriteStartElement(msCfgEleScreenXc)
@@ -486,6 +541,7 @@ Public Class cMapScreen
             xTextWriter.WriteEndElement()
 
             'End of XML File 
+            xTextWriter.WriteEndElement()
             xTextWriter.WriteEndElement()
             xTextWriter.WriteEndDocument()
             xTextWriter.Flush()
@@ -1125,7 +1181,7 @@ Public Class cMapScreen
                 oXDoc = New XPath.XPathDocument(oXReader)
             End Using
             Dim oXNav As XPath.XPathNavigator = oXDoc.CreateNavigator()
-            Dim oXIter1 As XPath.XPathNodeIterator = oXNav.Select(msModuleName)
+            Dim oXIter1 As XPath.XPathNodeIterator = oXNav.Select("/" & msModuleName & "/" & msCfgEleLoadedMapsRoot)
             Dim oXIter2 As XPath.XPathNodeIterator = Nothing
             Dim sMapKey As String = ""
             Dim oMap As cMap = Nothing
@@ -1139,7 +1195,7 @@ Public Class cMapScreen
                     Try
                         ' The loop runs once for each node the root path selects. Each pass
                         ' selects its own entry with a path built from the index.
-                        oXIter2 = oXNav.Select(msModuleName & i.ToString & msModuleName)
+                        oXIter2 = oXNav.Select("/" & msModuleName & "/" & msCfgEleLoadedMapsRoot & "[" & i.ToString & "]")
                         If oXIter2 Is Nothing = False Then
                             If oXIter2.Count > 0 Then
                                 oXIter2.MoveNext()
@@ -1303,7 +1359,7 @@ Public Class cMapScreen
         ' From here on, the current maps are gone. A read failure partway through leaves only the
         ' maps restored so far.
         UnloadLoadedMaps()
-        UnloadUserMaps()
+        goPublic.UnloadUserMaps()
         Try
             Dim oMap As cMap = Nothing
             Dim oMenuCommand As MenuCommand = Nothing
@@ -1339,6 +1395,11 @@ Public Class cMapScreen
                 Else
                     'The selected Loaded Map is not loaded! Select another Loaded Map Scenario file (*.mps).
                 End If
+            Next
+            ' The user maps follow the loaded-map records (SaveLoadedMapsScenario).
+            For i = 0 To nNumOfUserMaps - 1
+                Dim oUserMap As New cUserMap
+                If oUserMap.Open(brLoadedMapsScenario) Then UserMaps.Add(oUserMap)
             Next
         Catch ex As Exception
             LogError(Script.Name, Script.CodeLocation, msModuleName, "OpenLoadedMapsScenario", "", ex.Message, "", False)

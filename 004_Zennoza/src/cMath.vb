@@ -1541,4 +1541,17 @@ ErrOut:
 
 #End Region
 
+    ' The log entries of this class: LogError(script name, build, kind of entry, message[, extra]),
+    ' written to the program's log through cPublic.LogError.
+    Private Enum LogAdditionalInfo
+        Exception
+        Syntax
+    End Enum
+
+    Private Sub LogError(ByVal ApplicationName As String, ByVal ApplicationBuild As String, ByVal Info As LogAdditionalInfo, _
+                         ByVal ErrorMessage As String, Optional ByVal ExtraDescription As String = "")
+        goPublic.LogError(ApplicationName, ApplicationBuild, "cMath", New Diagnostics.StackFrame(1).GetMethod.Name, _
+                          Info.ToString, ErrorMessage, ExtraDescription, False)
+    End Sub
+
 End Class

@@ -2,6 +2,9 @@ Imports Zennoza.Common
 Imports Microsoft.VisualBasic.ControlChars
 Public Class cMobileDocument
 
+    ''' <summary>The class name that this class's LogError calls pass.</summary>
+    Private Const ClassName As String = "cMobileDocument"
+
     ''' <summary>
     ''' Tile size in screen pixels. Local size is this times the zoom factor.
     ''' </summary>

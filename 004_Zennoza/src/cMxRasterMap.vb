@@ -7,6 +7,32 @@ Imports System.Xml
 Partial Public Class cMxRasterMap
     Inherits cMap
 
+    ' File extensions of the map definition (header), data and overlay files, the folder of the data
+    ' files under the map's data folder, and the XML names of the tiles and subtiles in the data file.
+    Private Const _gsMapDefExt As String = ".mxm"
+    Private Const _gsMapDataExt As String = ".mxt"
+    Private Const _kmlOverlayFileExt As String = ".kml"
+    Private Const _mapTileFolder As String = ""
+    Private Const _MapTileNodeName As String = "Tile"
+    Private Const _SubtileNodeName As String = "SubTile"
+    Private Const _mapGroupID As String = "GroupID"
+    Private Const _mapTileNodeLeft As String = "Left"
+    Private Const _mapTileNodeBottom As String = "Bottom"
+    Private Const _mapTileNodeRight As String = "Right"
+    Private Const _mapTileNodeTop As String = "Top"
+    Private Const _mapTileNodeMetersPerPixelX As String = "MetersPerPixelX"
+    Private Const _mapTileNodeMetersPerPixelY As String = "MetersPerPixelY"
+    Private Const _mapTileNodeRotationX As String = "RotationX"
+    Private Const _mapTileNodeRotationY As String = "RotationY"
+    Private Const _subtileNodeStreamPosition As String = "StreamPosition"
+    Private Const _subtileNodeStreamLength As String = "StreamLength"
+    ' The activation and subscription keys of a tile (type\map key\tile, root & map key\tile); as for
+    ' every map (cMap), a tile is activated where a value is stored under its key.
+    Private Const _gsMapTypeName As String = "MxRasterMap"
+    Private Const _osMapRoot As String = "MxRasterMap_"
+    Private Const _SubActivated As String = ""
+    Private Const _osMapDataFolder As String = "MxRasterMap"
+
 #Region "GeoSetter Map Definition Files"
 
     Private mCopyright As String

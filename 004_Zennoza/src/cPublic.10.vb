@@ -481,4 +481,10 @@ Partial Public Class cPublic
         End Try
     End Function
 
+
+    ''' <summary>The degree sign and the decimal point that the coordinate parsing above replaces.</summary>
+    Private NotInheritable Class mCoord
+        Public Const cStrDMSDegree As String = "°"
+        Public Const cDecSepDot As String = "."
+    End Class
 End Class

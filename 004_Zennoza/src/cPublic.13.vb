@@ -200,7 +200,7 @@ Partial Public Class cPublic
 
 						' MapScreen zustava beze zmeny
 						' pokud musi byt mapa sama (nebo je nactena mapa, ktera musi byt sama), odpoji se vsechny mapy
-						If Map.MustBeAlone Or IsAloneMapLoaded() Then UnloadAllMaps()
+						If Map.MustBeAlone Or IsAloneMapLoaded() Then MapScreen.UnloadLoadedMaps()
 						' Maps are unloaded before Load runs, so if Load fails, -1 is returned
 						' with nothing loaded.
 						If Map.Load Then
@@ -282,7 +282,7 @@ Partial Public Class cPublic
 							Case 1
 								' nactena je jedna mapa v jinem Crd.Sys -> odpoji se a MapScreen se prenastavi
 
-								UnloadAllMaps()
+								MapScreen.UnloadLoadedMaps()
 
 								' As in the same-system branch, the old map is gone before Load is
 								' tried, so a failed load leaves no map loaded.
@@ -332,7 +332,7 @@ Partial Public Class cPublic
 								If Answer = System.Windows.Forms.DialogResult.Yes Then
 									' user chce nacist
 
-									UnloadAllMaps()
+									MapScreen.UnloadLoadedMaps()
 
 									If Map.Load Then
 

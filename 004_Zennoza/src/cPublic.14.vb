@@ -373,4 +373,7 @@ Partial Public Class cPublic
 		End Try
 	End Sub
 
+
+    ' The class name that the log entries above carry.
+    Private Const msModuleFileName As String = "cPublic"
 End Class

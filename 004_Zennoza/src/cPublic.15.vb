@@ -68,7 +68,7 @@ Partial Public Class cPublic
                         ' Val gives 0 for missing or non-numeric text instead of throwing, and
                         ' reads leading digits only, so "1.5x" becomes 1.5.
                         search.CoordValue = Val(ReadValueFromXml(XNav, cSearchXml.CoordFactor))
-                        If ReadActVal(cPublic.SpecVal & search.Key & cSearchXml.InfoActCrypted) <> "ACTIVATION_VALUE_PLACEHOLDER" Then
+                        If ReadActVal(cPublic.SpecVal & search.Key & cSearchXml.InfoActCrypted) <> "" Then
                             search.Activated = True
                         Else
                             search.Activated = False
@@ -125,4 +125,34 @@ CleanUp:
 
 #End Region
 
+
+    ''' <summary>Where the search databases lie: every file of the search folder under the data folder.</summary>
+    Private NotInheritable Class cSearchDirectories
+        Public Const QuoSearch As String = "\search"
+        Public Const Filter As String = "*.*"
+    End Class
+
+    ''' <summary>
+    ''' The nodes of a search database's description that ReadSearchDbs reads, named like those of
+    ''' the database descriptions (cPublic.16); Info is followed by the language code.
+    ''' </summary>
+    Private NotInheritable Class cSearchXml
+        Public Const Info As String = "name_"
+        Public Const InfoVer As String = "build"
+        Public Const InfoKey As String = "key"
+        Public Const Database As String = "database"
+        Public Const ZipPass As String = "zippass"
+        Public Const EncPass As String = "encpass"
+        Public Const CoordFactor As String = "coordfactor"
+        Public Const InfoActCrypted As String = "pdb"
+    End Class
+
+    ' The first part of a search database's activation and subscription keys (SpecVal & key).
+    Public Const SpecVal As String = "qsr"
+
+    Private NotInheritable Class cMsg
+        ' Marks an entry with neither activation nor a valid subscription, as cPublic.16 marks
+        ' such databases.
+        Public Const NotActivated As String = " *"
+    End Class
 End Class

@@ -126,9 +126,8 @@ Partial Public Class cPublic
                         If db.GoogleEarthKmlUrl = "false" Or db.GoogleEarthKmlUrl = "False" Then
                             db.GoogleEarthKmlUrl = ""
                         End If
-                        ' Only the exact stored text "true" marks the database as not activated.
-                        ' Any other value, including an empty one, sets Activated to True.
-                        If ReadActVal("qdb" & db.ActKey & "pdb") <> "true" Then
+                        ' The script answers an empty value for a database that is not activated.
+                        If ReadActVal("qdb" & db.ActKey & "pdb") <> "" Then
                             db.Activated = True
                         Else
                             db.Activated = False

@@ -26,7 +26,7 @@ Partial Public Class cPublic
             SetInfoText(GetLanguageValue(165)) ' status: redrawing screen
         End If
 
-        Dim n As Short = GetKeyShortcutNumber(Keys.Escape)
+        Dim n As Short = GetAsyncKeyState(Keys.Escape)
 
         'calculate meters per pixel
         Dim Megalat As Double = -1
@@ -144,7 +144,7 @@ Partial Public Class cPublic
                     ' True, so the tree marks just the maps that drew in this view.
                     nd.NodeFont = FontRegular
                     If (m.Activated Or m.Subscription.IsValid) And m.Visible Then
-                        If m.DrawMap(MapScreen.Theme, _
+                        If m.DrawMap("", _
                                      MapScreen.ZoomFactor, MapScreen.X1, MapScreen.Y1, MapScreen.X2, MapScreen.Y2, _
                                      CInt(MapScreen.Xpix), CInt(MapScreen.Ypix), gm, False, True, False) Then
                             nd.NodeFont = FontBold
@@ -373,7 +373,7 @@ Partial Public Class cPublic
             Try
                 ' Errors from plugin drawing are swallowed so they never abort the redraw.
                 frmMain.SendDrawMessage(MapScreen.ZoomFactor, MapScreen.X1, MapScreen.Y1, MapScreen.X2, MapScreen.Y2, _
-                       CInt(MapScreen.Xpix), CInt(MapScreen.Ypix), gr3, MapScreen.ZoomCorrectionY, MapScreen.Theme)
+                       CInt(MapScreen.Xpix), CInt(MapScreen.Ypix), gr3, MapScreen.ZoomCorrectionY, "")
 
             Catch
             End Try
@@ -480,4 +480,11 @@ Catch1:
     End Function
 
     
+
+    ' The family of the program's regular font (FontRegular), for the messages drawn on the map.
+    Private ReadOnly Property FontName As String
+        Get
+            Return FontRegular.Name
+        End Get
+    End Property
 End Class

@@ -262,4 +262,28 @@ Partial Public Class cPublic
 
 #End Region
 
+
+    ''' <summary>
+    ''' Texts of the project commands above, looked up by these names in the current language
+    ''' (GetLanguageValue(name)).
+    ''' </summary>
+    Public NotInheritable Class LanguageValueEnum
+        Public Const ClearingProject As String = "ClearingProject"
+        Public Const Group As String = "Group"
+        Public Const Layer As String = "Layer"
+        Public Const OpenQuoProject As String = "OpenQuoProject"
+        Public Const MergeQuoProject As String = "MergeQuoProject"
+        Public Const OpenQuoProjectFilter As String = "OpenQuoProjectFilter"
+    End Class
+
+    ''' <summary>
+    ''' Texts of the map transfer window, looked up by these names in the current language
+    ''' (GetLanguageValue(name)).
+    ''' </summary>
+    Public NotInheritable Class LanguageItem
+        Public Const transferMXMap As String = "transferMXMap"
+        Public Const frmCopyData_Header As String = "frmCopyData_Header"
+        Public Const Cancel As String = "Cancel"
+        Public Const Canceling As String = "Canceling"
+    End Class
 End Class

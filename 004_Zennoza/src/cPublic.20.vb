@@ -492,7 +492,7 @@ ExitFunction:
             Settings.LastImportFileFilterIndex = Dialog.FilterIndex
 
             'Get import export
-            Dim ie As sImportExport = GetImportExportStructure(Dialog.FilterIndex)
+            Dim ie As sImportExport = GetImportIEType(Dialog.FilterIndex)
 
             'Import
             ImportFromFile(Dialog.FileName, ie)

@@ -138,7 +138,7 @@ Partial Public Class cPublic
 		Select Case IE_Code
 
 			Case "Quo2Mobi"
-				Group = ImportFromQuoMobileXTDevice(BadCount)
+				Group = ImportFromBrasatorMobileXTDevice(BadCount)
         
 			Case "magellanUSB"												' read directly from Quo
 				Group = ConvertFromMagellanUSB(chkWpts, chkRoutes, chkTracks, BadCount)
@@ -214,7 +214,7 @@ Partial Public Class cPublic
 
 			Case "Quo2Mobi"
 				Dim Group As cGroup
-				Group = ImportFromQuoMobileXTDevice(BadCount)
+				Group = ImportFromBrasatorMobileXTDevice(BadCount)
 				If Group Is Nothing Then Return -1
 				' The result code depends only on what BadCount holds after ToGpx: above zero
 				' returns 1, otherwise 2.
@@ -457,7 +457,7 @@ Exit_Sub:
 		FileName = FileDlg.FileName
 		' The dialog's FilterIndex is 1-based while the export table is 0-based, so GetExportIE
 		' maps between them.
-		IE = GetExportIE(FileDlg.FilterIndex)								' IE_Tab index 0-based, filter index is 1 based
+		IE = GetExportIEType(FileDlg.FilterIndex)								' IE_Tab index 0-based, filter index is 1 based
 		Select Case IE.Code
 
 			Case "convcsv"
@@ -531,7 +531,7 @@ Exit_Sub:
 			Select Case IE_Code
 
 				Case "Quo2Mobi"
-					ExportToQuoMobileXTDevice(TempGpxFile)
+					ExportToBrasatorMobileXTDevice(TempGpxFile)
 
 				Case "magellanUSB"
 					ConvertToMagellanUSB(TempGpxFile, chkWpts, chkRoutes, chkTracks)
@@ -555,4 +555,96 @@ Exit_Sub:
 
 #End Region
 
+
+	''' <summary>
+	''' After SRTM tiles are imported, the terrain models are read again, so that the new grids are
+	''' loaded (ReadDmts).
+	''' </summary>
+	Private Sub SrtmCalculateDetails()
+		ReadDmts()
+	End Sub
+
+	''' <summary>
+	''' Writes the project objects to ESRI shape files in the grid CrdSysId, which the user picks
+	''' (frmExportShape) when it is -1. The objects are gathered as for a gpx export; points, lines
+	''' (routes, tracks, segments) and areas each need a file of their own: FileName holds the one
+	''' kind there is, and with more kinds each goes to FileName with _points, _lines or _areas
+	''' before the extension. Returns False when the user cancels or a write fails.
+	''' </summary>
+	Public Function ExportToShapeFile(ByVal ProjectObjects As ArrayList, ByVal FileName As String, ByVal ShowGUI As Boolean, ByVal CrdSysId As Integer) As Boolean
+		If CrdSysId = -1 Then
+			Dim FrmShape As New frmExportShape
+			FrmShape.ShapeFile = FileName
+			FrmShape.ShowDialog(GetMainForm())
+			CrdSysId = FrmShape.CrdSysId
+			FrmShape.Dispose()
+			If CrdSysId = -1 Then Return False
+		End If
+
+		Dim Routes As New ArrayList, Tracks As New ArrayList, Points As New ArrayList, Areas As New ArrayList, Lines As New ArrayList
+		Dim NotExported As Integer = 0
+		For Each o As Object In ProjectObjects
+			Select Case o.GetType.Name
+				Case "cGroup", "cLayer"
+					If o.Copyright < 1 Then o.PrepareForGpx(Routes, Tracks, Points, Areas, NotExported)
+				Case "cWpts"
+					If o.Copyright < 1 And o.IsGhost = False Then Points.AddRange(o.Points)
+				Case "cPoint"
+					Points.Add(o)
+				Case "cRoute", "cTrack", "cSegment"
+					If o.Copyright < 1 And o.IsGhost = False Then Lines.Add(o)
+				Case "cArea"
+					If o.Copyright < 1 And o.IsGhost = False Then Areas.Add(o)
+			End Select
+		Next
+		Lines.AddRange(Routes)
+		Lines.AddRange(Tracks)
+
+		If ShowGUI Then frmMain.Cursor = Cursors.WaitCursor
+		Dim Kinds As Integer = Math.Min(Points.Count, 1) + Math.Min(Lines.Count, 1) + Math.Min(Areas.Count, 1)
+		Dim Ok As Boolean = True
+		Try
+			If Points.Count > 0 Then
+				Dim SF As New GpsShapeNET.ShapeFile
+				SF.Open(ShapeFileName(FileName, "_points", Kinds), GpsShapeNET.FileMode.Write)
+				SF.ShapeFileType = GpsShapeNET.ShapeFileType.PointZType
+				For Each Pt As cPoint In Points
+					Dim X As Double, Y As Double
+					WorldConverter.MathConvert(100, CrdSysId, Pt.Longitude, Pt.Latitude, X, Y)
+					Dim shp As New GpsShapeNET.Shape
+					shp.AddNode(X, Y, Pt.Altitude, 0)
+					SF.Write(shp)
+				Next
+				SF.Close()
+			End If
+			If Lines.Count > 0 Then
+				Dim SF As New GpsShapeNET.ShapeFile
+				SF.Open(ShapeFileName(FileName, "_lines", Kinds), GpsShapeNET.FileMode.Write)
+				SF.ShapeFileType = GpsShapeNET.ShapeFileType.PolyLineZType
+				For Each mo As Object In Lines
+					If mo.ConvertToShape(SF, CrdSysId) = False Then Ok = False
+				Next
+				SF.Close()
+			End If
+			If Areas.Count > 0 Then
+				Dim SF As New GpsShapeNET.ShapeFile
+				SF.Open(ShapeFileName(FileName, "_areas", Kinds), GpsShapeNET.FileMode.Write)
+				SF.ShapeFileType = GpsShapeNET.ShapeFileType.PolygonZType
+				For Each Area As cArea In Areas
+					If Area.ConvertToShape(SF, CrdSysId) = False Then Ok = False
+				Next
+				SF.Close()
+			End If
+		Catch ex As Exception
+			LogError(Script.AppName, Script.FunctionName, "cPublic", "ExportToShapeFile", "", ex.Message, FileName, ShowGUI)
+			Ok = False
+		End Try
+		If ShowGUI Then frmMain.Cursor = Cursors.Default
+		Return Ok
+	End Function
+
+	Private Shared Function ShapeFileName(ByVal FileName As String, ByVal Suffix As String, ByVal Kinds As Integer) As String
+		If Kinds < 2 Then Return FileName
+		Return Path.Combine(Path.GetDirectoryName(FileName), Path.GetFileNameWithoutExtension(FileName) & Suffix & Path.GetExtension(FileName))
+	End Function
 End Class

@@ -66,7 +66,7 @@ Partial Public Class cPublic
             FileName = .FileName
             ' The chosen filter index selects the conversion code, so the entries in ExportFilter
             ' must stay in the order GetGpsBabelFileFilter expects.
-            gpsBabelCode = GetGpsBabelFileFilter(.FilterIndex)
+            gpsBabelCode = GetExportIEType(.FilterIndex)
             .Dispose()
         End With
 
@@ -146,7 +146,7 @@ ExitFunction:
             ' gets only the code.
             Case "gtrnctr" 'presunuto do quo mobile
                 'konvertovat na gtrnctr
-                If ExportToQuoMobileXTDevice(TempGpxFile) Then
+                If ExportToBrasatorMobileXTDevice(TempGpxFile) Then
 
                 Else
                     Ret = -1

@@ -207,4 +207,10 @@ ErrorInConversion:
     End Function
 
 
+
+    ''' <summary>Codes of the import/export types (sImportExport.Code) that GpsBabelConvertToGpx treats apart.</summary>
+    Private NotInheritable Class FileFormat
+        Public Const GPS As String = "gps"
+        Public Const GPX As String = "gpx"
+    End Class
 End Class

@@ -161,4 +161,9 @@ Finish:
     End Function
 
 
+
+    ' The class name that the log entries above carry, and the folder under the program's folder
+    ' that holds gpsbabel.exe (as in cPublic.24).
+    Private Const ModuleName As String = "cPublic"
+    Private Const ApplicationDataPath As String = "\BABEL\"
 End Class

@@ -58,7 +58,7 @@ Partial Public Class cPublic
         ' See: http://www.codeproject.com/Articles/14403/Communicating-with-Console-Applications
         '
         Try
-            ConvertProcess.StartInfo.FileName = ApplicationFolder() & "gpsbabel.exe"
+            ConvertProcess.StartInfo.FileName = ApplicationFolder() & "\BABEL\gpsbabel.exe"
             ConvertProcess.StartInfo.Arguments = Args
             ' Redirecting the standard streams requires UseShellExecute to be False.
             ConvertProcess.StartInfo.UseShellExecute = False

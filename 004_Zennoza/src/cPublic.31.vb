@@ -172,7 +172,7 @@ exitfunction:
     End Sub
 
     Public Sub CreateRecentFilesMenu()
-        Dim mnuFile As MenuCommand = FindMenuCommand(frmMain.MenuControl(), "")
+        Dim mnuFile As MenuCommand = frmMain.mnuLastRecentFile
         ' Without the menu command the sub returns early, so the list is not saved either.
         If mnuFile Is Nothing Then Exit Sub
         mnuFile.MenuCommands.Clear()
@@ -335,4 +335,23 @@ exitfunction:
         frmMain.fExplorer.PopulateContent(PointIndex, True)
     End Sub
 
+
+    ''' <summary>
+    ''' FindMenuCommand for a menu bar or a list of commands: the first command whose Description
+    ''' matches, searched depth first through the submenus. Nothing when none does.
+    ''' </summary>
+    Public Function FindMenuCommand(ByVal MenuBar As MenuControl, ByVal Description As String) As MenuCommand
+        If MenuBar Is Nothing Then Return Nothing
+        Return FindMenuCommand(MenuBar.MenuCommands, Description)
+    End Function
+
+    Public Function FindMenuCommand(ByVal Commands As MenuCommandCollection, ByVal Description As String) As MenuCommand
+        If Commands Is Nothing Then Return Nothing
+        For Each mc As MenuCommand In Commands
+            If mc.Description = Description Then Return mc
+            Dim found As MenuCommand = FindMenuCommand(mc.MenuCommands, Description)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
 End Class

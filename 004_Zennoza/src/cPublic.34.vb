@@ -503,4 +503,28 @@ Partial Public Class cPublic
   End Sub
 #End Region
 
+
+  ''' <summary>
+  ''' The ground spacing, in metres, of the finest usable loaded terrain model: the distance
+  ''' between two neighbouring cells at its lower-left corner. 0 when no model is usable.
+  ''' </summary>
+  Public Function GetDmtResolutionInMeters() As Double
+    Dim Best As Double = 0
+    If LoadedDmts Is Nothing Then Return Best
+    For Each Dmt As cQuoDmt In LoadedDmts
+      If Dmt.Activated Or Dmt.Subscription.IsValid Then
+        Dim Lon1, Lat1, Lon2, Lat2 As Double
+        WorldConverter.MathConvert(Dmt.CrdSysId, 100, Dmt.X1, Dmt.Y1, Lon1, Lat1)
+        WorldConverter.MathConvert(Dmt.CrdSysId, 100, Dmt.X1 + Dmt.Resolution, Dmt.Y1, Lon2, Lat2)
+        Dim Meters As Double = CalculateDistanceWgs(Lon1, Lat1, Lon2, Lat2)
+        If Meters > 0 And (Best = 0 Or Meters < Best) Then Best = Meters
+      End If
+    Next
+    Return Best
+  End Function
+
+  ''' <summary>The Tag of the profile window, the Description of the options command that opens it (frmMain.4).</summary>
+  Private NotInheritable Class cLS
+    Public Const s_frmProfile As String = "QuoSaves options"
+  End Class
 End Class

@@ -350,4 +350,6 @@ Partial Public Class cPublic
 
     End Sub
 
+
+    Private Shared ReadOnly gDirectorySeparatorChar As Char = Path.DirectorySeparatorChar
 End Class

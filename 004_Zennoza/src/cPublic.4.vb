@@ -1,3 +1,4 @@
+Imports System.Xml
 Imports System.Data.SQLite
 Imports System.IO
 Imports AreaCalculator

@@ -740,4 +740,29 @@ Partial Public Class cPublic
         Return (255 - iTransparency).ToString("X").PadLeft(2, "0") + iColor.B.ToString("X").PadLeft(2, "0") + iColor.G.ToString("X").PadLeft(2, "0") + iColor.R.ToString("X").PadLeft(2, "0")
     End Function
 
+
+    ''' <summary>File extensions that RunFile opens (upper case, with the dot): a project (QT2) and a zipped one.</summary>
+    Private NotInheritable Class cDocumentEx
+        Public Const Extension As String = ".QT2"
+        Public Const ZipExtension As String = ".ZIP"
+    End Class
+
+    ''' <summary>File extension of an advanced-print script, which RunFile opens in the print window.</summary>
+    Private NotInheritable Class cPrintScript
+        Public Const Extension As String = ".QPS"
+    End Class
+
+    ''' <summary>Unit suffixes of ConvertFileSizeToString.</summary>
+    Private NotInheritable Class Constants
+        Public Const [cByte] As String = " B"
+        Public Const cKb As String = " KB"
+        Public Const cMb As String = " MB"
+        Public Const cGb As String = " GB"
+    End Class
+
+    ' What PrepareHtmlEmptyValue writes for a missing value: an empty HTML cell.
+    Private Const cEmpty As String = "&nbsp;"
+
+    ' Leads a property value stored as a language id (PropertyStringToLangId, LangIdToPropertyString).
+    Private Const cLanguageMarker As String = "#"
 End Class

@@ -273,4 +273,55 @@ Partial Public Class cPublic
         Return 2
     End Function
 
+
+    ' The class name of ImportSrtmAsciiFile's log entries.
+    Private Const _cCastEvent6 As String = "cPublic"
+
+    ' The elements and attributes of a terrain model's description (DmtInfo) that
+    ' ImportSrtmAsciiFile writes.
+    Private Const _cQuoDmtInfo As String = "DmtInfo"
+    Private Const _cDmtGUID As String = "GUID"
+    Private Const _cDmtDateTime As String = "DateTime"
+    Private Const _cDmtVersion As String = "Version"
+    Private Const _cDmtLongName As String = "LongName"
+    Private Const _cDmtUnits As String = "Units"
+    Private Const _cDmtDescription As String = "Description"
+    Private Const _cDmtLoadFactor As String = "LoadFactor"
+    Private Const _cDmtBounds As String = "Bounds"
+    Private Const _cDmtWest As String = "West"
+    Private Const _cDmtNorth As String = "North"
+    Private Const _cDmtEast As String = "East"
+    Private Const _cDmtSouth As String = "South"
+    Private Const _cDmtGridInfo As String = "GridInfo"
+    Private Const _cDmtGridChecksum As String = "Checksum"
+    Private Const _cDmtGridNoDataVal As String = "NoDataValue"
+    Private Const _cDmtGridStep As String = "Step"
+    Private Const _cDmtWellKnownId As String = "WKT"
+    Private Const _cDmtNames As String = "Names"
+    Private Const _cDmtGridNames As String = "GridName"
+    Private Const _cDmtThematicNames As String = "ThematicName"
+    Private Const _cDmtGeometry As String = "Geometry"
+    Private Const _cDmtDataRowCount As String = "Rows"
+    Private Const _cDmtDataColCount As String = "Cols"
+
+    ' The key names that sign the description (Security.EncryptStreamToMemory) and protect its
+    ' zip (Zip.CompressFromStreamToFile).
+    Private Const _cQuoPrivatePemName As String = "QuoPrivatePem"
+    Private Const _cQuoPublicCertificateName As String = "QuoPublicCertificate"
+
+    ''' <summary>Well-known texts of the coordinate systems that the imported grids are in.</summary>
+    Private NotInheritable Class CoordinateSystems
+        Public NotInheritable Class CoordinateSystemsEnum
+            ''' <summary>EPSG:5514, S-JTSK / Krovak East North.</summary>
+            Public NotInheritable Class S_JTSK
+                Public Const WKT As String = "PROJCS[""S-JTSK / Krovak East North"",GEOGCS[""S-JTSK"",DATUM[""System_Jednotne_Trigonometricke_Site_Katastralni""," &
+                    "SPHEROID[""Bessel 1841"",6377397.155,299.1528128,AUTHORITY[""EPSG"",""7004""]],TOWGS84[589,76,480,0,0,0,0],AUTHORITY[""EPSG"",""6156""]]," &
+                    "PRIMEM[""Greenwich"",0,AUTHORITY[""EPSG"",""8901""]],UNIT[""degree"",0.0174532925199433,AUTHORITY[""EPSG"",""9122""]],AUTHORITY[""EPSG"",""4156""]]," &
+                    "PROJECTION[""Krovak""],PARAMETER[""latitude_of_center"",49.5],PARAMETER[""longitude_of_center"",24.83333333333333]," &
+                    "PARAMETER[""azimuth"",30.28813972222222],PARAMETER[""pseudo_standard_parallel_1"",78.5],PARAMETER[""scale_factor"",0.9999]," &
+                    "PARAMETER[""false_easting"",0],PARAMETER[""false_northing"",0],UNIT[""metre"",1,AUTHORITY[""EPSG"",""9001""]]," &
+                    "AXIS[""X"",EAST],AXIS[""Y"",NORTH],AUTHORITY[""EPSG"",""5514""]]"
+            End Class
+        End Class
+    End Class
 End Class

@@ -185,7 +185,7 @@ Partial Public Class cPublic
     ''' Negative bounds become 0 and a maximum below the minimum is raised to it, so (5, 3, 10)
     ''' gives 5..5 with value 5.
     ''' </summary>
-    Public Sub SetProgressBar(Minimum As Integer, Maximum As Integer, Value As Integer, Optional Reset As Boolean = False)
+    Public Sub SetProgressBar(Minimum As Integer, Maximum As Integer, Optional Value As Integer = 0, Optional Reset As Boolean = False)
 
         If Reset = False Then
             Dim min As Integer = Minimum
@@ -424,4 +424,8 @@ Partial Public Class cPublic
     End Sub
 
 
+
+    ' Keys of the right-click menu's images in frmMain.Icons.
+    Private Const IconCoordinateGridGoToNoExt As String = "CoordinateGridGoTo"
+    Private Const IconMapObjectGoToNoExt As String = "MapObjectGoTo"
 End Class

@@ -267,8 +267,8 @@ Partial Public Class cPublic
                                   ByVal ProcedureName As String, _
                                   ByVal ErrorNumber As String, _
                                   ByVal ErrorMessage As String, _
-                                  ByVal ExtraDescription As String, _
-                                  ByVal Verbose As Boolean)
+                                  Optional ByVal ExtraDescription As String = "", _
+                                  Optional ByVal Verbose As Boolean = False)
 
         ' Write errors are not caught here. Because callers log from inside their Catch blocks, a
         ' failure here escapes those handlers.

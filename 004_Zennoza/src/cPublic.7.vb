@@ -71,9 +71,9 @@ Partial Public Class cPublic
             If TypeOf ms Is cMxRasterMap Then
                 Dim m As cMxRasterMap = ms
                 m.FreeHandles()
-            ElseIf TypeOf ms Is cVectorMap Then
-                Dim m As cVectorMap = ms
-                m.FreeHandles()
+            ElseIf TypeOf ms Is MapTypes.NestedMxt Then
+                Dim m As MapTypes.NestedMxt = ms
+                m.CloseTileFiles()
             End If
         Next
     End Sub

@@ -559,4 +559,9 @@ FoundRange:
         'Returns the width and height pixels of the mapscreen
         Return (New SizeF(MapScreen.Xpix, MapScreen.Ypix))
     End Function
+
+    ' The coordinate system definitions: the file in the application data folder and the embedded
+    ' resource it is made from (the same file that cPublic.9 reads).
+    Private Const CoordSysDefinitionName As String = "CoordSys.xml"
+    Private Const CoordSysDefinitionFile As String = "CoordSys.xml"
 End Class

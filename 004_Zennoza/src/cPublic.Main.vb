@@ -10,7 +10,7 @@ Partial Public Class cPublic
     Public Function ImportFromBrasatorMobileXTDevice(ByRef ErrorCount As Integer) As cGroup
         SetMouseCursor(Cursors.WaitCursor)
         Dim group As cGroup = Nothing
-        Dim qmxtPath As String = GetBrasatorMobileXTPath()
+        Dim qmxtPath As String = GetQuoMobileXTPath()
         If qmxtPath = "" Then
             MessageBox.Show(GetLanguageValue(596), Script.sFcImportFromBrasatorMobileXtDevice + GetLanguageValue(422), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LogError(Script.sFcImportFromBrasatorMobileXtDevice, Script.sError, "", "", "", "Brasator Mobile XT is not connected", "", False)
@@ -88,7 +88,7 @@ end2:
         SetInfoText(GetLanguageValue(582))
 
         Dim ret As Boolean = False
-        Dim qmxtPath As String = GetBrasatorMobileXTPath()
+        Dim qmxtPath As String = GetQuoMobileXTPath()
         If qmxtPath = "" Then
             MessageBox.Show(GetLanguageValue(596), Script.sFcImportFromBrasatorMobileXtDevice + GetLanguageValue(436), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LogError(Script.sFcImportFromBrasatorMobileXtDevice, Script.sError, "", "", "", "Brasator Mobile XT is not connected", "", False)

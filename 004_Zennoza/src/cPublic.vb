@@ -168,16 +168,21 @@ Partial Public Class cPublic
 
     Public MouseInfo As MouseInfo
 
+    ' A repeat of sCoordSys and sMetricConversion in cPublic.44.vb, which every caller uses: left out of the build.
+#If False Then
     Structure sCoordSys
         Dim X As DemLibrary.clsPrgStart.CoordinateSystem  'DemLib coordinate systems
         Dim Xwc As WorldConversion.eWCoordSys 'World conversion coordinate sytems
         Dim Y As eCoordSystem
     End Structure
+#End If
     Public Coord As sCoordSys
+#If False Then
     Structure sMetricConversion
         Dim MetricSystem As String
         Dim DisplayName As String
     End Structure
+#End If
     Public Metrics() As sMetricConversion
     Public CSpeed() As sMetricConversion
     Public CArea() As sMetricConversion

@@ -11,6 +11,11 @@ Imports System.Drawing.Drawing2D
 ''' </summary>
 Public Class cQuo1x
 
+    ' The counter slot of a default point name, and the attribute tags of a point's note and date.
+    Private Const FORMAT_NAME_NO As String = cPublic.mcParamPointsCount
+    Private Const VERTEX_NOTE As String = "NOTE"
+    Private Const POINT_DATE As String = "DATE"
+
     ''' <summary>
     ''' Reads an old project archive and returns it as a new group, or Nothing if unpacking, reading
     ''' or converting fails. Each failure shows its own message, and every exit hides the progress
@@ -30,7 +35,7 @@ Public Class cQuo1x
         If Not Pub.Zip.UncompressFromFileToStream(Quo1xProjectFile, "project", mS) Then
             ' Only the unpacking failure is logged here; the two stages below log their own
             ' exceptions.
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , Pub.Zip.LastError.Message, Quo1xProjectFile, False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "ConvertToProject", "", Pub.Zip.LastError.Message, Quo1xProjectFile, False)
             MessageBox.Show(Pub.GetLanguageValue(564, Quo1xProjectFile),
                             Pub.Script.ApplicationName + Pub.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
             'hide progress bar
@@ -220,7 +225,7 @@ Public Class cQuo1x
             Return G
 
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "ConvertToGroup", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -289,7 +294,7 @@ Public Class cQuo1x
             'set result
             Return R
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateRoute", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -359,7 +364,7 @@ Public Class cQuo1x
             'set result
             Return W
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateWpts", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -421,7 +426,7 @@ Public Class cQuo1x
             'set result
             Return A
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateArea", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -494,7 +499,7 @@ Public Class cQuo1x
             'set result
             Return S
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateSegment", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -562,7 +567,7 @@ Public Class cQuo1x
     ''' </summary>
     Private Function GetFont(ByVal xEnt As sEntities) As Font
         Try
-            Dim f As New Font(xEnt.lFont.Name, xEnt.lFont.Size, xEnt.lFont.Style)
+            Dim f As New Font(xEnt.lFont.Name, xEnt.lFont.Size, CType(xEnt.lFont.Style, FontStyle))
             Return f
         Catch ex As Exception
             Return Pub.FontRegular
@@ -634,7 +639,7 @@ Public Class cQuo1x
 
             Return True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateTracksFromSegments", "", ex.Message, "", False)
             Return False
         End Try
 
@@ -693,7 +698,7 @@ Public Class cQuo1x
 
                 C = New cContent(f)
             Catch ex As Exception
-                Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+                Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateContentFromNote", "", ex.Message, "", False)
             End Try
         End If
 
@@ -885,7 +890,7 @@ Public Class cQuo1x
             Try
                 Return DateTime.Parse(Note)
             Catch ex As Exception
-                Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, Note, False)
+                Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "PreparePointDateTime", "", ex.Message, Note, False)
                 Return DateTime.Now.ToString()
             End Try
         End If
@@ -1159,7 +1164,7 @@ Public Class cQuo1x
             StreamIn.Close()
             OpenOK = True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, , , , ex.Message, "", False)
+            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "OpenQuo1xProject", "", ex.Message, "", False)
             OpenOK = False
         End Try
 

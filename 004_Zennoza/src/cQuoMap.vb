@@ -11,6 +11,19 @@ Imports Crownwood.DotNetMagic2005.Controls
 ''' </summary>
 Public Class cQuoMap : Inherits cMap
 
+    ''' <summary>
+    ''' The files of one map share the header's name: header (QP), index (QP2), tiles info (QT), legend (QML),
+    ''' compressed tiles (QMS) and the older uncompressed tiles (QMS2). Activation values of its tiles stand
+    ''' under CP_QUO_MAPS\map key\tile file name.
+    ''' </summary>
+    Private Const QPFileExtension As String = ".qp"
+    Private Const QPFileExtension2 As String = ".qpi"
+    Private Const QTFileExtension As String = ".qt"
+    Private Const QMLFileExtension As String = ".qml"
+    Private Const QMSFileExtension As String = ".qms"
+    Private Const QMSFileExtension2 As String = ".qmu"
+    Private Const CP_QUO_MAPS As String = "QuoMaps"
+
 #Region "Type declarations"
 
     ''' <summary>

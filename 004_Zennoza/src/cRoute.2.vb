@@ -171,4 +171,13 @@ Partial Public Class cRoute
 
         End Select
     End Sub
+
+    ' The title of the route's submenu, read by its name in the current language.
+    Private Const tListMenuActivePointSubMenu As String = "tListMenuActivePointSubMenu"
+
+    Private NotInheritable Class g_Language
+        Public Shared Function TranslateItem(ByVal Name As String) As String
+            Return goPublic.GetLanguageValue(Name)
+        End Function
+    End Class
 End Class

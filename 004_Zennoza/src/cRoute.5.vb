@@ -339,4 +339,44 @@ Partial Public Class cRoute
 
 #End Region
 
+
+    ''' <summary>The commands of the route's right-click menu, carried in each command's Tag.</summary>
+    Public Enum RightClickCommandEnum
+        ActivateMapObject
+        ReversePoints
+        SimplifyRoute
+        DeleteRoute
+        SplitRoute
+        FindOnMap
+        GotoProjectNode
+        GotoProjectNodePoint
+        ShowSummary
+        CreateRouteCard
+        AddToProfile
+        RemoveFromProfile
+        SavePropertiesToMemory
+        LoadPropertiesFromMemory
+        SaveDefaultProperties
+        ManageContent
+        ManagePointContent
+        EditPointsDateTime
+        ShowInGoogleMaps
+        ShowPointInGoogleMaps
+        OpenUrl
+        OpenUrlPoint
+        InsertPointLeft
+        InsertPointRight
+        InsertPointHere
+        EditPointHere
+        DeletePointHere
+        CopyPointCoordinateToClipboard
+    End Enum
+
+    ''' <summary>Names of frmMain's commands that show a window.</summary>
+    Private NotInheritable Class cLicenceHandler
+        Public NotInheritable Class RibControlNames
+            ' The Description of frmMain's View menu command that shows the explorer.
+            Public Const frmExplorer As String = "Explorer"
+        End Class
+    End Class
 End Class

@@ -17,7 +17,7 @@ Partial Public Class cRoute
             mo_ProfileDmtInterpolation = Value
             ' This setter passes True to RedrawProfile, where the other profile setters pass
             ' False. An mo_ProfileIndex of -1 means there is nothing to redraw.
-            If mo_ProfileIndex <> -1 Then My.Forms.MainForm.RedrawProfile(ProfileIndex, True)
+            If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(ProfileIndex, True)
         End Set
     End Property
 
@@ -33,7 +33,7 @@ Partial Public Class cRoute
             ' reading the property back can return a different value than was set.
             If mo_ProfileLineWidth < 1 Then mo_ProfileLineWidth = 1
             If mo_ProfileLineWidth > 50 Then mo_ProfileLineWidth = 50
-            If mo_ProfileIndex <> -1 Then My.Forms.MainForm.RedrawProfile(ProfileIndex, False)
+            If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(ProfileIndex, False)
         End Set
     End Property
 
@@ -45,7 +45,7 @@ Partial Public Class cRoute
         Set(ByVal Value As System.Drawing.Color)
             If mo_Copyright > 0 Then Exit Property
             mo_ProfileLineColor = Value
-            If mo_ProfileIndex <> -1 Then My.Forms.MainForm.RedrawProfile(ProfileIndex, False)
+            If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(ProfileIndex, False)
         End Set
     End Property
 
@@ -57,7 +57,7 @@ Partial Public Class cRoute
         Set(ByVal Value As System.Drawing.Color)
             If mo_Copyright > 0 Then Exit Property
             mo_ProfileFillColor = Value
-            If mo_ProfileIndex <> -1 Then My.Forms.MainForm.RedrawProfile(ProfileIndex, False)
+            If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(ProfileIndex, False)
         End Set
     End Property
 
@@ -72,7 +72,7 @@ Partial Public Class cRoute
             If mo_ProfileFillTransparency < 0 Then mo_ProfileFillTransparency = 0
             ' The value is clamped to 0..255. For example, -10 is stored as 0 and 300 as 255.
             If mo_ProfileFillTransparency > 255 Then mo_ProfileFillTransparency = 255
-            If mo_ProfileIndex <> -1 Then My.Forms.MainForm.RedrawProfile(ProfileIndex, False)
+            If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(ProfileIndex, False)
         End Set
     End Property
 

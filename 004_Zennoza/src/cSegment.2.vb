@@ -113,14 +113,14 @@ Partial Public Class cSegment
                 mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(819),
                  AddressOf Me.OnRightClickMenuClick)
 
-                mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp8
+                mnuItem.Description = MenuItemDescription(819)
                 menu.menucommands.Add(mnuItem)
 
             Else
                 ' if profiled - remove from profile
                 mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(821),
                    AddressOf Me.OnRightClickMenuClick)
-                mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp9
+                mnuItem.Description = MenuItemDescription(821)
                 menu.menucommands.Add(mnuItem)
 
             End If
@@ -151,7 +151,7 @@ Partial Public Class cSegment
 
         'menu click
 
-        Select Case sender.MenuItemIndex
+        Select Case sender.Text
             Case frmMain.oMap.GetLanguageValue(330)
                 'done - deactivate 
                 Me.Deactivate()
@@ -160,7 +160,7 @@ Partial Public Class cSegment
                 'no active map object
                 frmMain.oMap.ActiveMapObject = Nothing
                 'clear active  
-                frmMain.oMap.RedrawScreen(False, True)
+                frmMain.oMap.RedrawScreen(False, True, True, False, True)
 
             Case frmMain.oMap.GetLanguageValue(321)
                 'add point after selected point
@@ -177,7 +177,7 @@ Partial Public Class cSegment
                     'no active map object
                     frmMain.oMap.ActiveMapObject = Nothing
                     ' clear active point 
-                    frmMain.oMap.RedrawScreen(False, True)
+                    frmMain.oMap.RedrawScreen(False, True, True, False, True)
                 End If
 
             Case frmMain.oMap.GetLanguageValue(534)
@@ -215,9 +215,9 @@ Partial Public Class cSegment
                 ' last point.
                 If Me.Points.Count > 0 Then
                     Dim Point1 As cPoint = CType(Me.Points(Me.Points.Count - 1), cPoint)
-                    frmMain.oMap.CenterMap(100, Point1.Longitude, Point1.Latitude)
+                    frmMain.oMap.CenterMap(100, Point1.Longitude, Point1.Latitude, False)
                 Else
-                    frmMain.oMap.RedrawScreen(, True)
+                    frmMain.oMap.RedrawScreen(False, True, True, False, True)
                 End If
                 frmMain.oMap.Edit.RecordHistory(frmMain.oMap.GetLanguageValue(339))
                 frmMain.oMap.SetInfoText("")

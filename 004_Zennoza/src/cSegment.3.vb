@@ -360,4 +360,13 @@ Partial Public Class cSegment
         Return True
     End Function
 
+    ''' <summary>Language ids of Split, the same texts a route's split uses (cRoute.3): info text, part name, history.</summary>
+    Private NotInheritable Class Constants
+        Public NotInheritable Class Translations
+            Public Const Splitting_Track As Integer = 317
+            Public Const _a As Integer = 318
+            Public Const Split_Track As Integer = 340
+        End Class
+    End Class
+
 End Class

@@ -253,20 +253,57 @@ Partial Public Class cSegment
             If Quo.Script = True Then
 
                 c = New MenuCommand(Quo.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
-                c.Description = MenuItemDescription(1410)
+                c.Description = MenuItemDescription(1410, True)
                 ParentMenu.MenuCommands.Add(c)
             End If
 
             'URL - only add if string is not empty
             If Quo.IsUrlValid(p.Url) Then
                 c = New MenuCommand(Quo.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
-                c.Description = MenuItemDescription(1462)
+                c.Description = MenuItemDescription(1462, True)
                 ParentMenu.MenuCommands.Add(c)
             End If
 
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' The command name that OnRightClickMenuClick selects on, for the language id of a menu item's text
+    ''' (OnPoint: an item of the clicked-vertex part of the menu). Ids without a command give "".
+    ''' </summary>
+    Private Function MenuItemDescription(ByVal LanguageId As Integer, Optional ByVal OnPoint As Boolean = False) As String
+        Select Case LanguageId
+            Case 538 : Return "Activate"
+            Case 539 : Return "ReversePoints"
+            Case 1300 : Return "Simplify"
+            Case 540 : Return "Delete"
+            Case 541 : Return "Split"
+            Case 542 : Return "ShowInExplorer"
+            Case 1554 : Return "InsertPoint"
+            Case 388 : Return "FindOnMap"
+            Case 54 : Return "StoreProperties"
+            Case 55 : Return "RestoreProperties"
+            Case 672 : Return "DefaultProperties"
+            Case 861 : Return "Content"
+            Case 734 : Return "RouteCard"
+            Case 114 : Return "Summary"
+            Case 819 : Return "AddToProfile"
+            Case 821 : Return "RemoveFromProfile"
+            Case 1730 : Return "EditPointsDateTime"
+            Case 1410 : Return If(OnPoint, "ShowPointInGoogleMaps", "ShowInGoogleMaps")
+            Case 1462 : Return If(OnPoint, "OpenPointUrl", "OpenUrl")
+            ' A new point after the clicked vertex (offered at the start point) or before it (at the end point).
+            Case 289 : Return "OpenUrlOnPosition"
+            Case 290 : Return "OpenUrlOnPoint"
+            Case 291 : Return "DeletePoint"
+            Case 531 : Return "ShowPointInExplorer"
+            Case 1273 : Return "CopyCoordinateToClipboard"
+            Case 383 : Return "ChangeCoordinate"
+            Case 874 : Return "EditPointContent"
+            Case Else : Return ""
+        End Select
+    End Function
 
 #End Region
 

@@ -8,9 +8,9 @@ Partial Public Class cSegment
 
     Public Overrides Sub OnRightClickMenuClick(sender As Object, e As System.EventArgs)
 
-        ' sender is typed as Object, so .tag here and .Point below are late-bound. This needs
+        ' sender is typed as Object, so .Description here and .Tag below are late-bound. This needs
         ' Option Strict Off, and a sender without these members fails at run time.
-        Select Case sender.tag
+        Select Case sender.Description
 
             Case "Activate" ' Geselecteerd onderdeel activeren
                 ' The current active object is deactivated before this one takes its place, so
@@ -86,8 +86,8 @@ Partial Public Class cSegment
                 frmMain.Cursor = Cursors.Default
 
             Case "InsertPoint"
-                ' sender.Point must be a cPoint, or the CType fails.
-                InsertPointHere(CType(sender.Point, cPoint), False)
+                ' sender.Tag must be a cPoint, or the CType fails.
+                InsertPointHere(CType(sender.Tag, cPoint), False)
 
             Case "FindOnMap"
                 FindOnMap()
@@ -142,7 +142,7 @@ Partial Public Class cSegment
                 ' between that point and the one after it. Example with index 5: the first case
                 ' joins points 4 and 5 and inserts at 5; the second joins points 5 and 6 and
                 ' inserts at 6.
-                If sender.tag = "OpenUrlOnPoint" Then
+                If sender.Description = "OpenUrlOnPoint" Then
                     Index1 = mo_PointOnPositionIndex - 1
                     Index2 = mo_PointOnPositionIndex
                     Index3 = mo_PointOnPositionIndex

@@ -450,4 +450,9 @@ Partial Public Class cSegment
         Script.Add("<color>" & ColorToGEScriptFormat(mo_LineColor, mo_LineTransparency) & "</color>")
         Return Script
     End Function
+
+    ''' <summary>The counter slot of the default point name (as cMapObject.AfterEdit replaces it).</summary>
+    Private Const SEGMENT_POINT_COUNTER As String = cPublic.mcParamPointsCount
+    ''' <summary>VB6's Empty, compared here with strings: the empty string.</summary>
+    Private Const Empty As String = ""
 End Class

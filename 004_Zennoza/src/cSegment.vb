@@ -506,4 +506,13 @@ Partial Public Class cSegment
 #End Region
 
 
+  ''' <summary>The map object type a segment stands for (CreateMapObjectEx) and the name of its preset file
+  ''' (LoadDefaultProperties/SaveDefaultProperties; a route's is "Route", a track's "Track").</summary>
+  Private NotInheritable Class eParentChild
+    Public Const Segment As String = "cSegment"
+  End Class
+  Private NotInheritable Class eDefaultPropertyGroup
+    Public Const Segment As String = "Segment"
+  End Class
+
 End Class

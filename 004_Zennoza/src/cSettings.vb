@@ -1746,4 +1746,16 @@ Public Class cSettings
         End Function
     End Class
 
+    ''' <summary>
+    ''' Names that other classes read from cSettings: the registry branch under HKEY_CURRENT_USER, the separator
+    ''' of a map's menu path (cMap.FullName), the import/export code of GPX (frmBatchConverter's default), the
+    ''' extension of project files (the one cPublic.RunFile opens) and the sections that LogError records.
+    ''' </summary>
+    Public Const REGHKEY As String = "Software"
+    Public Const PathSeparator As String = "\"
+    Public Const ImportExportGPXName As String = "gpx"
+    Public Const ProjectFileExtension As String = ".qt2"
+    Public Const ErrorLogSectionMinor As String = "Minor"
+    Public Const ErrorLogSectionFormLoad As String = "FormLoad"
+
 End Class

@@ -10,6 +10,11 @@ Imports System.Drawing.Drawing2D
 ''' </summary>
 <DefaultProperty("Name")> Public Class cUserMap
 
+    ''' <summary>The corners are stored in WGS84 (coordinate system 100).</summary>
+    Private Enum GlblCrdSys
+        Wgs84NoOffset = 100
+    End Enum
+
     Dim mName As String = ""    ' Name
     Dim mNote As String = ""    ' Note
     Dim mVisible As Boolean = True  ' Visible

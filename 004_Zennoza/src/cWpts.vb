@@ -1,6 +1,19 @@
 Public Class cWpts
     Inherits cMapObject
 
+    ''' <summary>
+    ''' The texts around the object's name in its menus (as cRoute's: "Waypoints name ..."), and the type tag that
+    ''' Save writes first, by which cLayer.Open makes the object again (MapObjectTools.CreateMapObjectEx).
+    ''' </summary>
+    Private NotInheritable Class c_Public
+        Public Const MENU_ITEM_PREFIX As String = " "
+        Public Const MENU_ITEM_SUFFIX As String = " ..."
+        Public Const MAP_OBJECT_SEPARATOR As String = "cWpts"
+    End Class
+
+    ''' <summary>The Window menu's command that shows the explorer (frmMain.m_InitWindowsMenu).</summary>
+    Private Const MENU_DOCKWINDOWS_PROJECTEXPLORER As String = "Shows or hides explorer tool window"
+
 #Region " Constructors "
 
     Public Sub New()

@@ -214,7 +214,7 @@ Partial Public Class frmAdvancedPrint
     End Sub
 
 
-    Private Sub frmAdvancedPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmAdvancedPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' The document must exist before the FormLoad_ steps and the page info below read its
         ' settings.
@@ -250,7 +250,7 @@ Partial Public Class frmAdvancedPrint
     End Sub
 
 
-    Private Sub frmAdvancedPrint_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub frmAdvancedPrint_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         ' Settings are saved while the controls and handlers are still in place.
         SaveSettings()

@@ -106,7 +106,7 @@ Partial Public Class frmAdvancedPrint
         pageSetupDialog.ShowHelp = False
         pageSetupDialog.ShowNetwork = False
         ' Read the orientation before ShowDialog, because the dialog writes the user's choice into
-        ' these same PageSettings. SetBounds needs both the old and the new orientation.
+        ' these same PageSettings. SwitchLandscape needs both the old and the new orientation.
         Dim prevLandscape As Object = pageSetupDialog.PageSettings.Landscape
         If pageSetupDialog.ShowDialog(Me) = DialogResult.OK Then
             Script.RefreshWindows()
@@ -116,7 +116,7 @@ Partial Public Class frmAdvancedPrint
             SaveAdvancedPrintOptions()
             ' Runs only after the new page settings are stored, so the bounds are recalculated
             ' against the page the user just chose.
-            SetBounds(CBool(prevLandscape), pageSetupDialog.PageSettings.Landscape)
+            SwitchLandscape(CBool(prevLandscape), pageSetupDialog.PageSettings.Landscape)
             RefreshPagesPreview()
         End If
         pageSetupDialog.Dispose()

@@ -293,7 +293,7 @@ Partial Public Class frmAdvancedPrint
         Dim preview = New frmPrintPreview()
         preview.PrintSource = Me
         preview.PagesCount = w4UB715vZm
-        preview.ctrlPreview.Document = yNubVaEI57i()
+        preview.ctrlPreview.Document = GetPrintDocument()
         Ktm3vrgoc9.SetInfoText("", True)
         Ktm3vrgoc9.SetMouseCursor(Cursors.Default)
         preview.ShowDialog(Owner)
@@ -313,7 +313,7 @@ Partial Public Class frmAdvancedPrint
 
     Public Sub Print()
         ' Nothing is changed when this check fails.
-        If Not fbcXZ7tKnK() Then
+        If Not PrintingTestOK() Then
             Return
         End If
         Ktm3vrgoc9.SetMouseCursor(Cursors.WaitCursor)
@@ -345,7 +345,7 @@ Partial Public Class frmAdvancedPrint
         End If
         ' False makes the page handler subtract the printer's hard margins.
         PJIBNBo1dc = False
-        Dim drawToPrint = yNubVaEI57i()
+        Dim drawToPrint = GetPrintDocument()
         drawToPrint.Print()
         If abSBTNaqWF IsNot Nothing Then
             abSBTNaqWF.Clear()
@@ -361,7 +361,7 @@ Partial Public Class frmAdvancedPrint
         Ktm3vrgoc9.SetMouseCursor(Cursors.Default)
     End Sub
 
-    Private Sub pxuXHMhf3R(sender As Object, e As PrintPageEventArgs)
+    Private Sub pxuXHMhf3R(sender As Object, e As PrintPageEventArgs) Handles printDoc.PrintPage
         mLmBdVK9Qy += 1
         If chkTitlePageEnabled.Checked And mLmBdVK9Qy = 1 Then
             Call Qv1XlMRWc0(e)
@@ -397,7 +397,7 @@ Partial Public Class frmAdvancedPrint
                 maxX += DeYBlCiYrW * M4JBRWhn4X
                 maxY += SQGBaBMuwI * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
             End If
-            Dim pageImage = MlnXaOk48J(minX, minY, maxX, maxY, printWidth, printHeight, False, False)
+            Dim pageImage = PrintCreateMapImage(minX, minY, maxX, maxY, printWidth, printHeight, False, False)
             If chkMapSharpenLevel.Checked And numMapSharpenLevel.Value > 0 Then
                 ' The image is handed to PTwix and the original is disposed. A new bitmap is taken
                 ' after sharpening, and that bitmap is disposed at the end of the page.
@@ -411,11 +411,11 @@ Partial Public Class frmAdvancedPrint
                 pageImage = Ktm3vrgoc9.PTwix.GetBitmap()
             End If
             e.Graphics.DrawImage(pageImage, posLeft, posTop, printWidth, printHeight)
-            Call n8BXyXI9cx(e.Graphics, posLeft, posTop, printWidth, printHeight)
-            Call sXIXR00OjI(e.Graphics, posLeft, posTop, printWidth, printHeight)
-            Call MtAXCfqRs2(e.Graphics, posLeft, posTop, printWidth, printHeight)
+            Call PrintDrawCopyright(e.Graphics, posLeft, posTop, printWidth, printHeight)
+            Call PrintDrawPrintMapFrame(e.Graphics, posLeft, posTop, printWidth, printHeight)
+            Call PrintDrawTitleUpper(e.Graphics, posLeft, posTop, printWidth, printHeight)
             If chkPrintMapScale.Checked Then
-                Call i2lXUwAjQV(e.Graphics, posLeft, posTop, printWidth, printHeight)
+                Call PrintDrawTitleLower(e.Graphics, posLeft, posTop, printWidth, printHeight)
             End If
             If chkPrintMapCornerCoordinates.Checked Then
                 Call PrintMapCornerCoordinates(e.Graphics, minX, minY, maxX, maxY, posLeft, posTop, printWidth, printHeight)
@@ -429,10 +429,10 @@ Partial Public Class frmAdvancedPrint
             If chkHeaderEnabled.Checked Then
                 ' Dividing by 0.254 converts millimetres to hundredths of an inch, so 10 mm
                 ' becomes about 39.37 units.
-                Call eX1XThLUti(e, txtHeader.Text, txtHeader.Font, CSng(CDouble(numHeaderLeft.Value) / 0.254), CSng(CDouble(numHeaderTop.Value) / 0.254))
+                Call PrintText(e, txtHeader.Text, txtHeader.Font, CSng(CDouble(numHeaderLeft.Value) / 0.254), CSng(CDouble(numHeaderTop.Value) / 0.254))
             End If
             If chkFooterEnabled.Checked Then
-                Call eX1XThLUti(e, txtFooter.Text, txtFooter.Font, CSng(CDouble(numFooterLeft.Value) / 0.254), CSng(CDouble(numFooterTop.Value) / 0.254))
+                Call PrintText(e, txtFooter.Text, txtFooter.Font, CSng(CDouble(numFooterLeft.Value) / 0.254), CSng(CDouble(numFooterTop.Value) / 0.254))
             End If
             pageImage.Dispose()
             pageImage = Nothing

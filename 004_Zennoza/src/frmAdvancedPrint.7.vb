@@ -8,7 +8,12 @@ Partial Public Class frmAdvancedPrint
     Private m_Column As Integer
     Private m_Row As Integer
 
-    Private PrintHardMarginsEnabled As Boolean
+    ''' <summary>True for the print preview, whose pages are drawn from the paper edge (set by the print and preview steps).</summary>
+    Private ReadOnly Property PrintHardMarginsEnabled() As Boolean
+        Get
+            Return PJIBNBo1dc
+        End Get
+    End Property
     Private PrintPagesWidthPixel As Single
     Private PrintPagesHeightPixel As Single
 
@@ -20,7 +25,12 @@ Partial Public Class frmAdvancedPrint
     Private PrintMapScale As Double
     Private m_ImageQualityScale As Integer
 
-    Private m_Maps As ArrayList
+    ''' <summary>The checked maps that the print and preview steps collect before the pages are drawn.</summary>
+    Private ReadOnly Property m_Maps() As ArrayList
+        Get
+            Return abSBTNaqWF
+        End Get
+    End Property
 
     Private Function PrintCreateMapImage(ByVal LocalXmin As Double, ByVal LocalYmin As Double, ByVal LocalXmax As Double, ByVal LocalYmax As Double, _
                   ByVal PrintMapWidthPix As Single, ByVal PrintMapHeigthPix As Single, Optional ByVal DrawMapFrame As Boolean = False, Optional ByVal IsOverlapEnlargeMapImage As Boolean = False) As Bitmap
@@ -29,7 +39,7 @@ Partial Public Class frmAdvancedPrint
 
         Dim MapPixelSize As Double = -1
         Dim MapCenterZCoord As Double = -1
-        mpp = KrnlWorld.WorldConverter.CalculateMetersPerPixel(PrintMapScale, _
+        mpp = KrnlWorld.CalculateMetersPerPixel(PrintMapScale, _
                                  KrnlWorld.MapScreen.CrdSysId, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                  CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), MapPixelSize, MapCenterZCoord)
 

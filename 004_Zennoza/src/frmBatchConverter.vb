@@ -152,7 +152,7 @@ Public Class frmBatchConverter
 
             For i As Integer = 0 To sa.Length - 1
                 ' The counter is 1-based, e.g. file 3 of 10 for i = 2.
-                Call Me.DisplayInfo(oApp.GetLanguageValue(1437, i + 1, sa.Length.ToString, "", "", "", "", ""))
+                Call Me.DisplayInfo(oApp.GetLanguageValue(1437, (i + 1).ToString, sa.Length.ToString, "", "", "", "", ""))
 
                 ' A failed file is only counted and the loop moves on to the next one.
                 If Not Me.Convert(sa(i), ie, sODir) Then iError += 1

@@ -63,4 +63,9 @@ Public Class frmBrowser
     Private Sub btnPrint_Click(sender As System.Object, e As System.EventArgs) Handles btnPrint.Click
         Me.WebBrowser.ShowPrintDialog()
     End Sub
+
+    ' A show-in-point link carries, after its marker, the category and the two coordinates,
+    ' separated by CHAR_SEP; GMKAT_HPGR is the category of a point given in WGS84 (100).
+    Private Const CHAR_SEP As String = ";"
+    Private Const GMKAT_HPGR As String = "HPGR"
 End Class

@@ -123,4 +123,11 @@ Public Class frmChangeCoordinate
         Me.Close()
     End Sub
 
+
+    ''' <summary>The use of a coordinate system that the list above asks for (GetCoordSysUse's element name).</summary>
+    Private NotInheritable Class clsUnits
+        Public NotInheritable Class MeasurementSystem
+            Public Const METRIC As String = "metric"
+        End Class
+    End Class
 End Class

@@ -3,7 +3,11 @@ Imports System.Data.SQLite
 Partial Public Class frmDatabase
     Inherits Form
 
-    Private cnQuo As SQLiteConnection
+    Private ReadOnly Property cnQuo() As SQLiteConnection
+        Get
+            Return MyConnection
+        End Get
+    End Property
     Private AttributB As ArrayList
 
 #Region "Database part"

@@ -11,7 +11,11 @@ Imports Crownwood.DotNetMagic.Controls
 Partial Public Class frmDatabase
     Inherits Form
 
-    Private ConnDB As SQLiteConnection 'db connection
+    Private ReadOnly Property ConnDB() As SQLiteConnection
+        Get
+            Return MyConnection
+        End Get
+    End Property
 
     Private IsLoading As Boolean
 
@@ -19,8 +23,16 @@ Partial Public Class frmDatabase
     Private SortOrder As Integer
     Private SearchResult As Boolean
     Private NewResult As Boolean
-    Private GridSettings As cGridSettings
-    Private DbAttributes As ArrayList
+    Private ReadOnly Property GridSettings() As cGridSettings
+        Get
+            Return mySetting
+        End Get
+    End Property
+    Private ReadOnly Property DbAttributes() As ArrayList
+        Get
+            Return AttributB
+        End Get
+    End Property
     Private PopupMenu As PopupMenu
     Private PopupMenuActive As Boolean
     Private Sql As String

@@ -19,7 +19,11 @@ Partial Public Class frmDatabase
     Private m_Group As cGroup
     Private m_Layer As cLayer
     Private m_Wpts As cWpts
-    Private m_GridSetting As cGridSettings
+    Private ReadOnly Property m_GridSetting() As cGridSettings
+        Get
+            Return mySetting
+        End Get
+    End Property
     'temp strings to build htmls of web preview
     Private m_HtmlTemplate As String
     Private m_HtmlRowTemplate As String

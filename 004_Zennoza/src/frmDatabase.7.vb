@@ -4,11 +4,23 @@ Imports System.Data.SQLite
 Partial Public Class frmDatabase
     Inherits Form
 
-    Private conn As SQLiteConnection
+    Private ReadOnly Property conn() As SQLiteConnection
+        Get
+            Return MyConnection
+        End Get
+    End Property
     Private bSearch As Boolean
     Private bSearchActive As Boolean
-    Private mList As ArrayList
-    Private GridSet As cGridSettings
+    Private ReadOnly Property mList() As ArrayList
+        Get
+            Return AttributB
+        End Get
+    End Property
+    Private ReadOnly Property GridSet() As cGridSettings
+        Get
+            Return mySetting
+        End Get
+    End Property
     Private sLastSQL As String
 
 
@@ -81,7 +93,7 @@ Partial Public Class frmDatabase
         ' object 0 give "I0_2_0_0".
         frmMain.fExplorer.PopulateProject("I0_" & index.ToString & "_" & layerIndex.ToString & "_" & mapObjectIndex.ToString & "", True)
 
-        project.RedrawScreen(False, True, True)
+        project.RedrawScreen(False, True, True, False, True)
 
         ' Marks the project as changed and records history only after all points are added.
         project.ProjectSaved = False
@@ -205,7 +217,7 @@ Partial Public Class frmDatabase
         GridData_SelectionChanged(sender, e)
 
         If project.LoadingApplication = False Then
-            project.RedrawScreen(False, True, True)
+            project.RedrawScreen(False, True, True, False, True)
         End If
 
         frmMain.AddToLoadedForms(Me)
@@ -272,7 +284,7 @@ Partial Public Class frmDatabase
             sLastSQL = "-1"
             PopulateDatabase(-1)
             UpdateWidgets()
-            project.RedrawScreen(False, True, True)
+            project.RedrawScreen(False, True, True, False, True)
         End If
         frmMain.Cursor = Cursors.Default
 
@@ -304,7 +316,7 @@ Partial Public Class frmDatabase
             UpdateWidgets()
 
  
-            project.RedrawScreen(False, True, True)
+            project.RedrawScreen(False, True, True, False, True)
 
         End If
         dlg.Dispose()

@@ -3,7 +3,7 @@ Imports Hk1IWL3jQT3IJnGgUst
 Partial Public Class frmExplorer
     Inherits System.Windows.Forms.Form
 
-    Private KxSS3AqWFC As iIbRBUC4YkHr3yLTlh9
+    ' The mini-map's data is the field mMiniMap (frmExplorer.12.vb), which the explorer draws and reads.
 
     Private Sub lstUserMaps_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstUserMaps.SelectedIndexChanged
 
@@ -178,7 +178,7 @@ Partial Public Class frmExplorer
         Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetProgressBar(0, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count - 1, 0, False)
         Dim cmnd As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
         ' The menu is cleared first so that repeated calls do not add duplicate items.
-        BWCbbU6GjNV.MenuCommands.Clear()
+        cmdMiniMaps1.MenuCommands.Clear()
 
         If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count > 0) Then
             Dim CurrentMap As cMap = Nothing
@@ -191,7 +191,7 @@ Partial Public Class frmExplorer
                     ' on it, so Name is only the display text.
                     cmnd.Description = CurrentMap.Key
                     cmnd.Checked = False
-                    BWCbbU6GjNV.MenuCommands.Add(cmnd)
+                    cmdMiniMaps1.MenuCommands.Add(cmnd)
                 End If
                 Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Progress.Value = Counter
             Next
@@ -201,12 +201,12 @@ Partial Public Class frmExplorer
         ' the key becomes "None", which makes the overview ignore the mouse.
         If Not Me.CheckMiniMapMenu(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey) Then Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = "None"
 
-        If (BWCbbU6GjNV.MenuCommands.Count > 0) Then
+        If (cmdMiniMaps1.MenuCommands.Count > 0) Then
             ' The map menu stays disabled while Dynamic display is on; MiniMapOptionsMenu_Click
             ' keeps the same rule.
-            BWCbbU6GjNV.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+            cmdMiniMaps1.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
         Else
-            BWCbbU6GjNV.Enabled = False
+            cmdMiniMaps1.Enabled = False
         End If
 
         Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
@@ -221,13 +221,13 @@ Partial Public Class frmExplorer
     ''' </summary>
     Public Function CheckMiniMapMenu(ByVal Key As String, Optional ByVal UncheckAll As Boolean = False) As Boolean
         If (UncheckAll) Then
-            For Counter As Integer = 0 To BWCbbU6GjNV.MenuCommands.Count - 1
-                BWCbbU6GjNV.MenuCommands(Counter).Checked = False
+            For Counter As Integer = 0 To cmdMiniMaps1.MenuCommands.Count - 1
+                cmdMiniMaps1.MenuCommands(Counter).Checked = False
             Next
         End If
-        For Counter As Integer = 0 To BWCbbU6GjNV.MenuCommands.Count - 1
-            If (BWCbbU6GjNV.MenuCommands(Counter).Description = Key) Then
-                BWCbbU6GjNV.MenuCommands(Counter).Checked = True
+        For Counter As Integer = 0 To cmdMiniMaps1.MenuCommands.Count - 1
+            If (cmdMiniMaps1.MenuCommands(Counter).Description = Key) Then
+                cmdMiniMaps1.MenuCommands(Counter).Checked = True
                 Return True
             End If
         Next
@@ -238,8 +238,8 @@ Partial Public Class frmExplorer
         ' Clicking the map that is already checked does nothing, which avoids reloading the same
         ' image.
         If (sender.Checked = True) Then Exit Sub
-        For Counter As Integer = 0 To BWCbbU6GjNV.MenuCommands.Count - 1
-            BWCbbU6GjNV.MenuCommands(Counter).Checked = False
+        For Counter As Integer = 0 To cmdMiniMaps1.MenuCommands.Count - 1
+            cmdMiniMaps1.MenuCommands(Counter).Checked = False
         Next
         sender.Checked = True
         Me.LoadMiniMap(sender.Description)
@@ -259,17 +259,17 @@ Partial Public Class frmExplorer
         Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(164, "", "", "", "", "", "", ""), False)
         Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = Key
         ' This id is the source system that picMiniMap_MouseMove passes to DisplayConvert.
-        Me.KxSS3AqWFC.w4vCgmC2Tm = cMiniMap.CrdSysId
+        mMiniMap.CrdSysId = cMiniMap.CrdSysId
 
-        Dim cMiniMapImage As Image = cMiniMap.GetNavigator(Me.KxSS3AqWFC.MuTCMNxrJJ, Me.KxSS3AqWFC.WFxCwVO6Op, Me.KxSS3AqWFC.y8UCD4FeiA, Me.KxSS3AqWFC.KPACnRmUkH)
+        Dim cMiniMapImage As Image = cMiniMap.GetNavigator(mMiniMap.XMin, mMiniMap.YMin, mMiniMap.XMax, mMiniMap.YMax)
 
         If Not (cMiniMapImage Is Nothing) Then
-            If (Me.KxSS3AqWFC.LDlCGriXul IsNot Nothing) Then Me.KxSS3AqWFC.LDlCGriXul.Dispose()
+            If (mMiniMap.bmp IsNot Nothing) Then mMiniMap.bmp.Dispose()
             ' The navigator image is copied into a new premultiplied 32bpp bitmap, so the source
             ' can be disposed right after drawing. The old bitmap is disposed before it is
             ' replaced.
-            Me.KxSS3AqWFC.LDlCGriXul = New Bitmap(cMiniMapImage.Width, cMiniMapImage.Height, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
-            Dim g As Graphics = Graphics.FromImage(Me.KxSS3AqWFC.LDlCGriXul)
+            mMiniMap.bmp = New Bitmap(cMiniMapImage.Width, cMiniMapImage.Height, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
+            Dim g As Graphics = Graphics.FromImage(mMiniMap.bmp)
             g.DrawImage(cMiniMapImage, 0, 0, cMiniMapImage.Width, cMiniMapImage.Height)
             g.Dispose()
             cMiniMapImage.Dispose()
@@ -293,27 +293,27 @@ Partial Public Class frmExplorer
         cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(83, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
         cmnd.Description = "Normal"
         cmnd.Checked = False
-        Ol2bbhMq4qP.MenuCommands.Add(cmnd)
+        cmdMiniMaps2.MenuCommands.Add(cmnd)
         cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(84, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
         cmnd.Description = "Stretched"
         cmnd.Checked = False
-        Ol2bbhMq4qP.MenuCommands.Add(cmnd)
+        cmdMiniMaps2.MenuCommands.Add(cmnd)
 
         ' Separator
-        Ol2bbhMq4qP.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand("-"))
+        cmdMiniMaps2.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand("-"))
 
         ' Dynamic Display
         cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(85, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
         cmnd.Description = "Dynamic"
         cmnd.Checked = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
-        Ol2bbhMq4qP.MenuCommands.Add(cmnd)
+        cmdMiniMaps2.MenuCommands.Add(cmnd)
 
         If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch) Then
-            Ol2bbhMq4qP.MenuCommands(0).Checked = True
-            Ol2bbhMq4qP.MenuCommands(1).Checked = False
+            cmdMiniMaps2.MenuCommands(0).Checked = True
+            cmdMiniMaps2.MenuCommands(1).Checked = False
         Else
-            Ol2bbhMq4qP.MenuCommands(0).Checked = False
-            Ol2bbhMq4qP.MenuCommands(1).Checked = True
+            cmdMiniMaps2.MenuCommands(0).Checked = False
+            cmdMiniMaps2.MenuCommands(1).Checked = True
         End If
 
     End Sub
@@ -336,17 +336,17 @@ Partial Public Class frmExplorer
                     sender.Checked = True
                 End If
                 Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic = sender.Checked
-                BWCbbU6GjNV.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+                cmdMiniMaps1.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
                 Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, True, True, True, True)
                 Exit Sub
         End Select
 
         If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch) Then
-            Ol2bbhMq4qP.MenuCommands(0).Checked = True
-            Ol2bbhMq4qP.MenuCommands(1).Checked = False
+            cmdMiniMaps2.MenuCommands(0).Checked = True
+            cmdMiniMaps2.MenuCommands(1).Checked = False
         Else
-            Ol2bbhMq4qP.MenuCommands(0).Checked = False
-            Ol2bbhMq4qP.MenuCommands(1).Checked = True
+            cmdMiniMaps2.MenuCommands(0).Checked = False
+            cmdMiniMaps2.MenuCommands(1).Checked = True
         End If
 
         picMiniMap.Refresh()
@@ -367,7 +367,7 @@ Partial Public Class frmExplorer
         Dim WorldX As Double
         Dim WorldY As Double
 
-        Me.c47OwPT28F(e.X, e.Y, WorldX, WorldY)
+        Me.InvertCoordinate(e.X, e.Y, WorldX, WorldY)
 
         Select Case e.Button
             Case System.Windows.Forms.MouseButtons.None
@@ -375,7 +375,7 @@ Partial Public Class frmExplorer
                 If Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.DragMapActive Then
                     Dim xStr As String = ""
                     Dim yStr As String = ""
-                    Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.WorldConverter.DisplayConvert(Me.KxSS3AqWFC.w4vCgmC2Tm, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.DisplayCrdSysId, WorldX, WorldY, xStr, yStr)
+                    Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.WorldConverter.DisplayConvert(mMiniMap.CrdSysId, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.DisplayCrdSysId, WorldX, WorldY, xStr, yStr)
                     My.Forms.frmMain.sbarX.Text = " " + xStr + " "
                     My.Forms.frmMain.sbarY.Text = " " + yStr + " "
                     My.Forms.frmMain.sbarX.Refresh()

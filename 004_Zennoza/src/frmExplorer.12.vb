@@ -195,7 +195,7 @@ Partial Public Class frmExplorer
                 ' Only the background colour changes, so no redraw is needed.
                 frmMain.picMap.BackColor = Project.MapScreen.MapBackgroundColor
 
-            Case "SpatialFilterWindowSize"
+            Case "SpatialFilterWindowSize", "MapBrightness"
 
                 Project.RedrawScreen(True, True, True, True, True)
 

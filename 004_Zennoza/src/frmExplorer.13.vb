@@ -1,3 +1,4 @@
+Imports VeldaRix
 Imports System.Data.SQLite
 Imports System.Net.Mail
 Imports Crownwood.DotNetMagic2005

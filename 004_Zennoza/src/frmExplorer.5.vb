@@ -252,4 +252,9 @@ Partial Public Class frmExplorer
         Core.Settings.SaveFormSettingsEx(Me.Name, als)
     End Sub
 
+
+    ' The buttons of the user maps and the resource files, whose texts the language loader above
+    ' sets; no bar of this window shows them.
+    Friend WithEvents btnUserMaps As New DevComponents.DotNetBar.ButtonItem
+    Friend WithEvents btnResFiles As New DevComponents.DotNetBar.ButtonItem
 End Class

@@ -289,7 +289,7 @@ Partial Public Class frmExplorer
                         End If
                     End If
 
-                Case GetType(cMapTile).Name
+                Case "cMapTile"
                     btnLMapsMoveUp.Enabled = False
                     btnLMapsMoveDown.Enabled = False
                     btnLMapsUnload.Enabled = False
@@ -405,7 +405,7 @@ Partial Public Class frmExplorer
                     Me.propMaps.SelectedObjects = lMaps
                     DisableMapButtons()
 
-                Case GetType(cMapTile).Name
+                Case "cMapTile"
                     DisableMapButtons()
                     Me.propMaps.SelectedObject = Nothing
                     ' A tile node's parent is its map node.

@@ -193,4 +193,15 @@ Partial Public Class frmExplorer
         End Select
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' The Tags of the maps tree's nodes (a map node's is GetType(cMap).Name, a tile node's
+    ''' "cMapTile", as frmExplorer.8 reads them) and the separator of a tile node's key before the
+    ''' tile's index (":", as frmExplorer.8 splits it).
+    ''' </summary>
+    Private NotInheritable Class e
+        Public Const ImageLoadedQmsMap As String = "cMap"
+        Public Const ImageLoadedMapTile As String = "cMapTile"
+        Public Const NODESEPARATOR As String = ":"
+    End Class
 End Class

@@ -8,9 +8,9 @@ Partial Public Class frmExplorer
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents mnuMiniMapsMap As Crownwood.DotNetMagic.Menus.MenuCommand
-    Friend WithEvents mnuMiniMapsOptions As Crownwood.DotNetMagic.Menus.MenuCommand
-    Friend WithEvents ttMain As System.Windows.Forms.ToolTip
+    Friend WithEvents cmdMiniMaps1 As Crownwood.DotNetMagic.Menus.MenuCommand
+    Friend WithEvents cmdMiniMaps2 As Crownwood.DotNetMagic.Menus.MenuCommand
+    Friend WithEvents ToolTipMenu As System.Windows.Forms.ToolTip
     Friend WithEvents barUserMaps As DevComponents.DotNetBar.Bar
     Friend WithEvents btnUserMapsImport As DevComponents.DotNetBar.ButtonItem
     Friend WithEvents btnUserMapsCenter As DevComponents.DotNetBar.ButtonItem

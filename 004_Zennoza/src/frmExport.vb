@@ -85,4 +85,9 @@ Public Class frmExport
         Me.Close()
     End Sub
 
+
+    ' The window takes the program's regular font (cPublic.FontRegular) where one is set.
+    Private Sub ApplyFont_Quo()
+        If QuoApp.FontRegular IsNot Nothing Then Me.Font = QuoApp.FontRegular
+    End Sub
 End Class

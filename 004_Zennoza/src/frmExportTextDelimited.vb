@@ -123,7 +123,7 @@ Public Class frmExportTextDelimited
                         If ocGroup.Copyright < 1 Then ocGroup.ExportDelimitedText(swa, tmpDelimiter)
                     Case "cLayer"
                         ocLayer = mProjectObjects.Item(i)
-                        If ocLayer.Copyright < 1 Then ocLayer.ExportDelimitedText(swa, tmpDelimiter)
+                        If ocLayer.Copyright < 1 Then ocLayer.ExportDelimitedText(swa, tmpDelimiter, "")
 
                     Case "cPoint"
                         ocPoint = mProjectObjects.Item(i)
@@ -134,9 +134,9 @@ Public Class frmExportTextDelimited
                         ' Ghost objects are never exported. Non-segments pass an empty string as
                         ' the last argument.
                         If ocMapObject.IsSegment Then
-                            If ocMapObject.Copyright < 1 And ocMapObject.IsGhost = False Then ocMapObject.ExportDelimitedText(swa, tmpDelimiter)
+                            If ocMapObject.Copyright < 1 And ocMapObject.IsGhost = False Then ocMapObject.ExportDelimitedText(swa, tmpDelimiter, "", "", "")
                         Else
-                            If ocMapObject.Copyright < 1 And ocMapObject.IsGhost = False Then ocMapObject.ExportDelimitedText(swa, tmpDelimiter, , , "")
+                            If ocMapObject.Copyright < 1 And ocMapObject.IsGhost = False Then ocMapObject.ExportDelimitedText(swa, tmpDelimiter, "", "", "")
                         End If
                 End Select
                 Script.Progress.Value = i

@@ -3,6 +3,12 @@
 ''' Form1.ImagePropertyTag.
 ''' </summary>
 Public Class frmGpsIcons
+
+    ' The empty text, and the procedure and class names of the log entry of a failed icon read.
+    Private Const q_EMPTY_STRING As String = ""
+    Private Const q_UNDEFINED_INTEGER As Integer = -1
+    Private Const q_FORM_GPS_ICONS As String = "frmGpsIcons"
+
     Public ImageProperty As Image = Nothing
     Public wfes As System.Windows.Forms.Design.IWindowsFormsEditorService
 

@@ -397,4 +397,9 @@ Done:
     Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
+
+    ''' <summary>The text of the undefined coordinate system, left out of the list.</summary>
+    Private NotInheritable Class cZones
+        Public Const No_Definida As String = "No definida"
+    End Class
 End Class

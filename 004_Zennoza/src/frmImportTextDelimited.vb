@@ -12,6 +12,9 @@ Imports DravaRex.Units
 ''' </summary>
 Public Class frmImportTextDelimited
 
+    ''' <summary>GetCoordSysName's key of the coordinate system names (as frmMain's: the id and language follow).</summary>
+    Private Const LibUnits_CoordSys As String = "/CoordSys/Names/Sys"
+
     Private Pathname As String = ""
     ''' <summary>
     ''' Trimmed, non-blank lines of the file; Nothing until Init reads it.

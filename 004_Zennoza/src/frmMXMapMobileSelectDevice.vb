@@ -1,4 +1,5 @@
 Imports Zennoza.com.braririo.exchange
+Imports VeldaRix
 ''' <summary>
 ''' Lists the user's devices from the exchange service. After OK, the caller reads
 ''' selected_device_id and selected_device_name.
@@ -8,7 +9,7 @@ Public Class frmMXMapMobileSelectDevice
     Private Class cDevice    ' device class do listu
         Public device_id As String
         Public device_name As String
-        Public Sub New(ByVal a As Zennoza.com.braririo.exchange.Activation)
+        Public Sub New(ByVal a As VeldaRix.com.braririo.exchange.Activation)
             MyBase.New()
             Me.device_id = a.device_id
             Me.device_name = a.device_name
@@ -66,8 +67,8 @@ Public Class frmMXMapMobileSelectDevice
             Dim s As String = ""
             ' Uses the Email and Password held by Script. Any exception, including a Nothing
             ' result reaching For Each, closes the dialog with nothing selected.
-            Dim deviceList As Zennoza.com.braririo.exchange.Activation() = oQuo.GetDevicesForUser(CStr(My.Forms.MainForm.Script.Email), CStr(My.Forms.MainForm.Script.Password), deviceCount, s)
-            For Each a As Zennoza.com.braririo.exchange.Activation In deviceList
+            Dim deviceList As VeldaRix.com.braririo.exchange.Activation() = oQuo.GetDevicesForUser(CStr(goPublic.Script.Email), CStr(goPublic.Script.Password), deviceCount, s)
+            For Each a As VeldaRix.com.braririo.exchange.Activation In deviceList
                 Dim dev As New cDevice(a)
                 _deviceList.Add(dev)    ' device list pro mapovani device id na device name
                 lstBoxDevices.Items.Add(dev)

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.IO.Compression
+Imports VeldaRix
 
 Public Class frmMXMapMobileTransfer
 

@@ -29,4 +29,9 @@ Public Class frmMXMapMobileTransferInProgress
         Me.lblSync.Text = originalText1 + originalText2
     End Sub
 
+
+    ''' <summary>The window takes the program's regular font (cPublic.FontRegular) where one is set.</summary>
+    Private Sub ApplyFont_Quo(ByVal f As Form)
+        If goPublic.FontRegular IsNot Nothing Then f.Font = goPublic.FontRegular
+    End Sub
 End Class

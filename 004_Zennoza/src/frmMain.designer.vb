@@ -21,9 +21,9 @@ Partial Public Class frmMain
     Friend WithEvents mnuMain As Crownwood.DotNetMagic.Menus.MenuControl
     Friend WithEvents FileMenu As Crownwood.DotNetMagic.Menus.MenuCommand
     Friend WithEvents sbarMain As Crownwood.DotNetMagic.Controls.StatusBarControl
-    Private WithEvents sbarInfo As Crownwood.DotNetMagic.Controls.StatusPanel
-    Private WithEvents sbarX As Crownwood.DotNetMagic.Controls.StatusPanel
-    Private WithEvents sbarY As Crownwood.DotNetMagic.Controls.StatusPanel
+    Friend WithEvents sbarInfo As Crownwood.DotNetMagic.Controls.StatusPanel
+    Friend WithEvents sbarX As Crownwood.DotNetMagic.Controls.StatusPanel
+    Friend WithEvents sbarY As Crownwood.DotNetMagic.Controls.StatusPanel
     Private WithEvents sbarProgress As Crownwood.DotNetMagic.Controls.StatusPanel
     Private WithEvents sbarZ As Crownwood.DotNetMagic.Controls.StatusPanel
     Friend WithEvents ToolTipMain As System.Windows.Forms.ToolTip
@@ -35,7 +35,7 @@ Partial Public Class frmMain
     Friend WithEvents WindowMenu As Crownwood.DotNetMagic.Menus.MenuCommand
     Friend WithEvents GPSMenu As Crownwood.DotNetMagic.Menus.MenuCommand
     Friend WithEvents HelpMenu As Crownwood.DotNetMagic.Menus.MenuCommand
-    Private WithEvents sbarMapScale As Crownwood.DotNetMagic.Controls.StatusPanel
+    Friend WithEvents sbarMapScale As Crownwood.DotNetMagic.Controls.StatusPanel
     Friend WithEvents menuOptions As Crownwood.DotNetMagic.Menus.MenuCommand
     Friend WithEvents mcExit As Crownwood.DotNetMagic.Menus.MenuCommand
     Private WithEvents sbarARP As Crownwood.DotNetMagic.Controls.StatusPanel

@@ -442,7 +442,7 @@ SkipCopy:
 
                 ' write into data stream
                 Dim jpegms As New MemoryStream
-                SaveJpeg(jpegms, tilebmp, 80)
+                ImageTools.SaveJpegToStream(jpegms, tilebmp, 80)
                 tilebmp.Dispose()
                 tilebmp = Nothing
                 Dim jpegBytes As Byte() = jpegms.ToArray
@@ -565,5 +565,66 @@ SkipCopy:
         CanceledByUser = True
         Return
     End Sub
+
+#Region "Names"
+
+    ''' <summary>Texts of this window, looked up by these names in the current language (GetLanguageValue(name)).</summary>
+    Private NotInheritable Class TextID
+        Public Const ExportingData As String = "ExportingData"
+        Public Const ExportingDataDotDotDot As String = "ExportingDataDotDotDot"
+        Public Const SendingDataToDevice As String = "SendingDataToDevice"
+        Public Const CopyingFilesToDevice As String = "CopyingFilesToDevice"
+        Public Const CouldNotTransferAllFilesToTheMobileDevice As String = "CouldNotTransferAllFilesToTheMobileDevice"
+        Public Const AllFilesSuccessfullyTransferredToTheMobileDevice As String = "AllFilesSuccessfullyTransferredToTheMobileDevice"
+        Public Const ErrorsOccured As String = "ErrorsOccured"
+        Public Const CancelingDotDotDot As String = "CancelingDotDotDot"
+        Public Const cButtonCancel As String = "cButtonCancel"
+    End Class
+
+    ''' <summary>
+    ''' Error numbers that this window logs, the element and attribute names of the mobile index (.qsm) and the
+    ''' paths in the settings file of the mobile application.
+    ''' </summary>
+    Private NotInheritable Class Constants
+        Public Const cErrorUnableToCreateDirectory As String = "1"
+        Public Const cErrorDeletingFile As String = "2"
+        Public Const cErrorSomethingFailed As String = "3"
+        Public Const cErrorStartRAPI As String = "4"
+        Public Const cErrorOpeningExplorer As String = "5"
+        Public Const cErrorLoadingSettings As String = "6"
+
+        Public Const cXmlRoot As String = "QuoMobileMap"
+        Public Const cXmlDeviceID As String = "DeviceID"
+        Public Const cXmlCrdSys As String = "CrdSys"
+        Public Const cXmlZoomFactor As String = "ZoomFactor"
+        Public Const cXmlZoomCorrectionY As String = "ZoomCorrectionY"
+        Public Const cXmlArea As String = "Area"
+        Public Const cXmlName As String = "Name"
+        Public Const cXmlX0 As String = "X0"
+        Public Const cXmlY0 As String = "Y0"
+        Public Const cXmlX1 As String = "X1"
+        Public Const cXmlY1 As String = "Y1"
+        Public Const cXmlTileWidth As String = "TileWidth"
+        Public Const cXmlTileHeight As String = "TileHeight"
+        Public Const cXmlFormat As String = "Format"
+        Public Const cXmlJPG As String = "JPG"
+        Public Const cXmlTile As String = "Tile"
+        Public Const cXmlBegin As String = "Begin"
+        Public Const cXmlLength As String = "Length"
+
+        Public Const cXmlQuoMobileMapspath As String = "/QuoMobile/mapspath"
+        Public Const cXmlQuoMobiledatapath As String = "/QuoMobile/datapath"
+    End Class
+
+    ''' <summary>The settings file of each mobile application on the device, probed in DoExport to find which one is installed.</summary>
+    Private Const SLASH_QuoMobile_QuoMobile As String = "\QuoMobile\QuoMobile.xml"
+    Private Const SLASH_QuoAthlete_QuoMobile As String = "\QuoAthlete\QuoMobile.xml"
+    Private Const SLASH_QuoNomads_QuoMobile As String = "\QuoNomads\QuoMobile.xml"
+    Private Const SLASH_QuoLogs_QuoMobile As String = "\QuoLogs\QuoMobile.xml"
+
+    ''' <summary>The Source of SendDrawMessage for a tile drawn here: the plugins draw without preparing the screen.</summary>
+    Private Const NO_PREPARE_MESSAGE As String = "NoPrepare"
+
+#End Region
 
 End Class

@@ -2,6 +2,11 @@ Imports PRJ_MAIN
 
 Public Class frmMobileToolbar
 
+    ''' <summary>The tiles' bounds are in WGS84 (coordinate system 100).</summary>
+    Private Enum MapProjections
+        Projection_WGS84 = 100
+    End Enum
+
     ''' <summary>
     ''' Must be assigned before the form loads, because Load, the tile buttons and FormClosed use it
     ''' directly.

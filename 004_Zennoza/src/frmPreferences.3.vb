@@ -223,11 +223,11 @@ Partial Public Class frmPreferences
     Private Sub trkMapBuffer_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles trkMapBuffer.MouseEnter
         ' The tooltip is rebuilt on mouse enter as well as on scroll, so it always shows the
         ' current buffer value.
-        objToolTip.SetToolTip(Me.trkMapBuffer, GetTooltipTextForTrackBar(trkMapBuffer.Value))
+        toolTip.SetToolTip(Me.trkMapBuffer, GetTooltipTextForTrackBar(trkMapBuffer.Value))
     End Sub
 
     Private Sub trkMapBuffer_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles trkMapBuffer.Scroll
-        objToolTip.SetToolTip(Me.trkMapBuffer, GetTooltipTextForTrackBar(trkMapBuffer.Value))
+        toolTip.SetToolTip(Me.trkMapBuffer, GetTooltipTextForTrackBar(trkMapBuffer.Value))
     End Sub
 
     Private Sub btnClearMapBuffer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnClearMapBuffer.Click
@@ -299,4 +299,50 @@ Partial Public Class frmPreferences
         objOrtsuchen.Dispose()
     End Sub
 #End Region
+#Region "Loading"
+
+    ''' <summary>Captions in the current language, and the language list with the current language selected.</summary>
+    Private Sub LoadLanguage()
+        LanguageUpdate_ControlsText()
+        LanguageUpdate_PopulateLanguageCombo()
+    End Sub
+
+    ''' <summary>The profile list (current country code selected) and the map interpolation list.</summary>
+    Private Sub LoadGeneral()
+        LanguageUpdate_PopulateApplicationProfileComboBox()
+        LanguageUpdate_Load_cmbMapsInterpolation()
+    End Sub
+
+    ''' <summary>
+    ''' The change handlers of this dialog are bound by Handles and are kept quiet by bLoading while the
+    ''' controls are filled, so there is nothing to attach here.
+    ''' </summary>
+    Private Sub LoadListeners()
+    End Sub
+
+    ''' <summary>This dialog has no tree of messages to fill (its only tree is the startup list, LoadStartupPlugins).</summary>
+    Private Sub LoadMessagesTree()
+    End Sub
+
+    ''' <summary>
+    ''' Fills a smoothing list with the modes of System.Drawing.Drawing2D.SmoothingMode in value order (the
+    ''' index is the stored setting, which the drawing code assigns to Graphics.SmoothingMode) and selects
+    ''' Value. Tag keeps the value for btnCancel_Click.
+    ''' </summary>
+    Private Sub LoadSmoothing(ByVal cmb As ComboBox, ByVal Value As Integer)
+        cmb.Items.Clear()
+        For i As Integer = Drawing2D.SmoothingMode.Default To Drawing2D.SmoothingMode.AntiAlias
+            cmb.Items.Add(CType(i, Drawing2D.SmoothingMode).ToString)
+        Next
+        cmb.SelectedIndex = Value
+        cmb.Tag = Value
+    End Sub
+
+    ''' <summary>Once loaded: the map buffer's tooltip shows the loaded value.</summary>
+    Private Sub __OnLoad(ByVal sender As Object, ByVal e As EventArgs)
+        toolTip.SetToolTip(Me.trkMapBuffer, GetTooltipTextForTrackBar(trkMapBuffer.Value))
+    End Sub
+
+#End Region
+
 End Class

@@ -27,9 +27,13 @@ Partial Public Class frmPreferences
     ''' </summary>
     Private bApplyQUO2Settings As Boolean
     ''' <summary>
-    ''' When True, the handlers below return before touching Settings or redrawing.
+    ''' True while the dialog fills its controls (bLoading): the handlers below then return before touching Settings or redrawing.
     ''' </summary>
-    Private bIgnoreEvent As Boolean
+    Private ReadOnly Property bIgnoreEvent() As Boolean
+        Get
+            Return bLoading
+        End Get
+    End Property
 
 #End Region
 
@@ -326,7 +330,7 @@ Partial Public Class frmPreferences
 
         QuoApp.Settings.GoogleEarthStartAtStartup = chkGoogleEarthStartAtStartup.Checked
 
-        QuoApp.Settings.StartupPlugins = GetCheckedPluginsList()
+        QuoApp.Settings.StartupPlugins = GetStartupPlugins()
 
         ' Saved after every setting is assigned and before the redraw that reads them.
         QuoApp.Settings.Save()
@@ -365,5 +369,10 @@ Partial Public Class frmPreferences
     End Sub
 
 #End Region
+
+    ''' <summary>What a changed display setting concerns, as cPoint.DisplayChanged reads it (2: distances).</summary>
+    Private Enum EdDisplayType
+        dtDistance = 2
+    End Enum
 
 End Class

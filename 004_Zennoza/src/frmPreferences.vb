@@ -21,7 +21,7 @@ Partial Public Class frmPreferences
     ''' </summary>
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents ttMain As System.Windows.Forms.ToolTip
+    Friend WithEvents toolTip As System.Windows.Forms.ToolTip
     Friend WithEvents btnBrowsePluginsFolder As System.Windows.Forms.Button
     Friend WithEvents cmbSmoothingP As System.Windows.Forms.ComboBox
     Friend WithEvents lbPlugins As System.Windows.Forms.Label

@@ -23,7 +23,7 @@ Public Class frmProjectSearch
     Public Function PrepareSearch() As Boolean
         frmMain.Cursor = Cursors.WaitCursor
         Script.SetInfoText(Script.GetLanguageValue(1191, "", "", "", "", "", "", ""), False)
-        Dim cnt As Short = IsKeyPressedOnForm(Keys.Escape)
+        Dim cnt As Short = GetAsyncKeyState(Keys.Escape)
         Dim isOk As Boolean = True
 
         mySearchList = New ArrayList
@@ -51,25 +51,25 @@ Public Class frmProjectSearch
                                         mySearchList.Add(child.ProjectNode)
                                     End If
                                     ' A negative result is treated as Escape being pressed.
-                                    If IsKeyPressedOnForm(Keys.Escape) < 0 Then
+                                    If GetAsyncKeyState(Keys.Escape) < 0 Then
                                         isOk = False
                                         GoTo FinishLoading
                                     End If
                                 Next
                             End If
-                            If IsKeyPressedOnForm(Keys.Escape) < 0 Then
+                            If GetAsyncKeyState(Keys.Escape) < 0 Then
                                 isOk = False
                                 GoTo FinishLoading
                             End If
                         Next
                     End If
-                    If IsKeyPressedOnForm(Keys.Escape) < 0 Then
+                    If GetAsyncKeyState(Keys.Escape) < 0 Then
                         isOk = False
                         GoTo FinishLoading
                     End If
                 Next
             End If
-            If IsKeyPressedOnForm(Keys.Escape) < 0 Then
+            If GetAsyncKeyState(Keys.Escape) < 0 Then
                 isOk = False
                 GoTo FinishLoading
             End If
@@ -84,7 +84,7 @@ FinishLoading:
     Private Sub Search()
         frmMain.Cursor = Cursors.WaitCursor
         Script.SetInfoText(Script.GetLanguageValue(1190, "", "", "", "", "", "", ""), False)
-        Dim cnt As Short = IsKeyPressedOnForm(Keys.Escape)
+        Dim cnt As Short = GetAsyncKeyState(Keys.Escape)
 
         Dim searchText As String = txtSearchText.Text
         Dim isFound As Boolean = False
@@ -106,7 +106,7 @@ FinishLoading:
                 myCnt = i + 1
                 Exit For
             End If
-            If IsKeyPressedOnForm(Keys.Escape) < 0 Then GoTo Cancelled
+            If GetAsyncKeyState(Keys.Escape) < 0 Then GoTo Cancelled
         Next
 
         If Not isFound Then

@@ -170,10 +170,10 @@ Public Class frmQuickDistance
 
   Public Sub SystemMessage(ByVal MsgType As String, Optional ByVal ValueString As String = "", Optional ByVal ValueObject As Object = Nothing)
     Select Case MsgType
-      Case clsMessages.SystemLanguageChanged
-      Case clsMessages.SystemAppGroupAccepted
+      Case SystemMessages.SystemLanguageChanged
+      Case SystemMessages.SystemAppGroupAccepted
         frmQuickDistance_RefreshEditControls()
-      Case clsMessages.SystemAppGroupRejected
+      Case SystemMessages.SystemAppGroupRejected
         ' CInt(Nothing) is 0, which matches no case, so a missing value does nothing.
         Select Case CInt(ValueObject)
           Case 1
@@ -321,5 +321,10 @@ Public Class frmQuickDistance
     ' layout that is 58 - 12 - 8 = 38. Abs keeps it non-negative.
     txtResult.Height = Abs(chkActive.Top - txtResult.Top - 8)
   End Sub
+
+  ''' <summary>Description of this tool's command in frmMain's tool and loaded-forms menus (RunQuickDistanceTool).</summary>
+  Private NotInheritable Class clsMenuName
+    Public Const QuoQuickExtras_QuickDistance As String = "frmQuickDistance"
+  End Class
 
 End Class

@@ -27,7 +27,7 @@ Public Class frmQuoRule
     ''' <summary>
     ''' Fills every row not marked used from the rows that are, working outward from row 91
     ''' (position 0) first upward to row 1 (+90), then downward to row 181 (−90). Grid row r always
-    ''' maps to QuoRules.Paths(r - 1). noRecalc stops gridQuo_CellChange from handling the text
+    ''' maps to QuoModules.QuoRule.QuoRuleArray(r - 1). noRecalc stops gridQuo_CellChange from handling the text
     ''' written here.
     ''' </summary>
     Private Sub recalculate()
@@ -40,7 +40,7 @@ Public Class frmQuoRule
         Dim slope As Single = 0
         Dim value As Single = 0
         Dim valueR As Single = 0
-        Dim QUO As QuoRules.QuoPoint
+        Dim QUO As QuoModules.QuoRule.QuoRuleValue
 
         Dim currLine As Integer = 0
 
@@ -51,19 +51,19 @@ Public Class frmQuoRule
 
             ' Row 91 is always the starting anchor, whether or not it is marked used.
             If ln = 91 Then
-                QUO = QuoRules.Paths(ln - 1)
-                valA = QUO.elevation
+                QUO = QuoModules.QuoRule.QuoRuleArray(ln - 1)
+                valA = QUO.Velocity
                 currLine = ln
 
             Else
-                QUO = QuoRules.Paths(ln - 1)
+                QUO = QuoModules.QuoRule.QuoRuleArray(ln - 1)
 
-                If QUO.used Then
+                If QUO.SlopeLimit Then
                     If ln = (currLine - 1) Then
-                        valA = QUO.elevation
+                        valA = QUO.Velocity
                         currLine = ln
                     Else
-                        valB = QUO.elevation
+                        valB = QUO.Velocity
                         Dim nextRow As Integer = ln
                         Dim stepp As Integer = currLine - nextRow
 
@@ -78,14 +78,14 @@ Public Class frmQuoRule
                             gridQuo.Cell(x, 1).Text = Replace(valueR.ToString, MainForm.DecimalSeparator, ".")
                             Me.gridQuo.Cell(x, 1).ForeColor = Color.Gray
 
-                            Dim QUOm As New QuoRules.QuoPoint
-                            QUOm.used = False
-                            QUOm.elevation = valueR
-                            QuoRules.Paths(x - 1) = QUOm
+                            Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
+                            QUOm.SlopeLimit = False
+                            QUOm.Velocity = valueR
+                            QuoModules.QuoRule.QuoRuleArray(x - 1) = QUOm
                         Next
 
                         currLine = ln
-                        valA = QUO.elevation
+                        valA = QUO.Velocity
 
                     End If
                 Else
@@ -93,10 +93,10 @@ Public Class frmQuoRule
                     ' up further out, and kept if none does.
                     Me.gridQuo.Cell(ln, 1).Text = Replace(valA.ToString, MainForm.DecimalSeparator, ".")
                     Me.gridQuo.Cell(ln, 1).ForeColor = Color.Gray
-                    Dim QUOm As New QuoRules.QuoPoint
-                    QUOm.used = False
-                    QUOm.elevation = valA
-                    QuoRules.Paths(ln - 1) = QUOm
+                    Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
+                    QUOm.SlopeLimit = False
+                    QUOm.Velocity = valA
+                    QuoModules.QuoRule.QuoRuleArray(ln - 1) = QUOm
                 End If
 
             End If
@@ -105,18 +105,18 @@ Public Class frmQuoRule
         For ln As Integer = 91 To 181
 
             If ln = 91 Then
-                QUO = QuoRules.Paths(ln - 1)
-                valA = QUO.elevation
+                QUO = QuoModules.QuoRule.QuoRuleArray(ln - 1)
+                valA = QUO.Velocity
                 currLine = ln
             Else
-                QUO = QuoRules.Paths(ln - 1)
+                QUO = QuoModules.QuoRule.QuoRuleArray(ln - 1)
 
-                If QUO.used Then
+                If QUO.SlopeLimit Then
                     If ln = (currLine + 1) Then
-                        valA = QUO.elevation
+                        valA = QUO.Velocity
                         currLine = ln
                     Else
-                        valB = QUO.elevation
+                        valB = QUO.Velocity
                         Dim nextRow As Integer = ln
                         Dim stepp As Integer = nextRow - currLine
                         slope = (valA - valB) / stepp
@@ -129,23 +129,23 @@ Public Class frmQuoRule
                             gridQuo.Cell(x, 1).Text = Replace(valueR.ToString, MainForm.DecimalSeparator, ".")
                             Me.gridQuo.Cell(x, 1).ForeColor = Color.Gray
 
-                            Dim QUOm As New QuoRules.QuoPoint
-                            QUOm.used = False
-                            QUOm.elevation = valueR
-                            QuoRules.Paths(x - 1) = QUOm
+                            Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
+                            QUOm.SlopeLimit = False
+                            QUOm.Velocity = valueR
+                            QuoModules.QuoRule.QuoRuleArray(x - 1) = QUOm
                         Next
 
                         currLine = ln
-                        valA = QUO.elevation
+                        valA = QUO.Velocity
 
                     End If
                 Else
                     Me.gridQuo.Cell(ln, 1).Text = Replace(valA.ToString, MainForm.DecimalSeparator, ".")
                     Me.gridQuo.Cell(ln, 1).ForeColor = Color.Gray
-                    Dim QUOm As New QuoRules.QuoPoint
-                    QUOm.used = False
-                    QUOm.elevation = valA
-                    QuoRules.Paths(ln - 1) = QUOm
+                    Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
+                    QUOm.SlopeLimit = False
+                    QUOm.Velocity = valA
+                    QuoModules.QuoRule.QuoRuleArray(ln - 1) = QUOm
                 End If
 
 
@@ -215,12 +215,12 @@ Public Class frmQuoRule
         hlopec = True
         Me.gridQuo.AutoRedraw = False
 
-        Dim x As New QuoRules.QuoPoint
+        Dim x As New QuoModules.QuoRule.QuoRuleValue
 
-        For a As Integer = 0 To QuoRules.Paths.Count - 1
-            x = CType(QuoRules.Paths(a), QuoRules.QuoPoint)
-            Me.gridQuo.Cell(a + 1, 1).Text = Replace(x.elevation.ToString, MainForm.DecimalSeparator, ".")
-            If x.used Then
+        For a As Integer = 0 To QuoModules.QuoRule.QuoRuleArray.Count - 1
+            x = CType(QuoModules.QuoRule.QuoRuleArray(a), QuoModules.QuoRule.QuoRuleValue)
+            Me.gridQuo.Cell(a + 1, 1).Text = Replace(x.Velocity.ToString, MainForm.DecimalSeparator, ".")
+            If x.SlopeLimit Then
                 gridQuo.Cell(a + 1, 1).ForeColor = Color.Black
 
                 ' A used row takes the colour of its label cell.
@@ -296,22 +296,22 @@ Public Class frmQuoRule
         ' Row 91 must stay a used anchor for recalculate. If it is empty or below 0.1, it is reset
         ' to 5.
         If Me.gridQuo.Cell(91, 1).Text = "" Or (Val(Me.gridQuo.Cell(91, 1).Text) < 0.1) Then
-            Dim QUO As New QuoRules.QuoPoint
-            QUO = QuoRules.Paths(90)
-            QUO.used = True
-            QUO.elevation = 5
-            QuoRules.Paths(90) = QUO
+            Dim QUO As New QuoModules.QuoRule.QuoRuleValue
+            QUO = QuoModules.QuoRule.QuoRuleArray(90)
+            QUO.SlopeLimit = True
+            QUO.Velocity = 5
+            QuoModules.QuoRule.QuoRuleArray(90) = QUO
             Me.gridQuo.Cell(91, 1).Text = "5"
             txt = "5"
         End If
 
         Dim ln As Integer = b.Row - 1
-        Dim QUOm As New QuoRules.QuoPoint
+        Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
         If Me.gridQuo.Cell(b.Row, b.Col).Text <> "" Then
-            QUOm = QuoRules.Paths(ln)
-            QUOm.used = True
-            QUOm.elevation = Val(txt)
-            QuoRules.Paths(ln) = QUOm
+            QUOm = QuoModules.QuoRule.QuoRuleArray(ln)
+            QUOm.SlopeLimit = True
+            QUOm.Velocity = Val(txt)
+            QuoModules.QuoRule.QuoRuleArray(ln) = QUOm
             Me.gridQuo.Cell(b.Row, b.Col).FontBold = True
             Me.gridQuo.Cell(b.Row, b.Col).ForeColor = Color.Black
 
@@ -319,10 +319,10 @@ Public Class frmQuoRule
 
             If b.Row = 69 Then Me.gridQuo.Cell(b.Row, b.Col).BackColor = Color.Yellow
         Else
-            QUOm = QuoRules.Paths(ln)
-            QUOm.used = False
-            QUOm.elevation = -1
-            QuoRules.Paths(ln) = QUOm
+            QUOm = QuoModules.QuoRule.QuoRuleArray(ln)
+            QUOm.SlopeLimit = False
+            QUOm.Velocity = -1
+            QuoModules.QuoRule.QuoRuleArray(ln) = QUOm
             Me.gridQuo.Cell(b.Row, b.Col).FontBold = False
             Me.gridQuo.Cell(b.Row, b.Col).ForeColor = Color.Gray
             Me.gridQuo.Cell(b.Row, b.Col).BackColor = Color.White
@@ -342,7 +342,7 @@ Public Class frmQuoRule
         fillGrid()
         ' Snapshot of the rules as they were when the dialog opened, used by FormClosed to undo
         ' the edits.
-        listClone = CType(QuoRules.Paths.Clone, ArrayList)
+        listClone = CType(QuoModules.QuoRule.QuoRuleArray.Clone, ArrayList)
         MainForm.PrepareFixedSizeFormAutoScroll(Me)
 
     End Sub
@@ -360,7 +360,7 @@ Public Class frmQuoRule
     ''' </summary>
     Private Sub frmQuoRule_FormClosed(ByVal a As Object, ByVal b As FormClosedEventArgs) Handles Me.FormClosed
         If Me.saveQuoRule = True Then
-            QuoRules.Paths = listClone
+            QuoModules.QuoRule.QuoRuleArray = listClone
         End If
     End Sub
 
@@ -389,15 +389,15 @@ Public Class frmQuoRule
             Me.Refresh()
 
             Dim lista As New ArrayList
-            If Not QuoRules.OpenQuoRuleAs(opf.FileName, lista) Then
+            If Not QuoModules.QuoRule.OpenQuoRuleAs(opf.FileName, lista) Then
                 Me.Cursor = Cursors.Default
                 Return
             End If
 
             ' Only the current list is emptied. listClone is a separate copy, so Cancel still
             ' brings back the rules from before the dialog opened.
-            QuoRules.Paths.Clear()
-            QuoRules.Paths = CType(lista.Clone, ArrayList)
+            QuoModules.QuoRule.QuoRuleArray.Clear()
+            QuoModules.QuoRule.QuoRuleArray = CType(lista.Clone, ArrayList)
 
             fillGrid()
 
@@ -425,7 +425,7 @@ Public Class frmQuoRule
             ' Fills the gaps first, so the file gets a value in all 181 rows.
             recalculate()
 
-            QuoRules.SaveQuoRuleAs(osf.FileName)
+            QuoModules.QuoRule.SaveQuoRuleAs(osf.FileName)
 
             Me.Cursor = Cursors.Default
 
@@ -440,7 +440,7 @@ Public Class frmQuoRule
         saveQuoRule = False
         ' Fills the gaps before saving, so the stored rules have a value in every row.
         recalculate()
-        QuoRules.Save()
+        QuoModules.QuoRule.Save()
         Me.Close()
     End Sub
 

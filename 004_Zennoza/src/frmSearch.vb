@@ -586,7 +586,7 @@ EndOfFunction:
         QuoApp.SetInfoText(QuoApp.GetLanguageValue(1009), False)
 
         btnSearch.Enabled = False
-        Dim iKey As Short = ReadKeys(Keys.Escape)
+        Dim iKey As Short = GetAsyncKeyState(Keys.Escape)
 
         RefreshSearchResult(False)
 
@@ -705,7 +705,7 @@ EndOfFunction:
 
                 ' Escape, or a break reported by CreateMapObject, jumps to the cancel path. That
                 ' path clears the whole partial result.
-                If ReadKeys(Keys.Escape) < 0 Then
+                If GetAsyncKeyState(Keys.Escape) < 0 Then
                     GoTo EndOfProcedure
                 End If
 
@@ -848,7 +848,7 @@ EndOfProcedure:
                     ar.Points.Add(p)
                     ar.PrepareBounds(p)
 
-                    If (ReadKeys(Keys.Escape) < 0) Then
+                    If (GetAsyncKeyState(Keys.Escape) < 0) Then
                         BreakProcedure = True
                         Return Nothing
                     End If

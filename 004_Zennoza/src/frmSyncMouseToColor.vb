@@ -54,7 +54,7 @@ Public Class frmSyncMouseToColor
     End Function
 
     Public Sub PrepareEdit()
-        Zennoza.MainModule.Quo.Map.Edit.EnableEdit(False, False, False, False)
+        Zennoza.MainModule.Quo.Edit.EnableEdit(False, False, False, False)
     End Sub
 
 

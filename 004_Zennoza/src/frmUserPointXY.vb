@@ -81,7 +81,7 @@ Public Class frmUserPointXY
             ' passed to GetAltitude and CenterMap.
             LANG.WorldConverter.MathConvert(CrdSys, 100, xText, yText, dtmY, dtmX)
 
-            Dim pnt = New cPoint(dtmY, dtmX, LANG.GetAltitude(100, dtmY, dtmX), False)
+            Dim pnt = New cPoint(dtmY, dtmX, LANG.GetAltitude(100, dtmY, dtmX, False), False)
             ' The point joins the drawing only while a drawing is active, but the map is still
             ' centred or refreshed.
             If LANG.DrawingActive And LANG.ActiveMapObject IsNot Nothing Then

@@ -494,23 +494,23 @@ Namespace Global.MapTypes
                                     Dim tbr As New BinaryReader(tms)
                                     For i = 0 To primitiveCount - 1
                                         Select Case tbr.ReadInt32
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.Invalid
+                                            Case PrimitiveType.Invalid
 
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.RawBitmap
+                                            Case PrimitiveType.RawBitmap
 
                                                 primitives.Add(New RawBitmapPrimitive(tbr))
 
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.LineList
+                                            Case PrimitiveType.LineList
                                                 primitives.Add(New LinePrimitive(tbr))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.Polygon
+                                            Case PrimitiveType.Polygon
                                                 primitives.Add(New PolygonPrimitive(tbr))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.PolyPolygon
+                                            Case PrimitiveType.PolyPolygon
                                                 primitives.Add(New PolyPolygonPrimitive(tbr))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.Text
+                                            Case PrimitiveType.Text
                                                 primitives.Add(New TextPrimitive(tbr))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.RAWBitmapEx
+                                            Case PrimitiveType.RAWBitmapEx
                                                 primitives.Add(New RotatedBitmapPrimitive(tbr))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.PluginData
+                                            Case PrimitiveType.PluginData
 
                                         End Select
                                     Next
@@ -521,23 +521,23 @@ Namespace Global.MapTypes
                                     For i = 0 To primitiveCount - 1
 
                                         Select Case br.ReadInt32
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.Invalid
+                                            Case PrimitiveType.Invalid
 
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.RawBitmap
+                                            Case PrimitiveType.RawBitmap
 
                                                 primitives.Add(New RawBitmapPrimitive(br))
 
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.LineList
+                                            Case PrimitiveType.LineList
                                                 primitives.Add(New LinePrimitive(br))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.Polygon
+                                            Case PrimitiveType.Polygon
                                                 primitives.Add(New PolygonPrimitive(br))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.PolyPolygon
+                                            Case PrimitiveType.PolyPolygon
                                                 primitives.Add(New PolyPolygonPrimitive(br))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.Text
+                                            Case PrimitiveType.Text
                                                 primitives.Add(New TextPrimitive(br))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.RAWBitmapEx
+                                            Case PrimitiveType.RAWBitmapEx
                                                 primitives.Add(New RotatedBitmapPrimitive(br))
-                                            Case cQjhmw3cd1RZ3JVK4nP.zqKkSNXA13X1Nh3oerD.ReadSynXMapQPrimitiveType.PluginData
+                                            Case PrimitiveType.PluginData
 
                                         End Select
 

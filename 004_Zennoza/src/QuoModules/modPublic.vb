@@ -12,10 +12,7 @@ Module modPublic
 
     Public PublicVars As New Zennoza.cPublic
 
-    ''' <summary>
-    ''' A negative result means the key is down right now.
-    ''' </summary>
-    Declare Function GetAsyncKeyState Lib "user32" Alias "GetAsyncKeyState"(ByVal vKey As Keys) As Short
+    ' GetAsyncKeyState (a negative result means the key is down) is the managed Zennoza.modKeyState.GetAsyncKeyState.
 
     Public SplashForm As New Zennoza.frmSplash
 
