@@ -334,7 +334,7 @@ Tag001:
     End Sub
     Public Sub OnLoadedFormsMenuClick(ByVal sender As Object, ByVal e As EventArgs)
         ''Toggle form
-        Dim f As Form = GetLoadedForm(sender.Text)
+        Dim f As Form = GetLoadedForm(sender.Description)
         ' When no loaded form matches, neither the check mark nor the visibility changes.
         If f Is Nothing Then Return
         If sender.Checked = True Then

@@ -20,7 +20,7 @@ Partial Public Class frmMain
     Public Function Run3DViewTool() As Boolean
 
         ' This one id finds the toolbar command, the loaded-forms command and the open window.
-        Dim commandId As String = "Form3DView"
+        Dim commandId As String = "Map tile options"
         Dim toolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = General.FindMenuCommand(ToolsBarMenu(), commandId)
 
         If toolCommand Is Nothing Then
@@ -67,7 +67,7 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function RunQuickDistanceTool() As Boolean
 
-        Dim commandId As String = "frmQuickDistance"
+        Dim commandId As String = "Quo options"
         Dim toolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = General.FindMenuCommand(ToolsBarMenu(), commandId)
 
         If toolCommand Is Nothing Then
