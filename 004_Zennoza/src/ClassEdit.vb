@@ -178,7 +178,7 @@ Public Class cEdit
     mCommandIndex = Index
     frmMain.fExplorer.lstHistory.SelectedIndex = mCommandIndex
     Dim ch As cHistory = frmMain.fExplorer.lstHistory.Items(mCommandIndex)
-    Groups = FileToProject(ch.TempFile, Script.Folder)
+    Groups = FileToProject(ch.TempFile, Script.BuildInt)
     frmMain.fExplorer.PopulateProject("", True)
     RedrawScreen(False, True, True, False, True)
 

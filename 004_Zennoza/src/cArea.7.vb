@@ -207,14 +207,14 @@ Partial Public Class cArea
         Set(ByVal Value As String)
             If mo_Copyright > 0 Then Return
             mo_PointDefaultName = Value
-            ' This renames every point and overwrites any individual names. Each "#" in the
+            ' This renames every point and overwrites any individual names. Each counter slot (cPublic.mcParamPointsCount) in the
             ' template becomes the point's 1-based position, formatted with PointNameFormat. With
-            ' template "P#" and a format of "000", the third point becomes "P003". A template
-            ' without "#" gives all points the same name.
+            ' template "P@" and a format of "000", the third point becomes "P003". A template
+            ' without the slot gives all points the same name.
             Dim i As Integer = 0
             For Each scrap As cPoint In Points
                 i = i + 1
-                scrap.Name = Replace(mo_PointDefaultName, "#", i.ToString(frmMain.fVault.Settings.PointNameFormat))
+                scrap.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, i.ToString(frmMain.fVault.Settings.PointNameFormat))
             Next
             ' The explorer is refreshed once, after all points are renamed.
             frmMain.fExplorer.RefreshContent()

@@ -416,11 +416,11 @@ Partial Public Class cArea
 
         Dim pointPrev As cPoint = Nothing
 
-        ' % is replaced by the new point's 1-based number. With "P%", two existing points and
+        ' The counter slot (cPublic.mcParamPointsCount) is replaced by the new point's 1-based number. With "P@", two existing points and
         ' format "00", the name is "P03".
         If mo_PointDefaultName <> "" Then
             'Prepare point name
-            Point.Name = Replace(mo_PointDefaultName, "%", (Me.Points.Count + 1).ToString(Common.Settings.PointNameFormat))
+            Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Me.Points.Count + 1).ToString(Common.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If

@@ -227,16 +227,16 @@ Public Class cLayer
             WorkString = MapObject.GetType.Name
 
             ' Dispatch is by runtime class name, so renaming one of these classes moves it into
-            ' Case Else without any error. cText contributes its points as GPX waypoints rather
+            ' Case Else without any error. cWpts contributes its points as GPX waypoints rather
             ' than the object itself.
             Select Case WorkString
-                Case "cFreehand"
+                Case "cRoute"
                     If MapObject.Copyright < 1 And MapObject.IsGhost = False Then Routes.Add(MapObject)
-                Case "cText"
+                Case "cWpts"
                     If MapObject.Copyright < 1 And MapObject.IsGhost = False Then Waypoints.AddRange(MapObject.Points)
-                Case "cPolyLine"
+                Case "cTrack"
                     If MapObject.Copyright < 1 And MapObject.IsGhost = False Then Tracks.Add(MapObject)
-                Case "cRectangle"
+                Case "cArea"
                     If MapObject.Copyright < 1 And MapObject.IsGhost = False Then Areas.Add(MapObject)
                 Case Else
                     ' Only unsupported, non-ghost objects are counted; protected objects of a

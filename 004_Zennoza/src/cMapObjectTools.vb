@@ -672,7 +672,7 @@ ReadyForCreate:
 		'
 		If (Points Is Nothing) OrElse (Points.Count < 3) Then Return Points
 		'
-		CoordSysUnit = g.GetCoordSysUnit("CRS_" + g.MapScreen.CrdSysId.ToString)
+		CoordSysUnit = g.GetCoordSysUnit(g.CoordSysUnitKey(g.MapScreen.CrdSysId))
 		MetersPerPixel = g.CalculateMetersPerPixel(g.MapScreen.ZoomFactor, g.MapScreen.CrdSysId, g.MapScreen.X1, g.MapScreen.Y1, g.MapScreen.X2, g.MapScreen.Y2, _
 			CInt(g.MapScreen.Xpix), CInt(g.MapScreen.Ypix), PixWidth, PixHeight)
 		'

@@ -268,17 +268,20 @@ Public Class cPrintDocument
     If m_Selection.Count < 1 Then Exit Sub
 
     ' Only the first item's type decides. If it is a cArea, the whole selection is printed from
-    ' its joint bounds and the rules below are skipped. Types are matched by name, so subclasses
-    ' fall through.
+    ' its joint bounds (every page of the grid) and the rules below are skipped. Types are matched
+    ' by name, so subclasses fall through.
     Select Case m_Selection.Item(0).GetType.Name
       Case GetType(cArea).Name
         Dim aBounds As cMapObject.sBounds = New cMapObject.sBounds
+        ' The bounds are taken over the points of all the selected objects.
+        Dim aPoints As New ArrayList
+        For Each aMapObj As cMapObject In m_Selection : aPoints.AddRange(aMapObj.Points) : Next
         'Set new boundaries...
         MapScreen.MapObjectTools.ResetBounds(aBounds)
-        MapScreen.MapObjectTools.PrepareBounds(aBounds, m_Selection)
+        MapScreen.MapObjectTools.PrepareBounds(aBounds, aPoints)
 
         Dim selectionPages As ArrayList = CalculatePrintPages(aBounds.LocalX_Min, aBounds.LocalX_Max, aBounds.LocalY_Min, aBounds.LocalY_Max)
-        AddMapObjectsPerPage(selectionPages, m_Selection, False, False)
+        AddMapObjectsPerPage(selectionPages, aPoints, False, True)
         Exit Sub
     End Select
 
@@ -490,6 +493,8 @@ Public Class cPrintDocument
       End If
     Next i
     If m_PrintTitlePage = True Then m_PagesCount = m_PagesCount + 1
+    ' A print started from the open preview goes to the printer, not to the preview's controller.
+    If m_PreviewMode Then p_PrintDoc.PrintController = m_OwnPrintController
     m_PreviewMode = False
     m_PrintCounter = 0
     ' PrintDocument.Print raises all PrintPage events before it returns, so the correction swapped
@@ -534,12 +539,15 @@ Public Class cPrintDocument
     Dim newPreview As New frmPrintPreview
     newPreview.PrintSource = Me
     newPreview.PagesCount = m_PagesCount
+    ' The preview control sets its own controller on the document; the document's own comes back after.
+    m_OwnPrintController = p_PrintDoc.PrintController
     newPreview.ctrlPreview.Document = p_PrintDoc
     MapScreen.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
     frmMain.Cursor = Cursors.Default
     ' The preview renders while the dialog is open, so m_PreviewAreas and the swapped correction
     ' must stay until ShowDialog returns.
     newPreview.ShowDialog(Owner)
+    p_PrintDoc.PrintController = m_OwnPrintController
     newPreview.Dispose()
     newPreview = Nothing
 

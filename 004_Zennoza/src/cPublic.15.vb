@@ -47,6 +47,7 @@ Partial Public Class cPublic
                     Try
                         Xml = New XPathDocument(XmlStream)
                         XNav = Xml.CreateNavigator()
+                        XNav.MoveToFirstChild()
                     Catch ex2 As Exception
                         LogError(Script.ClassName, Script.ProcedureName, "", "", "", ex2.Message, "", False)
                         readErrors += 1

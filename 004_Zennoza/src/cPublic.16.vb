@@ -78,6 +78,7 @@ Partial Public Class cPublic
                     Try
                         xpathDoc = New XPathDocument(DecompressedStream)
                         xpathNav = xpathDoc.CreateNavigator
+                        xpathNav.MoveToFirstChild()
                     Catch ex As Exception
                         LogError(Script.Name, Script.Procedure, "ReadDatabases", "cPublic",
                                  "Can't read database file", ex.Message, "", False)

@@ -157,6 +157,9 @@ Partial Public Class cPublic
 
                 Next
 
+                ' User maps (and the calibration tool's preview) lie over the loaded maps.
+                DrawUserMaps(MapScreen.ZoomFactor, MapScreen.X1, MapScreen.Y1, MapScreen.X2, MapScreen.Y2, CInt(MapScreen.Xpix), CInt(MapScreen.Ypix), gm)
+
                 ' Relief is drawn only on a settled redraw, with no drag in progress and no
                 ' pending redraw timer. The intensity setting is scaled by 1/10, so a setting of 5
                 ' passes 0.5.

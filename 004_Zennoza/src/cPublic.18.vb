@@ -35,8 +35,8 @@ Partial Public Class cPublic
     Public Sub DrawRuler(ByVal ZoomFactor As Double, ByVal CrdSysId As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal Xpix As Integer, ByVal Ypix As Integer, ByVal g As Graphics)
 
         ' The ruler is drawn only for coordinate systems in metres.
-        Dim UnitName As String = GetCoordSysUnit("CrdSysId" & CrdSysId.ToString)
-        If UnitName <> "m" Then Exit Sub
+        Dim UnitName As String = GetCoordSysUnit(CoordSysUnitKey(CrdSysId))
+        If UnitName <> "M" Then Exit Sub
 
         Dim MapRulerValue As Double = MapScreen.MapRulerValue
 

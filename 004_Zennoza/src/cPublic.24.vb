@@ -50,7 +50,8 @@ Partial Public Class cPublic
                     FS.Dispose()
                 Catch ex As Exception
                 End Try
-                If Format <> "" Then GoTo ErrorInConversion
+                If GpxX Is Nothing Then GpxX = ReadGpx10File(InputFile)     ' a GPX 1.0 file
+                GoTo ErrorInConversion
             Case Else
                 Format = IEType.Code
         End Select

@@ -43,7 +43,7 @@ Partial Public Class cPublic
                 xpathQuery = "/QuoCalibrationInfo"
                 iter = nav.Select(xpathQuery)
                 iter.MoveNext()
-                bConvertTo32bitImage = iter.Current.GetAttribute("_ 32_Bit_Image", "")
+                bConvertTo32bitImage = iter.Current.GetAttribute("_32_Bit_Image", "")
             Catch ex As Exception
                 bConvertTo32bitImage = True
             End Try
@@ -97,12 +97,13 @@ Partial Public Class cPublic
 
             XMLW.WriteStartDocument() 'write header information to file
             XMLW.WriteStartElement("QuoCalibrationInfo")
-            XMLW.WriteAttributeString("32_Bit_Image", "", bConvertTo32bitImage.ToString())
+            XMLW.WriteAttributeString("_32_Bit_Image", "", bConvertTo32bitImage.ToString())
             XMLW.WriteStartElement("MapProjectionCrdSysId")
             XMLW.WriteAttributeString("_", "", MapProjectionCrdSysId.ToString())
             XMLW.WriteEndElement()
             XMLW.WriteStartElement("CalibrationPointsCrdSysId")
             XMLW.WriteAttributeString("_", "", CalibrationPointsCrdSysId.ToString())
+            XMLW.WriteEndElement()
             XMLW.WriteStartElement("CalibrationPoints")
             XMLW.WriteStartElement("Primary")
             XMLW.WriteAttributeString("X", "", Pts1Xpix.ToString())

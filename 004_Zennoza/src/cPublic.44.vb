@@ -9,18 +9,18 @@ Partial Public Class cPublic
       Dim Map As cMap
       Dim m As MouseEventArgs
 
-      ' A menu item whose Name matches a map object type starts drawing that object and ends here,
+      ' A menu item whose Description matches a map object type starts drawing that object and ends here,
       ' so such names take precedence over every command below.
       For Each MapObject In MapObjectTools.MapObjectsInfo
-         If MapObject.Type = sender.Name.ToString Then
+         If MapObject.Type = sender.Description.ToString Then
             MapObjectTools.ActivateDrawing(MapObject.Type)
             Exit Sub
          End If
       Next
 
-      ' sender is late-bound: its Name selects the command and its Tag carries that command's
+      ' sender is late-bound: its Description selects the command and its Tag carries that command's
       ' payload (a map name, a MouseEventArgs, or an ArrayList).
-      Script = sender.Name.ToString
+      Script = sender.Description.ToString
       Select Case Script
 
             'Navigation

@@ -17,7 +17,7 @@ Partial Public Class cPublic
         ' Metric systems divide the visible span by the pixel count directly. Other systems
         ' convert both edges, taken along the centre row or column, and measure the great-circle
         ' distance between them. Returns -1 if conversion fails; ZoomFactor is not used.
-        If GetCoordSysUnit("CoordSysUnit" & CrdSysId.ToString) = "m" Then
+        If GetCoordSysUnit(CoordSysUnitKey(CrdSysId)) = "M" Then
             MetersPerPixelX = (X2 - X1) / Xpix
             MetersPerPixelY = (Y2 - Y1) / Ypix
             MpP = (MetersPerPixelX + MetersPerPixelY) / 2
@@ -131,7 +131,7 @@ Partial Public Class cPublic
                 ' Id is the numeric value of the menu item's Description, stored as text.
                 CrdSys.Id = CStr(Val(frmMain.mnuDispCrdSys.MenuCommands(i).Description))
                 CrdSys.Name = frmMain.mnuDispCrdSys.MenuCommands(i).Text
-                GetCoordSysName("CoordSysName" & CrdSys.Id.ToString & "_" & Settings.Language, CrdSys.NameX, CrdSys.NameY)
+                GetCoordSysName(CoordSysNameKey(CrdSys.Id), CrdSys.NameX, CrdSys.NameY)
                 RetVal.Add(CrdSys)
             End If
         Next

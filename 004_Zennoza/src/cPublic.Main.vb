@@ -194,9 +194,9 @@ end2:
                 ' zeros.
                 Dim p As New cPoint(Val(items(6)), Val(items(7)), Val(items(10)))
                 If Segment.PointDefaultName <> "" Then
-                    ' The "#" is replaced by the 1-based point index in PointNameFormat. With a
+                    ' The counter slot (cPublic.mcParamPointsCount) is replaced by the 1-based point index in PointNameFormat. With a
                     ' format of "000", the fifth point becomes "005".
-                    p.Name = Replace(Segment.PointDefaultName, "#", (Segment.Points.Count + 1).ToString(Settings.PointNameFormat))
+                    p.Name = Replace(Segment.PointDefaultName, cPublic.mcParamPointsCount, (Segment.Points.Count + 1).ToString(Settings.PointNameFormat))
                 Else
                     p.Name = ""
                 End If

@@ -33,8 +33,7 @@ Partial Public Class cPublic
     Public Const mcLanguage_ValueSolid As Integer = 178
     Public Const mcLanguage_ValueNo As Integer = 188
     Public Const mcLanguage_ValueNone As Integer = 1209
-    ''' <summary>Language id of the prefix of a new point's name (the text before the counter slot); cWpts
-    ''' replaces the same text 836 by the waypoint's number.</summary>
+    ''' <summary>Language id of the prefix of a new point's name (the text before the counter slot).</summary>
     Public Const mcLanguage_LabelPointAbbreviation As Integer = 836
 #End Region
 

@@ -212,7 +212,7 @@ Partial Public Class cRoute
                 For PointCount As Integer = 0 To Rte.rtept.Length - 1
                     WptTmp = Rte.rtept(PointCount)
                     'Assign the new point
-                    pointTmp = New cPoint(WptTmp, Replace(mo_PointDefaultName, "&i", CStr(PointCount + 1)))
+                    pointTmp = New cPoint(WptTmp, Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, CStr(PointCount + 1)))
                     Me.Points.Add(pointTmp)
                 Next
             End If
@@ -303,7 +303,7 @@ Partial Public Class cRoute
                 Dim Pnt As New cPoint(Lon, Lat, H, False)
                 ' The index is 1-based and formatted with PointNameFormat. With format "000", the
                 ' fifth node gives "005".
-                Pnt.Name = Replace(mo_PointDefaultName, "&i", (C + 1).ToString(Pub.Settings.PointNameFormat))
+                Pnt.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (C + 1).ToString(Pub.Settings.PointNameFormat))
                 Points.Add(Pnt)
             Next
             AfterEdit(False)

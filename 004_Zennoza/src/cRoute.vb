@@ -452,9 +452,9 @@ Partial Public Class cRoute
         PrecPoint = Nothing
 
         If mo_PointDefaultName <> "" Then
-            ' Every "#" becomes the 1-based number of the new point in PointNameFormat, so with 3
-            ' existing points "#" becomes 4 in that format.
-            Point.Name = Replace(mo_PointDefaultName, "#", (Points.Count + 1).ToString(Pub.Settings.PointNameFormat))
+            ' Every counter slot (cPublic.mcParamPointsCount) becomes the 1-based number of the new point in PointNameFormat, so with 3
+            ' existing points the slot becomes 4 in that format.
+            Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Points.Count + 1).ToString(Pub.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If

@@ -165,7 +165,7 @@ Public Class cSQLiteDb
                 str &= ", " & vbCrLf
             Next
             str &= ")"
-            str = str.Replace(", )", ")")
+            str = str.Replace(", " & vbCrLf & ")", ")")
 
             cmd = New SQLiteCommand(mConnection)
             cmd.CommandText = str
@@ -443,7 +443,7 @@ Public Class cSQLiteDb
             rd = cmd.ExecuteReader
             If rd.HasRows Then
                 If rd.Read Then
-                    id = rd.GetInt32(rd.GetOrdinal(IdColumnName))
+                    id = rd.GetInt32(rd.GetOrdinal("MX"))
                 End If
 
             End If

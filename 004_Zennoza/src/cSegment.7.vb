@@ -201,9 +201,9 @@ Public Property Name() As String
             Dim i As Integer = 0
             For Each l_point As cPoint In Points
                 i += 1
-                ' Each "$" in the pattern becomes the index formatted with PointNameFormat. For
-                ' example, "P$" with format "000" gives "P001", "P002".
-                l_point.Name = Replace(mo_PointDefaultName, "$", i.ToString(Project.Settings.PointNameFormat))
+                ' Each counter slot (cPublic.mcParamPointsCount) in the pattern becomes the index formatted with PointNameFormat. For
+                ' example, "P@" with format "000" gives "P001", "P002".
+                l_point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, i.ToString(Project.Settings.PointNameFormat))
             Next
             ' The explorer is refreshed so the new point names appear there at once.
             frmMain.fExplorer.RefreshContent()

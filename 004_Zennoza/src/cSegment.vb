@@ -320,9 +320,9 @@ Partial Public Class cSegment
 
     'Set name, note, datetime, speed, distance, total distance and bearing for a new point.
     If mo_PointDefaultName <> "" Then
-      ' Each "#" in the prefix becomes the 1-based number of the new point. For example, "P#" with
+      ' Each counter slot (cPublic.mcParamPointsCount) in the prefix becomes the 1-based number of the new point. For example, "P@" with
       ' two existing points and the format "00" gives "P03".
-      Point.Name = Replace(mo_PointDefaultName, "#", (Points.Count + 1).ToString(Ue.Settings.PointNameFormat), 1, -1, CompareMethod.Binary)
+      Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Points.Count + 1).ToString(Ue.Settings.PointNameFormat), 1, -1, CompareMethod.Binary)
     Else
       Point.Name = ""
     End If

@@ -16,7 +16,7 @@ Public Class cTrack
         mo_HasActiveDrawing = True
         mo_SplitActionText = "Split"
         mo_HasSegments = True
-        mo_ParentChildType = "CHILD"
+        mo_ParentChildType = "cSegment"
 
         ' The icon bytes must be loaded before the image is built from them.
         mo_TreeImageBytes = rQuo.GetEmbeddedResourceBytes("Big.Track.ico")
@@ -596,11 +596,11 @@ Public Class cTrack
 
     ''' <summary>
     ''' The field order here must match the order Open reads for builds 202 and later. The leading
-    ''' "Track" tag is written here, but Open does not read it back. The style fields that Open
+    ''' "cTrack" tag is read by cLayer.Open to pick the type, not by Open. The style fields that Open
     ''' reads for builds below 202 are never written.
     ''' </summary>
     Public Overrides Sub Save(BinWriter As BinaryWriter)
-        BinWriter.Write("Track")
+        BinWriter.Write("cTrack")
         BinWriter.Write(mo_Expanded)
         BinWriter.Write(mo_Tag)
         BinWriter.Write(mo_UniqueId)

@@ -301,11 +301,11 @@ Public Class cWpts
     ''' <remarks>This function records history</remarks>
     Public Overrides Function ActiveMouseDown(ByVal Point As cPoint, ByVal FromMap As Boolean, ByVal FromDialog As Boolean) As Integer
         Dim PrevPoint As cPoint = Nothing
-        ' The token from language value 836 in the default name is replaced by the new point's
+        ' The counter slot (cPublic.mcParamPointsCount) in the default name is replaced by the new point's
         ' 1-based position, formatted with PointNameFormat. Example: with 4 existing points the
         ' new point gets 5. With no default name the point stays unnamed.
         If Me.mo_PointDefaultName <> "" Then
-            Point.Name = Replace(Me.mo_PointDefaultName, p_Public.GetLanguageValue(836, "", "", "", "", "", "", ""), (Me.Points.Count + 1).ToString(p_Public.Settings.PointNameFormat))
+            Point.Name = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, (Me.Points.Count + 1).ToString(p_Public.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If
@@ -1200,7 +1200,7 @@ Public Class cWpts
             For i As Integer = 0 To Wpt.Length - 1
                 ' GPX points are numbered by their 1-based position in the input array, without
                 ' PointNameFormat.
-                doPoint = New cPoint(Wpt(i), Replace(Me.mo_PointDefaultName, p_Public.GetLanguageValue(836, "", "", "", "", "", "", ""), CStr(i + 1)))
+                doPoint = New cPoint(Wpt(i), Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, CStr(i + 1)))
                 Me.Points.Add(doPoint)
                 ' Progress advances once per point, so a caller that shows progress must include
                 ' these points in its maximum.
@@ -1282,7 +1282,7 @@ Public Class cWpts
                 If NameIndex > 0 Then
                     PName = frmImportShape.AttributeToString(shp, NameIndex)
                 Else
-                    PName = Replace(Me.mo_PointDefaultName, p_Public.GetLanguageValue(836, "", "", "", "", "", "", ""), (i + 1).ToString(p_Public.Settings.PointNameFormat))
+                    PName = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, (i + 1).ToString(p_Public.Settings.PointNameFormat))
                 End If
                 doPt.Name = PName
                 Dim PNote As String = ""
@@ -1476,7 +1476,7 @@ Public Class cWpts
             ' names already set.
             For Each Pt As cPoint In Me.Points
                 cnt += 1
-                Pt.Name = Replace(Me.mo_PointDefaultName, p_Public.GetLanguageValue(836, "", "", "", "", "", "", ""), cnt.ToString(p_Public.Settings.PointNameFormat))
+                Pt.Name = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, cnt.ToString(p_Public.Settings.PointNameFormat))
             Next
             frmMain.fExplorer.RefreshContent()
         End Set

@@ -614,7 +614,7 @@ SetDefaults:
 
             Dim XIdent As String = "", YIdent As String = ""
             XIdent = "" : YIdent = ""
-            MainClass.GetCoordSysName("crd_sys_id_" & MainClass.MapScreen.DisplayCrdSysId.ToString & "_" & MainClass.Settings.Language, XIdent, YIdent)
+            MainClass.GetCoordSysName(MainClass.CoordSysNameKey(MainClass.MapScreen.DisplayCrdSysId), XIdent, YIdent)
             Me.ttMain.SetToolTip(Me.sbarX, XIdent)
             Me.ttMain.SetToolTip(Me.sbarY, YIdent)
 

@@ -144,11 +144,11 @@ Partial Public Class frmAdvancedPrint
         Public Const shapeName As String = "name"
         Public Const shapeType As String = "y"
     End Class
-    ''' <summary>The key of a coordinate system's name for cPublic.GetCoordSysName: system id, "/", language.</summary>
+    ''' <summary>The key of a coordinate system's name for cPublic.GetCoordSysName (CoordSys.xml): system id, ".", language.</summary>
     Private NotInheritable Class QuoVersion
-        Public Const coordSystems As String = "/CoordSys/Name"
+        Public Const coordSystems As String = "/CoordSys/Names/Sys"
     End Class
-    Private Const ConcatLangID As String = "/"
+    Private Const ConcatLangID As String = "."
 
     ''' <summary>Before pages are read from a print script, the pages there are removed (ClearPageObjects).</summary>
     Private Sub CursorUp(ByVal ShowProgress As Boolean, ByVal Redraw As Boolean)
@@ -258,6 +258,8 @@ Partial Public Class frmAdvancedPrint
 
     ''' <summary>After the printer, page or map settings changed: the page and position info and the map.</summary>
     Private Sub RefreshPagesPreview()
+        ' The values that InitializeComponent sets come before Load gives the window its print document.
+        If PrintDocument Is Nothing Then Exit Sub
         UpdatePrinterInfoAndPageSetupInfo()
         ShowMapPositionInfo()
         goPublic.RedrawScreen(False, True, True, False, True)

@@ -262,11 +262,12 @@ Partial Public Class frmAdvancedPrint
     ''' <summary>
     ''' Returns the text of the first node that matches the XPath, including the text of all its
     ''' child nodes. A missing node, an empty element and an invalid XPath all give "", so callers
-    ''' cannot tell these cases apart. Only the invalid XPath is logged.
+    ''' cannot tell these cases apart. Only the invalid XPath is logged. A path without a leading "/"
+    ''' is read under the root element, as LoadPrintScript names its values.
     ''' </summary>
     Private Function ReadStringValueFromXml(ByVal Xdoc As XmlDocument, ByVal Xpath As String) As String
         Try
-            Dim selNode As XmlNode = Xdoc.SelectSingleNode(Xpath)
+            Dim selNode As XmlNode = Xdoc.DocumentElement.SelectSingleNode(Xpath)
             If Not selNode Is Nothing Then
                 Return selNode.InnerText
             Else
@@ -285,7 +286,7 @@ Partial Public Class frmAdvancedPrint
     ''' </summary>
     Private Function ReadBooleanValueFromXml(ByVal Xdoc As XmlDocument, ByVal Xpath As String, ByVal bDefaultValue As Boolean) As Boolean
         Try
-            Dim selNode As XmlNode = Xdoc.SelectSingleNode(Xpath)
+            Dim selNode As XmlNode = Xdoc.DocumentElement.SelectSingleNode(Xpath)
             If Not selNode Is Nothing Then
                 Return CBool(selNode.InnerText)
             Else

@@ -19,9 +19,9 @@ Partial Public Class frmAdvancedPrint
             Dim ID As String = binReader.ReadString()
             Dim version As String = binReader.ReadString()
 
-            ' Only the exact string "1.0" is accepted. Any other version is logged and the load
-            ' stops before any control changes.
-            If version <> "1.0" Then
+            ' Only the exact string "1", the version SavePrintScript writes, is accepted. Any other
+            ' version is logged and the load stops before any control changes.
+            If version <> "1" Then
                 binReader.Close()
                 fsread.Close()
                 App.LogError(CStr(App.Script.Name), CStr(App.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Check Version", "Wrong print script version", version, False)
@@ -47,8 +47,8 @@ Partial Public Class frmAdvancedPrint
 
         Dim memOutput As New IO.MemoryStream
 
-        ' The stored bytes must be a zip archive containing an entry named config.xml.
-        If Not App.Zip.UncompressFromByteArrayToStream(memFile, "config.xml", memOutput) Then
+        ' The stored bytes must be a zip archive protected with the password SavePrintScript sets.
+        If Not App.Zip.UncompressFromByteArrayToStream(memFile, "Print_Settings", memOutput) Then
             App.LogError(CStr(App.Script.Name), CStr(App.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Uncompress Print Script", App.Zip.LastError.Message, "", False)
             Return False
         End If
@@ -68,7 +68,7 @@ Partial Public Class frmAdvancedPrint
 
         '-- General
 
-        SetPrinter(ReadStringValueFromXml(Doc, "Printer"))
+        SetPrinter(ReadStringValueFromXml(Doc, "Name"))
         SetDefaultPageSettings(Doc)
 
         '-- Map
@@ -83,8 +83,8 @@ Partial Public Class frmAdvancedPrint
         chkMapSharpenLevel.Checked = ReadBooleanValueFromXml(Doc, "MapSharpenEnabled", False)
         SetNumValue(Me.numMapSharpenLevel, ReadStringValueFromXml(Doc, "MapSharpenLevel"))
 
-        chkReliefShadingIntensity.Checked = ReadBooleanValueFromXml(Doc, "MapReliefShadingEnabled", False)
-        SetNumValue(Me.numReliefShadingIntensity, ReadStringValueFromXml(Doc, "MapReliefShadingIntensity"))
+        chkReliefShadingIntensity.Checked = ReadBooleanValueFromXml(Doc, "MapReliefShadingIntensityEnabled", False)
+        SetNumValue(Me.numReliefShadingIntensity, ReadStringValueFromXml(Doc, "MapReliefShadingIntensityLevel"))
 
         chkMapBrightness.Checked = ReadBooleanValueFromXml(Doc, "MapBrightnessEnabled", False)
         chkMapRuler.Checked = ReadBooleanValueFromXml(Doc, "MapRulerEnabled", False)
@@ -103,13 +103,13 @@ Partial Public Class frmAdvancedPrint
 
         SetNumValue(Me.numMapOverlapOpacity, ReadStringValueFromXml(Doc, "MapOverlapOpacity"))
 
-        chkPrintMapCornerCoordinates.Checked = ReadBooleanValueFromXml(Doc, "PrintMapCornerCoordinates", False)
-        chkPrintPunchMarks.Checked = ReadBooleanValueFromXml(Doc, "PrintPunchMarks", False)
+        chkPrintMapCornerCoordinates.Checked = ReadBooleanValueFromXml(Doc, "MapPrintPointCorners", False)
+        chkPrintPunchMarks.Checked = ReadBooleanValueFromXml(Doc, "MapPrintPtFromFinger", False)
         ' Page numbers and scale default to shown when the key is missing. Other flags default to
         ' off.
-        chkPrintPageNumber.Checked = ReadBooleanValueFromXml(Doc, "PrintPageNumber", True)
-        chkPrintMapScale.Checked = ReadBooleanValueFromXml(Doc, "PrintMapScale", True)
-        Me.lstMaps.Tag = ReadStringValueFromXml(Doc, "lstMaps")
+        chkPrintPageNumber.Checked = ReadBooleanValueFromXml(Doc, "MapPrintPageNumber", True)
+        chkPrintMapScale.Checked = ReadBooleanValueFromXml(Doc, "MapPrintMapScale", True)
+        Me.lstMaps.Tag = ReadStringValueFromXml(Doc, "PrintModsID")
 
         '-- Title Page
 
@@ -120,26 +120,26 @@ Partial Public Class frmAdvancedPrint
         If sTmp <> "" Then txtTitlePage.Font = App.StringToFont(sTmp)
 
         sTmp = ReadStringValueFromXml(Doc, "TitlePageText")
-        ' Stored CRLF line breaks become LF in the box.
-        If sTmp <> "" Then txtTitlePage.Text = sTmp.Replace(vbCrLf, vbLf)
+        ' SavePrintScript stores each line break as " <br> "; the box gets CRLF back.
+        If sTmp <> "" Then txtTitlePage.Text = sTmp.Replace(" <br> ", vbCrLf)
 
         '-- Header
 
         chkHeaderEnabled.Checked = ReadBooleanValueFromXml(Doc, "HeaderEnabled", False)
-        SetNumValue(Me.numHeaderLeft, ReadStringValueFromXml(Doc, "HeaderLeft"))
-        SetNumValue(Me.numHeaderTop, ReadStringValueFromXml(Doc, "HeaderTop"))
+        SetNumValue(Me.numHeaderLeft, ReadStringValueFromXml(Doc, "HeaderTextLeft"))
+        SetNumValue(Me.numHeaderTop, ReadStringValueFromXml(Doc, "HeaderTextTop"))
 
         sTmp = ReadStringValueFromXml(Doc, "HeaderText")
-        If sTmp <> "" Then txtHeader.Text = sTmp.Replace(vbCrLf, vbLf)
+        If sTmp <> "" Then txtHeader.Text = sTmp.Replace(" <br> ", vbCrLf)
 
         '-- Footer
 
         chkFooterEnabled.Checked = ReadBooleanValueFromXml(Doc, "FooterEnabled", False)
-        SetNumValue(Me.numFooterLeft, ReadStringValueFromXml(Doc, "FooterLeft"))
-        SetNumValue(Me.numFooterTop, ReadStringValueFromXml(Doc, "FooterTop"))
+        SetNumValue(Me.numFooterLeft, ReadStringValueFromXml(Doc, "FooterTextLeft"))
+        SetNumValue(Me.numFooterTop, ReadStringValueFromXml(Doc, "FooterTextTop"))
 
         sTmp = ReadStringValueFromXml(Doc, "FooterText")
-        If sTmp <> "" Then txtFooter.Text = sTmp.Replace(vbCrLf, vbLf)
+        If sTmp <> "" Then txtFooter.Text = sTmp.Replace(" <br> ", vbCrLf)
 
         '-- Pages
 
@@ -148,7 +148,7 @@ Partial Public Class frmAdvancedPrint
         ' when the key is missing.
         rbSourceSelection.Checked = ReadBooleanValueFromXml(Doc, "SourceSelection", True)
 
-        chkPagesFromBounds.Checked = ReadBooleanValueFromXml(Doc, "PagesFromBounds", False)
+        chkPagesFromBounds.Checked = ReadBooleanValueFromXml(Doc, "ClearBoundsOutside", False)
         chkMoveAllPages.Checked = ReadBooleanValueFromXml(Doc, "MoveAllPages", True)
         chkLockMovePages.Checked = ReadBooleanValueFromXml(Doc, "LockMovePages", False)
         SetNumValue(Me.numMovePagesSnapStep, ReadStringValueFromXml(Doc, "MovePagesSnapStep"))

@@ -71,7 +71,7 @@ Public Class frmCalibrationTool
         Dim SrsId As Integer = CInt(Val(CType(cmbInputCrdSys.SelectedItem, cListItem).ItemData))
         Dim NameX As String = ""
         Dim NameY As String = ""
-        goPublic.GetCoordSysName("Coordinate system " & SrsId.ToString & " (" & goPublic.Settings.Language, NameX, NameY)
+        goPublic.GetCoordSysName(goPublic.CoordSysNameKey(SrsId), NameX, NameY)
         lbNameX.Text = NameX
         lbNameY.Text = NameY
         txtPts1Y.Enabled = (NameY <> "")

@@ -113,7 +113,7 @@ Public Class frmChangeCoordinate
             Me.Cursor = Cursors.Default
             Me.Close()
         Else
-            MessageBox.Show(returnValue, LanguageTable.Script + LanguageTable.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(returnValue, LanguageTable.Script.Title + LanguageTable.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
         Me.Cursor = Cursors.Default
     End Sub

@@ -193,7 +193,7 @@ Partial Public Class frmDatabase
     End Sub
 
 
-    Private Sub frmDatabase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmDatabase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         OpenDatabase()
 
@@ -228,7 +228,7 @@ Partial Public Class frmDatabase
         End If
 
     End Sub
-    Private Sub frmDatabase_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub frmDatabase_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
         If conn IsNot Nothing Then
             ' Close errors are swallowed so grid settings and the menu check are still saved and

@@ -162,7 +162,7 @@ Partial Public Class frmExplorer
         Me.propProject.SelectedObjects = goPublic.SelectionProject.ToArray
         PopulateContent(-1, False)
         ResetFileContent()
-        If goPublic.SelectionProject.Count > 0 Then PopulateFileContent(goPublic.SelectionProject(0))
+        If goPublic.SelectionProject.Count > 0 AndAlso TypeOf goPublic.SelectionProject(0) Is cMapObject Then PopulateFileContent(goPublic.SelectionProject(0))
 
         goPublic.Edit.EditControl = treeProject
         PrepareEdit()
@@ -243,9 +243,11 @@ Partial Public Class frmExplorer
 
 #Region "Mini-map"
 
-    ''' <summary>Builds the mini-map's menus: the loaded maps that have one, and its options.</summary>
+    ''' <summary>
+    ''' Builds the mini-map's options menu. The start calls it before the maps are loaded and the
+    ''' progress bar exists; the list of loaded maps is filled wherever they change (PopulateMiniMapsMenu).
+    ''' </summary>
     Friend Sub PrepareMiniMapMenus()
-        PopulateMiniMapsMenu()
         PopulateMiniMapOptionsMenu()
     End Sub
 

@@ -275,7 +275,7 @@ Public Class frmImportMapImage
         Dim SrsId As Integer = CInt(Val(CType(cmbCrdSys.SelectedItem, cListItem).ItemData))
         Dim errType As String = ""
         Dim errMsg As String = ""
-        GetCoordSysName("Coordinate system " & SrsId.ToString & " (" & Settings.Language, errType, errMsg)
+        GetCoordSysName(goPublic.CoordSysNameKey(SrsId), errType, errMsg)
         lbX.Text = errType
         lbY.Text = errMsg
 

@@ -398,8 +398,8 @@ Done:
         Me.Close()
     End Sub
 
-    ''' <summary>The text of the undefined coordinate system, left out of the list.</summary>
+    ''' <summary>The text of the coordinate-system menu's item that names no system (frmMain's separator), left out of the list.</summary>
     Private NotInheritable Class cZones
-        Public Const No_Definida As String = "No definida"
+        Public Const No_Definida As String = "-"
     End Class
 End Class

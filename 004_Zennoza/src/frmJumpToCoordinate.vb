@@ -52,7 +52,7 @@ Public Class frmJumpToCoordinate
         i = Val(CType(cmbCrdSys.SelectedItem, cListItem).ItemData)
         xplanation = ""
         yplanation = ""
-        Call Quo.GetCoordSysName("{<}" & i & "{>}" & Quo.Settings.Language, xplanation, yplanation)
+        Call Quo.GetCoordSysName(Quo.CoordSysNameKey(i), xplanation, yplanation)
         lbX.Text = xplanation
         lbY.Text = yplanation
 

@@ -103,7 +103,7 @@ Public Class frmLiveGps
         End If
 
         'load customer settings
-        Dim FileName As String = Script.ApplicationDataFolder() & "livegps.xml"
+        Dim FileName As String = Script.ApplicationDataFolder() & "\livegps.xml"
         If System.IO.File.Exists(FileName) Then
             Dim fs As System.IO.FileStream = Nothing
             Try
@@ -153,7 +153,7 @@ SettingsLoaded:
 
         Script.Settings.SaveFormSettings(Me)
 
-        Dim FileName As String = Script.ApplicationDataFolder() & "livegps.xml"
+        Dim FileName As String = Script.ApplicationDataFolder() & "\livegps.xml"
         Try
             ' A failed delete is ignored. FileMode.Create below overwrites the file anyway.
             If System.IO.File.Exists(FileName) Then
@@ -307,7 +307,7 @@ AddTrack:
 
         frmMain.AddToLoadedForms(Me)
 
-        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = Script.FindMenuCommand(frmMain.MainMenu, "wLiveGps")
+        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = Script.FindMenuCommand(frmMain.MainMenu1, "QuoTrails options")
         If Not Item Is Nothing Then
             Item.Checked = True
         End If
@@ -335,7 +335,7 @@ AddTrack:
 
         frmMain.RemoveFromLoadedForms(Me.Tag)
 
-        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = Script.FindMenuCommand(frmMain.MainMenu, "wLiveGps")
+        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = Script.FindMenuCommand(frmMain.MainMenu1, "QuoTrails options")
         If Not Item Is Nothing Then
             Item.Checked = False
         End If

@@ -19,7 +19,7 @@ Partial Public Class frmMain
   ''' repaints while this handler holds the UI thread.
   ''' </summary>
   Private Sub FormMain_Shown(ByVal sender As Object, _
-                             ByVal e As System.EventArgs)
+                             ByVal e As System.EventArgs) Handles Me.Shown
     If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Enter...")
     Me.mainBar.Visible = Quo.Settings.ViewToolbar
     Me.sbarMain.Visible = Quo.Settings.ViewStatusBar

@@ -29,7 +29,7 @@ Partial Public Class frmMain
     Private OqZ021eSbS As Integer
     Private fVL0YCxQOh As Boolean
 
-    Private Sub frmMain_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmMain_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
 
         If Pub.CheckSave() = False Then
@@ -46,7 +46,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub frmMain_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub frmMain_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         Dim frm As Form
         Dim i As Integer
@@ -108,7 +108,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub frmMain_Resize(sender As Object, e As EventArgs)
+    Private Sub frmMain_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 
         If WindowState = FormWindowState.Minimized Then
             KgA0oLVU3s = True
@@ -167,7 +167,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub tmrExecuteScriptFile_Tick(sender As Object, e As EventArgs)
+    Private Sub tmrExecuteScriptFile_Tick(sender As Object, e As EventArgs) Handles tmrRunScriptFile.Tick
 
         ' The timer is turned off first, so each enable gives a single run.
         tmrExecuteScriptFile.Enabled = False
@@ -178,7 +178,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub tmrAutomaticActivation_Tick(sender As Object, e As EventArgs)
+    Private Sub tmrAutomaticActivation_Tick(sender As Object, e As EventArgs) Handles tmrAutoActivation.Tick
 
         Dim AAfile As String = ""
         Dim User As String = ""
@@ -203,7 +203,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub tmrSendXYMessage_Tick(sender As Object, e As EventArgs)
+    Private Sub tmrSendXYMessage_Tick(sender As Object, e As EventArgs) Handles tmrRedrawScreen.Tick
 
         ' One-shot: redraws once, then sends the CURSOR message.
         tmrSendXYMessage.Enabled = False

@@ -288,7 +288,7 @@ Partial Public Class frmMain
       Ktm.PreparePrint(Ktm.SelectionProject)
    End Sub
 
-   Private Sub btnPrintAdvanced_Click(sender As Object, e As EventArgs)
+   Private Sub btnPrintAdvanced_Click(sender As Object, e As EventArgs) Handles btnAdvancedPrint.Click
       Ktm.PrepareAdvancedPrint()
    End Sub
 
@@ -311,7 +311,7 @@ Partial Public Class frmMain
       Ktm.Settings.FormExplorerVisible = mc.Checked
    End Sub
 
-   Private Sub btnSearch_Click(sender As Object, e As EventArgs)
+   Private Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
       Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuView, "Search")
       If MenuCommand Is Nothing Then Exit Sub
 
@@ -330,7 +330,7 @@ Partial Public Class frmMain
    Private Sub btnFiles_Click(sender As Object, e As EventArgs)
    End Sub
 
-   Private Sub btnGoogleEarth_Click(sender As Object, e As EventArgs)
+   Private Sub btnGoogleEarth_Click(sender As Object, e As EventArgs) Handles btnGoogleEarth.Click
       Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuView, "Google Maps")
       If MenuCommand Is Nothing Then Exit Sub
 
@@ -344,9 +344,9 @@ Partial Public Class frmMain
 #Region " MAP OBJECTS FUNCTIONS MENU "
 
    Private Sub btnMapObjTools_Click(sender As Object, e As EventArgs) Handles btnWpts.Click, btnRoute.Click, btnTrack.Click, btnArea.Click
-      ' The button's Name picks the drawing tool, so renaming a button changes which tool is
-      ' activated.
-      Ktm.MapObjectTools.ActivateDrawing(sender.Name)
+      ' The button's Name picks the drawing tool: "btnRoute" draws a "cRoute", so renaming a
+      ' button changes which tool is activated.
+      Ktm.MapObjectTools.ActivateDrawing("c" & Mid(sender.Name, 4))
    End Sub
 
 
@@ -354,7 +354,7 @@ Partial Public Class frmMain
 
 #Region " MOVE MAP FUNCTION "
 
-   Private Sub btnMoveMap_Click(sender As Object, e As EventArgs) Handles btnMoveRight.Click, btnMoveLeft.Click
+   Private Sub btnMoveMap_Click(sender As Object, e As EventArgs) Handles btnMoveRight.Click, btnMoveLeft.Click, btnMoveUp.Click, btnMoveDown.Click
       ' Tag holds the move amount. A non-numeric Tag makes Val return 0.
       Ktm.MoveMap(Val(sender.Tag))
    End Sub
@@ -364,20 +364,20 @@ Partial Public Class frmMain
 
 #Region " ZOOM MENU "
 
-   Private Sub btnCustomZoom_Click(sender As Object, e As EventArgs)
+   Private Sub btnCustomZoom_Click(sender As Object, e As EventArgs) Handles btnCustomZoom.Click
       btnCustomZoom.Checked = Not btnCustomZoom.Checked
       Ktm.CustomZoom = btnCustomZoom.Checked
       SetMapScreenMouseCursor()
       SendSystemMessage("customzoom", "", Ktm.CustomZoom)
    End Sub
 
-   Private Sub btnZoomIn_Click(sender As Object, e As EventArgs)
+   Private Sub btnZoomIn_Click(sender As Object, e As EventArgs) Handles btnZoomIn.Click
       btnZoomIn.Enabled = Ktm.ZoomIn(-1, -1, 0, False)
       btnZoomOut.Enabled = True
       SendSystemMessage("zoomin", "", Nothing)
    End Sub
 
-   Private Sub btnZoomOut_Click(sender As Object, e As EventArgs)
+   Private Sub btnZoomOut_Click(sender As Object, e As EventArgs) Handles btnZoomOut.Click
       btnZoomOut.Enabled = Ktm.ZoomOut(-1, -1, 0, False)
       btnZoomIn.Enabled = True
       SendSystemMessage("zoomout", "", Nothing)
@@ -442,12 +442,12 @@ Partial Public Class frmMain
       If e.Button = MouseButtons.Right Then mnuDisplayAltitude.TrackPopup(sender.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
    End Sub
 
-   Private Sub sbarARP_Click(sender As Object, e As EventArgs)
+   Private Sub sbarARP_Click(sender As Object, e As EventArgs) Handles sbarARP.Click
       Ktm.Settings.AutoRenamePointsAfterEdit = Not Ktm.Settings.AutoRenamePointsAfterEdit
       SetStatusBarShortcuts()
    End Sub
 
-   Private Sub sbarCL_Click(sender As Object, e As EventArgs)
+   Private Sub sbarCL_Click(sender As Object, e As EventArgs) Handles sbarCL.Click
       Ktm.MapScreen.CrossLines = Not Ktm.MapScreen.CrossLines
       SetStatusBarShortcuts()
    End Sub

@@ -214,9 +214,10 @@ Partial Public Class frmMain
     ' CreateMapObjectsRightClickMenu), the status bar's by CreateDisplayMenus and
     ' CreateDisplayCrdSysMenu; the builders below do the rest.
 
-    ''' <summary>The project commands: the File menu.</summary>
+    ''' <summary>The project commands: the File menu, with the recent projects before Exit.</summary>
     Private Sub CreateProjectMenu()
         rebuildMenuFile()
+        MenuFileBar.MenuCommands.Insert(MenuFileBar.MenuCommands.Count - 2, mnuLastRecentFile)
     End Sub
 
     ''' <summary>The commands on the selected objects: the Edit menu.</summary>

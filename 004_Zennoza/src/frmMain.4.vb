@@ -160,6 +160,7 @@ Partial Public Class frmMain
 
         ' Nothing means no plugins were found; the menu is hidden and left unchanged.
         m_PluginString = Plugin.FindPlugins()
+        PluginArray = m_PluginString        ' LoadPluginWithFocus looks the clicked plug-in up here
         If m_PluginString Is Nothing Then
             mnuPlugins.Visible = False
             Exit Sub

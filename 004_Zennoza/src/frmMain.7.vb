@@ -170,6 +170,10 @@ Partial Public Class frmMain
 
         Dim dbMenuItem As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
+        ' The Databases menu sits in the View menu, which m_InitViewMenu rebuilds before this runs.
+        If mnuDatabases Is Nothing Then mnuDatabases = New Crownwood.DotNetMagic.Menus.MenuCommand("&Databases")
+        If Not CType(mnuMainView.MenuCommands, IList).Contains(mnuDatabases) Then mnuMainView.MenuCommands.Add(mnuDatabases)
+
         'clear previously created Databases menu
         mnuViewDatabase.MenuCommands.Clear()
 
@@ -179,6 +183,7 @@ Partial Public Class frmMain
             db = CType(Quo.Databases.Item(i), cDatabase)
             dbMenuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(db.Name, AddressOf Me.ClickDbItem)
             dbMenuItem.Description = db.Key
+            dbMenuItem.Tag = db.Key
             mnuViewDatabase.MenuCommands.Add(dbMenuItem)
         Next i
 

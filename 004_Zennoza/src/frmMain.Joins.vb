@@ -227,8 +227,15 @@ Partial Public Class frmMain
         End Get
     End Property
 
-    ''' <summary>Sends the cursor message after a redraw; nothing starts it.</summary>
-    Private ReadOnly tmrSendXYMessage As New Timer
+    ''' <summary>
+    ''' The delayed redraw that the wheel restarts (StopButtonActionMain): its tick redraws the map
+    ''' once and sends the cursor message (tmrSendXYMessage_Tick).
+    ''' </summary>
+    Private ReadOnly Property tmrSendXYMessage() As Timer
+        Get
+            Return tmrRedrawScreen
+        End Get
+    End Property
 
     ''' <summary>Keeps the map moving at an edge; nothing starts it.</summary>
     Private ReadOnly tmrMapMoveContinue As New Timer

@@ -138,6 +138,7 @@ Public Sub New()
         ' flicker on the map.
         SetStyle(ControlStyles.AllPaintingInWmPaint, True)
         InitializeComponent()
+        InitializeDeclaredParts()
 
 
         'debug

@@ -110,9 +110,8 @@ Partial Public Class frmPreferences
         cmbApplicationProfile.BeginUpdate()
         cmbApplicationProfile.Items.Clear()
 
-        ' ApplicationDataFolder is joined by plain concatenation, so it must already end with a
-        ' path separator.
-        Dim profilesXmlPath As String = oApp.ApplicationDataFolder() & "ApplicationProfiles.xml"
+        ' ApplicationDataFolder ends without a path separator.
+        Dim profilesXmlPath As String = oApp.ApplicationDataFolder() & "\ApplicationProfiles.xml"
         ' XPathDocument reads the whole file at once. A missing or malformed file throws here,
         ' before EndUpdate is reached.
         Dim xmlDoc As XPathDocument = New XPathDocument(profilesXmlPath)
@@ -158,7 +157,7 @@ Partial Public Class frmPreferences
         cmbApplicationLanguage.BeginUpdate()
         cmbApplicationLanguage.Items.Clear()
 
-        Dim languagesPath As String = oApp.ApplicationDataFolder() & "Languages.xml"
+        Dim languagesPath As String = oApp.ApplicationDataFolder() & "\Languages.xml"
         Dim xmlDoc As XPathDocument = New XPathDocument(languagesPath)
         Dim xmlNav As XPathNavigator = xmlDoc.CreateNavigator
 

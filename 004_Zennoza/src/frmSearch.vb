@@ -1108,9 +1108,8 @@ EndOfProcedure:
         Dim eX As String = ""
         Dim eY As String = ""
 
-        ' The lookup key is "2", the id, "4" and the language. Example: id 7 with Language "EN"
-        ' gives "274EN".
-        QuoApp.GetCoordSysName("2" + i.ToString + "4" + QuoApp.Settings.Language, sX, sY)
+        ' The system's name and axis captions in the current language (CoordSys.xml).
+        QuoApp.GetCoordSysName(QuoApp.CoordSysNameKey(i), sX, sY)
         lbX.Text = sX
         lbY.Text = sY
 

@@ -178,6 +178,22 @@ Partial Public Class cScript
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The tile selector's order (MainForm.ActiveShop.FinishTileOrder): the chosen tile IDs,
+    ''' separated by ";", go to the e-shop's cart.
+    ''' </summary>
+    Public Function FinishTileOrder(ByVal ProductArray As String) As Boolean
+        Return RunEShopEx(ProductArray)
+    End Function
+
+    ''' <summary>
+    ''' The tile selector has closed (MainForm.ActiveShop.ExitCurrentState), so the next RunTileShop
+    ''' opens a new one.
+    ''' </summary>
+    Public Sub ExitCurrentState()
+        Me.mfrmTileShopTileSelector = Nothing
+    End Sub
+
 #End Region
 
 End Class

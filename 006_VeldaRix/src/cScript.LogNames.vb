@@ -3,6 +3,14 @@
 ' Name() or Build(), by the place 004 reads it in.
 Partial Public Class cScript
 
+    Public Function _1() As String
+        Return Name()
+    End Function
+
+    Public Function _2() As String
+        Return Build()
+    End Function
+
     Public Function ActName() As String
         Return Build()
     End Function

@@ -9,6 +9,7 @@ Imports Zennoza
 ''' the snap-to-colour tool.
 ''' </summary>
 Public Class PropertyGridTests
+    Implements IDisposable
 
     ' A small language file with the texts these tests read. GetLanguageValue looks a text up
     ' under the language code followed by the id, so the code "*/en" finds <en149> under the root.
@@ -16,10 +17,24 @@ Public Class PropertyGridTests
         "<en137>Arrow</en137><en138>Cross</en138><en139>Own</en139><en140>Maps</en140><en141>All</en141>" &
         "<en188>No</en188><en189>End</en189><en190>Each leg</en190></lang>"
 
-    Shared Sub New()
-        goPublic.Settings.Language = "*/en"
-        goPublic.XLangNav = New XPathDocument(New IO.StringReader(LanguageXml)).CreateNavigator
-        ' The lists read their texts when they are made: drop any made before.
+    Private ReadOnly P As cPublic = BehindTheGate.Start()
+    Private ReadOnly Language As String = P.Settings.Language
+    Private ReadOnly LanguageNav As XPathNavigator = P.XLangNav
+
+    Public Sub New()
+        P.Settings.Language = "*/en"
+        P.XLangNav = New XPathDocument(New IO.StringReader(LanguageXml)).CreateNavigator
+        DropLists()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        P.Settings.Language = Language
+        P.XLangNav = LanguageNav
+        DropLists()
+    End Sub
+
+    ''' <summary>The lists read their texts when they are made: drop those made with other texts.</summary>
+    Private Shared Sub DropLists()
         TypeDescriptor.Refresh(GetType(cRoute))
         TypeDescriptor.Refresh(GetType(cMapScreen))
     End Sub
@@ -72,12 +87,12 @@ Public Class PropertyGridTests
         Assert.True(pd.Converter.GetStandardValuesExclusive())
 
         pd.SetValue(route, values.Cast(Of String)().ElementAt(2))
-        Assert.Equal(2, goPublic.StringToDirectionStyle(route.ShowDirection))
+        Assert.Equal(2, P.StringToDirectionStyle(route.ShowDirection))
     End Sub
 
     <Fact>
     Public Sub MouseCursorListOffersTheCursorsAndKeepsTheChosenOne()
-        Dim screen As cMapScreen = goPublic.MapScreen
+        Dim screen As cMapScreen = P.MapScreen
         Dim pd As PropertyDescriptor = TypeDescriptor.GetProperties(screen)("MouseCursor")
 
         Assert.Equal(New String() {"Arrow", "Cross", "Own"}, pd.Converter.GetStandardValues().Cast(Of String)())
@@ -87,7 +102,7 @@ Public Class PropertyGridTests
 
     <Fact>
     Public Sub MagnifierTypeListOffersTheTypesAndKeepsTheChosenOne()
-        Dim screen As cMapScreen = goPublic.MapScreen
+        Dim screen As cMapScreen = P.MapScreen
         Dim pd As PropertyDescriptor = TypeDescriptor.GetProperties(screen)("MagnifierType")
 
         Assert.Equal(New String() {"Maps", "All"}, pd.Converter.GetStandardValues().Cast(Of String)())
@@ -97,7 +112,7 @@ Public Class PropertyGridTests
 
     <Fact>
     Public Sub FontExTypeConverterTakesTheTypedFontAsOneValue()
-        Dim screen As cMapScreen = goPublic.MapScreen
+        Dim screen As cMapScreen = P.MapScreen
         Dim pd As PropertyDescriptor = TypeDescriptor.GetProperties(screen)("OSGridTextFont")
 
         Assert.IsType(Of FontExTypeConverter)(pd.Converter)
@@ -131,22 +146,24 @@ Public Class PropertyGridTests
         Dim f As New frmSyncMouseToColor
         Find(Of RadioButton)(f, "rbBlack").Checked = True
         Find(Of RadioButton)(f, "rbHue").Checked = True
-        Find(Of NumericUpDown)(f, "numMaxH").Value = 10
-        Find(Of NumericUpDown)(f, "numMinH").Value = 0
+        Find(Of NumericUpDown)(f, "numMaxH").Value = 130
+        Find(Of NumericUpDown)(f, "numMinH").Value = 110
 
-        ' A blue map with a red 3 x 3 spot at 40..42, 30..32.
+        ' A blue map (hue 240) with a green 3 x 3 spot (hue 120) at 40..42, 30..32.
         Dim map As New Bitmap(60, 60)
         Using g As Graphics = Graphics.FromImage(map)
             g.Clear(Color.Blue)
-            g.FillRectangle(Brushes.Red, 40, 30, 3, 3)
+            g.FillRectangle(Brushes.Lime, 40, 30, 3, 3)
         End Using
-        goPublic.Img.Maps = map
-        goPublic.Img.MapsDib = New DIBitmap32(map)
+        Dim images As cPublic.sImages = P.Img
+        P.Img.Maps = map
+        P.Img.MapsDib = New DIBitmap32(map)
 
         Dim x As Single = 35, y As Single = 28, percentage As Single
-        Assert.True(goPublic.SyncMouseToColor(Nothing, x, y, percentage))
+        Assert.True(P.SyncMouseToColor(Nothing, x, y, percentage))
         Assert.Equal(41.0F, x)
         Assert.Equal(31.0F, y)
+        P.Img = images
         f.Dispose()
     End Sub
 

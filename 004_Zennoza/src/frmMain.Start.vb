@@ -1,0 +1,45 @@
+Imports Crownwood.DotNetMagic.Menus
+
+Partial Public Class frmMain
+
+    ''' <summary>
+    ''' The menus and timers that frmMain declares and its code fills, starts and reads, but that the
+    ''' designer never creates: each is created where the code expects it.
+    ''' </summary>
+    Private Sub InitializeDeclaredParts()
+        ' The View menu of the bar is the one m_InitViewMenu fills (CreateDatabasesMenu adds the
+        ' databases to it afterwards).
+        mnuView = ViewMenu
+        ' The plug-ins' commands (m_InitAvailablePlugins fills the menu, or hides it when there are
+        ' none) sit in the Tools menu, beside the tools.
+        mnuPlugins = New MenuCommand("Plug-ins")
+        ToolsMenu.MenuCommands.Add(mnuPlugins)
+        ' The maps by their menu paths (CreateMapsMenu), a menu of the bar after File, Edit and View.
+        mnuMaps = New MenuCommand("Maps")
+        mnuMain.MenuCommands.Insert(3, mnuMaps)
+        ' The recently opened projects (cPublic.CreateRecentFilesMenu), before Exit in the File menu
+        ' (CreateProjectMenu).
+        mnuLastRecentFile = New MenuCommand("Recent files")
+        ' The My-Quo button of the toolbar.
+        btnMyQuo = btnMyBrasator
+        ' One-shot timers: the startup script or the DVD installer (tmrExecuteScriptFile_Tick), the
+        ' automatic activation (tmrAutomaticActivation_Tick), and the redraw after the wheel zoomed
+        ' (StopButtonActionMain, tmrSendXYMessage_Tick).
+        tmrRunScriptFile = New Timer(components) With {.Interval = 500}
+        tmrAutoActivation = New Timer(components) With {.Interval = 500}
+        tmrRedrawScreen = New Timer(components) With {.Interval = 500}
+    End Sub
+
+    Private mShownRaised As Boolean
+
+    ''' <summary>
+    ''' Shown comes once, the first time the form is shown, as on Windows: Mono raises it again when
+    ''' FormMain_Shown makes the form visible after hiding it behind the splash.
+    ''' </summary>
+    Protected Overrides Sub OnShown(ByVal e As EventArgs)
+        If mShownRaised Then Exit Sub
+        mShownRaised = True
+        MyBase.OnShown(e)
+    End Sub
+
+End Class

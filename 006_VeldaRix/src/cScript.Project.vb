@@ -1,0 +1,34 @@
+' The names under which 004 reads the script's project-file signature, version, product name,
+' history folder and window title (cPublic.SaveProject/OpenProject/PrepareNew/PrepareOpen,
+' cEdit, cMapObject). Each hands back Name() or Build(), as in cScript.LogNames.vb.
+Partial Public Class cScript
+
+    ''' <summary>Written first in a project file; OpenProject compares its first three letters with QuoPrefix.</summary>
+    Public Function strSignature() As String
+        Return Name()
+    End Function
+
+    Public Function QuoPrefix() As String
+        Return Name()
+    End Function
+
+    ''' <summary>Written after the signature; OpenProject reads it as the file's build (dots removed).</summary>
+    Public Function strVersion() As String
+        Return Build()
+    End Function
+
+    ''' <summary>The product's name in a new project's title and the project file filter.</summary>
+    Public Function GetLanguageValue() As String
+        Return Name()
+    End Function
+
+    ''' <summary>The program's sub-folder of the temporary folder (the undo history lies in its "history\").</summary>
+    Public Function Folder() As String
+        Return CleanName() & "\"
+    End Function
+
+    Public Function WindowTitle() As String
+        Return Name()
+    End Function
+
+End Class

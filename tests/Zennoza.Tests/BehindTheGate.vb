@@ -1,0 +1,82 @@
+''' <summary>
+''' Runs the program's start (My.MyApplication's Startup) behind its gate. LoadScript's assembly and
+''' type names are hidden strings, so the script is created here as LoadScript creates it and handed
+''' the host through its entry; the language file's name is hidden too (InitializeLanguage would
+''' read the data folder itself), so the language is an empty file: every text is the code's answer
+''' for a missing id. Everything else runs as the start runs it, in its order.
+''' </summary>
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+Public Module BehindTheGate
+
+    Private Started As Boolean
+
+    Public Function Start() As Zennoza.cPublic
+        Dim P As Zennoza.cPublic = Zennoza.goPublic
+        If Started Then Return P
+        Started = True
+        AnswerMessageBoxes.Start()
+        ' The program ends by closing its main window (frmMain_FormClosing/FormClosed save and
+        ' release what it holds); so do the tests, before their windows' finalizers run.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() If P.GetMainForm().Visible Then P.GetMainForm().Close()
+        With P
+            .LoadingApplication = True
+            .Script = New VeldaRix.cScript
+            CallByName(.Script, "Initialize", CallType.Method, P)
+            .ApplicationRestarted = .CheckApplicationRestarted
+            .StartupArguments = New ArrayList
+            .Settings.Load()
+            .Settings.PrepareFolders()
+            If .XLangNav Is Nothing Then .XLangNav = New Xml.XPath.XPathDocument(New StringReader("<lang/>")).CreateNavigator
+            .MapScreen.Load()
+            .ReadCoordSys()
+            .GetZoomMinMax(.MapScreen.CrdSysId, .MapScreen.ZoomMin, .MapScreen.ZoomMax)
+            .MapScreen.ZoomStep = .GetZoomStep(.MapScreen.CrdSysId, .MapScreen.ZoomFactor)
+            PastHiddenNames(AddressOf .ReadMetricConversion)
+            PastHiddenNames(AddressOf .ReadSpeedConversion)
+            PastHiddenNames(AddressOf .ReadAreaConversion)
+            ' The unit tables' names are hidden: they stay as a table with no entries leaves them.
+            If .Metrics Is Nothing Then ReDim .Metrics(0)
+            If .CSpeed Is Nothing Then ReDim .CSpeed(0)
+            If .CArea Is Nothing Then ReDim .CArea(0)
+            .ReadMaps()
+            .OpenUserMaps()
+            .ReadDmts()
+            .ReadSearchDbs()
+            .ReadDatabases()
+            .MapObjectTools = New Zennoza.cMapObjectTools
+            .CheckSubscription()
+            .Img.Maps = New Bitmap(1, 1, Imaging.PixelFormat.Format32bppPArgb)
+            .Img.Layers1 = New Bitmap(1, 1, Imaging.PixelFormat.Format32bppPArgb)
+            .Img.Layers2 = New Bitmap(1, 1, Imaging.PixelFormat.Format32bppPArgb)
+            .Img.Plugins = New Bitmap(1, 1, Imaging.PixelFormat.Format32bppPArgb)
+            .Img.Drawing = New Bitmap(1, 1, Imaging.PixelFormat.Format32bppPArgb)
+            .Img.RealTime = New Bitmap(1, 1, Imaging.PixelFormat.Format32bppPArgb)
+        End With
+        Return P
+    End Function
+
+    ''' <summary>Message boxes the program shows (steps whose names are hidden show errors) are answered with OK.</summary>
+    Public ReadOnly MessageBoxTexts As New List(Of String)
+    Private WithEvents AnswerMessageBoxes As New Timer With {.Interval = 200}
+
+    Private Sub AnswerMessageBoxes_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles AnswerMessageBoxes.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If f.GetType.Name = "MessageBoxForm" Then
+                MessageBoxTexts.Add(f.Text)
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A step whose file and query names are hidden strings fails, and then so does its Catch: it
+    ''' reads its log names off the script by hidden names (CallByName(Script, "")). The start goes on.
+    ''' </summary>
+    Private Sub PastHiddenNames(ByVal RunStep As Action)
+        Try
+            RunStep()
+        Catch ex As MissingMemberException
+        End Try
+    End Sub
+
+End Module

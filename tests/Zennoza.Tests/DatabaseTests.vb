@@ -1,0 +1,340 @@
+Imports System.Reflection
+Imports System.Text
+Imports Zennoza
+
+''' <summary>
+''' Issue 18: databases and search. Each test makes its databases in a temporary data folder: the
+''' definition files (XML, encrypted and zipped as the program reads them) and the database files.
+''' </summary>
+Public Class DatabaseTests
+
+    ''' <summary>Closes the message boxes that the code shows, and keeps their captions.</summary>
+    Private Class MessageBoxes
+        Implements IDisposable
+        Public ReadOnly Shown As New List(Of String)
+        Private ReadOnly mTimer As New Timer With {.Interval = 100}
+        Public Sub New()
+            AddHandler mTimer.Tick, AddressOf CloseThem
+            mTimer.Start()
+        End Sub
+        Private Sub CloseThem(sender As Object, e As EventArgs)
+            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                If f.GetType.Name = "MessageBoxForm" Then
+                    Shown.Add(f.Text)
+                    f.Close()
+                End If
+            Next
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mTimer.Stop()
+            mTimer.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The program behind its gate with a temporary data folder (databases\ and search\ in it) and
+    ''' the language code "en"; the settings it changes are put back at the end.
+    ''' </summary>
+    Private Class DataFolder
+        Implements IDisposable
+        Public ReadOnly P As cPublic
+        Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N"))
+        Private ReadOnly mOldFolder, mOldLanguage As String
+        Private ReadOnly mOldGroups As ArrayList
+        Public Sub New()
+            P = BehindTheGate.Start()
+            mOldFolder = P.Settings.DataFolder
+            mOldLanguage = P.Settings.Language
+            mOldGroups = CType(P.AppGroups.Clone, ArrayList)
+            Directory.CreateDirectory(Path.Combine(Folder, "databases"))
+            Directory.CreateDirectory(Path.Combine(Folder, "search"))
+            P.Settings.DataFolder = Folder
+            P.Settings.Language = "en"
+            ' The start's unit table (its file name is a hidden string) as an empty table: units fall back to metres.
+            If P.Metrics Is Nothing Then P.Metrics = New cPublic.sMetricConversion(0) {}
+            If P.CSpeed Is Nothing Then P.CSpeed = New cPublic.sMetricConversion(0) {}
+            ' The status bar's progress bar, which the main window's first showing makes.
+            If P.Progress Is Nothing Then P.Progress = New ProgressBar
+        End Sub
+
+        ''' <summary>A definition file as ReadDatabases and ReadSearchDbs read it: encrypted, then zipped.</summary>
+        Public Sub WriteDefinition(ByVal FileName As String, ByVal Xml As String, ByVal ZipPassword As String, ByVal EncryptionPassword As String)
+            Dim crypted As New MemoryStream
+            Assert.True(P.Security.EncryptStreamToMemory(New MemoryStream(Encoding.UTF8.GetBytes(Xml)), EncryptionPassword, crypted))
+            Assert.True(P.Zip.CompressFromStreamToFile(crypted, Path.Combine(Folder, FileName), ZipPassword))
+        End Sub
+
+        ''' <summary>A database of the Databases menu (passwords as ReadDatabases reads them).</summary>
+        Public Sub DefineDatabase(ByVal Key As String, ByVal Name As String, ByVal Type As String, ByVal File As String)
+            WriteDefinition("databases\" & Key & ".xml", "<database><name_en>" & Name & "</name_en><info_en>Test</info_en>" &
+                "<url>http://localhost/</url><key>" & Key & "</key><file>" & File & "</file><data>" & Key & "</data>" &
+                "<type>" & Type & "</type><search>false</search><addtoproject>false</addtoproject>" &
+                "<minimumrequirement>400</minimumrequirement><googleearthkml>false</googleearthkml></database>", "wms", "d")
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            P.Settings.DataFolder = mOldFolder
+            P.Settings.Language = mOldLanguage
+            For Each g As Object In P.AppGroups.Clone
+                If Not mOldGroups.Contains(g) Then P.AppGroups.Remove(g)
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>The main window's Databases menu, built as the main window builds it, and the database's item in it.</summary>
+    Private Shared Function DatabaseMenuItem(ByVal P As cPublic, ByVal Key As String) As Crownwood.DotNetMagic.Menus.MenuCommand
+        Dim main As frmMain = P.frmMain
+        GetType(frmMain).GetMethod("CreateDatabasesMenu", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, Nothing)
+        Return P.FindMenuCommand(main.GetDatabaseMenu(), Key)
+    End Function
+
+    ''' <summary>A control of a form by its field's name (the designers set no control names).</summary>
+    Private Shared Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T
+        Return CType(form.GetType.GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(form), T)
+    End Function
+
+    ''' <summary>A click on a button, as the user's click raises it.</summary>
+    Private Shared Sub Click(ByVal button As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>The waypoints of that name among the groups drawn on the map.</summary>
+    Private Shared Function OnTheMap(ByVal P As cPublic, ByVal Name As String) As cWpts
+        For Each g As cGroup In P.AppGroups
+            For Each l As cLayer In g.Layers
+                For Each mo As Object In l.MapObjects
+                    If TypeOf mo Is cWpts AndAlso CType(mo, cWpts).Points.Cast(Of cPoint).Any(Function(pt) pt.Name = Name) Then Return CType(mo, cWpts)
+                Next
+            Next
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub DatabaseFromTheMenuOpensAndShowsItsObjectsOnTheMap()
+        Using boxes As New MessageBoxes, data As New DataFolder
+            Dim P As cPublic = data.P
+            ' The database: a project file with one waypoint, written as the program writes one.
+            Dim group As cGroup = P.MapObjectTools.CreateGroupEx()
+            group.Name = "Trees"
+            Dim layer As cLayer = P.MapObjectTools.CreateLayerEx()
+            group.Layers.Add(layer)
+            Dim wpts As cWpts = CType(P.MapObjectTools.CreateMapObjectEx("cWpts"), cWpts)
+            wpts.Name = "Oaks"
+            Dim oak As New cPoint(14.5, 46.05, False)
+            oak.Name = "Old oak"
+            wpts.Points.Add(oak)
+            wpts.PrepareBounds(oak)
+            layer.MapObjects.Add(wpts)
+            P.ProjectToFile(Path.Combine(data.Folder, "trees.prj"), New ArrayList From {group})
+            data.DefineDatabase("trees", "Trees", "database", "trees.prj")
+
+            Assert.True(P.ReadDatabases())
+            ' The script answers no activation value: the database is listed as not activated.
+            Assert.Equal("Trees *", P.GetDatabaseFromKey("trees").Name)
+
+            Dim item = DatabaseMenuItem(P, "trees")
+            item.OnClick(EventArgs.Empty)
+            Assert.True(item.Checked)
+            Dim shown As cWpts = OnTheMap(P, "Old oak")
+            Assert.NotNull(shown)
+            Assert.Equal(14.5, CType(shown.Points(0), cPoint).Longitude, 6)
+
+            ' A second click closes the database and takes it off the map.
+            item.OnClick(EventArgs.Empty)
+            Assert.False(item.Checked)
+            Assert.Null(OnTheMap(P, "Old oak"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecordDatabaseStopsAtItsHiddenConnectionString()
+        Using boxes As New MessageBoxes, data As New DataFolder
+            Dim P As cPublic = data.P
+            Dim records As New cSQLiteDb
+            Assert.True(records.ConnectToDatabase(Path.Combine(data.Folder, "records.db"), True, ""), records.LastErrorMessage)
+            records.DisconnectFromDatabase()
+            data.DefineDatabase("records", "Records", "project", "records.db")
+            Assert.True(P.ReadDatabases())
+
+            ' frmDatabase builds its connection string from hidden strings, and its Catch reads its log
+            ' names off the script by hidden names: the click ends there, and no window is opened.
+            Dim item = DatabaseMenuItem(P, "records")
+            Assert.Throws(Of MissingMemberException)(Sub() item.OnClick(EventArgs.Empty))
+            Assert.False(item.Checked)
+            Assert.Null(P.frmMain.GetLoadedForm("records"))
+        End Using
+    End Sub
+
+    ''' <summary>A search database: its definition and its tables, made with the program's cSQLiteDb.</summary>
+    Private Shared Sub MakeSearchDatabase(ByVal data As DataFolder)
+        Dim db As New cSQLiteDb
+        Dim T = cSQLiteColumn.eColumnType.Text, I = cSQLiteColumn.eColumnType.Int, R = cSQLiteColumn.eColumnType.Real
+        Assert.True(db.ConnectToDatabase(Path.Combine(data.Folder, "trees.dat"), True, ""), db.LastErrorMessage)
+        Assert.True(db.CreateTable("OUTP_DataType_en", New ArrayList From {
+            New cSQLiteColumn("DATATYPEID", I, True, False, False), New cSQLiteColumn("VALUE_en", T, False, False, False)}), db.LastErrorMessage)
+        db.AddData("OUTP_DataType_en", New ArrayList From {New cSQLiteColumn("DATATYPEID", 1), New cSQLiteColumn("VALUE_en", "Tree")})
+        Assert.True(db.CreateTable("Settings", New ArrayList From {
+            New cSQLiteColumn("NAME", T, False, False, False), New cSQLiteColumn("VALUE_en", T, False, False, False)}), db.LastErrorMessage)
+        db.AddData("Settings", New ArrayList From {New cSQLiteColumn("NAME", "MaxResult"), New cSQLiteColumn("VALUE_en", "100")})
+        Assert.True(db.CreateTable("Data", New ArrayList From {
+            New cSQLiteColumn("DATAID", I, True, False, False), New cSQLiteColumn("DATATYPEID", I, False, True, False),
+            New cSQLiteColumn("VALUE_HR", T, False, True, False), New cSQLiteColumn("X", R, False, False, False),
+            New cSQLiteColumn("Y", R, False, False, False), New cSQLiteColumn("NOTICE", T, False, False, False),
+            New cSQLiteColumn("VALUE_TYPE", T, False, False, False)}), db.LastErrorMessage)
+        ' Coordinates are stored shifted by the definition's coordfactor (1000).
+        For Each row In {(1, "Old oak", 1014.5, 1046.05), (2, "Old linden", 1014.6, 1046.1)}
+            Assert.True(db.AddData("Data", New ArrayList From {New cSQLiteColumn("DATAID", row.Item1), New cSQLiteColumn("DATATYPEID", 1),
+                New cSQLiteColumn("VALUE_HR", row.Item2), New cSQLiteColumn("X", row.Item3), New cSQLiteColumn("Y", row.Item4),
+                New cSQLiteColumn("NOTICE", "LÈP"), New cSQLiteColumn("VALUE_TYPE", "")}), db.LastErrorMessage)
+        Next
+        db.DisconnectFromDatabase()
+        data.WriteDefinition("search\trees.xml", "<search><name_en>Trees</name_en><build>1</build><key>trees</key>" &
+            "<database>trees</database><zippass></zippass><encpass></encpass><coordfactor>1000</coordfactor></search>",
+            "ZIP_PASSWORD_PLACEHOLDER", "ENCRYPTION_PASSWORD_PLACEHOLDER")
+    End Sub
+
+    <Fact>
+    Public Sub SearchFindsARecordByNameAndShowsItOnTheMap()
+        Using boxes As New MessageBoxes, data As New DataFolder
+            Dim P As cPublic = data.P
+            MakeSearchDatabase(data)
+            Assert.True(P.ReadSearchDbs())
+            Dim trees As cQuoSearch = P.SearchDbs.Cast(Of cQuoSearch).Single(Function(s) s.Key = "trees")
+
+            Dim search As New frmSearch
+            search.Show()
+            Try
+                Find(Of CheckBox)(search, "chkDrawSearchResult").Checked = True
+                Find(Of CheckBox)(search, "chkSearchVisibleAreaOnly").Checked = False
+                Find(Of ComboBox)(search, "cmbSearchDatabase").SelectedItem = trees
+                Assert.True(Find(Of Button)(search, "btnSearch").Enabled)
+                Dim name = Find(Of TextBox)(search, "txtSearchName")
+                Dim results = Find(Of ListBox)(search, "lstSearchResult")
+
+                name.Text = "Old o"
+                Dim found As cPoint = Assert.IsType(Of cPoint)(Assert.Single(results.Items))
+                Assert.Equal("Old oak", found.Name)
+                Assert.Equal(14.5, found.Longitude, 6)
+                Assert.NotNull(OnTheMap(P, "Old oak"))
+
+                ' No match: an empty list.
+                name.Text = "Birch"
+                Assert.Empty(results.Items)
+                Assert.Null(OnTheMap(P, "Old oak"))
+
+                ' An empty name matches every record, but a database that is not activated lists only the first.
+                name.Text = ""
+                Click(Find(Of Button)(search, "btnSearch"))
+                Assert.Single(results.Items)
+                Assert.Equal("0", Find(Of Label)(search, "lbSearchCount").Text)
+            Finally
+                search.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NextIdFollowsTheLargestId()
+        Dim file = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N") & ".db")
+        Dim db As New cSQLiteDb
+        Assert.True(db.ConnectToDatabase(file, True, ""), db.LastErrorMessage)
+        Assert.True(db.CreateTable("Records", New ArrayList From {New cSQLiteColumn("Id", cSQLiteColumn.eColumnType.Int, True, False, False)}), db.LastErrorMessage)
+        db.AddData("Records", New ArrayList From {New cSQLiteColumn("Id", 41)})
+        db.AddData("Records", New ArrayList From {New cSQLiteColumn("Id", 7)})
+        Assert.Equal(42, db.GetNextId("Records", "Id"))
+        db.DisconnectFromDatabase()
+    End Sub
+
+    <Fact>
+    Public Sub NewRecordWithAnEmptyMandatoryFieldIsRefused()
+        Using boxes As New MessageBoxes
+            BehindTheGate.Start()
+            boxes.Shown.Clear()
+            Dim name As New cDbAttribute With {.Id = 1, .Name = "Name", .VarType = "text", .AllowNull = False, .NewValue = ""}
+            Dim form As New frmNewRecord With {.Attributes = New ArrayList From {name}}
+            form.Show()
+            Dim ok = Find(Of Button)(form, "btnOK")
+            Click(ok)
+            Assert.Single(boxes.Shown)
+            Assert.False(form.IsDisposed)
+
+            ' Typed into the grid, the value reaches the attribute, and the record is taken.
+            Find(Of FlexCell.Grid)(form, "gridNew").Cell(1, 2).Text = "Old oak"
+            Assert.Equal("Old oak", name.NewValue)
+            Click(ok)
+            Assert.Equal(DialogResult.OK, form.DialogResult)
+            form.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProjectSearchSelectsEachMatchAndTellsWhenThereIsNoMore()
+        Using boxes As New MessageBoxes, data As New DataFolder
+            Dim P As cPublic = data.P
+            Dim group As cGroup = P.MapObjectTools.CreateGroupEx()
+            group.Name = "Trees"
+            Dim layer As cLayer = P.MapObjectTools.CreateLayerEx()
+            group.Layers.Add(layer)
+            Dim wpts As cWpts = CType(P.MapObjectTools.CreateMapObjectEx("cWpts"), cWpts)
+            wpts.Name = "Oaks"
+            layer.MapObjects.Add(wpts)
+            P.Groups.Add(group)
+            Dim explorer As frmExplorer = P.frmMain.fExplorer
+            explorer.PopulateProject("", False)
+            Dim tree As Object = Find(Of Control)(explorer, "treeProject")
+            Dim search As New frmProjectSearch
+            Try
+                Assert.True(search.PrepareSearch())
+                search.Show()
+                Find(Of TextBox)(search, "txtSearchText").Text = "oak"
+                boxes.Shown.Clear()
+                Click(Find(Of Button)(search, "btnFindNext"))
+                Assert.Same(wpts.ProjectNode, tree.SelectedNode)
+                Assert.Empty(boxes.Shown)
+
+                ' No further match: the code says so and starts again from the top.
+                Click(Find(Of Button)(search, "btnFindNext"))
+                Assert.Single(boxes.Shown)
+                Click(Find(Of Button)(search, "btnFindNext"))
+                Assert.Same(wpts.ProjectNode, tree.SelectedNode)
+            Finally
+                search.Dispose()
+                P.Groups.Remove(group)
+                explorer.PopulateProject("", False)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SlopeRuleFillsTheRowsBetweenTwoSpeedsAndRefusesAnInvalidSpeed()
+        Using boxes As New MessageBoxes
+            BehindTheGate.Start()
+            boxes.Shown.Clear()
+            ' The slope rule table (QuoModules.QuoRule, a Friend module) as the route card loads it.
+            Dim quoRule As Type = GetType(cPublic).Assembly.GetType("QuoModules.QuoRule")
+            quoRule.GetMethod("Initialize").Invoke(Nothing, Nothing)
+            Dim rule = Function(row As Integer) CType(quoRule.GetField("QuoRuleArray").GetValue(Nothing), ArrayList)(row - 1)
+            Dim form As New frmQuoRule
+            form.Show()
+            Try
+                Dim grid As FlexCell.Grid = Find(Of FlexCell.Grid)(form, "gridQuo")
+                ' Row 91 is level ground (5 km/h); row 81 is +10 degrees.
+                grid.Cell(81, 1).Text = "3"
+                Click(Find(Of Button)(form, "btnRecalculate"))
+                Assert.Equal(4.0, CDbl(rule(86).Velocity), 3)
+                Assert.Equal(3.0, CDbl(rule(70).Velocity), 3)
+                Assert.Empty(boxes.Shown)
+
+                grid.Cell(100, 1).Text = "fast"
+                Assert.Single(boxes.Shown)
+                Assert.Equal("", grid.Cell(100, 1).Text)
+                Assert.False(CBool(rule(100).SlopeLimit))
+            Finally
+                Click(Find(Of Button)(form, "btnCancel"))
+                form.Dispose()
+            End Try
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,394 @@
+Imports System.Globalization
+Imports System.Xml.Linq
+Imports NetTopologySuite.Geometries
+Imports NetTopologySuite.IO.Esri
+Imports NetTopologySuite.IO.Esri.Dbf.Fields
+Imports NetTopologySuite.IO.Esri.Shapefiles.Writers
+Imports QuareRo.cLayers
+Imports Zennoza
+
+''' <summary>
+''' Issue 15: files written here are imported as File > Import imports them (cPublic.ImportFromFile
+''' with the import type that the chosen filter gives), exported as File > Export writes them, and
+''' imported again. The types list itself comes from a file whose name is a hidden string, so its
+''' filters stay empty: the types are handed over by code, as the list would give them.
+''' </summary>
+Public Class ImportExportTests
+
+    Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
+
+    Private Shared Function Started() As cPublic
+        Dim Pub As cPublic = Nothing
+        BoxesWhile(Sub()
+                       Pub = BehindTheGate.Start()
+                       Try
+                           Pub.frmMain.Show()
+                       Catch ex As Exception   ' TEMP until the start (issue 13) runs through Shown
+                       End Try
+                   End Sub)
+        Return Pub
+    End Function
+
+    Private Shared Function IE(Code As String) As cPublic.sImportExport
+        Return New cPublic.sImportExport With {.Code = Code}
+    End Function
+
+    Private Shared Function TempFile(Ext As String) As String
+        Dim d As String = Path.Combine(Path.GetTempPath, "h15ie", Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(d)
+        Return Path.Combine(d, "in" & Ext)
+    End Function
+
+    ''' <summary>One line per point of the group, in order: the point's name, note, latitude, longitude.</summary>
+    Private Shared Function Points(G As cGroup) As List(Of String)
+        Dim l As New List(Of String)
+        For Each Layer As cLayer In G.Layers
+            For Each mo As cMapObject In Layer.MapObjects
+                Dim pts As New ArrayList
+                If TypeOf mo Is cTrack Then
+                    For Each s As cMapObject In CType(mo, cTrack).Segments : pts.AddRange(s.Points) : Next
+                Else
+                    pts.AddRange(mo.Points)
+                End If
+                For Each pt As cPoint In pts
+                    l.Add(String.Join("|", pt.Name, pt.Note, pt.Latitude.ToString("0.00000", Inv), pt.Longitude.ToString("0.00000", Inv)))
+                Next
+            Next
+        Next
+        Return l
+    End Function
+
+    Private Shared Function LastGroup() As cGroup
+        Return CType(P.Groups(P.Groups.Count - 1), cGroup)
+    End Function
+
+    ''' <summary>
+    ''' Shows a dialog as the program shows it (ShowDialog) and acts on it once it is up; message
+    ''' boxes that come up meanwhile are closed and their count is returned.
+    ''' </summary>
+    Private Shared Function WhileShown(Of T As Form)(Show As Action, Act As Action(Of T)) As Integer
+        Dim done As Boolean = False
+        Dim boxes As Integer = BoxesWhile(Show, Sub(f)
+                                                    If TypeOf f Is T AndAlso f.Visible AndAlso Not done Then
+                                                        done = True
+                                                        ' Posted, not run in the tick: a box it brings up then gets the timer's ticks.
+                                                        f.BeginInvoke(Sub() Act(CType(f, T)))
+                                                    End If
+                                                End Sub)
+        Assert.True(done)
+        Return boxes
+    End Function
+
+    ''' <summary>Message boxes closed so far, and what to do with other open forms meanwhile (one timer for the class).</summary>
+    Private Shared ReadOnly Boxes As New List(Of Form)
+    Private Shared OnForm As Action(Of Form)
+    Private Shared BoxTimer As Timer
+    Private Shared ReadOnly P As cPublic = Started()
+
+    ''' <summary>Runs Show; message boxes that it brings up are closed and counted, other open forms go to Other.</summary>
+    Private Shared Function BoxesWhile(Show As Action, Optional Other As Action(Of Form) = Nothing) As Integer
+        If BoxTimer Is Nothing Then
+            BoxTimer = New Timer With {.Interval = 50}
+            AddHandler BoxTimer.Tick, Sub()
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                              If f.GetType.Name = "MessageBoxForm" Then
+                                                  ' Once only: a second Close of a box still closing ends the next dialog at once.
+                                                  If Not Boxes.Contains(f) Then Boxes.Add(f) : f.Close()
+                                              ElseIf OnForm IsNot Nothing Then
+                                                  OnForm(f)
+                                              End If
+                                          Next
+                                      End Sub
+            BoxTimer.Start()
+        End If
+        Dim Before As Integer = Boxes.Count
+        OnForm = Other
+        Try
+            Show()
+            ' Under Mono a box can come back from Show before it is closed: let the timer see it.
+            For i As Integer = 1 To 10
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Next
+        Finally
+            OnForm = Nothing
+        End Try
+        Return Boxes.Count - Before
+    End Function
+
+    Private Shared Function Find(Of T As Control)(Parent As Control, Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ''' <summary>Picks the coordinate system by id in a form's list (cListItem's ItemData holds the id).</summary>
+    Private Shared Sub PickCrdSys(Combo As ComboBox, Id As Integer)
+        For i As Integer = 0 To Combo.Items.Count - 1
+            If Val(CType(Combo.Items(i), cListItem).ItemData) = Id Then Combo.SelectedIndex = i : Return
+        Next
+        Throw New Xunit.Sdk.XunitException("coordinate system " & Id & " not offered")
+    End Sub
+
+    Private Const Gpx11 As String = "<?xml version=""1.0"" encoding=""utf-8""?>" &
+        "<gpx version=""1.1"" creator=""t"" xmlns=""http://www.topografix.com/GPX/1/1"">" &
+        "<wpt lat=""46.5547"" lon=""15.6459""><ele>275</ele><name>Bridge</name><desc>Old bridge</desc></wpt>" &
+        "<wpt lat=""46.5601"" lon=""15.6502""><name>Tower</name></wpt>" &
+        "<rte><name>Walk</name><rtept lat=""46.55"" lon=""15.64""><name>A</name></rtept><rtept lat=""46.56"" lon=""15.66""><name>B</name></rtept></rte>" &
+        "</gpx>"
+
+    ''' <summary>Imports a file, exports the group as GPX 1.1 (File > Export's GPX type) and imports that again.</summary>
+    Private Shared Function GpxRoundTrip(G As cGroup) As List(Of String)
+        Dim tmp As String = Path.GetTempFileName, out As String = TempFile(".gpx")
+        Assert.True(P.ConvertProjectObjectsToGpxFile(New ArrayList From {G}, tmp, False, False))
+        Assert.True(P.GpsBabelConvertFromGpx(tmp, out, IE("GPX"), False))
+        File.Delete(tmp)
+        Assert.Equal("{http://www.topografix.com/GPX/1/1}gpx", XDocument.Load(out).Root.Name.ToString)
+        Assert.True(P.ImportFromFile(out, IE("gpx")))
+        Return Points(LastGroup)
+    End Function
+
+    <Fact>
+    Public Sub Gpx11FileImportsExportsAndImportsAgain()
+        Dim f As String = TempFile(".gpx")
+        File.WriteAllText(f, Gpx11)
+        Assert.True(P.ImportFromFile(f, IE("gpx")))
+        Dim G As cGroup = LastGroup()
+        Assert.Equal("in.gpx", G.Name)
+        Dim before As List(Of String) = Points(G)
+        Assert.Equal(4, before.Count)
+        Assert.Contains("Bridge|Old bridge|46.55470|15.64590", before)
+        Assert.Contains("B||46.56000|15.66000", before)
+        Assert.Equal(before, GpxRoundTrip(G))
+    End Sub
+
+    <Fact>
+    Public Sub Gpx10FileImportsThroughTheGpx10Types()
+        Dim f As String = TempFile(".gpx")
+        File.WriteAllText(f, Gpx11.Replace("GPX/1/1", "GPX/1/0").Replace("version=""1.1""", "version=""1.0"""))
+        Assert.True(P.ImportFromFile(f, IE("gpx")))
+        Dim before As List(Of String) = Points(LastGroup)
+        Assert.Equal(4, before.Count)
+        Assert.Contains("Bridge|Old bridge|46.55470|15.64590", before)
+        Assert.Equal(before, GpxRoundTrip(LastGroup))
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatIsNoGpxImportsNothing()
+        Dim f As String = TempFile(".gpx")
+        File.WriteAllText(f, "<kml/>")
+        Dim n As Integer = P.Groups.Count
+        Assert.False(P.ImportFromFile(f, IE("gpx")))
+        Assert.Equal(n, P.Groups.Count)
+    End Sub
+
+    ''' <summary>Runs frmImportTextDelimited as ImportFromFile shows it: semicolons, the given columns, WGS 84.</summary>
+    Private Shared Function ImportText(FileName As String, Header As Boolean, Name As Integer, Note As Integer, X As Integer, Y As Integer) As Integer
+        ' The language file's name is hidden. The form leaves out of its list the coordinate-system
+        ' menu's item whose text is language text 1692 (the separator, "-"): a language file with it.
+        Dim Lang As String = P.Settings.Language, Nav As Xml.XPath.XPathNavigator = P.XLangNav
+        P.Settings.Language = "*/en"
+        P.XLangNav = New Xml.XPath.XPathDocument(New StringReader("<lang><en1692>-</en1692></lang>")).CreateNavigator
+        ' The unit tables' file names are hidden too: the form lists the height and speed units from 1 on.
+        Dim Metrics() As cPublic.sMetricConversion = P.Metrics, CSpeed() As cPublic.sMetricConversion = P.CSpeed
+        If P.Metrics Is Nothing OrElse P.Metrics.Length < 2 Then P.Metrics = {Nothing, New cPublic.sMetricConversion With {.Id = 1, .Name = "m", .Factor = 1, .Unit = "m"}}
+        If P.CSpeed Is Nothing OrElse P.CSpeed.Length < 2 Then P.CSpeed = {Nothing, New cPublic.sMetricConversion With {.Id = 1, .Name = "km/h", .Factor = 1, .Unit = "km/h"}}
+        Try
+            Return ImportTextNow(FileName, Header, Name, Note, X, Y)
+        Finally
+            P.Settings.Language = Lang
+            P.XLangNav = Nav
+            P.Metrics = Metrics
+            P.CSpeed = CSpeed
+        End Try
+    End Function
+
+    Private Shared Function ImportTextNow(FileName As String, Header As Boolean, Name As Integer, Note As Integer, X As Integer, Y As Integer) As Integer
+        Return WhileShown(Of frmImportTextDelimited)(
+            Sub() Assert.True(P.ImportFromFile(FileName, IE("convcsv"))),
+            Sub(frm)
+                Find(Of RadioButton)(frm, "rbD2").Checked = True
+                Find(Of CheckBox)(frm, "chkHeader").Checked = Header
+                Find(Of Button)(frm, "btnApplyOptions").PerformClick()
+                PickCrdSys(Find(Of ComboBox)(frm, "cmbCrdSys"), 100)
+                Find(Of ComboBox)(frm, "cmbName").SelectedIndex = Name
+                Find(Of ComboBox)(frm, "cmbNote").SelectedIndex = Note
+                Find(Of ComboBox)(frm, "cmbX").SelectedIndex = X
+                Find(Of ComboBox)(frm, "cmbY").SelectedIndex = Y
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+            End Sub)
+    End Function
+
+    <Fact>
+    Public Sub DelimitedTextImportsExportsAndImportsAgain()
+        Dim f As String = TempFile(".txt")
+        File.WriteAllLines(f, {"Name;Note;Lon;Lat", "Bridge;Old bridge;15.6459;46.5547", "Tower;;15.6502;46.5601"})
+        Dim n As Integer = P.Groups.Count
+        Assert.Equal(0, ImportText(f, True, 1, 2, 3, 4))
+        Assert.Equal(n + 1, P.Groups.Count)
+        Dim before As List(Of String) = Points(LastGroup)
+        Assert.Equal({"Bridge|Old bridge|46.55470|15.64590", "Tower||46.56010|15.65020"}, before.ToArray)
+
+        ' File > Export, delimited text: group;layer;object;note;name;note;url;lon;lat;...
+        Dim out As String = TempFile(".txt")
+        WhileShown(Of frmExportTextDelimited)(
+            Sub()
+                Dim frm As New frmExportTextDelimited
+                frm.Init(New ArrayList From {LastGroup()}, out)
+                frm.ShowDialog()
+                frm.Dispose()
+            End Sub,
+            Sub(frm)
+                Find(Of RadioButton)(frm, "rbD2").Checked = True
+                Find(Of CheckBox)(frm, "chkHeader").Checked = False
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+            End Sub)
+        Assert.StartsWith("in.txt;", File.ReadAllLines(out)(0))
+        Assert.Equal(0, ImportText(out, False, 5, 6, 8, 9))
+        Assert.Equal(before, Points(LastGroup))
+    End Sub
+
+    <Fact>
+    Public Sub DelimitedTextWithABadLineAndAMissingColumnImportsTheRest()
+        Dim f As String = TempFile(".txt")
+        File.WriteAllLines(f, {"Name;Note;Lon;Lat", "Bridge;;15.6459;46.5547", "Bad;;east;46.5", "Short;no coordinates", "Tower;;15.6502;46.5601"})
+        ' One message tells of the rows that were left out.
+        Assert.Equal(1, ImportText(f, True, 1, 2, 3, 4))
+        ' A number that does not read (east) is taken as 0, as Val reads it; the row without
+        ' coordinates is logged and left out.
+        Assert.Equal({"Bridge||46.55470|15.64590", "Bad||46.50000|0.00000", "Tower||46.56010|15.65020"}, Points(LastGroup).ToArray)
+    End Sub
+
+    ''' <summary>Runs frmImportShape as ImportFromFile shows it, WGS 84, names and notes from the given columns.</summary>
+    Private Shared Sub ImportShape(FileName As String, Name As Integer, Note As Integer)
+        Assert.Equal(0, WhileShown(Of frmImportShape)(
+            Sub() Assert.True(P.ImportFromFile(FileName, IE("shp"))),
+            Sub(frm)
+                PickCrdSys(Find(Of ComboBox)(frm, "cmbCrdSys"), 100)
+                Find(Of ComboBox)(frm, "cmbName").SelectedIndex = Name
+                Find(Of ComboBox)(frm, "cmbNote").SelectedIndex = Note
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+            End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub ShapefileImportsWithItsAttributesExportsAndImportsAgain()
+        Dim f As String = TempFile(".shp")
+        Dim Fields() As DbfField = {New DbfCharacterField("NAME", 20), New DbfCharacterField("NOTE", 20)}
+        Using w = Shapefile.OpenWrite(f, New ShapefileWriterOptions(ShapeType.PointZM, Fields))
+            Dim Add = Sub(Name As String, Note As String, C As CoordinateZ)
+                          w.Geometry = New NetTopologySuite.Geometries.Point(C)
+                          w.Fields(0).Value = Name
+                          w.Fields(1).Value = Note
+                          w.Write()
+                      End Sub
+            Add("Bridge", "Old bridge", New CoordinateZ(15.6459, 46.5547, 275))
+            Add("Tower", "", New CoordinateZ(15.6502, 46.5601, 280))
+        End Using
+        ImportShape(f, 1, 2)
+        Dim before As List(Of String) = Points(LastGroup)
+        Assert.Equal({"Bridge|Old bridge|46.55470|15.64590", "Tower||46.56010|15.65020"}, before.ToArray)
+
+        ' File > Export, shapefile in WGS 84: the points' geometry and heights; the program writes
+        ' no attributes, so the points come back under their default names.
+        Dim out As String = TempFile(".shp")
+        Assert.True(P.ExportToShapeFile(New ArrayList From {LastGroup()}, out, False, 100))
+        ImportShape(out, 0, 0)
+        Dim back As List(Of String) = Points(LastGroup)
+        Assert.Equal(before.Select(Function(s) s.Substring(s.IndexOf("|4"))), back.Select(Function(s) s.Substring(s.IndexOf("|4"))))
+        Assert.Equal(275, CType(CType(LastGroup.Layers(0), cLayer).MapObjects(0), cMapObject).Points(0).Altitude, 3)
+    End Sub
+
+    ' ----- The older layer files (cQuo1x), written from 005's records in the order cQuo1x reads them -----
+
+    Private Shared Sub WritePen(w As BinaryWriter, p As sDrawPen)
+        w.Write(p.Color) : w.Write(p.DashStyle) : w.Write(p.EndCap) : w.Write(p.Height) : w.Write(p.StartCap) : w.Write(p.Width)
+    End Sub
+
+    Private Shared Sub WriteAtrs(w As BinaryWriter, l As ArrayList)
+        w.Write(If(l Is Nothing, 0, l.Count))
+        If l Is Nothing Then Return
+        For Each a As sEntAttrib In l
+            w.Write(a.Id) : w.Write(If(a.Name, "")) : w.Write(If(a.Tag, "")) : w.Write(CInt(a.Type)) : w.Write(CStr(a.Data))
+        Next
+    End Sub
+
+    Private Shared Sub WriteEnt(w As BinaryWriter, e As sEntities)
+        w.Write(e.eId) : w.Write(If(e.eName, "")) : w.Write(If(e.eTag, "")) : w.Write(If(e.eNote, "")) : w.Write(If(e.eClickAction, "")) : w.Write(If(e.eDrawType, ""))
+        w.Write(e.eVisible) : w.Write(e.eLabelVisible) : w.Write(e.eDynaSizeEnabled) : w.Write(e.eDelEntIfPtsLess) : w.Write(e.dAngle)
+        w.Write(e.dBrush.Color1) : w.Write(e.dBrush.Color2) : w.Write(e.dBrush.Style)
+        w.Write(e.dBrushEx.Color1) : w.Write(e.dBrushEx.Color2) : w.Write(e.dBrushEx.Style) : w.Write(e.dDynaSizeMeters)
+        w.Write(-1) : WritePen(w, e.dPen) : WritePen(w, e.dPenEx) : WritePen(w, e.dPenEx2) : w.Write(CInt(e.dPosition))
+        w.Write(If(e.dText.DrawFont.Name, "")) : w.Write(e.dText.DrawFont.Size) : w.Write(e.dText.DrawFont.Style) : w.Write(If(e.dText.DrawText, ""))
+        w.Write(e.lBackBrush.Color1) : w.Write(e.lBackBrush.Color2) : w.Write(e.lDrawAtrIndex) : w.Write(e.lDrawLabelId)
+        w.Write(If(e.lFont.Name, "")) : w.Write(e.lFont.Size) : w.Write(e.lFont.Style) : w.Write(e.lFrontBrush.Color1) : w.Write(e.lFrontBrush.Color2)
+        WritePen(w, e.lPen) : w.Write(CInt(e.lPosition))
+        w.Write(e.pWgsRect.X1) : w.Write(e.pWgsRect.Y1) : w.Write(e.pWgsRect.X2) : w.Write(e.pWgsRect.Y2)
+        w.Write(e.eAllowMapEdit) : w.Write(e.lLabelInCentroid) : w.Write(e.eClickable) : w.Write(e.eEditable)
+        w.Write(e.eSaveable) : w.Write(e.eExportable) : w.Write(e.ePrintable)
+        w.Write(e.pWgsCentroid.X) : w.Write(e.pWgsCentroid.Y) : w.Write(e.pWgsCentroid.Z)
+        w.Write(If(e.eStyle, "")) : w.Write(If(e.eParam1, "")) : w.Write(If(e.eParam2, ""))
+        WriteAtrs(w, e.eAtr)
+        w.Write(e.pWgsPts.Count)
+        For Each pt As sEntPoint In e.pWgsPts
+            w.Write(pt.X) : w.Write(pt.Y) : w.Write(pt.Z) : WriteAtrs(w, pt.pAtr)
+        Next
+    End Sub
+
+    Private Shared Sub WriteLayer(w As BinaryWriter, l As sLayer)
+        w.Write(l.Id) : w.Write(If(l.Name, "")) : w.Write(If(l.Tag, "")) : w.Write(If(l.Note, "")) : w.Write(If(l.PlugKey, "")) : w.Write(-1)
+        w.Write(l.Clickable) : w.Write(l.Editable) : w.Write(l.Visible) : w.Write(l.LabelVisible) : w.Write(l.IsProject)
+        w.Write(l.VisibleRange.Enabled) : w.Write(l.VisibleRange.MinMetersPerPixel) : w.Write(l.VisibleRange.MaxMetersPerPixel)
+        w.Write(l.TransparentColor) : w.Write(l.pCanBeNormalWithoutPlug) : w.Write(l.pCanBeSaveable) : w.Write(l.pCanBeExportable)
+        w.Write(l.pChangeClickable) : w.Write(l.pChangeEditable) : w.Write(l.pChangeName) : w.Write(l.pChangeNote)
+        w.Write(If(l.pLayerActivationAction, "")) : w.Write(If(l.pLayerActivationKey, "")) : w.Write(If(l.pPlugNotExistAction, ""))
+        w.Write(l.pChangeVisible) : w.Write(l.pChangeVisibleRange) : w.Write(l.pChangeLabelVisible) : w.Write(l.pCanBePrintable)
+        w.Write(If(l.Param1, "")) : w.Write(If(l.Param2, "")) : w.Write(l.EntCoordSysId)
+        w.Write(l.Ent.Count)
+        For Each e As sEntities In l.Ent : WriteEnt(w, e) : Next
+    End Sub
+
+    Private Shared Function EntPt(X As Double, Y As Double, Note As String) As sEntPoint
+        Dim a As New ArrayList
+        If Note <> "" Then a.Add(New sEntAttrib With {.Id = 1, .Name = "n", .Tag = "NOTE", .Type = AtribType.aString, .Data = Note})
+        Return New sEntPoint With {.X = X, .Y = Y, .Z = 275, .pAtr = a}
+    End Function
+
+    <Fact>
+    Public Sub OldLayerFileImportsWithItsPointsAndExportsAsGpx()
+        Dim font As New sDrawFont With {.Name = "Arial", .Size = 8}
+        Dim wpts As New sEntities With {.eName = "Bridge", .eDrawType = KEY_POINT_WPTS, .eVisible = True, .lFont = font,
+            .eAtr = New ArrayList, .pWgsPts = New ArrayList From {EntPt(15.6459, 46.5547, "Old bridge")}}
+        Dim route As New sEntities With {.eName = "Walk", .eDrawType = KEY_POINT_ROUTE, .eVisible = True, .lFont = font,
+            .eAtr = New ArrayList, .pWgsPts = New ArrayList From {EntPt(15.64, 46.55, "start"), EntPt(15.66, 46.56, "")}}
+        Dim l As New sLayer With {.Name = "Drava", .Note = "by the river", .Visible = True, .Ent = New ArrayList From {wpts, route}}
+
+        Dim ms As New MemoryStream, w As New BinaryWriter(ms)
+        w.Write("p") : w.Write("1.0") : w.Write("") : w.Write("")
+        w.Write(1) : w.Write(2) : WriteLayer(w, l)
+        w.Flush()
+        Dim f As String = TempFile(".qpf")
+        Assert.True(P.Zip.CompressFromStreamToFile(ms, f, "project"))
+
+        ' ImportFromQuo1x once the file is chosen.
+        Dim G As cGroup = P.Quo1x.ConvertToProject(f)
+        Assert.NotNull(G)
+        P.Groups.Add(G)
+        Assert.Equal("Drava", CType(G.Layers(0), cLayer).Name)
+        Dim before As List(Of String) = Points(G)
+        Assert.Equal("Bridge|Old bridge|46.55470|15.64590", before(0))
+        Assert.Equal(3, before.Count)
+        Assert.EndsWith("|start|46.55000|15.64000", before(1))
+        ' The export writes routes before waypoints.
+        Assert.Equal(before.OrderBy(Function(x) x), GpxRoundTrip(G).OrderBy(Function(x) x))
+    End Sub
+
+    <Fact>
+    Public Sub AnOldLayerFileCutShortImportsNothing()
+        Dim ms As New MemoryStream, w As New BinaryWriter(ms)
+        w.Write("p") : w.Write("1.0") : w.Write("") : w.Write("") : w.Write(1) : w.Write(1) : w.Write(0) : w.Write("Drava")
+        w.Flush()
+        Dim f As String = TempFile(".qpf")
+        Assert.True(P.Zip.CompressFromStreamToFile(ms, f, "project"))
+        Assert.Equal(1, BoxesWhile(Sub() Assert.Null(P.Quo1x.ConvertToProject(f))))
+    End Sub
+
+End Class

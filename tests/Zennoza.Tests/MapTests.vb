@@ -1,0 +1,241 @@
+Imports System.Drawing.Imaging
+Imports System.Reflection
+Imports System.Xml.XPath
+
+''' <summary>
+''' Maps and the map view (issue 16): a calibrated image map, pan and zoom, coordinate systems, the
+''' elevation grid of the relief and the 3D view, a missing or damaged map file. The data is made
+''' here in a temporary folder. The map view is 200 x 100 pixels in the British National Grid (800).
+''' </summary>
+Public Class MapTests
+
+    ''' <summary>The program behind its gate with its main window shown (the map view's picture and menus).</summary>
+    Private Shared Function Started() As Zennoza.cPublic
+        Dim P = BehindTheGate.Start()
+        Dim f As Form = P.GetMainForm()
+        If Not f.Visible Then f.Show()
+        Application.DoEvents()
+        Return P
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "h16maps_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    ''' <summary>A 40 x 20 pixel image, red on its left half and blue on its right.</summary>
+    Private Shared Function MakeImage(ByVal Folder As String) As String
+        Dim f As String = Path.Combine(Folder, "usermap.png")
+        Using b As New Bitmap(40, 20)
+            Using g As Graphics = Graphics.FromImage(b)
+                g.Clear(Color.Red)
+                g.FillRectangle(Brushes.Blue, 20, 0, 20, 20)
+            End Using
+            b.Save(f, ImageFormat.Png)
+        End Using
+        Return f
+    End Function
+
+    Private Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double)
+        With P.MapScreen
+            .CrdSysId = 800
+            .Xpix = 200
+            .Ypix = 100
+            .Xc = Xc
+            .Yc = Yc
+            .ZoomFactor = Zoom
+            P.GetZoomMinMax(800, .ZoomMin, .ZoomMax)
+            .ZoomStep = P.GetZoomStep(800, Zoom)
+        End With
+        P.CalculateMapScreenCoordinates()
+    End Sub
+
+    <Fact>
+    Public Sub CalibratedImageMapOpensAtItsPlaceAndScale()
+        Dim P = Started()
+        Dim Img As String = MakeImage(NewFolder())
+        ' Calibrated at 50 m a pixel: pixel (0, 0) is E 400000 N 301000, pixel (40, 20) E 402000 N 300000.
+        Assert.True(P.SaveCalibrationFile(Path.ChangeExtension(Img, ".qct"), 800, 800, 0, 0, "400000", "301000", 40, 20, "402000", "300000", False))
+        SetView(P, 401000, 300500, 25)
+        Assert.True(P.LoadUserMapQCT(Img, True))
+        Dim M As Zennoza.cUserMap = CType(P.UserMaps(P.UserMaps.Count - 1), Zennoza.cUserMap)
+        Try
+            Assert.Equal(401000, M.LocalXc, 0)
+            Assert.Equal(300500, M.LocalYc, 0)
+            ' 2,000 x 1,000 m at 25 m a pixel: 80 x 40 pixels about the view's centre (100, 50).
+            Dim B As Bitmap = P.Img.Maps
+            Assert.Equal(Color.Red.ToArgb, B.GetPixel(65, 35).ToArgb)
+            Assert.Equal(Color.Blue.ToArgb, B.GetPixel(135, 65).ToArgb)
+            Assert.Equal(Color.White.ToArgb, B.GetPixel(55, 50).ToArgb)
+            Assert.Equal(Color.White.ToArgb, B.GetPixel(100, 25).ToArgb)
+        Finally
+            P.UserMaps.Remove(M)
+            M.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TiledMapOpensAndClosesFromTheMapsMenu()
+        Dim P = Started()
+        ' A map's description as its package holds it (cMap.ReadQPFile). No tile is fetched: a map that
+        ' is neither activated nor subscribed is not drawn; its tile host points at this machine.
+        Dim Doc As New XPathDocument(New StringReader("<Map><Version>QUO</Version><Name" & P.Settings.Language & ">h16 tiles</Name" & P.Settings.Language & ">" &
+            "<Key>h16osm</Key><CrdSysId>100</CrdSysId><HeaderFile>h16osm</HeaderFile><DataFolder>@127.0.0.1:9/</DataFolder>" &
+            "<SuppCrdSysId>100</SuppCrdSysId><SuppCrdSysId>800</SuppCrdSysId></Map>"))
+        Dim Nav As XPathNavigator = Doc.CreateNavigator()
+        Nav.MoveToFirstChild()
+        Dim M As New Zennoza.cMapOSM
+        M.ReadQPFile("", NewFolder(), Doc, Nav)
+        ' The start builds the Maps menu from the maps read.
+        GetType(Zennoza.frmMain).GetMethod("CreateMapsMenu", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(P.frmMain, Nothing)
+        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = P.frmMain.GetMapMenuCommand("h16osm")
+        Assert.Equal("h16 tiles", Item.Text)
+        SetView(P, 401000, 300500, 25)
+        Dim Lon, Lat As Double
+        P.WorldConverter.MathConvert(800, 100, 401000, 300500, Lon, Lat)
+        Try
+            Item.OnClick(EventArgs.Empty)
+            Assert.True(Item.Checked)
+            Assert.True(P.IsMapLoaded("h16osm"))
+            ' The view moves to the map's system and stays over the same place.
+            Assert.Equal(100, P.MapScreen.CrdSysId)
+            Assert.Equal(Lon, P.MapScreen.Xc, 9)
+            Assert.Equal(Lat, P.MapScreen.Yc, 9)
+            Assert.Equal(M.ZoomFactor, P.MapScreen.ZoomFactor)
+            Item.OnClick(EventArgs.Empty)
+            Assert.False(Item.Checked)
+            Assert.False(P.IsMapLoaded("h16osm"))
+        Finally
+            If P.IsMapLoaded("h16osm") Then P.UnloadMap("h16osm", True, False)
+            P.Maps.Remove(M)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MapViewPansAndZoomsAboutTheCursor()
+        Dim P = Started()
+        SetView(P, 401000, 300500, 25)
+        P.SetZoomButtonsStatus(True, True)
+        ' CoordSys.xml: from 10 to 100 m a pixel the zoom steps by 10.
+        P.ZoomIn(-1, -1)
+        Assert.Equal(15, P.MapScreen.ZoomFactor, 6)
+        Assert.Equal(401000 - 100 * 15, P.MapScreen.X1, 6)
+        P.MoveMap(2)
+        Assert.Equal(401000 + 100 * 15, P.MapScreen.Xc, 6)
+        ' Zooming at a pixel keeps the point under it.
+        Dim X0, Y0, X1, Y1 As Double
+        P.MapScreenPixToXY(150, 20, X0, Y0)
+        P.SetZoomButtonsStatus(True, True)
+        P.ZoomIn(150, 20)
+        Assert.Equal(5, P.MapScreen.ZoomFactor, 6)
+        P.MapScreenPixToXY(150, 20, X1, Y1)
+        Assert.Equal(X0, X1, 6)
+        Assert.Equal(Y0, Y1, 6)
+    End Sub
+
+    <Fact>
+    Public Sub PointReadsTheSameInTwoCoordinateSystems()
+        Dim P = Started()
+        Dim E, N, Lon, Lat As Double
+        ' On the central meridian of UTM zone 33 at 45 degrees north.
+        Assert.True(P.WorldConverter.MathConvert(100, 200, 15.0, 45.0, E, N))
+        Assert.Equal(500000, E, 1)
+        Assert.InRange(N, 4982950.0, 4982951.0)
+        ' British National Grid and back.
+        Assert.True(P.WorldConverter.MathConvert(100, 800, -1.5, 52.5, E, N))
+        Assert.InRange(E, 420000.0, 450000.0)
+        Assert.InRange(N, 280000.0, 300000.0)
+        Assert.True(P.WorldConverter.MathConvert(800, 100, E, N, Lon, Lat))
+        Assert.Equal(-1.5, Lon, 6)
+        Assert.Equal(52.5, Lat, 6)
+        ' As the status bar shows it: signed degrees to 8 places.
+        Dim Tx As String = "", Ty As String = ""
+        Assert.True(P.WorldConverter.DisplayConvert(800, 100, E, N, Tx, Ty))
+        Assert.StartsWith("-1.5", Tx.Replace(",", "."))
+        Assert.Equal(Math.Round(Lat, 8), Double.Parse(Ty.Replace(",", "."), Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
+    <Fact>
+    Public Sub DisplayCoordinateSystemsMenuNamesTheSystems()
+        Dim P = Started()
+        Dim Copy As String = P.ApplicationDataFolder() & "\CoordSys.xml"
+        ' The application data copy is made from the embedded CoordSys.xml when it is missing.
+        If File.Exists(Copy) Then File.Delete(Copy)
+        P.frmMain.CreateDisplayCrdSysMenu(False)
+        Dim Names As New Dictionary(Of String, String)
+        For Each mc As Crownwood.DotNetMagic.Menus.MenuCommand In P.frmMain.mnuDispCrdSys.MenuCommands
+            If mc.Description <> "" Then Names(mc.Description) = mc.Text
+        Next
+        Assert.Equal("WGS84 degrees", Names("100"))
+        Assert.Equal("UTM WGS84", Names("200"))
+        Dim X As String = "", Y As String = ""
+        Assert.Equal("British National Grid", P.GetCoordSysName("/CoordSys/Names/Sys800." & P.Settings.Language, X, Y))
+        Assert.Equal("Easting (m)", X)
+    End Sub
+
+    ''' <summary>A 3 x 3 grid of heights in metres, nodes 100 m apart at E 400000..400200, N 300100..300300.</summary>
+    Private Shared Function MakeDmt(ByVal Folder As String) As Zennoza.cQuoDmt
+        Dim D As New Zennoza.cQuoDmt
+        D.Name = "h16" : D.Key = "h16" : D.FileName = "h16.dmt" : D.DataFolder = Folder
+        D.CrdSysId = 800 : D.X1 = 400000 : D.Y1 = 300000 : D.X2 = 400300 : D.Y2 = 300300
+        D.Rows = 3 : D.Cols = 3 : D.Resolution = 100 : D.AltType = "short"
+        ' Rows from the top (N 300300) down, columns from the west.
+        Using w As New BinaryWriter(File.Create(Path.Combine(Folder, D.FileName)))
+            For Each h As Short In New Short() {300, 310, 320, 200, 210, 220, 100, 110, 120}
+                w.Write(h)
+            Next
+        End Using
+        Return D
+    End Function
+
+    <Fact>
+    Public Sub ElevationGridReadsAndThe3DViewStarts()
+        Dim P = Started()
+        SetView(P, 400150, 300150, 5)
+        Dim D = MakeDmt(NewFolder())
+        Assert.True(D.Load())
+        Try
+            Assert.Equal(110, D.GiveMeAlt(800, 400100, 300100), 6)
+            ' Half way between the four nodes of (400100, 300100)..(400200, 300200).
+            Assert.Equal(165, D.GiveMeAlt(800, 400150, 300150), 6)
+            Assert.Equal(P.DefaultEmptyValue, D.GiveMeAlt(800, 400350, 300150))
+            ' The 3D view opens on the 3D engine of 002.
+            Dim F As New Zennoza.frm3DView
+            Try
+                Assert.True(F.Init3D())
+                F.Show()
+                Application.DoEvents()
+                Assert.True(F.Visible)
+            Finally
+                F.Close()
+            End Try
+        Finally
+            D.Unload()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MissingOrDamagedMapFileIsRefused()
+        Dim P = Started()
+        Dim Folder As String = NewFolder()
+        Dim Img As String = MakeImage(Folder)
+        Dim Count As Integer = P.UserMaps.Count
+        ' No calibration file beside the image.
+        Assert.False(P.LoadUserMapQCT(Img, False))
+        ' A damaged calibration file.
+        File.WriteAllText(Path.ChangeExtension(Img, ".qct"), "<QuoCalibrationInfo><MapProjection")
+        Assert.False(P.LoadUserMapQCT(Img, False))
+        ' A damaged image beside a good calibration file.
+        Assert.True(P.SaveCalibrationFile(Path.ChangeExtension(Img, ".qct"), 800, 800, 0, 0, "400000", "301000", 40, 20, "402000", "300000", False))
+        File.WriteAllBytes(Img, New Byte() {1, 2, 3})
+        Assert.False(P.LoadUserMapQCT(Img, False))
+        Assert.Equal(Count, P.UserMaps.Count)
+        ' A missing elevation grid.
+        Dim D As New Zennoza.cQuoDmt
+        D.DataFolder = Folder : D.FileName = "none.dmt" : D.AltType = "short"
+        Assert.False(D.Load())
+        Assert.Equal(P.DefaultEmptyValue, D.GiveMeAlt(800, 0, 0))
+    End Sub
+
+End Class

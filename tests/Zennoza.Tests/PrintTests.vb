@@ -1,0 +1,334 @@
+Imports System.Drawing.Printing
+Imports Zennoza
+
+''' <summary>
+''' Issue 17: printing. Print (cPublic.PreparePrint: frmPreparePrint, frmPrintToolbar, cPrintDocument,
+''' frmPrintPreview), the view area (PrintViewArea), the advanced print's script and route cards. The
+''' pages go to Mono's print system; here they are rendered to images with a PreviewPrintController.
+''' The map view is in the British National Grid (800), where the grid is drawn; the paper is A4.
+''' </summary>
+Public Class PrintTests
+
+    Private Shared ReadOnly P As cPublic = Start()
+
+    ''' <summary>The unit table's file name is a hidden string: the table stays as an empty file leaves it.</summary>
+    Private Shared Function Start() As cPublic
+        Dim P As cPublic = BehindTheGate.Start()
+        If P.Metrics Is Nothing Then P.Metrics = New cPublic.sMetricConversion(0) {}
+        Return P
+    End Function
+    Private Shared ReadOnly MapColour As Color = Color.FromArgb(0, 160, 0)
+    Private Shared ReadOnly GridColour As Color = Color.FromArgb(0, 0, 255)
+
+    ''' <summary>A map that covers what it is asked to draw in one colour.</summary>
+    Private Class PlainMap
+        Inherits cMap
+        Public Overrides Function DrawMap(Source As String, ZoomFactor As Double, X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, Xpix As Integer, Ypix As Integer, g As Graphics, Optional OverrideForceZoom As Boolean = False, Optional UseTileBuffer As Boolean = True, Optional IgnoreEscapeKey As Boolean = False, Optional ByRef DrawnTilesCount As Integer = 0) As Boolean
+            Using b As New SolidBrush(MapColour)
+                g.FillRectangle(b, 0, 0, Xpix, Ypix)
+            End Using
+            Return True
+        End Function
+        Public Overrides Sub LoadTilesInfoFile() : End Sub
+        Public Overrides Sub PopulateMapTiles(MapNode As Crownwood.DotNetMagic2005.Controls.Node) : End Sub
+        Public Overrides Sub DrawCrossInMapTileCenter(MapKey As String, mtIndx As Integer) : End Sub
+        Public Overrides Sub CenterMapTile(MapKey As String, mtIndx As Integer) : End Sub
+        Public Overrides Function Load() As Boolean
+            Return True
+        End Function
+        Public Overrides Function Unload() As Boolean
+            Return True
+        End Function
+        Public Overrides Function GetCopyright(ByRef MapSource As String, ByRef cImage As Image) As Boolean
+            Return False
+        End Function
+        Public Overrides Function GetNavigator(ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double) As Image
+            Return Nothing
+        End Function
+        Public Overrides Sub DrawMapTilesAreas(g As Graphics) : End Sub
+        Public Overrides Sub DrawMapTilesLabels(g As Graphics) : End Sub
+        Public Overrides Function GetMapTileQmsPath(TileIndex As Integer) As String
+            Return ""
+        End Function
+        Public Overrides Function GetMapQmsPaths() As ArrayList
+            Return New ArrayList
+        End Function
+        Public Overrides ReadOnly Property Xc As Double = 0
+        Public Overrides ReadOnly Property Yc As Double = 0
+        Public Overrides ReadOnly Property ZoomFactor As Double = 1
+        Public Overrides Property Visible As Boolean = True
+        Public Overrides Property ForceZoomIn As Boolean
+        Public Overrides Property ForceZoomOut As Boolean
+        Public Overrides Property Opacity As Integer = 100
+        Public Overrides Property UseInPicture As Boolean
+        Public Overrides ReadOnly Property MapHasTiles As Boolean = False
+        Public Overrides Property DrawTiles As Boolean
+        Public Overrides Property DrawLabels As Boolean
+        Public Overrides Property OfflineMode As Boolean
+    End Class
+
+    ''' <summary>A PreviewPrintController that keeps the rendered pages.</summary>
+    Private Class PageCounter
+        Inherits PreviewPrintController
+        Public Pages As Integer
+        Public Overrides Function OnStartPage(document As PrintDocument, e As PrintPageEventArgs) As Graphics
+            Pages += 1
+            Return MyBase.OnStartPage(document, e)
+        End Function
+    End Class
+
+    ''' <summary>The view: 200 x 100 pixels at 5 m a pixel about E 401000 N 302000.</summary>
+    Private Shared Sub SetView(Grid As Boolean)
+        With P.MapScreen
+            .CrdSysId = 800 : .Xpix = 200 : .Ypix = 100 : .Xc = 401000 : .Yc = 302000 : .ZoomFactor = 5
+            P.GetZoomMinMax(800, .ZoomMin, .ZoomMax)
+            .ZoomStep = P.GetZoomStep(800, 5)
+            .OSGridEnabled = Grid
+            .OSGridLineColorL = GridColour
+            .OSGridLineWidthL = 3
+        End With
+        P.CalculateMapScreenCoordinates()
+    End Sub
+
+    ''' <summary>A project with one red area of 2,000 x 3,000 m (E 400000..402000, N 300500..303500).</summary>
+    Private Shared Function AddArea() As cArea
+        Dim A As New cArea("Field", "", True, True, True, True, False, P.GetLanguageValue(1209, "", "", "", "", "", "", ""), 4, Color.Red, 0, "", 4, Color.Red, 0, Color.Red, 255, P.NoneValue, Color.Red, False, False)
+        For Each xy As Double() In {New Double() {400000, 303500}, New Double() {402000, 303500}, New Double() {402000, 300500}, New Double() {400000, 300500}}
+            A.Points.Add(New cPoint(xy(0), xy(1), 0, True))
+        Next
+        A.PrepareBounds()
+        Dim L As New cLayer : L.MapObjects.Add(A)
+        Dim G As New cGroup : G.Name = "h17" : G.Layers.Add(L)
+        P.Groups.Add(G)
+        Return A
+    End Function
+
+    Private Shared Sub RemoveProject()
+        For Each G As cGroup In P.Groups.Cast(Of cGroup).Where(Function(x) x.Name = "h17").ToList
+            P.Groups.Remove(G)
+        Next
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(Parent As Control, Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ''' <summary>Runs Show; message boxes that come up are closed and counted, each other open form goes to Other.</summary>
+    Private Shared Function BoxesWhile(Show As Action, Optional Other As Action(Of Form) = Nothing) As Integer
+        Dim boxes As Integer = 0
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                    If f.GetType.Name = "MessageBoxForm" Then
+                                        boxes += 1
+                                        f.Close()
+                                    ElseIf Other IsNot Nothing AndAlso f.Visible Then
+                                        Other(f)
+                                    End If
+                                Next
+                            End Sub
+        tm.Start()
+        Try
+            Show()
+        Finally
+            tm.Stop()
+            tm.Dispose()
+        End Try
+        Return boxes
+    End Function
+
+    ''' <summary>Runs Show and acts once on the first visible form of type T that comes up meanwhile.</summary>
+    Private Shared Sub WhileShown(Of T As Form)(Show As Action, Act As Action(Of T))
+        Dim done As Boolean = False
+        BoxesWhile(Show, Sub(f)
+                             If TypeOf f Is T AndAlso Not done Then
+                                 done = True
+                                 Act(CType(f, T))
+                             End If
+                         End Sub)
+        Assert.True(done)
+    End Sub
+
+    ''' <summary>Loads the map as the program keeps a loaded map: in LoadedMaps, with its node in the maps tree.</summary>
+    Private Shared Sub AddMap()
+        If P.LoadedMaps.Cast(Of cMap).Any(Function(x) x.Key = "h17map") Then Return
+        P.LoadedMaps.Add(New PlainMap With {.Key = "h17map", .Name = "h17 map", .Activated = True, .Subscription = New cSubscription("")})
+        Find(Of Crownwood.DotNetMagic2005.Controls.TreeControl)(P.frmMain.fExplorer, "treeMaps").Nodes.Add(New Crownwood.DotNetMagic2005.Controls.Node("h17 map") With {.Key = "h17map"})
+    End Sub
+
+    ''' <summary>File > Print on the area with the map checked, at the scale, through the dialog's Next.</summary>
+    Private Shared Function OpenToolbar(Scale As Integer, Optional Grid As Boolean = False) As frmPrintToolbar
+        SetView(Grid)
+        AddMap()
+        Dim A As cArea = AddArea()
+        WhileShown(Of frmPreparePrint)(Sub() P.PreparePrint(New ArrayList From {A}),
+                                       Sub(f)
+                                           f.PrintDocument.PrintDoc.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169)
+                                           Find(Of NumericUpDown)(f, "numScale").Value = Scale
+                                           Dim Maps = Find(Of CheckedListBox)(f, "lstMaps")
+                                           For i As Integer = 0 To Maps.Items.Count - 1
+                                               Maps.SetItemChecked(i, CType(Maps.Items(i), cMap).Key = "h17map")
+                                           Next
+                                           Find(Of Button)(f, "btnNext").PerformClick()
+                                       End Sub)
+        Return Application.OpenForms.OfType(Of frmPrintToolbar).Single
+    End Function
+
+    ''' <summary>Clicks a button of the print toolbar (0 Print, 1 Preview).</summary>
+    Private Shared Sub ClickTool(F As frmPrintToolbar, Index As Integer)
+        Find(Of ToolStrip)(F, "tbarPrint").Items(Index).PerformClick()
+    End Sub
+
+    Private Shared Function Has(B As Bitmap, C As Color, Area As Rectangle) As Boolean
+        For x As Integer = Area.Left To Area.Right - 1 Step 2
+            For y As Integer = Area.Top To Area.Bottom - 1 Step 2
+                Dim p As Color = B.GetPixel(x, y)
+                If Math.Abs(CInt(p.R) - C.R) + Math.Abs(CInt(p.G) - C.G) + Math.Abs(CInt(p.B) - C.B) < 60 Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub PreviewShowsThePagesOfTheAreaAtTheScaleWithMapAndObjects()
+        Dim T As frmPrintToolbar = OpenToolbar(10000)
+        Dim Pages As PreviewPageInfo() = Nothing
+        Try
+            ' Mono's page bounds leave out the 1 inch margins, and the document takes 1 inch more on
+            ' each side: 4.27 x 7.69 inches of map a page, 1,085 x 1,953 m at 1:10,000. The area with
+            ' 254 m (1 inch) about it takes 3 x 2 pages.
+            Assert.Equal(6, Find(Of ListBox)(T, "lstPages").Items.Count)
+            WhileShown(Of frmPrintPreview)(Sub() ClickTool(T, 1),
+                                           Sub(f)
+                                               Assert.Equal(6, f.PagesCount)
+                                               Dim pc As New PreviewPrintController
+                                               Dim Doc As PrintDocument = Find(Of PrintPreviewControl)(f, "ctrlPreview").Document
+                                               Doc.PrintController = pc
+                                               Doc.Print()
+                                               Pages = pc.GetPreviewPageInfo()
+                                               f.Close()
+                                           End Sub)
+        Finally
+            If T.Visible Then T.Close()
+            RemoveProject()
+        End Try
+        Assert.Equal(6, Pages.Length)
+        Dim Map As New Rectangle(100, 100, 427, 769)
+        Dim Page1 As Bitmap = CType(Pages(0).Image, Bitmap)
+        Assert.True(Has(Page1, MapColour, Map))
+        ' The area's west and north edges cross the first (top left) page.
+        Assert.True(Has(Page1, Color.Red, Map))
+        Assert.False(Has(Page1, MapColour, New Rectangle(0, 0, 90, 90)))
+        Assert.False(P.PrintActive)
+    End Sub
+
+    <Fact>
+    Public Sub PrintWritesEveryPageOfTheLayout()
+        Dim T As frmPrintToolbar = OpenToolbar(25000)
+        Dim pc As New PageCounter
+        Try
+            ' At 1:25,000 a page holds 2,711 x 4,883 m: the area takes 2 pages.
+            Assert.Equal(2, Find(Of ListBox)(T, "lstPages").Items.Count)
+            T.PrintDocument.PrintDoc.PrintController = pc
+            ClickTool(T, 0)
+        Finally
+            If T.Visible Then T.Close()
+            RemoveProject()
+        End Try
+        Assert.Equal(2, pc.Pages)
+        Assert.True(Has(CType(pc.GetPreviewPageInfo()(1).Image, Bitmap), MapColour, New Rectangle(100, 100, 427, 769)))
+        ' Printing closes the toolbar and ends the print session.
+        Assert.False(T.Visible)
+        Assert.False(P.PrintActive)
+    End Sub
+
+    <Fact>
+    Public Sub GridIsPrintedWithItsLinesAtTheScale()
+        ' At 1:500,000 a page holds 54 x 98 km and the grid has a line each 100 km: the lines of
+        ' E 400000 and N 300000 cross the one page. (The labels of the finer grids split on a hidden
+        ' string.)
+        Dim T As frmPrintToolbar = OpenToolbar(500000, True)
+        Dim pc As New PageCounter
+        Try
+            T.PrintDocument.PrintDoc.PrintController = pc
+            ClickTool(T, 0)
+        Finally
+            If T.Visible Then T.Close()
+            RemoveProject()
+            P.MapScreen.OSGridEnabled = False
+        End Try
+        Assert.Equal(1, pc.Pages)
+        Dim Page As Bitmap = CType(pc.GetPreviewPageInfo()(0).Image, Bitmap)
+        Assert.True(Has(Page, GridColour, New Rectangle(100, 100, 427, 769)))
+        Assert.True(Has(Page, MapColour, New Rectangle(100, 100, 427, 769)))
+    End Sub
+
+    <Fact>
+    Public Sub ViewAreaPrintsTheMapViewOnOnePage()
+        SetView(False)
+        AddMap()
+        P.RedrawScreen(True, True, True, False, True)
+        Dim pc As New PageCounter
+        ' The print dialog (Mono's own form) is accepted once the document is routed to the counter.
+        WhileShown(Of Form)(Sub() P.PrintViewArea(),
+                            Sub(f)
+                                Dim Doc = CType(GetType(cPublic).GetProperty("PrintViewAreaDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(P), PrintDocument)
+                                Doc.PrintController = pc
+                                CType(f.AcceptButton, Button).PerformClick()
+                            End Sub)
+        Assert.Equal(1, pc.Pages)
+        ' The view (200 x 100) is scaled to the width inside the margins.
+        Assert.True(Has(CType(pc.GetPreviewPageInfo()(0).Image, Bitmap), MapColour, New Rectangle(100, 100, 627, 300)))
+    End Sub
+
+    ''' <summary>Accepts Mono's file dialog with the path typed in its file name box.</summary>
+    Private Shared Sub AcceptFileDialog(D As Form, FileName As String)
+        D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+        CType(D.AcceptButton, Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedPrintScriptIsSavedAndOpenedAgain()
+        SetView(False)
+        AddMap()
+        Dim Script As String = Path.Combine(Path.GetTempPath, "h17_" & Guid.NewGuid.ToString("N") & ".qps")
+        P.PrepareAdvancedPrint()
+        Dim F As frmAdvancedPrint = P.AdvancedPrintForm
+        Try
+            Find(Of NumericUpDown)(F, "numMapScale").Value = 20000
+            Find(Of CheckBox)(F, "chkMapGrid").Checked = True
+            Find(Of CheckBox)(F, "chkReliefShadingIntensity").Checked = True
+            Find(Of TextBox)(F, "txtHeader").Text = "North" & vbCrLf & "Sheet"
+            WhileShown(Of Form)(Sub() CType(Find(Of ToolStrip)(F, "barAdvancedPrint").Items(1), ToolStripSplitButton).PerformButtonClick(),
+                                Sub(d) AcceptFileDialog(d, Script))
+            Assert.True(File.Exists(Script))
+            Find(Of NumericUpDown)(F, "numMapScale").Value = 5000
+            Find(Of CheckBox)(F, "chkMapGrid").Checked = False
+            Find(Of CheckBox)(F, "chkReliefShadingIntensity").Checked = False
+            Find(Of TextBox)(F, "txtHeader").Text = ""
+            ' File > Open of a print script opens it in the advanced print window.
+            Assert.Equal(0, BoxesWhile(Sub() Assert.True(P.RunFile(Script))))
+            Assert.Equal(20000D, Find(Of NumericUpDown)(F, "numMapScale").Value)
+            Assert.True(Find(Of CheckBox)(F, "chkMapGrid").Checked)
+            Assert.True(Find(Of CheckBox)(F, "chkReliefShadingIntensity").Checked)
+            Assert.Equal("North" & vbCrLf & "Sheet", Find(Of TextBox)(F, "txtHeader").Text)
+        Finally
+            F.Close()
+            File.Delete(Script)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrintWithoutALoadedMapIsRefused()
+        Dim Maps As New ArrayList(P.LoadedMaps)
+        P.LoadedMaps.Clear()
+        Try
+            Application.DoEvents()
+            Assert.Equal(1, BoxesWhile(Sub() P.PreparePrint(New ArrayList)))
+            Assert.Empty(Application.OpenForms.OfType(Of frmPrintToolbar))
+        Finally
+            P.LoadedMaps.AddRange(Maps)
+        End Try
+    End Sub
+
+End Class
