@@ -17,7 +17,7 @@ Public Class frmChangeCoordinate
 
         Dim i As Integer
         For i = 0 To frmMain.mnuDispCrdSys.MenuCommands.Count - 1
-            If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text <> lbX.Text Then
+            If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text <> "-" Then
                 If LanguageTable.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description, clsUnits.MeasurementSystem.METRIC) Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text, frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description))
                     ' n counts only the added items through y, so it is a position in the combo
@@ -64,7 +64,7 @@ Public Class frmChangeCoordinate
         Dim crdname, crdelement As String
         crdname = ""
         crdelement = ""
-        Call LanguageTable.GetCoordSysName("CoordSys" & ItemData.ToString + System.Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator + LanguageTable.Settings.Language, crdname, crdelement)
+        Call LanguageTable.GetCoordSysName(LanguageTable.CoordSysNameKey(ItemData), crdname, crdelement)
         lbX.Text = crdname
         lbY.Text = crdelement
 

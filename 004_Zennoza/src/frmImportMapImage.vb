@@ -82,7 +82,7 @@ Public Class frmImportMapImage
         End If
 
         If imgmapFileName = "" Then
-            Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "" & Path.GetFileNameWithoutExtension(MapImageFile) & ".map"
+            Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "\" & Path.GetFileNameWithoutExtension(MapImageFile) & ".map"
             tURL = Script.PrepareFolder(tURL)
             If File.Exists(tURL) Then imgmapFileName = tURL
         End If
@@ -136,7 +136,7 @@ Public Class frmImportMapImage
 
 
         If sajFileName = "" Then
-            Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "" & Path.GetFileNameWithoutExtension(MapImageFile) & ".saj"
+            Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "\" & Path.GetFileNameWithoutExtension(MapImageFile) & ".saj"
             tURL = Script.PrepareFolder(tURL)
             If File.Exists(tURL) Then sajFileName = tURL
         End If

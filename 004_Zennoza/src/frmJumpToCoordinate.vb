@@ -13,7 +13,7 @@ Public Class frmJumpToCoordinate
         j = 0
         cmbCrdSys.Items.Clear()
         For scnt = 0 To Zennoza.frmMain.mnuDispCrdSys.MenuCommands.Count - 1
-            If frmMain.mnuDispCrdSys.MenuCommands(scnt).Text <> "^" Then
+            If frmMain.mnuDispCrdSys.MenuCommands(scnt).Text <> "-" Then
                 If Quo.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands(scnt).Description, False) = True Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands(scnt).Text, frmMain.mnuDispCrdSys.MenuCommands(scnt).Description))
 

@@ -301,9 +301,9 @@ Partial Public Class frmMain
    End Sub
 
    Private Sub btnExplorer_Click(sender As Object, e As EventArgs) Handles btnExplorer.Click
-      ' The command is found by its caption. If that text changes, the button silently does
-      ' nothing.
-      Dim mc As MenuCommand = Ktm.FindMenuCommand(mnuView, "Explorer")
+      ' The command is the Window menu's, found by its Description (m_InitWindowsMenu). If that text
+      ' changes, the button silently does nothing.
+      Dim mc As MenuCommand = Ktm.FindMenuCommand(mnuExplorer, "Shows or hides explorer tool window")
       If mc Is Nothing Then Exit Sub
 
       ChildFormShowHide(mc, fExplorer, False)
@@ -312,7 +312,7 @@ Partial Public Class frmMain
    End Sub
 
    Private Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
-      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuView, "Search")
+      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuExplorer, "Shows or hides search form")
       If MenuCommand Is Nothing Then Exit Sub
 
       ChildFormShowHide(MenuCommand, fSearch, False)
@@ -331,7 +331,7 @@ Partial Public Class frmMain
    End Sub
 
    Private Sub btnGoogleEarth_Click(sender As Object, e As EventArgs) Handles btnGoogleEarth.Click
-      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuView, "Google Maps")
+      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuExplorer, "Shows or hides the Google Earth tool")
       If MenuCommand Is Nothing Then Exit Sub
 
       ChildFormShowHide(MenuCommand, fGoogleMaps, False)

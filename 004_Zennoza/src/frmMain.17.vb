@@ -18,7 +18,7 @@ Partial Public Class frmMain
 
     Private Sub Handle_mnuMapOptionsUseMagn( _
             ByVal sender As System.Object, _
-            ByVal e As System.EventArgs)
+            ByVal e As System.EventArgs) Handles sbarMAG.Click
 
         od0.MapScreen.UseMagnifier = Not od0.MapScreen.UseMagnifier
 
@@ -31,7 +31,7 @@ Partial Public Class frmMain
 
     Private Sub Handle_mnuMapOptionsUseInPicture( _
             ByVal sender As System.Object, _
-            ByVal e As System.EventArgs)
+            ByVal e As System.EventArgs) Handles sbarPP.Click
 
         od0.MapScreen.UseInPicture = Not od0.MapScreen.UseInPicture
 
@@ -43,7 +43,7 @@ Partial Public Class frmMain
 
     Private Sub Handle_mnuMapOptionsSyncMouseToColor( _
             ByVal sender As System.Object, _
-            ByVal e As System.EventArgs)
+            ByVal e As System.EventArgs) Handles sbarSMC.Click
 
         od0.MapScreen.SyncMouseToColor = Not od0.MapScreen.SyncMouseToColor
 
@@ -64,7 +64,7 @@ Partial Public Class frmMain
 
     Private Sub Handle_mnuMapOptionsShowDistanceRuler( _
            ByVal sender As System.Object, _
-           ByVal e As System.EventArgs)
+           ByVal e As System.EventArgs) Handles sbarMR.Click
 
         od0.MapScreen.MapRulerEnabled = Not od0.MapScreen.MapRulerEnabled
 
@@ -80,7 +80,7 @@ Partial Public Class frmMain
 
     Private Sub Handle_mnuMapOptionsShowRelief( _
            ByVal sender As System.Object, _
-           ByVal e As System.EventArgs)
+           ByVal e As System.EventArgs) Handles sbarRF.Click
 
         od0.MapScreen.ReliefEnabled = Not od0.MapScreen.ReliefEnabled
 
@@ -95,7 +95,7 @@ Partial Public Class frmMain
 
     Private Sub Handle_mnuMapOptionsOSGrid( _
            ByVal sender As System.Object, _
-           ByVal e As System.EventArgs)
+           ByVal e As System.EventArgs) Handles sbarOSG.Click
 
         od0.MapScreen.OSGridEnabled = Not od0.MapScreen.OSGridEnabled
 

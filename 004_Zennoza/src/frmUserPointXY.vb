@@ -18,7 +18,7 @@ Public Class frmUserPointXY
         Dim chkActive As Integer = 0
         cmbCrdSys.Items.Clear()
         For i As Integer = 0 To frmMain.mnuDispCrdSys.MenuCommands.Count - 1
-            If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text <> "|" Then
+            If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text <> "-" Then
                 If LANG.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description, "ID") Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text, frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description))
                     ' chk counts only the items actually added, so chkActive is the combo index of
@@ -50,7 +50,7 @@ Public Class frmUserPointXY
         Dim crdSysId As Integer = Val(DirectCast(cmbCrdSys.SelectedItem, cListItem).ItemData)
         Dim labelX As String = ""
         Dim labelY As String = ""
-        LANG.GetCoordSysName("ID" & crdSysId.ToString & "|" & LANG.Settings.Language, labelX, labelY)
+        LANG.GetCoordSysName(LANG.CoordSysNameKey(crdSysId), labelX, labelY)
         lbX.Text = labelX
         lbY.Text = labelY
 

@@ -1,8 +1,13 @@
 ' 004's SavePrintScript (frmAdvancedPrint.10) writes the script's SavePointsToStream as the first
 ' string of a print script file, its ID; LoadPrintScript reads it back and goes on to the version.
 ' 004's cPrintDocument prints the script's PrintText at the top corners of each page, and its
-' PrintViewArea the script's DateNow, the date and time of printing, at the top right.
+' PrintViewArea the script's DateNow, the date and time of printing, at the top right. A route card
+' (frmRouteCard) shows the script's DateAndTimeToday as the date it was made.
 Partial Public Class cScript
+
+    Public Function DateAndTimeToday() As String
+        Return Date.Now.ToString()
+    End Function
 
     Public Function DateNow() As String
         Return Date.Now.ToString()

@@ -14,10 +14,11 @@ Public Module BehindTheGate
         Dim P As Zennoza.cPublic = Zennoza.goPublic
         If Started Then Return P
         Started = True
-        AnswerMessageBoxes.Start()
         ' The program ends by closing its main window (frmMain_FormClosing/FormClosed save and
-        ' release what it holds); so do the tests, before their windows' finalizers run.
-        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() If P.GetMainForm().Visible Then P.GetMainForm().Close()
+        ' release what it holds); so do the tests, and release the windows left, before the
+        ' windowing system is shut down.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf CloseMainWindow
+        AnswerMessageBoxes.Start()
         With P
             .LoadingApplication = True
             .Script = New VeldaRix.cScript
@@ -54,6 +55,13 @@ Public Module BehindTheGate
         End With
         Return P
     End Function
+
+    Private Sub CloseMainWindow(ByVal sender As Object, ByVal e As EventArgs)
+        If Zennoza.goPublic.GetMainForm().Visible Then Zennoza.goPublic.GetMainForm().Close()
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            f.Dispose()
+        Next
+    End Sub
 
     ''' <summary>Message boxes the program shows (steps whose names are hidden show errors) are answered with OK.</summary>
     Public ReadOnly MessageBoxTexts As New List(Of String)

@@ -8,14 +8,29 @@ Imports Zennoza
 ''' </summary>
 Public Class DatabaseTests
 
-    ''' <summary>Closes the message boxes that the code shows, and keeps their captions.</summary>
+    ''' <summary>
+    ''' Closes the message boxes that the code shows on this test's thread, and counts them with those
+    ''' that BehindTheGate answers.
+    ''' </summary>
     Private Class MessageBoxes
         Implements IDisposable
-        Public ReadOnly Shown As New List(Of String)
+        Private ReadOnly Shown As New List(Of String)
         Private ReadOnly mTimer As New Timer With {.Interval = 100}
+        Private mAnswered As Integer
         Public Sub New()
+            BehindTheGate.Start()
+            Clear()
             AddHandler mTimer.Tick, AddressOf CloseThem
             mTimer.Start()
+        End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Shown.Count + BehindTheGate.MessageBoxTexts.Count - mAnswered
+            End Get
+        End Property
+        Public Sub Clear()
+            Shown.Clear()
+            mAnswered = BehindTheGate.MessageBoxTexts.Count
         End Sub
         Private Sub CloseThem(sender As Object, e As EventArgs)
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
@@ -40,21 +55,21 @@ Public Class DatabaseTests
         Public ReadOnly P As cPublic
         Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N"))
         Private ReadOnly mOldFolder, mOldLanguage As String
-        Private ReadOnly mOldGroups As ArrayList
+        Private ReadOnly mOldGroups, mOldDatabases, mOldSearchDbs As ArrayList
         Public Sub New()
             P = BehindTheGate.Start()
+            Dim main As Form = P.GetMainForm()
+            If Not main.Visible Then main.Show()
+            Application.DoEvents()
             mOldFolder = P.Settings.DataFolder
             mOldLanguage = P.Settings.Language
             mOldGroups = CType(P.AppGroups.Clone, ArrayList)
+            mOldDatabases = CType(P.Databases.Clone, ArrayList)
+            mOldSearchDbs = CType(P.SearchDbs.Clone, ArrayList)
             Directory.CreateDirectory(Path.Combine(Folder, "databases"))
             Directory.CreateDirectory(Path.Combine(Folder, "search"))
             P.Settings.DataFolder = Folder
             P.Settings.Language = "en"
-            ' The start's unit table (its file name is a hidden string) as an empty table: units fall back to metres.
-            If P.Metrics Is Nothing Then P.Metrics = New cPublic.sMetricConversion(0) {}
-            If P.CSpeed Is Nothing Then P.CSpeed = New cPublic.sMetricConversion(0) {}
-            ' The status bar's progress bar, which the main window's first showing makes.
-            If P.Progress Is Nothing Then P.Progress = New ProgressBar
         End Sub
 
         ''' <summary>A definition file as ReadDatabases and ReadSearchDbs read it: encrypted, then zipped.</summary>
@@ -78,6 +93,14 @@ Public Class DatabaseTests
             For Each g As Object In P.AppGroups.Clone
                 If Not mOldGroups.Contains(g) Then P.AppGroups.Remove(g)
             Next
+            P.Databases.Clear()
+            P.Databases.AddRange(mOldDatabases)
+            P.SearchDbs.Clear()
+            P.SearchDbs.AddRange(mOldSearchDbs)
+            Try
+                Directory.Delete(Folder, True)
+            Catch ex As IOException
+            End Try
         End Sub
     End Class
 
@@ -218,6 +241,14 @@ Public Class DatabaseTests
                 Assert.Equal(14.5, found.Longitude, 6)
                 Assert.NotNull(OnTheMap(P, "Old oak"))
 
+                ' A double click on the record centres the map on it.
+                results.SelectedIndex = 0
+                GetType(ListBox).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(results, {EventArgs.Empty})
+                Dim x, y As Double
+                P.WorldConverter.MathConvert(100, P.MapScreen.CrdSysId, found.Longitude, found.Latitude, x, y)
+                Assert.Equal(x, P.MapScreen.Xc, 6)
+                Assert.Equal(y, P.MapScreen.Yc, 6)
+
                 ' No match: an empty list.
                 name.Text = "Birch"
                 Assert.Empty(results.Items)
@@ -249,14 +280,12 @@ Public Class DatabaseTests
     <Fact>
     Public Sub NewRecordWithAnEmptyMandatoryFieldIsRefused()
         Using boxes As New MessageBoxes
-            BehindTheGate.Start()
-            boxes.Shown.Clear()
             Dim name As New cDbAttribute With {.Id = 1, .Name = "Name", .VarType = "text", .AllowNull = False, .NewValue = ""}
             Dim form As New frmNewRecord With {.Attributes = New ArrayList From {name}}
             form.Show()
             Dim ok = Find(Of Button)(form, "btnOK")
             Click(ok)
-            Assert.Single(boxes.Shown)
+            Assert.Equal(1, boxes.Count)
             Assert.False(form.IsDisposed)
 
             ' Typed into the grid, the value reaches the attribute, and the record is taken.
@@ -288,14 +317,14 @@ Public Class DatabaseTests
                 Assert.True(search.PrepareSearch())
                 search.Show()
                 Find(Of TextBox)(search, "txtSearchText").Text = "oak"
-                boxes.Shown.Clear()
+                boxes.Clear()
                 Click(Find(Of Button)(search, "btnFindNext"))
                 Assert.Same(wpts.ProjectNode, tree.SelectedNode)
-                Assert.Empty(boxes.Shown)
+                Assert.Equal(0, boxes.Count)
 
                 ' No further match: the code says so and starts again from the top.
                 Click(Find(Of Button)(search, "btnFindNext"))
-                Assert.Single(boxes.Shown)
+                Assert.Equal(1, boxes.Count)
                 Click(Find(Of Button)(search, "btnFindNext"))
                 Assert.Same(wpts.ProjectNode, tree.SelectedNode)
             Finally
@@ -309,8 +338,6 @@ Public Class DatabaseTests
     <Fact>
     Public Sub SlopeRuleFillsTheRowsBetweenTwoSpeedsAndRefusesAnInvalidSpeed()
         Using boxes As New MessageBoxes
-            BehindTheGate.Start()
-            boxes.Shown.Clear()
             ' The slope rule table (QuoModules.QuoRule, a Friend module) as the route card loads it.
             Dim quoRule As Type = GetType(cPublic).Assembly.GetType("QuoModules.QuoRule")
             quoRule.GetMethod("Initialize").Invoke(Nothing, Nothing)
@@ -324,10 +351,10 @@ Public Class DatabaseTests
                 Click(Find(Of Button)(form, "btnRecalculate"))
                 Assert.Equal(4.0, CDbl(rule(86).Velocity), 3)
                 Assert.Equal(3.0, CDbl(rule(70).Velocity), 3)
-                Assert.Empty(boxes.Shown)
+                Assert.Equal(0, boxes.Count)
 
                 grid.Cell(100, 1).Text = "fast"
-                Assert.Single(boxes.Shown)
+                Assert.Equal(1, boxes.Count)
                 Assert.Equal("", grid.Cell(100, 1).Text)
                 Assert.False(CBool(rule(100).SlopeLimit))
             Finally

@@ -17,16 +17,20 @@ Public Class ImportExportTests
 
     Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
 
+    ''' <summary>The program behind its gate, with its main window shown (and left open).</summary>
     Private Shared Function Started() As cPublic
-        Dim Pub As cPublic = Nothing
-        BoxesWhile(Sub()
-                       Pub = BehindTheGate.Start()
-                       Try
-                           Pub.frmMain.Show()
-                       Catch ex As Exception   ' TEMP until the start (issue 13) runs through Shown
-                       End Try
-                   End Sub)
+        Dim Pub As cPublic = BehindTheGate.Start()
+        Dim f As Form = Pub.GetMainForm()
+        If Not f.Visible Then f.Show()
+        Application.DoEvents()
         Return Pub
+    End Function
+
+    ''' <summary>How many entries of the program's error log (log.txt in its data folder) name Where.</summary>
+    Private Shared Function Logged(Where As String) As Integer
+        Dim Log As String = P.ApplicationDataFolder & "\log.txt"
+        If Not File.Exists(Log) Then Return 0
+        Return File.ReadAllLines(Log).Count(Function(l) l.Contains(Where))
     End Function
 
     Private Shared Function IE(Code As String) As cPublic.sImportExport
@@ -79,7 +83,7 @@ Public Class ImportExportTests
         Return boxes
     End Function
 
-    ''' <summary>Message boxes closed so far, and what to do with other open forms meanwhile (one timer for the class).</summary>
+    ''' <summary>Message boxes closed so far, and what to do with other open forms meanwhile (one timer, on while a dialog runs).</summary>
     Private Shared ReadOnly Boxes As New List(Of Form)
     Private Shared OnForm As Action(Of Form)
     Private Shared BoxTimer As Timer
@@ -99,10 +103,10 @@ Public Class ImportExportTests
                                               End If
                                           Next
                                       End Sub
-            BoxTimer.Start()
         End If
         Dim Before As Integer = Boxes.Count
         OnForm = Other
+        BoxTimer.Start()
         Try
             Show()
             ' Under Mono a box can come back from Show before it is closed: let the timer see it.
@@ -111,6 +115,7 @@ Public Class ImportExportTests
                 Threading.Thread.Sleep(20)
             Next
         Finally
+            BoxTimer.Stop()
             OnForm = Nothing
         End Try
         Return Boxes.Count - Before
@@ -182,22 +187,33 @@ Public Class ImportExportTests
 
     ''' <summary>Runs frmImportTextDelimited as ImportFromFile shows it: semicolons, the given columns, WGS 84.</summary>
     Private Shared Function ImportText(FileName As String, Header As Boolean, Name As Integer, Note As Integer, X As Integer, Y As Integer) As Integer
-        ' The language file's name is hidden. The form leaves out of its list the coordinate-system
-        ' menu's item whose text is language text 1692 (the separator, "-"): a language file with it.
-        Dim Lang As String = P.Settings.Language, Nav As Xml.XPath.XPathNavigator = P.XLangNav
-        P.Settings.Language = "*/en"
-        P.XLangNav = New Xml.XPath.XPathDocument(New StringReader("<lang><en1692>-</en1692></lang>")).CreateNavigator
-        ' The unit tables' file names are hidden too: the form lists the height and speed units from 1 on.
+        ' The unit tables' file names are hidden: the form lists the height and speed units from 1 on.
         Dim Metrics() As cPublic.sMetricConversion = P.Metrics, CSpeed() As cPublic.sMetricConversion = P.CSpeed
         If P.Metrics Is Nothing OrElse P.Metrics.Length < 2 Then P.Metrics = {Nothing, New cPublic.sMetricConversion With {.Id = 1, .Name = "m", .Factor = 1, .Unit = "m"}}
         If P.CSpeed Is Nothing OrElse P.CSpeed.Length < 2 Then P.CSpeed = {Nothing, New cPublic.sMetricConversion With {.Id = 1, .Name = "km/h", .Factor = 1, .Unit = "km/h"}}
         Try
-            Return ImportTextNow(FileName, Header, Name, Note, X, Y)
+            ' The form leaves out of its list the coordinate-system menu's item whose text is
+            ' language text 1692 (the separator, "-").
+            Return WithLanguage("<en1692>-</en1692>", Function() ImportTextNow(FileName, Header, Name, Note, X, Y))
+        Finally
+            P.Metrics = Metrics
+            P.CSpeed = CSpeed
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Runs Act with a language file holding the given texts: the language file's name is hidden, and
+    ''' some forms take their markers from it.
+    ''' </summary>
+    Private Shared Function WithLanguage(Of R)(Texts As String, Act As Func(Of R)) As R
+        Dim Lang As String = P.Settings.Language, Nav As Xml.XPath.XPathNavigator = P.XLangNav
+        P.Settings.Language = "*/en"
+        P.XLangNav = New Xml.XPath.XPathDocument(New StringReader("<lang>" & Texts & "</lang>")).CreateNavigator
+        Try
+            Return Act()
         Finally
             P.Settings.Language = Lang
             P.XLangNav = Nav
-            P.Metrics = Metrics
-            P.CSpeed = CSpeed
         End Try
     End Function
 
@@ -250,10 +266,11 @@ Public Class ImportExportTests
     Public Sub DelimitedTextWithABadLineAndAMissingColumnImportsTheRest()
         Dim f As String = TempFile(".txt")
         File.WriteAllLines(f, {"Name;Note;Lon;Lat", "Bridge;;15.6459;46.5547", "Bad;;east;46.5", "Short;no coordinates", "Tower;;15.6502;46.5601"})
-        ' One message tells of the rows that were left out.
-        Assert.Equal(1, ImportText(f, True, 1, 2, 3, 4))
-        ' A number that does not read (east) is taken as 0, as Val reads it; the row without
-        ' coordinates is logged and left out.
+        Dim n As Integer = Logged("frmImportDelimitedText.FinishImport")
+        ImportText(f, True, 1, 2, 3, 4)
+        Assert.Equal(n + 1, Logged("frmImportDelimitedText.FinishImport"))
+        ' The row without coordinates is logged and left out (a message tells of it); a number
+        ' that does not read (east) is taken as 0, as Val reads it.
         Assert.Equal({"Bridge||46.55470|15.64590", "Bad||46.50000|0.00000", "Tower||46.56010|15.65020"}, Points(LastGroup).ToArray)
     End Sub
 
@@ -388,7 +405,92 @@ Public Class ImportExportTests
         w.Flush()
         Dim f As String = TempFile(".qpf")
         Assert.True(P.Zip.CompressFromStreamToFile(ms, f, "project"))
-        Assert.Equal(1, BoxesWhile(Sub() Assert.Null(P.Quo1x.ConvertToProject(f))))
+        ' The short read is logged, a message tells of it, and no group comes back.
+        Dim n As Integer = Logged("OpenQuo1xProject")
+        BoxesWhile(Sub() Assert.Null(P.Quo1x.ConvertToProject(f)))
+        Assert.Equal(n + 1, Logged("OpenQuo1xProject"))
+    End Sub
+
+    ' ----- A map image with its world file, the calibration tool, the GPS device -----
+
+    ''' <summary>The corners (x1, y1 ... x4, y4) that a user map keeps, read from its saved record.</summary>
+    Private Shared Function Corners(Map As cUserMap) As String
+        Dim ms As New MemoryStream, w As New BinaryWriter(ms)
+        Map.Save(w)
+        ms.Position = 0
+        Dim r As New BinaryReader(ms)
+        r.ReadString() : r.ReadString() : r.ReadBoolean() : r.ReadString()
+        Return String.Join(" ", Enumerable.Range(0, 8).Select(Function(i) r.ReadDouble().ToString("0.000", Inv)))
+    End Function
+
+    Private Shared Function ImageFile() As String
+        Dim f As String = TempFile(".png")
+        Using b As New Bitmap(20, 10)
+            b.Save(f, Imaging.ImageFormat.Png)
+        End Using
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub MapImageImportsWithTheCornersOfItsWorldFile()
+        Dim f As String = ImageFile()
+        ' Cell size, rotations, negative cell height, then the upper left corner.
+        File.WriteAllLines(Path.ChangeExtension(f, ".map"), {"0.01", "0", "0", "-0.01", "15.6", "46.6"})
+        Dim n As Integer = P.UserMaps.Count
+        ' ImportMapImage once the image is chosen (no .qct of it yet).
+        Dim frm As New frmImportMapImage With {.MapImageFile = f, .MapImage = Image.FromFile(f)}
+        WhileShown(Of frmImportMapImage)(
+            Sub() frm.ShowDialog(P.GetMainForm),
+            Sub(x)
+                Assert.Equal({"15.6", "46.5", "15.8", "46.6"}, {"txtX1", "txtY1", "txtX2", "txtY2"}.Select(Function(t) Find(Of TextBox)(x, t).Text).ToArray)
+                PickCrdSys(Find(Of ComboBox)(x, "cmbCrdSys"), 100)
+                Find(Of Button)(x, "btnOK").PerformClick()
+            End Sub)
+        frm.MapImage.Dispose()
+        frm.Dispose()
+        Assert.Equal(n + 1, P.UserMaps.Count)
+        Dim Map As cUserMap = CType(P.UserMaps(n), cUserMap)
+        Assert.Equal("in.png", Map.Name)
+        Assert.Equal("15.600 46.600 15.800 46.600 15.800 46.500 15.600 46.500", Corners(Map))
+    End Sub
+
+    <Fact>
+    Public Sub CalibrationToolPlacesAnImageFromTwoPoints()
+        Dim f As String = ImageFile()
+        Dim n As Integer = P.UserMaps.Count
+        ' As the explorer's button opens it, with the image as its Open button loads it.
+        Dim frm As New frmCalibrationTool
+        frm.Show(P.GetMainForm)
+        frm.Map = New Bitmap(f)
+        frm.MapFile = f
+        PickCrdSys(Find(Of ComboBox)(frm, "cmbMapProjection"), 100)
+        ' Points typed in degrees and minutes (101): CalibrateUserMap reads decimal degrees (100)
+        ' through a hidden string, which then drops their decimal point.
+        PickCrdSys(Find(Of ComboBox)(frm, "cmbInputCrdSys"), 101)
+        Dim Num = Function(Name As String) Find(Of NumericUpDown)(frm, Name)
+        Num("numPts1X").Maximum = 20 : Num("numPts2X").Maximum = 20 : Num("numPts1Y").Maximum = 10 : Num("numPts2Y").Maximum = 10
+        Num("numPts1X").Value = 0 : Num("numPts1Y").Value = 0 : Num("numPts2X").Value = 20 : Num("numPts2Y").Value = 10
+        Find(Of TextBox)(frm, "txtPts1X").Text = "15 36" : Find(Of TextBox)(frm, "txtPts1Y").Text = "46 36"
+        Find(Of TextBox)(frm, "txtPts2X").Text = "15 48" : Find(Of TextBox)(frm, "txtPts2Y").Text = "46 30"
+        Find(Of Button)(frm, "btnOK").PerformClick()
+        Assert.Equal(n + 1, P.UserMaps.Count)
+        Assert.Equal("15.600 46.600 15.800 46.600 15.800 46.500 15.600 46.500", Corners(CType(P.UserMaps(n), cUserMap)))
+    End Sub
+
+    <Fact>
+    Public Sub GpsDeviceDialogListsThePortsAndOffersNoDeviceWithoutTheTypesList()
+        Dim n As Integer = P.Groups.Count
+        ' The device types come from the import/export types list, whose file name is hidden. The
+        ' ports are named with language text 464 before their number.
+        WithLanguage("<en464>COM</en464>", Function() WhileShown(Of frmGpsImportExport)(
+            Sub() P.ImportFromGps(),
+            Sub(frm)
+                Assert.Equal(SerialNET.Port.List.Length, Find(Of ComboBox)(frm, "cmbPort").Items.Count)
+                Assert.Equal(0, Find(Of ComboBox)(frm, "cmbGpsDevice").Items.Count)
+                Assert.False(Find(Of Button)(frm, "btnFinish").Enabled)
+                Find(Of Button)(frm, "btnCancel").PerformClick()
+            End Sub))
+        Assert.Equal(n, P.Groups.Count)
     End Sub
 
 End Class

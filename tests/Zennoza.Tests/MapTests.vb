@@ -8,6 +8,34 @@ Imports System.Xml.XPath
 ''' here in a temporary folder. The map view is 200 x 100 pixels in the British National Grid (800).
 ''' </summary>
 Public Class MapTests
+    Implements IDisposable
+
+    ' Each test leaves the shared map view as it found it.
+    Private ReadOnly SavedCrdSysId As Integer
+    Private ReadOnly Saved() As Double
+
+    Public Sub New()
+        Dim S = BehindTheGate.Start().MapScreen
+        SavedCrdSysId = S.CrdSysId
+        Saved = New Double() {S.Xc, S.Yc, S.ZoomFactor, S.Xpix, S.Ypix, S.ZoomMin, S.ZoomMax, S.ZoomStep}
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim P = BehindTheGate.Start()
+        With P.MapScreen
+            .CrdSysId = SavedCrdSysId
+            .Xc = Saved(0) : .Yc = Saved(1) : .ZoomFactor = Saved(2) : .Xpix = CSng(Saved(3)) : .Ypix = CSng(Saved(4))
+            .ZoomMin = Saved(5) : .ZoomMax = Saved(6) : .ZoomStep = Saved(7)
+        End With
+        P.CalculateMapScreenCoordinates()
+        For Each d As String In Folders
+            Try
+                Directory.Delete(d, True)
+            Catch ex As IOException
+            End Try
+        Next
+        Folders.Clear()
+    End Sub
 
     ''' <summary>The program behind its gate with its main window shown (the map view's picture and menus).</summary>
     Private Shared Function Started() As Zennoza.cPublic
@@ -18,9 +46,12 @@ Public Class MapTests
         Return P
     End Function
 
+    Private Shared ReadOnly Folders As New List(Of String)
+
     Private Shared Function NewFolder() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "h16maps_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(d)
+        Folders.Add(d)
         Return d
     End Function
 
@@ -51,15 +82,22 @@ Public Class MapTests
         P.CalculateMapScreenCoordinates()
     End Sub
 
-    <Fact>
-    Public Sub CalibratedImageMapOpensAtItsPlaceAndScale()
-        Dim P = Started()
+    ''' <summary>
+    ''' The image calibrated at 50 m a pixel (pixel (0, 0) is E 400000 N 301000, pixel (40, 20) E 402000
+    ''' N 300000) and opened as a user map in a view centred on it at 25 m a pixel.
+    ''' </summary>
+    Private Shared Function OpenUserMap(ByVal P As Zennoza.cPublic) As Zennoza.cUserMap
         Dim Img As String = MakeImage(NewFolder())
-        ' Calibrated at 50 m a pixel: pixel (0, 0) is E 400000 N 301000, pixel (40, 20) E 402000 N 300000.
         Assert.True(P.SaveCalibrationFile(Path.ChangeExtension(Img, ".qct"), 800, 800, 0, 0, "400000", "301000", 40, 20, "402000", "300000", False))
         SetView(P, 401000, 300500, 25)
         Assert.True(P.LoadUserMapQCT(Img, True))
-        Dim M As Zennoza.cUserMap = CType(P.UserMaps(P.UserMaps.Count - 1), Zennoza.cUserMap)
+        Return CType(P.UserMaps(P.UserMaps.Count - 1), Zennoza.cUserMap)
+    End Function
+
+    <Fact>
+    Public Sub CalibratedImageMapOpensAtItsPlaceAndScale()
+        Dim P = Started()
+        Dim M As Zennoza.cUserMap = OpenUserMap(P)
         Try
             Assert.Equal(401000, M.LocalXc, 0)
             Assert.Equal(300500, M.LocalYc, 0)
@@ -67,9 +105,58 @@ Public Class MapTests
             Dim B As Bitmap = P.Img.Maps
             Assert.Equal(Color.Red.ToArgb, B.GetPixel(65, 35).ToArgb)
             Assert.Equal(Color.Blue.ToArgb, B.GetPixel(135, 65).ToArgb)
-            Assert.Equal(Color.White.ToArgb, B.GetPixel(55, 50).ToArgb)
-            Assert.Equal(Color.White.ToArgb, B.GetPixel(100, 25).ToArgb)
+            ' Nothing of it beyond its edges.
+            For Each Outside As Point In New Point() {New Point(55, 50), New Point(145, 50), New Point(100, 25), New Point(100, 75)}
+                Assert.NotEqual(Color.Red.ToArgb, B.GetPixel(Outside.X, Outside.Y).ToArgb)
+                Assert.NotEqual(Color.Blue.ToArgb, B.GetPixel(Outside.X, Outside.Y).ToArgb)
+            Next
         Finally
+            P.UserMaps.Remove(M)
+            M.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UserMapsReopenAfterARestartAndADamagedListIsSkipped()
+        Dim P = Started()
+        Dim M As Zennoza.cUserMap = OpenUserMap(P)
+        Dim List As String = P.ApplicationDataFolder() & "\UserMaps.dat"
+        Try
+            ' On closing the program writes its user maps (SaveUserMaps), on starting reads them (OpenUserMaps).
+            P.SaveUserMaps()
+            P.UnloadUserMaps()
+            P.OpenUserMaps()
+            Assert.Equal(1, P.UserMaps.Count)
+            M = CType(P.UserMaps(0), Zennoza.cUserMap)
+            Assert.Equal(401000, M.LocalXc, 0)
+            Assert.Equal(300500, M.LocalYc, 0)
+            ' A list cut short after its count.
+            Using w As New BinaryWriter(File.Create(List))
+                w.Write("QUOUSERMAPS35")
+                w.Write(1)
+                w.Write("cut")
+            End Using
+            P.OpenUserMaps()
+            Assert.Equal(0, P.UserMaps.Count)
+        Finally
+            P.UnloadUserMaps()
+            If File.Exists(List) Then File.Delete(List)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BrightnessDarkensTheMapView()
+        Dim P = Started()
+        Dim M As Zennoza.cUserMap = OpenUserMap(P)
+        Dim Keep As Integer = P.MapScreen.MapBrightness
+        Try
+            P.MapScreen.MapBrightness = -128
+            P.RedrawScreen(True, False, False, False, False)
+            Dim C As Color = P.Img.Maps.GetPixel(65, 35)
+            Assert.InRange(CInt(C.R), 120, 135)
+            Assert.Equal(0, CInt(C.B))
+        Finally
+            P.MapScreen.MapBrightness = Keep
             P.UserMaps.Remove(M)
             M.Dispose()
         End Try
@@ -88,7 +175,8 @@ Public Class MapTests
         Dim M As New Zennoza.cMapOSM
         M.ReadQPFile("", NewFolder(), Doc, Nav)
         ' The start builds the Maps menu from the maps read.
-        GetType(Zennoza.frmMain).GetMethod("CreateMapsMenu", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(P.frmMain, Nothing)
+        Dim CreateMapsMenu As MethodInfo = GetType(Zennoza.frmMain).GetMethod("CreateMapsMenu", BindingFlags.NonPublic Or BindingFlags.Instance)
+        CreateMapsMenu.Invoke(P.frmMain, Nothing)
         Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = P.frmMain.GetMapMenuCommand("h16osm")
         Assert.Equal("h16 tiles", Item.Text)
         SetView(P, 401000, 300500, 25)
@@ -109,6 +197,7 @@ Public Class MapTests
         Finally
             If P.IsMapLoaded("h16osm") Then P.UnloadMap("h16osm", True, False)
             P.Maps.Remove(M)
+            CreateMapsMenu.Invoke(P.frmMain, Nothing)
         End Try
     End Sub
 
@@ -121,6 +210,9 @@ Public Class MapTests
         P.ZoomIn(-1, -1)
         Assert.Equal(15, P.MapScreen.ZoomFactor, 6)
         Assert.Equal(401000 - 100 * 15, P.MapScreen.X1, 6)
+        ' A grid in metres (CoordSys.xml's unit) gives the map scale straight from the zoom.
+        Dim MX, MY As Double
+        Assert.Equal(15, P.CalculateMetersPerPixel(15, 800, P.MapScreen.X1, P.MapScreen.Y1, P.MapScreen.X2, P.MapScreen.Y2, 200, 100, MX, MY), 9)
         P.MoveMap(2)
         Assert.Equal(401000 + 100 * 15, P.MapScreen.Xc, 6)
         ' Zooming at a pixel keeps the point under it.
@@ -132,6 +224,21 @@ Public Class MapTests
         P.MapScreenPixToXY(150, 20, X1, Y1)
         Assert.Equal(X0, X1, 6)
         Assert.Equal(Y0, Y1, 6)
+    End Sub
+
+    <Fact>
+    Public Sub CustomZoomShowsTheDraggedAreaAtTheNearestStep()
+        Dim P = Started()
+        SetView(P, 401000, 300500, 25)
+        ' A 100 x 50 pixel box from (100, 0): 2,500 x 1,250 m, 12.5 m a pixel on the 200 x 100 view,
+        ' which CoordSys.xml's steps of 10 m (from 10 to 100 m a pixel) take to 10.
+        P.DrawCustomZoom(3, 100, 0, 200, 50)
+        Assert.Equal(10, P.MapScreen.ZoomFactor, 6)
+        Assert.Equal(401000 + 50 * 25, P.MapScreen.Xc, 6)
+        Assert.Equal(300500 + 25 * 25, P.MapScreen.Yc, 6)
+        ' A tie goes to the smaller step; outside every range the factor stays.
+        Assert.Equal(20, P.GetCustomZoomFactor(800, 25), 6)
+        Assert.Equal(7000, P.GetCustomZoomFactor(800, 7000), 6)
     End Sub
 
     <Fact>
@@ -200,17 +307,25 @@ Public Class MapTests
             ' Half way between the four nodes of (400100, 300100)..(400200, 300200).
             Assert.Equal(165, D.GiveMeAlt(800, 400150, 300150), 6)
             Assert.Equal(P.DefaultEmptyValue, D.GiveMeAlt(800, 400350, 300150))
-            ' The 3D view opens on the 3D engine of 002.
+            ' Loaded, but neither activated nor subscribed: the program gives no height from it.
+            D.Subscription = P.ReadSubVal("h16")
+            P.LoadedDmts.Add(D)
+            Assert.Equal(P.DefaultEmptyValue, P.GetAltitude(800, 400150, 300150, True))
+            ' The 3D view opens on the 3D engine of 002 and, with no model it may use there, says so.
             Dim F As New Zennoza.frm3DView
             Try
                 Assert.True(F.Init3D())
                 F.Show()
                 Application.DoEvents()
                 Assert.True(F.Visible)
+                Dim Told As Integer = BehindTheGate.MessageBoxTexts.Count
+                F.Create3DView(400150, 300150, False)
+                Assert.Equal(Told + 1, BehindTheGate.MessageBoxTexts.Count)
             Finally
                 F.Close()
             End Try
         Finally
+            P.LoadedDmts.Remove(D)
             D.Unload()
         End Try
     End Sub

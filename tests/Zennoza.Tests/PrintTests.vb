@@ -8,13 +8,20 @@ Imports Zennoza
 ''' The map view is in the British National Grid (800), where the grid is drawn; the paper is A4.
 ''' </summary>
 Public Class PrintTests
+    Implements IDisposable
 
     Private Shared ReadOnly P As cPublic = Start()
 
-    ''' <summary>The unit table's file name is a hidden string: the table stays as an empty file leaves it.</summary>
+    ''' <summary>
+    ''' The program with its main window up. The unit table's file name is a hidden string: the table
+    ''' stays as an empty file leaves it.
+    ''' </summary>
     Private Shared Function Start() As cPublic
         Dim P As cPublic = BehindTheGate.Start()
         If P.Metrics Is Nothing Then P.Metrics = New cPublic.sMetricConversion(0) {}
+        Dim f As Form = P.GetMainForm()
+        If Not f.Visible Then f.Show()
+        Application.DoEvents()
         Return P
     End Function
     Private Shared ReadOnly MapColour As Color = Color.FromArgb(0, 160, 0)
@@ -115,7 +122,8 @@ Public Class PrintTests
 
     ''' <summary>Runs Show; message boxes that come up are closed and counted, each other open form goes to Other.</summary>
     Private Shared Function BoxesWhile(Show As Action, Optional Other As Action(Of Form) = Nothing) As Integer
-        Dim boxes As Integer = 0
+        ' BehindTheGate answers message boxes too; those it closes count as well.
+        Dim boxes As Integer = -BehindTheGate.MessageBoxTexts.Count
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
@@ -134,19 +142,34 @@ Public Class PrintTests
             tm.Stop()
             tm.Dispose()
         End Try
-        Return boxes
+        Return boxes + BehindTheGate.MessageBoxTexts.Count
     End Function
 
-    ''' <summary>Runs Show and acts once on the first visible form of type T that comes up meanwhile.</summary>
-    Private Shared Sub WhileShown(Of T As Form)(Show As Action, Act As Action(Of T))
+    ''' <summary>Runs Show and acts once on the first visible form of type T (and type name Name) that comes up meanwhile.</summary>
+    Private Shared Sub WhileShown(Of T As Form)(Show As Action, Act As Action(Of T), Optional Name As String = Nothing)
         Dim done As Boolean = False
         BoxesWhile(Show, Sub(f)
-                             If TypeOf f Is T AndAlso Not done Then
+                             If TypeOf f Is T AndAlso (Name Is Nothing OrElse f.GetType.Name = Name) AndAlso Not done Then
                                  done = True
                                  Act(CType(f, T))
                              End If
                          End Sub)
         Assert.True(done)
+    End Sub
+
+    ''' <summary>After each test: the map, the project and the grid go, as before it.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each T As frmPrintToolbar In Application.OpenForms.OfType(Of frmPrintToolbar).ToList
+            T.Close()
+        Next
+        RemoveProject()
+        For Each M As cMap In P.LoadedMaps.Cast(Of cMap).Where(Function(x) x.Key = "h17map").ToList
+            P.LoadedMaps.Remove(M)
+        Next
+        Dim Tree = Find(Of Crownwood.DotNetMagic2005.Controls.TreeControl)(P.frmMain.fExplorer, "treeMaps")
+        Dim Node = Tree.GetNodeFromKey("h17map")
+        If Node IsNot Nothing Then Tree.Nodes.Remove(Node)
+        P.MapScreen.OSGridEnabled = False
     End Sub
 
     ''' <summary>Loads the map as the program keeps a loaded map: in LoadedMaps, with its node in the maps tree.</summary>
@@ -157,7 +180,7 @@ Public Class PrintTests
     End Sub
 
     ''' <summary>File > Print on the area with the map checked, at the scale, through the dialog's Next.</summary>
-    Private Shared Function OpenToolbar(Scale As Integer, Optional Grid As Boolean = False) As frmPrintToolbar
+    Private Shared Function OpenToolbar(Scale As Integer, Optional Grid As Boolean = False, Optional Sharpen As Boolean = False) As frmPrintToolbar
         SetView(Grid)
         AddMap()
         Dim A As cArea = AddArea()
@@ -165,6 +188,7 @@ Public Class PrintTests
                                        Sub(f)
                                            f.PrintDocument.PrintDoc.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169)
                                            Find(Of NumericUpDown)(f, "numScale").Value = Scale
+                                           Find(Of CheckBox)(f, "chkMapSharpenLevel").Checked = Sharpen
                                            Dim Maps = Find(Of CheckedListBox)(f, "lstMaps")
                                            For i As Integer = 0 To Maps.Items.Count - 1
                                                Maps.SetItemChecked(i, CType(Maps.Items(i), cMap).Key = "h17map")
@@ -210,7 +234,6 @@ Public Class PrintTests
                                            End Sub)
         Finally
             If T.Visible Then T.Close()
-            RemoveProject()
         End Try
         Assert.Equal(6, Pages.Length)
         Dim Map As New Rectangle(100, 100, 427, 769)
@@ -224,7 +247,8 @@ Public Class PrintTests
 
     <Fact>
     Public Sub PrintWritesEveryPageOfTheLayout()
-        Dim T As frmPrintToolbar = OpenToolbar(25000)
+        ' The map is sharpened (PixTwix) once a page.
+        Dim T As frmPrintToolbar = OpenToolbar(25000, Sharpen:=True)
         Dim pc As New PageCounter
         Try
             ' At 1:25,000 a page holds 2,711 x 4,883 m: the area takes 2 pages.
@@ -233,7 +257,6 @@ Public Class PrintTests
             ClickTool(T, 0)
         Finally
             If T.Visible Then T.Close()
-            RemoveProject()
         End Try
         Assert.Equal(2, pc.Pages)
         Assert.True(Has(CType(pc.GetPreviewPageInfo()(1).Image, Bitmap), MapColour, New Rectangle(100, 100, 427, 769)))
@@ -254,8 +277,6 @@ Public Class PrintTests
             ClickTool(T, 0)
         Finally
             If T.Visible Then T.Close()
-            RemoveProject()
-            P.MapScreen.OSGridEnabled = False
         End Try
         Assert.Equal(1, pc.Pages)
         Dim Page As Bitmap = CType(pc.GetPreviewPageInfo()(0).Image, Bitmap)
@@ -275,23 +296,39 @@ Public Class PrintTests
                                 Dim Doc = CType(GetType(cPublic).GetProperty("PrintViewAreaDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(P), PrintDocument)
                                 Doc.PrintController = pc
                                 CType(f.AcceptButton, Button).PerformClick()
-                            End Sub)
+                            End Sub, "DialogForm")
         Assert.Equal(1, pc.Pages)
         ' The view (200 x 100) is scaled to the width inside the margins.
         Assert.True(Has(CType(pc.GetPreviewPageInfo()(0).Image, Bitmap), MapColour, New Rectangle(100, 100, 627, 300)))
     End Sub
 
-    ''' <summary>Accepts Mono's file dialog with the path typed in its file name box.</summary>
-    Private Shared Sub AcceptFileDialog(D As Form, FileName As String)
+    Private Shared ReadOnly DialogTicks As New Dictionary(Of Form, Integer)
+
+    ''' <summary>
+    ''' Accepts Mono's file dialog with the path typed in its file name box, once it has been up for a
+    ''' few ticks (its file view fills on a thread of its own), and again while it stays up. True when
+    ''' accepted.
+    ''' </summary>
+    Private Shared Function AcceptFileDialog(D As Form, FileName As String) As Boolean
+        DialogTicks(D) = If(DialogTicks.ContainsKey(D), DialogTicks(D), 0) + 1
+        If DialogTicks(D) < 6 Then Return False
         D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
         CType(D.AcceptButton, Button).PerformClick()
-    End Sub
+        Return True
+    End Function
+
+    ''' <summary>A print script's path in a folder of its own (the file dialogs open there).</summary>
+    Private Shared Function NewScript() As String
+        Dim d As String = Path.Combine(Path.GetTempPath, "h17_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(d)
+        Return Path.Combine(d, "sheet.qps")
+    End Function
 
     <Fact>
     Public Sub AdvancedPrintScriptIsSavedAndOpenedAgain()
         SetView(False)
         AddMap()
-        Dim Script As String = Path.Combine(Path.GetTempPath, "h17_" & Guid.NewGuid.ToString("N") & ".qps")
+        Dim Script As String = NewScript()
         P.PrepareAdvancedPrint()
         Dim F As frmAdvancedPrint = P.AdvancedPrintForm
         Try
@@ -299,8 +336,11 @@ Public Class PrintTests
             Find(Of CheckBox)(F, "chkMapGrid").Checked = True
             Find(Of CheckBox)(F, "chkReliefShadingIntensity").Checked = True
             Find(Of TextBox)(F, "txtHeader").Text = "North" & vbCrLf & "Sheet"
-            WhileShown(Of Form)(Sub() CType(Find(Of ToolStrip)(F, "barAdvancedPrint").Items(1), ToolStripSplitButton).PerformButtonClick(),
-                                Sub(d) AcceptFileDialog(d, Script))
+            Dim Saved As Boolean = False
+            BoxesWhile(Sub() CType(Find(Of ToolStrip)(F, "barAdvancedPrint").Items(1), ToolStripSplitButton).PerformButtonClick(),
+                       Sub(d)
+                           If d.GetType.Name = "DialogForm" Then Saved = AcceptFileDialog(d, Script) Or Saved
+                       End Sub)
             Assert.True(File.Exists(Script))
             Find(Of NumericUpDown)(F, "numMapScale").Value = 5000
             Find(Of CheckBox)(F, "chkMapGrid").Checked = False
@@ -314,8 +354,59 @@ Public Class PrintTests
             Assert.Equal("North" & vbCrLf & "Sheet", Find(Of TextBox)(F, "txtHeader").Text)
         Finally
             F.Close()
-            File.Delete(Script)
+            Directory.Delete(Path.GetDirectoryName(Script), True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrintScriptOfAnotherVersionIsRefused()
+        Dim Script As String = NewScript()
+        Using w As New BinaryWriter(File.Create(Script))
+            w.Write("ETSE") : w.Write("2") : w.Write("Print script") : w.Write(800) : w.Write(0)
+        End Using
+        P.PrepareAdvancedPrint()
+        Dim F As frmAdvancedPrint = P.AdvancedPrintForm
+        Try
+            Find(Of NumericUpDown)(F, "numMapScale").Value = 5000
+            ' The window's Open: the file is refused with a message and nothing changes.
+            Dim Shown As Boolean = False
+            Assert.Equal(1, BoxesWhile(Sub() Find(Of ToolStrip)(F, "barAdvancedPrint").Items(0).PerformClick(),
+                                       Sub(d)
+                                           If d.GetType.Name = "DialogForm" Then Shown = AcceptFileDialog(d, Script) Or Shown
+                                       End Sub))
+            Assert.True(Shown)
+            Assert.Equal(5000D, Find(Of NumericUpDown)(F, "numMapScale").Value)
+        Finally
+            F.Close()
+            Directory.Delete(Path.GetDirectoryName(Script), True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RouteCardListsThePointsOfTheRoute()
+        SetView(False)
+        Dim R As New cRoute
+        R.Name = "Ridge walk"
+        ' No elevation model is loaded: the profile is not interpolated over one.
+        R.ProfileDmtInterpolation = False
+        For Each e As Object() In {New Object() {"Gate", 400000.0, 300000.0}, New Object() {"Cairn", 401000.0, 300500.0}, New Object() {"Summit", 401500.0, 301500.0}}
+            Dim Pt As New cPoint(CDbl(e(1)), CDbl(e(2)), 0, True) With {.Name = CStr(e(0))}
+            R.Points.Add(Pt)
+        Next
+        R.PrepareBounds()
+        Dim Card As String = Path.Combine(P.TemporaryFolder(), "routecard.html")
+        If File.Exists(Card) Then File.Delete(Card)
+        ' The card is filled in the route card dialog (Finish) and shown in the browser window.
+        Dim Browser As Boolean = False
+        BoxesWhile(Sub() P.CreateRouteCard(R),
+                   Sub(f)
+                       If TypeOf f Is frmRouteCard Then Find(Of Button)(f, "btnFinish").PerformClick()
+                       If TypeOf f Is frmBrowser Then Browser = True : f.Close()
+                   End Sub)
+        Assert.True(Browser)
+        Dim Html As String = File.ReadAllText(Card)
+        Assert.Contains("Cairn", Html)
+        Assert.Contains("Summit", Html)
     End Sub
 
     <Fact>

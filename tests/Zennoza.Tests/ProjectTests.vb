@@ -64,7 +64,12 @@ Public Class ProjectTests
                                        If yes IsNot Nothing Then yes.PerformClick() Else fm.Close()
                                    ElseIf onForm IsNot Nothing Then
                                        seen.Add(fm)
-                                       onForm(fm)
+                                       Try
+                                           onForm(fm)
+                                       Catch ex As Exception
+                                           boxes.Add("error: " & ex.ToString())
+                                           fm.Close()
+                                       End Try
                                    End If
                                Next
                            End Sub
@@ -146,10 +151,10 @@ Public Class ProjectTests
     Public Sub NewRoutePointsAreNumberedInTheirDefaultName()
         Dim f = StartMain()
         NewProject(f)
+        goPublic.Settings.PointNameFormat = "00"
         Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
         Dim names = r.Points.Cast(Of cPoint).Select(Function(p) p.Name).ToList()
-        Assert.DoesNotContain(cPublic.mcParamPointsCount, names(0))
-        Assert.NotEqual(names(0), names(1))
+        Assert.Equal({"01", "02"}, names)
     End Sub
 
     <Fact>
