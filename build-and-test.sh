@@ -11,7 +11,7 @@ passed=0; failed=0; errors=0
 for dll in tests/*.Tests/bin/Debug/*.Tests.dll; do
   log=$(mktemp)
   # Tests that open windows need a display: run them under Xvfb.
-  timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow 2>&1 | tee "$log"
+  timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -noappdomain 2>&1 | tee "$log"
   line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$log" | tail -1)
   if [ -z "$line" ]; then errors=$((errors + 1)); echo "no result from $dll"; continue; fi
   t=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line")

@@ -82,7 +82,7 @@ Partial Public Class cScript
     ''' </summary>
     Private Function IsValidSubscription(ByVal Data As Byte()) As Boolean
         If Data Is Nothing OrElse Data.Length = 0 Then Return False
-        Dim sTemp As String = Path.GetTempFileName()
+        Dim sTemp As String = IO.Path.GetTempFileName()
         Try
             File.WriteAllBytes(sTemp, Data)
             Dim ms As New MemoryStream
@@ -117,7 +117,7 @@ Partial Public Class cScript
     ''' </summary>
     Private Function SendMC(ByVal Request As String) As String
         If Request = "" Then Return ""
-        Return FixServerResponse(GetServerScriptReply(Path.ChangeExtension(Request.Replace("'", Chr(34)), ".reply")))
+        Return FixServerResponse(GetServerScriptReply(IO.Path.ChangeExtension(Request.Replace("'", Chr(34)), ".reply")))
     End Function
 
     Private Function ReplaceReasonMessage(ByVal Reason As String) As String

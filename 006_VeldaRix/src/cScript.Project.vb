@@ -1,6 +1,6 @@
 ' The names under which 004 reads the script's project-file signature, version, product name,
-' history folder and window title (cPublic.SaveProject/OpenProject/PrepareNew/PrepareOpen,
-' cEdit, cMapObject). Each hands back Name() or Build(), as in cScript.LogNames.vb.
+' history folder, window and message titles (cPublic.SaveProject/OpenProject/PrepareNew/PrepareOpen,
+' cEdit, cMapObject, frmExplorer). Each hands back Name() or Build(), as in cScript.LogNames.vb.
 Partial Public Class cScript
 
     ''' <summary>Written first in a project file; OpenProject compares its first three letters with QuoPrefix.</summary>
@@ -28,6 +28,11 @@ Partial Public Class cScript
     End Function
 
     Public Function WindowTitle() As String
+        Return Name()
+    End Function
+
+    ''' <summary>The caption of the explorer's delete confirmations.</summary>
+    Public Function BANG() As String
         Return Name()
     End Function
 

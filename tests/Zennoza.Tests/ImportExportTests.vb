@@ -14,6 +14,7 @@ Imports Zennoza
 ''' filters stay empty: the types are handed over by code, as the list would give them.
 ''' </summary>
 Public Class ImportExportTests
+    Implements IDisposable
 
     Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
 
@@ -25,6 +26,19 @@ Public Class ImportExportTests
         Application.DoEvents()
         Return Pub
     End Function
+
+    ' Each test leaves the project as it found it (saved, without its imports), so that closing the
+    ' main window at the end asks nothing.
+    Private ReadOnly GroupsBefore As Integer = P.Groups.Count, MapsBefore As Integer = P.UserMaps.Count
+    Private ReadOnly SavedBefore As Boolean = P.ProjectSaved
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If P.Groups.Count > GroupsBefore Then P.Groups.RemoveRange(GroupsBefore, P.Groups.Count - GroupsBefore)
+        If P.UserMaps.Count > MapsBefore Then P.UserMaps.RemoveRange(MapsBefore, P.UserMaps.Count - MapsBefore)
+        P.SelectionProject.Clear()
+        P.ProjectSaved = SavedBefore
+        P.frmMain.fExplorer.PopulateProject("", False)
+    End Sub
 
     ''' <summary>How many entries of the program's error log (log.txt in its data folder) name Where.</summary>
     Private Shared Function Logged(Where As String) As Integer

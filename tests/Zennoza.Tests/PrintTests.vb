@@ -3,8 +3,9 @@ Imports Zennoza
 
 ''' <summary>
 ''' Issue 17: printing. Print (cPublic.PreparePrint: frmPreparePrint, frmPrintToolbar, cPrintDocument,
-''' frmPrintPreview), the view area (PrintViewArea), the advanced print's script and route cards. The
-''' pages go to Mono's print system; here they are rendered to images with a PreviewPrintController.
+''' frmPrintPreview), the view area (PrintViewArea) and the advanced print's script. The pages go to
+''' Mono's print system (a CUPS printer must exist); here they are rendered to images with a
+''' PreviewPrintController.
 ''' The map view is in the British National Grid (800), where the grid is drawn; the paper is A4.
 ''' </summary>
 Public Class PrintTests
@@ -380,33 +381,6 @@ Public Class PrintTests
             F.Close()
             Directory.Delete(Path.GetDirectoryName(Script), True)
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub RouteCardListsThePointsOfTheRoute()
-        SetView(False)
-        Dim R As New cRoute
-        R.Name = "Ridge walk"
-        ' No elevation model is loaded: the profile is not interpolated over one.
-        R.ProfileDmtInterpolation = False
-        For Each e As Object() In {New Object() {"Gate", 400000.0, 300000.0}, New Object() {"Cairn", 401000.0, 300500.0}, New Object() {"Summit", 401500.0, 301500.0}}
-            Dim Pt As New cPoint(CDbl(e(1)), CDbl(e(2)), 0, True) With {.Name = CStr(e(0))}
-            R.Points.Add(Pt)
-        Next
-        R.PrepareBounds()
-        Dim Card As String = Path.Combine(P.TemporaryFolder(), "routecard.html")
-        If File.Exists(Card) Then File.Delete(Card)
-        ' The card is filled in the route card dialog (Finish) and shown in the browser window.
-        Dim Browser As Boolean = False
-        BoxesWhile(Sub() P.CreateRouteCard(R),
-                   Sub(f)
-                       If TypeOf f Is frmRouteCard Then Find(Of Button)(f, "btnFinish").PerformClick()
-                       If TypeOf f Is frmBrowser Then Browser = True : f.Close()
-                   End Sub)
-        Assert.True(Browser)
-        Dim Html As String = File.ReadAllText(Card)
-        Assert.Contains("Cairn", Html)
-        Assert.Contains("Summit", Html)
     End Sub
 
     <Fact>

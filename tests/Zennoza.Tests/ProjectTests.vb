@@ -184,8 +184,8 @@ Public Class ProjectTests
         DirectCast(r.Points(1), cPoint).Selected = True
         P.Edit.EditControl = Ctl(Of Control)(f.fExplorer, "DataGridPoints")
         P.Edit.EnableEdit(True, True, False, True)
-        WithDialogs(Sub() P.Edit.Action(Enums.EditTypes.Delete))
-        Assert.Equal(2, r.Points.Count)
+        Dim boxes = WithDialogs(Sub() P.Edit.Action(Enums.EditTypes.Delete))
+        Assert.True(2 = r.Points.Count, String.Join(" / ", boxes) & " / " & String.Join(" / ", BehindTheGate.MessageBoxTexts))
         Assert.Equal(14.54, DirectCast(r.Points(1), cPoint).Longitude, 6)
         Click(f, "btnUndo_Click", Nothing)
         Dim again = DirectCast(DirectCast(DirectCast(P.Groups(0), cGroup).Layers(0), cLayer).MapObjects(0), cMapObject)
@@ -237,6 +237,7 @@ Public Class ProjectTests
         Dim f = StartMain()
         Dim P = goPublic
         Dim shown As New List(Of Boolean)
+        Dim answered As Integer = BehindTheGate.MessageBoxTexts.Count
         Dim boxes = WithDialogs(Sub() P.OnMainPopupMenuClick(Command("JumpToCoordinate"), EventArgs.Empty),
                                 Sub(fm)
                                     If TypeOf fm Is frmJumpToCoordinate Then
@@ -247,7 +248,8 @@ Public Class ProjectTests
                                     End If
                                 End Sub)
         Assert.Equal({True}, shown)
-        Assert.Single(boxes)
+        ' The warning: a message box answered here or by BehindTheGate.
+        Assert.Equal(1, boxes.Count + BehindTheGate.MessageBoxTexts.Count - answered)
     End Sub
 
 End Class

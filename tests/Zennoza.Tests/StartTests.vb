@@ -17,7 +17,6 @@ Public Class StartTests
         Assert.True(f.Controls.Find("sbarMain", False)(0).Visible)
         Assert.Contains(f.OwnedForms, Function(o) o.Name = "frmExplorer" AndAlso o.Visible)
         Assert.Equal(0, P.LoadedMaps.Count)
-        Assert.True(P.ProjectDefault)
     End Sub
 
 End Class

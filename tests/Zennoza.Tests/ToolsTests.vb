@@ -27,6 +27,18 @@ Public Class ToolsTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Clicks a toolbar item (a tool window's command or a bar's button) as its button does.</summary>
+    Private Shared Sub Raise(item As Object)
+        item.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The live GPS window's commands: 0 start/stop, 2 settings.</summary>
+    Private Shared Function Tool(f As Form, index As Integer) As Object
+        Dim bar As Object = f.Controls.Find("toolLiveGps", True)(0)
+        Return bar.Commands(index)
+    End Function
+
     Private Shared Function Command(description As String) As MenuCommand
         Return P.FindMenuCommand(Find(Of MenuControl)(Main, "mnuMain"), description)
     End Function
@@ -68,7 +80,7 @@ Public Class ToolsTests
     ''' <summary>The data files that the installer puts into the application data folder.</summary>
     Private Shared Sub Install(name As String)
         Dim target As String = P.ApplicationDataFolder & "\" & name
-        If Not File.Exists(target) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AppData", name), target)
+        If Not File.Exists(target) Then File.Copy(Path.Combine(Path.GetDirectoryName(GetType(ToolsTests).Assembly.Location), "AppData", name), target)
     End Sub
 
     <Fact>
@@ -100,18 +112,18 @@ Public Class ToolsTests
         Command("QuoTrails options").OnClick(EventArgs.Empty)
         Dim f As frmLiveGps = Application.OpenForms.OfType(Of frmLiveGps).Single
         ' Settings: the port that SERIAL_COM7 names, one point a second.
-        Dialogs(Sub() Click(f, "btnSettings"),
+        Dialogs(Sub() Raise(Tool(f, 2)),
                 Sub(s)
                     Dim port As ComboBox = Find(Of ComboBox)(s, "cmbPort")
                     port.SelectedIndex = port.FindStringExact("COM7")
                     Find(Of NumericUpDown)(s, "numTime").Value = 1
                     Click(s, "btnOK")
                 End Sub)
-        Click(f, "btnStartStop")
+        Raise(Tool(f, 0))
         Assert.Equal(count + 1, layer.MapObjects.Count)
         Dim segment As cSegment = CType(CType(layer.MapObjects(count), cTrack).Segments(0), cSegment)
         WaitFor(Function() segment.Points.Count > 0)
-        Click(f, "btnStartStop")
+        Raise(Tool(f, 0))
         f.Close()
         Dim pt As cPoint = CType(segment.Points(0), cPoint)
         Assert.Equal(14.5, pt.Longitude, 6)
@@ -125,8 +137,8 @@ Public Class ToolsTests
         Dim f As New frmLiveGps
         f.Show(Main)
         Dim seen As List(Of String) = Dialogs(Sub()
-                                                  Click(f, "btnSettings")
-                                                  Click(f, "btnStartStop")
+                                                  Raise(Tool(f, 2))
+                                                  Raise(Tool(f, 0))
                                               End Sub,
                                               Sub(s)
                                                   If Not TypeOf s Is frmLiveGpsSettings Then Return
@@ -135,7 +147,7 @@ Public Class ToolsTests
                                               End Sub)
         ' The port cannot be opened: the form says so and stays ready to start.
         Assert.StartsWith("MessageBoxForm", seen.Last)
-        Assert.Equal("start", CStr(Find(Of Button)(f, "btnStartStop").Tag))
+        Assert.Equal("start", CStr(Tool(f, 0).Tag))
         f.Close()
     End Sub
 
@@ -145,7 +157,7 @@ Public Class ToolsTests
         Directory.CreateDirectory(folder)
         Dim old As String = P.Settings.PluginsFolder
         P.Settings.PluginsFolder = folder
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExamplePlugin.dll"), folder & "\ExamplePlugin.dll")
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(ToolsTests).Assembly.Location), "ExamplePlugin.dll"), folder & "\ExamplePlugin.dll")
         ' The package: the plug-in's description, encrypted and zipped as FindPlugins reads it.
         Dim xml As New MemoryStream(Text.Encoding.UTF8.GetBytes("<AVAILABLE_PLUGIN><ASSEMBLY_PATH>$PluginsDir\ExamplePlugin.dll</ASSEMBLY_PATH>" &
             "<MenuTextEN>ExamplePlugin</MenuTextEN><Key>ExamplePlugin</Key><ActKey>Example</ActKey></AVAILABLE_PLUGIN>"))
@@ -190,11 +202,10 @@ Public Class ToolsTests
             Dim requests As New StringWriter
             Dim out As TextWriter = Console.Out
             Console.SetOut(TextWriter.Synchronized(requests))
-            Dim seen As List(Of String)
             Try
                 Dim bar As Object = Main.fExplorer.Controls.Find("barProject", True)(0)
                 Dim export As Object = CType(bar.Items, IEnumerable).Cast(Of Object).First(Function(i) i.Name = "btnExportMXMobileData")
-                seen = Dialogs(Sub() export.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(export, {EventArgs.Empty}))
+                Dialogs(Sub() Raise(export))
             Finally
                 Console.SetOut(out)
             End Try
