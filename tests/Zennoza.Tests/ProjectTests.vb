@@ -60,7 +60,7 @@ Public Class ProjectTests
                                    If fm.GetType().Name = "MessageBoxForm" Then
                                        seen.Add(fm)
                                        boxes.Add(String.Join("|", AllTexts(fm)))
-                                       Dim yes = AllControls(fm).OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = DialogResult.Yes OrElse b.DialogResult = DialogResult.OK)
+                                       Dim yes = AllControls(fm).OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes" OrElse b.Text = "OK")
                                        If yes IsNot Nothing Then yes.PerformClick() Else fm.Close()
                                    ElseIf onForm IsNot Nothing Then
                                        seen.Add(fm)
