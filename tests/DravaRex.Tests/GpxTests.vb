@@ -8,7 +8,7 @@ Imports DravaRex
 Public Class GpxTests
 
     Private Shared Function DataFile(Name As String) As String
-        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Name)
+        Return Path.Combine(Path.GetDirectoryName(GetType(GpxTests).Assembly.Location), "data", Name)
     End Function
 
     Private Shared Function Line(Kind As String, Name As String, Lat As Decimal, Lon As Decimal, Ele As Decimal, EleSet As Boolean, Time As Date, TimeSet As Boolean) As String
