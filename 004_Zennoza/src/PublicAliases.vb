@@ -1338,6 +1338,14 @@ Partial Public Class frmProjectSearch
     End Property
 End Class
 
+Partial Public Class frmDatabaseSearch
+    Private Shared ReadOnly Property Script() As cPublic
+        Get
+            Return goPublic
+        End Get
+    End Property
+End Class
+
 Partial Public Class frmRouteCard
     Private Shared ReadOnly Property Script() As cPublic
         Get

@@ -103,7 +103,7 @@ Partial Public Class cArea
             Call o_popupMenu.MenuCommands.Add(mc)
         End If
 
-        If gVars.Script = True And Points.Count > 0 Then
+        If gVars.Script.Enabled = True And Points.Count > 0 Then
             mc = New MenuCommand(gVars.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
             mc.Description = "ObjectScriptFunctionsMenu"
             Call o_popupMenu.MenuCommands.Add(mc)
@@ -196,7 +196,7 @@ Partial Public Class cArea
             mc.Description = "ElevationProfile"
             Call o_popupMenu.MenuCommands.Add(mc)
 
-            If gVars.Script = True Then
+            If gVars.Script.Enabled = True Then
                 mc = New MenuCommand(gVars.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
                 mc.Description = "ObjectScriptFunctionsMenu"
                 Call o_popupMenu.MenuCommands.Add(mc)

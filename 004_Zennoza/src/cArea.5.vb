@@ -6,13 +6,13 @@ Partial Public Class cArea
 #Region "Handle events"
 
     ''' <summary>
-    ''' Dispatches on the Name of the clicked menu item, read late-bound, so every sender must
-    ''' expose a Name matching one of the F constants. Items with no matching case do nothing.
+    ''' Dispatches on the Description of the clicked menu item, read late-bound, which
+    ''' RightClickMouseUp sets to one of the F constants. Items with no matching case do nothing.
     ''' </summary>
     Public Overrides Sub OnRightClickMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Set by CalculateLonLatFromDistBearing when a point is inserted; no other case uses them.
         Dim lon As Double, lat As Double
-        Select Case sender.Name
+        Select Case sender.Description
             Case F.TXT2882
                 ' The current active object is deactivated first, so only one map object is active
                 ' when this area takes over.
@@ -23,7 +23,7 @@ Partial Public Class cArea
                 HQ.RedrawScreen(False, True, True, False, True)
             Case F.TXT733
                 ' The area is removed only on Yes, which is also the default button.
-                If MessageBox.Show(HQ.GetLanguageValue(754, Name, "", "", "", "", "", ""), HQ.Script + HQ.GetLanguageValue(755, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+                If MessageBox.Show(HQ.GetLanguageValue(754, Name, "", "", "", "", "", ""), HQ.Script.ProgramName + HQ.GetLanguageValue(755, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                     frmMain.Cursor = Cursors.WaitCursor
                     HQ.SetInfoText(HQ.GetLanguageValue(465, "", "", "", "", "", "", ""), False)
                     ' The area is found through its project tree node key, which gives the group,
@@ -95,7 +95,7 @@ Partial Public Class cArea
                 Dim eInsertIndex As Integer = -1
                 ' TXT299 inserts between the clicked point and the one before it; TXT1349 inserts
                 ' between it and the one after.
-                If sender.Name = F.TXT299 Then
+                If sender.Description = F.TXT299 Then
                     ' With more than two points the area is treated as closed, so the edge from
                     ' the last point back to the first can also be split. With five points,
                     ' clicking point 0 for TXT299, or point 4 for TXT1349, uses points 4 and 0 and
@@ -251,32 +251,32 @@ Partial Public Class cArea
 
 
     ''' <summary>
-    ''' The names of the right-click commands that OnRightClickMenuClick dispatches on; each
-    ''' name is its own value. TXT1350 also stands between the two point names of an inserted
-    ''' point.
+    ''' The right-click commands that OnRightClickMenuClick dispatches on; each value is the
+    ''' Description that RightClickMouseUp gives the command. TXT1350 stands between the two
+    ''' point names of an inserted point.
     ''' </summary>
     Private NotInheritable Class F
-        Public Const TXT2882 As String = "TXT2882"
-        Public Const TXT733 As String = "TXT733"
-        Public Const TXT1251 As String = "TXT1251"
-        Public Const TXT1327 As String = "TXT1327"
-        Public Const TXT1178 As String = "TXT1178"
-        Public Const TXT1157 As String = "TXT1157"
-        Public Const TXT560 As String = "TXT560"
-        Public Const TXT1250 As String = "TXT1250"
-        Public Const TXT565 As String = "TXT565"
-        Public Const TXT299 As String = "TXT299"
-        Public Const TXT1349 As String = "TXT1349"
+        Public Const TXT2882 As String = "ScaleObject"
+        Public Const TXT733 As String = "RotateObject"
+        Public Const TXT1251 As String = "RotateObjectPoint"
+        Public Const TXT1327 As String = "AreaProperties"
+        Public Const TXT1178 As String = "AreaPropertiesAdjustSize"
+        Public Const TXT1157 As String = "ZoomToObject"
+        Public Const TXT560 As String = "GeographicPropertiesCentroid"
+        Public Const TXT1250 As String = "ObjectCorrectAKAFunctions"
+        Public Const TXT565 As String = "ObjectMapNoteSubmenu"
+        Public Const TXT299 As String = "RemovePointFromObjectDialog"
+        Public Const TXT1349 As String = "CopyPointToObjectDialog"
         Public Const TXT1350 As String = "TXT1350"
-        Public Const TXT2608 As String = "TXT2608"
-        Public Const TXT1304 As String = "TXT1304"
-        Public Const TXT1227 As String = "TXT1227"
+        Public Const TXT2608 As String = "PointAddBefore"
+        Public Const TXT1304 As String = "PointAddPhoto"
+        Public Const TXT1227 As String = "ConvertTo"
         Public Const TXT557 As String = "TXT557"
-        Public Const TXT2876 As String = "TXT2876"
-        Public Const TXT2758 As String = "TXT2758"
-        Public Const MenuShowInGoogleMaps As String = "MenuShowInGoogleMaps"
-        Public Const MenuShowPointInExplorer As String = "MenuShowPointInExplorer"
-        Public Const MenuPointContent As String = "MenuPointContent"
+        Public Const TXT2876 As String = "PointMapNoteSubmenu"
+        Public Const TXT2758 As String = "ShiftObjectDialog"
+        Public Const MenuShowInGoogleMaps As String = "ObjectScriptFunctionsMenu"
+        Public Const MenuShowPointInExplorer As String = "PointAddAfter"
+        Public Const MenuPointContent As String = "ElevationProfile"
         ' The Description of frmMain's View menu command that shows the explorer.
         Public Const MenuExplorer As String = "Explorer"
     End Class

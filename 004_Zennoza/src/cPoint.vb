@@ -495,8 +495,8 @@ Imports System.Drawing.Design
         ' and only for a named project other than "Measurement".
         If sProjectName <> "" And sProjectName <> "Measurement" Then
 
-            Dim iNodeIndex As Integer = oPublic.SelectionProject(0).lYtCDls9od08uMlgXts(Me)
-            Dim iNodesCount As Integer = oPublic.SelectionProject(0).Nodes.Count
+            Dim iNodeIndex As Integer = oPublic.SelectionProject(0).GetPointIndex(Me)
+            Dim iNodesCount As Integer = oPublic.SelectionProject(0).Points.Count
 
             If iNodesCount > 1 Then
                 Select Case iNodeIndex
@@ -509,6 +509,7 @@ Imports System.Drawing.Design
 
                         MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(sProjectName, AddressOf OnRightClickMenuClick)
                         MenuCommand1.Description = "mLVci8S3J2tjf"
+                        MenuCommand1.Tag = "1"
                         oMenu.MenuCommands.Add(MenuCommand1)
 
                 End Select
@@ -518,21 +519,25 @@ Imports System.Drawing.Design
         'Add as Node
         MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(388, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVcI8cKYTn9g"
+        MenuCommand1.Tag = "2"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Add Waypoint to Project
         MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(1273, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVci1xfvSNkM"
+        MenuCommand1.Tag = "3"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Change coordinate
         MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(383, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVc8AC77qPQx"
+        MenuCommand1.Tag = "4"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Edit.........
         MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(874, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVcI8svvdn6o"
+        MenuCommand1.Tag = "7"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Manage Content
@@ -540,6 +545,7 @@ Imports System.Drawing.Design
 
             MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             MenuCommand1.Description = "mLVcI8cGVghqr"
+            MenuCommand1.Tag = "11"
             oMenu.MenuCommands.Add(MenuCommand1)
 
         End If
@@ -548,6 +554,7 @@ Imports System.Drawing.Design
 
             MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(1462, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             MenuCommand1.Description = "mLVcI8fuuES29"
+            MenuCommand1.Tag = "13"
             oMenu.MenuCommands.Add(MenuCommand1)
 
         End If
@@ -559,7 +566,7 @@ Imports System.Drawing.Design
     Public Sub OnRightClickMenuClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Select Case sender.Tag
             Case "1"
-                oPublic.SelectionProject(0).miZn9Am6rC(Me)
+                oPublic.SelectionProject(0).Split(Me)
 
             Case "2"    'C center point
                 oPublic.CenterMap(100, mLongitude, mLatitude, True)
@@ -582,7 +589,7 @@ Imports System.Drawing.Design
                     ' explorer, profile and screen are then redrawn before the history entry
                     ' records the result.
                     Update(oFrmChangeCoordinate.Longitude, oFrmChangeCoordinate.Latitude, False, False)
-                    oPublic.SelectionProject(0).RecalculateMeasurement()
+                    oPublic.SelectionProject(0).AfterEdit()
                     My.Forms.frmMain.fExplorer.RefreshContent()
 
                     Dim oMapObject As cMapObject

@@ -292,6 +292,8 @@ Partial Public Class cPublic
       If CustomDmtResolutionMeters <> -1 And CustomDmtResolutionMeters > DmtResolution Then
         DmtResolution = CustomDmtResolutionMeters 'Ked je mensa dmt velkost aduravat... preno kludne robit v zghustene a potom aj tak zmensovat...
       End If
+      ' With no usable terrain model (resolution 0) there is nothing to sample between the vertices.
+      If DmtResolution <= 0 Then DmtResolution = Double.PositiveInfinity
 
       For i As Integer = 0 To Points.Count - 2
         FirstPoint = Points.Item(i)

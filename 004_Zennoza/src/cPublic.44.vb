@@ -131,7 +131,7 @@ Partial Public Class cPublic
       ' Opening through the menu command keeps the menu check mark and the saved visibility
       ' setting in step.
       If frmMain.fGoogleMaps.Visible = False Then
-         Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = FindMenuCommand(frmMain.GetMainMenu(), "frmGoogleMaps")
+         Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = FindMenuCommand(frmMain.GetMainMenu(), "Shows or hides the Google Earth tool")
          If Not mc Is Nothing Then
             frmMain.ChildFormShowHide(mc, frmMain.fGoogleMaps, False)
             Settings.FormGoogleEarthVisible = mc.Checked

@@ -60,7 +60,7 @@ Partial Public Class cPublic
 
         For Each Map As cMap In LoadedMaps
             mnusub = New Crownwood.DotNetMagic.Menus.MenuCommand(Map.Name, AddressOf OnMainPopupMenuClick)
-            mnusub.Description = "MapCoordinate"
+            mnusub.Description = "SetMapByName"
             mnusub.Tag = Map.Key
             mnu.MenuCommands.Add(mnusub)
         Next Map
@@ -77,7 +77,7 @@ Partial Public Class cPublic
 
         mnu = New Crownwood.DotNetMagic.Menus.MenuCommand(
             GetLanguageValue(457, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)         'Previous view
-        mnu.Description = "PreviousView"
+        mnu.Description = "PreviousMapView"
         ' Previous view is enabled only when MapScreen reports a previous view exists.
         mnu.Enabled = MapScreen.PreviousMapView
         MapPopupMenu.MenuCommands.Add(mnu)
@@ -86,8 +86,8 @@ Partial Public Class cPublic
         MapPopupMenu.MenuCommands.Add(mnu)
 
         mnu = New Crownwood.DotNetMagic.Menus.MenuCommand(
-            GetLanguageValue(880, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)        'Copy coordinates to clipboard
-        mnu.Description = "CopyScreenCursorCoordinates"
+            GetLanguageValue(880, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)        'Print view area (as File menu's Ctrl+Shift+P)
+        mnu.Description = "PrintViewArea"
         MapPopupMenu.MenuCommands.Add(mnu)
 
         mnu = New Crownwood.DotNetMagic.Menus.MenuCommand(
@@ -96,8 +96,8 @@ Partial Public Class cPublic
         MapPopupMenu.MenuCommands.Add(mnu)
 
         mnu = New Crownwood.DotNetMagic.Menus.MenuCommand(
-            GetLanguageValue(1273, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)      'Add new object here
-        mnu.Description = "AddNewObject"
+            GetLanguageValue(1273, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)      'Copy coordinates to clipboard
+        mnu.Description = "CoordinateToClipboard"
         ' The mouse args are kept in Tag so the position where the menu was opened is still
         ' available when the item is chosen later.
         mnu.Tag = e
@@ -106,8 +106,8 @@ Partial Public Class cPublic
         'Calibration tool 
         If CalibrationToolActive Then
             mnu = New Crownwood.DotNetMagic.Menus.MenuCommand(
-                GetLanguageValue(1272, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)   'Remove most recent calibration point
-            mnu.Description = "RemoveLastCalibrationPoint"
+                GetLanguageValue(1272, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)   'Calibration point from here
+            mnu.Description = "CalCoordinateFromPoint"
             mnu.Tag = e
             MapPopupMenu.MenuCommands.Add(mnu)
         End If
@@ -115,8 +115,8 @@ Partial Public Class cPublic
         'Check if the script has a popup function and if yes
         If Script.IsThereAPopup = True Then
             mnu = New Crownwood.DotNetMagic.Menus.MenuCommand(
-                        GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)   'Special script
-            mnu.Description = "ComplexScriptCommand"
+                        GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnMainPopupMenuClick)   'View area in Google Earth
+            mnu.Description = "ViewAreaToGoogleEarth"
             mnu.Tag = e
             MapPopupMenu.MenuCommands.Add(mnu)
         End If
@@ -133,7 +133,7 @@ Partial Public Class cPublic
                 ' separator fails at splt(1).
                 Dim splt As String() = Split(Item, Script.SplitChar)
                 mnusub = New Crownwood.DotNetMagic.Menus.MenuCommand(splt(0), AddressOf OnMainPopupMenuClick)
-                mnusub.Description = "ComplexScriptCommand"
+                mnusub.Description = "DistanceToClipboard"
 
                 ' Unlike the single script item above, whose Tag is only the mouse args, these
                 ' items carry an ArrayList holding the mouse args first and the command second.
@@ -257,7 +257,7 @@ Partial Public Class cPublic
 
         If frmMain.fExplorer.Visible = False Then
             Dim bMC As Crownwood.DotNetMagic.Menus.MenuCommand = FindMenuCommand(
-                frmMain.MainMenuCommands(), "FormExplorerShowHide")
+                frmMain.MainMenuCommands(), "Shows or hides explorer tool window")
             If bMC Is Nothing = False Then
                 frmMain.ChildFormShowHide(bMC, frmMain.fExplorer, False)
                 Settings.FormExplorerVisible = bMC.Checked

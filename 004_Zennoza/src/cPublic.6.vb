@@ -159,7 +159,7 @@ Partial Public Class cPublic
         Next
 
         Try
-            Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = ParentForm.FindMenuCommand(frmMain.GetMainMenu, "cmdGoogleMaps")
+            Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = ParentForm.FindMenuCommand(frmMain.GetMainMenu, "Shows or hides the Google Earth tool")
             If vMenuCommand IsNot Nothing Then
                 ' The map window is shown before the script is sent. If the menu command is not
                 ' found, the function falls through and returns the default False.
@@ -241,7 +241,7 @@ Partial Public Class cPublic
     Public Sub ShowGoogleEarthForm()
 
         If frmMain.fGoogleMaps.Visible Then Exit Sub
-        Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Me.FindMenuCommand(frmMain.GetMainMenu, "cmdGoogleMaps")
+        Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Me.FindMenuCommand(frmMain.GetMainMenu, "Shows or hides the Google Earth tool")
         If vMenuCommand Is Nothing Then Exit Sub
         frmMain.ChildFormShowHide(vMenuCommand, frmMain.fGoogleMaps, False)
         Me.Settings.FormGoogleEarthVisible = vMenuCommand.Checked
@@ -252,7 +252,7 @@ Partial Public Class cPublic
 
         If frmMain.fGoogleMaps.Visible Then
 
-            Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Me.FindMenuCommand(frmMain.GetMainMenu, "cmdGoogleMaps")
+            Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Me.FindMenuCommand(frmMain.GetMainMenu, "Shows or hides the Google Earth tool")
             If vMenuCommand Is Nothing Then Exit Sub
 
             frmMain.ChildFormShowHide(vMenuCommand, frmMain.fGoogleMaps, False)

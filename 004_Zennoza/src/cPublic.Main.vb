@@ -38,7 +38,7 @@ Partial Public Class cPublic
         group.Name = GetLanguageValue(1599)       'IMPORTED DATA
 
         For Each gpsLogName As String In arpGpsLogs
-            Dim path As String = qmxtPath & "\" & gpsLogName
+            Dim path As String = qmxtPath & "\layers\gps_logs\" & gpsLogName
 
             ' ErrorCount also gets one count per bad line inside the log.
             Dim layer As cLayer = ConvertQmxtGpsLogToLayer(path, False, ErrorCount)
@@ -58,7 +58,7 @@ Partial Public Class cPublic
         End If
 
         For Each gpxName As String In arpGpxFiles
-            Dim gpxPath As String = qmxtPath & "\" & gpxName
+            Dim gpxPath As String = qmxtPath & "\files\" & gpxName
             Dim gpxData As DravaRex.gpx11.gpxType = GpsBabelConvertToGpx(gpxPath, ie, False)
 
             If gpxData IsNot Nothing Then
@@ -192,7 +192,7 @@ end2:
 
                 ' Val turns non-numeric text into 0 instead of throwing, so bad numbers import as
                 ' zeros.
-                Dim p As New cPoint(Val(items(6)), Val(items(7)), Val(items(10)))
+                Dim p As New cPoint(Val(items(6)), Val(items(7)), Val(items(10)), False)
                 If Segment.PointDefaultName <> "" Then
                     ' The counter slot (cPublic.mcParamPointsCount) is replaced by the 1-based point index in PointNameFormat. With a
                     ' format of "000", the fifth point becomes "005".

@@ -38,24 +38,28 @@ Partial Public Class cRoute
 
         ' Edit property
         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(294, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
-        ' Every item uses the same OnRightClickMenuClick handler. The Description string is what
-        ' marks each item apart from its text.
+        ' Every item uses the same OnRightClickMenuClick handler. The Tag is the command that it
+        ' selects on.
         m_TmpMenu.Description = "29C"
+        m_TmpMenu.Tag = RightClickCommandEnum.ActivateMapObject
         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
         ' Edit Route
         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(292, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_TmpMenu.Description = "1B9"
+        m_TmpMenu.Tag = RightClickCommandEnum.ReversePoints
         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1300, MainApp.MapObjectTools.GetMapObjectName(Me.GetType.Name), "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_TmpMenu.Description = "515"
+        m_TmpMenu.Tag = RightClickCommandEnum.SimplifyRoute
         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
         If FromMap Then
             ' Add Point
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(293, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "B36"
+            m_TmpMenu.Tag = RightClickCommandEnum.DeleteRoute
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
             ' Insert is offered only for interior points, where the index is strictly between 0
@@ -64,21 +68,24 @@ Partial Public Class cRoute
             If mo_PointOnPositionIndex > 0 And mo_PointOnPositionIndex < Points.Count - 1 Then
                 m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(312, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                 m_TmpMenu.Description = "1CDD"
+                m_TmpMenu.Tag = RightClickCommandEnum.SplitRoute
                 m_TmpPointer.MenuCommands.Add(m_TmpMenu)
             End If
 
             ' Change height by offset
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(382, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "D2D8"
+            m_TmpMenu.Tag = RightClickCommandEnum.GotoProjectNode
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
-            ' An index of -1 means the click missed every point. The mouse position is stored in
-            ' Tag now, so the command later uses the spot where the menu was opened.
+            ' An index of -1 means the click missed every point. The mouse position is stored
+            ' now, so the command later uses the spot where the menu was opened.
             If mo_PointOnPositionIndex = -1 Then
                 m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1554, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                 m_TmpMenu.Description = "904"
                 Dim m_TmpCoordinate = New cPoint(MainApp.MouseInfo.LocalX, MainApp.MouseInfo.LocalY, MainApp.MouseInfo.Altitude, True)
-                m_TmpMenu.Tag = m_TmpCoordinate
+                mo_InsertPointCoordinate = m_TmpCoordinate
+                m_TmpMenu.Tag = RightClickCommandEnum.InsertPointHere
                 m_TmpPointer.MenuCommands.Add(m_TmpMenu)
             End If
         Else
@@ -88,6 +95,7 @@ Partial Public Class cRoute
                 ' least one point.
                 m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(388, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                 m_TmpMenu.Description = "55F"
+                m_TmpMenu.Tag = RightClickCommandEnum.FindOnMap
                 m_TmpPointer.MenuCommands.Add(m_TmpMenu)
             End If
         End If
@@ -102,11 +110,13 @@ Partial Public Class cRoute
         ' Send by Email
         m_MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(54, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_MenuCommand.Description = "563"
+        m_MenuCommand.Tag = RightClickCommandEnum.SavePropertiesToMemory
         m_TmpMenu.MenuCommands.Add(m_MenuCommand)
 
         ' Export to disk
         m_MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(55, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_MenuCommand.Description = "D35"
+        m_MenuCommand.Tag = RightClickCommandEnum.LoadPropertiesFromMemory
         ' Export stays visible but disabled while no MapObjectProperties is available.
         If MainApp.MapObjectProperties Is Nothing Then
             m_MenuCommand.Enabled = False
@@ -120,6 +130,7 @@ Partial Public Class cRoute
         ' Convert to point array
         m_MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(672, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_MenuCommand.Description = "2D9"
+        m_MenuCommand.Tag = RightClickCommandEnum.SaveDefaultProperties
         m_TmpMenu.MenuCommands.Add(m_MenuCommand)
 
         If Points.Count > 0 Then
@@ -131,17 +142,20 @@ Partial Public Class cRoute
         ' Convert to script
         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(861, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_TmpMenu.Description = "FFF05A6"
+        m_TmpMenu.Tag = RightClickCommandEnum.ManageContent
         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
         ' VIEW ======================================
         ' Align by Route
         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(734, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_TmpMenu.Description = "DB2EC"
+        m_TmpMenu.Tag = RightClickCommandEnum.CreateRouteCard
         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
         ' Open Web Browser
         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(114, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         m_TmpMenu.Description = "FCC1D0F"
+        m_TmpMenu.Tag = RightClickCommandEnum.ShowSummary
         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
         ' PROFILES======================
@@ -149,10 +163,12 @@ Partial Public Class cRoute
             ' Profile
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(819, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "FCC1D2E"
+            m_TmpMenu.Tag = RightClickCommandEnum.AddToProfile
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
         Else
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(821, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "C662C0B"
+            m_TmpMenu.Tag = RightClickCommandEnum.RemoveFromProfile
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
         End If
 
@@ -162,6 +178,7 @@ Partial Public Class cRoute
             ' New Gps Track
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1730, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "C297B95"
+            m_TmpMenu.Tag = RightClickCommandEnum.EditPointsDateTime
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
         End If
 
@@ -170,6 +187,7 @@ Partial Public Class cRoute
             ' Run script
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "178C770"
+            m_TmpMenu.Tag = RightClickCommandEnum.ShowInGoogleMaps
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
         End If
 
@@ -178,6 +196,7 @@ Partial Public Class cRoute
             ' Open Url in Web
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1462, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "1BA86C6"
+            m_TmpMenu.Tag = RightClickCommandEnum.OpenUrl
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
         End If
 
@@ -212,21 +231,25 @@ Partial Public Class cRoute
                     Case 0
                         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(289, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                         m_TmpMenu.Description = "1633E5D"
+                        m_TmpMenu.Tag = RightClickCommandEnum.InsertPointRight
                         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
                     Case Points.Count - 1
                         ' Adding point after
                         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(290, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                         m_TmpMenu.Description = "876752B"
+                        m_TmpMenu.Tag = RightClickCommandEnum.InsertPointLeft
                         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
                     Case Else
                         ' Adding point after
                         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(290, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                         m_TmpMenu.Description = "76E96A1"
+                        m_TmpMenu.Tag = RightClickCommandEnum.InsertPointLeft
                         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
                         ' Add point before
                         m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(289, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                         m_TmpMenu.Description = "-860C266"
+                        m_TmpMenu.Tag = RightClickCommandEnum.InsertPointRight
                         m_TmpPointer.MenuCommands.Add(m_TmpMenu)
                 End Select
             End If
@@ -234,26 +257,31 @@ Partial Public Class cRoute
             ' Change elevation 
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(291, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "876F9FB"
+            m_TmpMenu.Tag = RightClickCommandEnum.DeletePointHere
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
             ' Modify point force
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(531, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "1021FCE"
+            m_TmpMenu.Tag = RightClickCommandEnum.GotoProjectNodePoint
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
             ' Moves point position
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1273, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "D2D8"
+            m_TmpMenu.Tag = RightClickCommandEnum.CopyPointCoordinateToClipboard
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
             ' Delete
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(383, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "87377DB"
+            m_TmpMenu.Tag = RightClickCommandEnum.EditPointHere
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
             ' Add GPS Track from
             m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(874, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             m_TmpMenu.Description = "AC170FC"
+            m_TmpMenu.Tag = RightClickCommandEnum.ManagePointContent
             m_TmpPointer.MenuCommands.Add(m_TmpMenu)
 
             ' Unlike the route-level script item, there is no Points.Count check here, because a
@@ -262,6 +290,7 @@ Partial Public Class cRoute
                 ' Run script
                 m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                 m_TmpMenu.Description = "825B0E0"
+                m_TmpMenu.Tag = RightClickCommandEnum.ShowPointInGoogleMaps
                 m_TmpPointer.MenuCommands.Add(m_TmpMenu)
             End If
 
@@ -270,6 +299,7 @@ Partial Public Class cRoute
                 ' Open Url in Web
                 m_TmpMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(MainApp.GetLanguageValue(1462, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
                 m_TmpMenu.Description = "BD47A14"
+                m_TmpMenu.Tag = RightClickCommandEnum.OpenUrlPoint
                 m_TmpPointer.MenuCommands.Add(m_TmpMenu)
             End If
         End If

@@ -116,8 +116,8 @@ Partial Public Class cRoute
 
             Case RightClickCommandEnum.InsertPointHere
 
-                ' Passes the menu item's parent, read late-bound.
-                Me.InsertPointHere(sender.Parent, False)
+                ' Passes the map position stored when the menu was built.
+                Me.InsertPointHere(mo_InsertPointCoordinate, False)
 
             Case RightClickCommandEnum.FindOnMap
 
@@ -339,6 +339,9 @@ Partial Public Class cRoute
 
 #End Region
 
+
+    ''' <summary>The map position where the route's menu was opened off its points (its insert-point command).</summary>
+    Private mo_InsertPointCoordinate As cPoint
 
     ''' <summary>The commands of the route's right-click menu, carried in each command's Tag.</summary>
     Public Enum RightClickCommandEnum

@@ -164,7 +164,7 @@ Partial Public Class cSegment
 
 
         'S-läge
-        If Quo.Script = True And Points.Count > 0 Then
+        If Quo.Script.Enabled = True And Points.Count > 0 Then
 
             c = New MenuCommand(Quo.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
             c.Description = MenuItemDescription(1410)
@@ -250,7 +250,7 @@ Partial Public Class cSegment
             ParentMenu.MenuCommands.Add(c)
 
             'S-läge
-            If Quo.Script = True Then
+            If Quo.Script.Enabled = True Then
 
                 c = New MenuCommand(Quo.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
                 c.Description = MenuItemDescription(1410, True)

@@ -273,7 +273,7 @@ Public Class cTrack
             End If
         Next
 
-        If rQuo.Script.IsEnabled = True And Segments.Count > 0 Then
+        If rQuo.Script.Enabled = True And Segments.Count > 0 Then
             For i = 0 To Segments.Count - 1
                 Dim Segment As cSegment = DirectCast(Segments(i), cSegment)
                 If Segment.Points.Count > 0 Then

@@ -58,7 +58,7 @@ Public Class frmPrepareMobile
             map = LoadedMaps.Item(k)
             If map.ExportToMobile Then
                 Me.cmbMaps.Items.Add(map)
-                If map.Key = Settings.MapKey Then cmbIdxMap = k
+                If map.Key = Settings.MapKey Then cmbIdxMap = Me.cmbMaps.Items.Count - 1
             End If
         Next
 

@@ -311,6 +311,15 @@ Partial Public Class cScript
         Return Build()
     End Function
 
+    ''' <summary>004's map right-click menu asks for the script's own commands: this script brings none.</summary>
+    Public Function IsThereAPopup() As Boolean
+        Return False
+    End Function
+
+    Public Function GetPopups() As ArrayList
+        Return Nothing
+    End Function
+
 #End Region
 
 End Class

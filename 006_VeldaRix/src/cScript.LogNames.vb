@@ -315,8 +315,18 @@ Partial Public Class cScript
         Return Name()
     End Function
 
+    ''' <summary>The caption of frmMobileExportProgress's closing message.</summary>
+    Public Function MessageBoxCaption() As String
+        Return Name()
+    End Function
+
     Public Function MessageBoxTitle() As String
         Return Name()
+    End Function
+
+    ''' <summary>The second log name of frmMobileExportProgress's LogError calls (Script.Me).</summary>
+    Public Function [Me]() As String
+        Return Build()
     End Function
 
     Public Function method() As String
@@ -337,6 +347,11 @@ Partial Public Class cScript
 
     Public Function MsgIconWarning() As String
         Return Build()
+    End Function
+
+    ''' <summary>The caption of frmDatabaseSearch's message when its query fails.</summary>
+    Public Function MsgBoxTitle() As String
+        Return Name()
     End Function
 
     Public Function MsgTitleMsg() As String
@@ -380,6 +395,11 @@ Partial Public Class cScript
     End Function
 
     Public Function QuoScriptClass() As String
+        Return Name()
+    End Function
+
+    ''' <summary>frmExportTextDelimited's log name and message caption (Script.Script.Script).</summary>
+    Public Function Script() As String
         Return Name()
     End Function
 
@@ -448,6 +468,11 @@ Partial Public Class cScript
     End Function
 
     Public Function Title() As String
+        Return Name()
+    End Function
+
+    ''' <summary>The first part of the title of 004's HTML summary (profile, summary window).</summary>
+    Public Function ShortPath() As String
         Return Name()
     End Function
 

@@ -284,6 +284,8 @@ namespace DevComponents.DotNetBar
         {
             if (control == null) return new ToolStripLabel();
             var host = new ToolStripControlHost(control);
+            // A dropped host is not finalized: Mono's would dispose the form's control from the finalizer.
+            GC.SuppressFinalize(host);
             host.AutoSize = AllowItemResize;
             if (!AllowItemResize) host.Size = control.Size;
             return host;

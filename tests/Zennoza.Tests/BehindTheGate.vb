@@ -63,17 +63,33 @@ Public Module BehindTheGate
         Next
     End Sub
 
-    ''' <summary>Message boxes the program shows (steps whose names are hidden show errors) are answered with OK.</summary>
+    ''' <summary>
+    ''' Message boxes the program shows (steps whose names are hidden show errors) are answered here
+    ''' alone: each takes the next of MessageBoxAnswers, or is closed (Cancel/No) when none is left.
+    ''' </summary>
     Public ReadOnly MessageBoxTexts As New List(Of String)
+    Public ReadOnly MessageBoxAnswers As New Queue(Of DialogResult)
     Private WithEvents AnswerMessageBoxes As New Timer With {.Interval = 200}
 
     Private Sub AnswerMessageBoxes_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles AnswerMessageBoxes.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If f.GetType.Name = "MessageBoxForm" Then
+            If f.GetType.Name = "MessageBoxForm" AndAlso f.Visible Then
                 MessageBoxTexts.Add(f.Text)
-                f.Close()
+                If MessageBoxAnswers.Count > 0 Then f.DialogResult = MessageBoxAnswers.Dequeue() Else f.Close()
             End If
         Next
+    End Sub
+
+    ''' <summary>Runs a step whose message boxes are answered in turn with answers (any further ones closed).</summary>
+    Public Sub AnsweringMessageBoxes(ByVal stepToRun As Action, ParamArray answers As DialogResult())
+        For Each a As DialogResult In answers
+            MessageBoxAnswers.Enqueue(a)
+        Next
+        Try
+            stepToRun()
+        Finally
+            MessageBoxAnswers.Clear()
+        End Try
     End Sub
 
     ''' <summary>

@@ -364,4 +364,77 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub EditedRecordShowsItsValuesAndGivesBackItsDateAndTheNewValue()
+        Using boxes As New MessageBoxes
+            ' As frmDatabase's EditPoint hands over the selected row's values and date.
+            Dim name As New cDbAttribute With {.Id = 1, .Name = "Name", .VarType = "text", .AllowNull = False, .NewValue = "Old oak"}
+            Dim taken As New Date(2001, 2, 3, 4, 5, 6)
+            Dim form As New frmNewRecord
+            form.SetEditMode(New ArrayList From {name}, taken)
+            form.Show()
+            Dim grid = Find(Of FlexCell.Grid)(form, "gridNew")
+            Assert.Equal("Old oak", grid.Cell(1, 2).Text)
+            grid.Cell(1, 2).Text = "Old linden"
+            Click(Find(Of Button)(form, "btnOK"))
+            Assert.Equal(DialogResult.OK, form.DialogResult)
+            Assert.Equal("Old linden", name.NewValue)
+            Assert.Equal(taken, form.DateTime)
+            Assert.Equal(0, boxes.Count)
+            form.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseSearchRefusesAQueryWithoutFiltersAndGivesBackTheDateQuery()
+        Using boxes As New MessageBoxes
+            Dim file = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N") & ".db")
+            Dim db As New cSQLiteDb
+            Assert.True(db.ConnectToDatabase(file, True, ""), db.LastErrorMessage)
+            Assert.True(db.CreateTable("Bill_dbf", New ArrayList From {New cSQLiteColumn("Id", cSQLiteColumn.eColumnType.Int, True, False, False),
+                New cSQLiteColumn("Tm", cSQLiteColumn.eColumnType.Text, False, False, False)}), db.LastErrorMessage)
+            db.AddData("Bill_dbf", New ArrayList From {New cSQLiteColumn("Id", 1), New cSQLiteColumn("Tm", "2001-02-03 04:05:06")})
+            db.AddData("Bill_dbf", New ArrayList From {New cSQLiteColumn("Id", 2), New cSQLiteColumn("Tm", "2999-01-01 00:00:00")})
+            db.DisconnectFromDatabase()
+            Using conn As New System.Data.SQLite.SQLiteConnection With {.ConnectionString = "Data Source=" & file}
+                conn.Open()
+                ' As frmDatabase's search button shows it, with its connection and attributes.
+                Dim form As New frmDatabaseSearch With {.ConnDb = conn, .Attributes = New ArrayList}
+                form.Show()
+                Dim ok = Find(Of Button)(form, "btnOK")
+                ' No filter: the query ends "WHERE  ORDER BY Tm;", which the database refuses; the code says so and the dialog stays.
+                Click(ok)
+                Assert.Equal(1, boxes.Count)
+                Assert.False(form.IsDisposed)
+
+                ' From now on: the old record does not match.
+                Find(Of CheckBox)(form, "chkDTFrom").Checked = True
+                Click(ok)
+                Assert.Equal(DialogResult.OK, form.DialogResult)
+                Using rd = New System.Data.SQLite.SQLiteCommand(form.SQL, conn).ExecuteReader()
+                    Assert.True(rd.Read())
+                    Assert.Equal(2, rd.GetInt32(rd.GetOrdinal("Id")))
+                    Assert.False(rd.Read())
+                End Using
+                form.Dispose()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseWhoseProjectFileHoldsNoGroupsIsNotOpened()
+        Using boxes As New MessageBoxes, data As New DataFolder
+            Dim P As cPublic = data.P
+            P.ProjectToFile(Path.Combine(data.Folder, "empty.prj"), New ArrayList)
+            data.DefineDatabase("empty", "Empty", "database", "empty.prj")
+            Assert.True(P.ReadDatabases())
+            Dim item = DatabaseMenuItem(P, "empty")
+            boxes.Clear()
+            item.OnClick(EventArgs.Empty)
+            Assert.Equal(1, boxes.Count)
+            Assert.False(item.Checked)
+            Assert.Null(P.frmMain.GetLoadedForm("empty"))
+        End Using
+    End Sub
+
 End Class

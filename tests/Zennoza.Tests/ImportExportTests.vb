@@ -85,14 +85,23 @@ Public Class ImportExportTests
     ''' boxes that come up meanwhile are closed and their count is returned.
     ''' </summary>
     Private Shared Function WhileShown(Of T As Form)(Show As Action, Act As Action(Of T)) As Integer
-        Dim done As Boolean = False
+        Dim done As Boolean = False, Failed As Exception = Nothing
         Dim boxes As Integer = BoxesWhile(Show, Sub(f)
                                                     If TypeOf f Is T AndAlso f.Visible AndAlso Not done Then
                                                         done = True
                                                         ' Posted, not run in the tick: a box it brings up then gets the timer's ticks.
-                                                        f.BeginInvoke(Sub() Act(CType(f, T)))
+                                                        ' A failure closes the dialog (rather than leave it waiting) and is thrown after it.
+                                                        f.BeginInvoke(Sub()
+                                                                          Try
+                                                                              Act(CType(f, T))
+                                                                          Catch ex As Exception
+                                                                              Failed = ex
+                                                                              f.Close()
+                                                                          End Try
+                                                                      End Sub)
                                                     End If
                                                 End Sub)
+        If Failed IsNot Nothing Then Throw New Exception("While the dialog was shown", Failed)
         Assert.True(done)
         Return boxes
     End Function
@@ -505,6 +514,132 @@ Public Class ImportExportTests
                 Find(Of Button)(frm, "btnCancel").PerformClick()
             End Sub))
         Assert.Equal(n, P.Groups.Count)
+    End Sub
+
+    ' ----- A GPS log of the mobile device, the device's folder, export options, batch conversion -----
+
+    ''' <summary>A line of the device's GPS log: ticks, longitude, latitude, altitude, speed, bearing, fix, satellites.</summary>
+    Private Shared Function LogLine(Lon As String, Lat As String, Sats As String) As String
+        Return String.Join(";", "", "", "", "", "", New DateTime(2026, 5, 1, 10, 0, 0).Ticks.ToString(Inv), Lon, Lat, "", "", "275", "", "4.5", "90", "3D", "0", "0", Sats)
+    End Function
+
+    <Fact>
+    Public Sub GpsLogImportsAsATrackWithASegmentPerSatelliteCountAndSkipsAShortLine()
+        Dim f As String = TempFile(".pl")
+        File.WriteAllLines(f, {LogLine("15.6459", "46.5547", "7"), "1;2;3", LogLine("15.6502", "46.5601", "7"), LogLine("15.65", "46.56", "8")})
+        Assert.True(P.ImportFromFile(f, IE("qmxt")))
+        Assert.Equal("in.pl", LastGroup.Name)
+        Dim Track As cTrack = Assert.IsType(Of cTrack)(Assert.Single(CType(LastGroup.Layers(0), cLayer).MapObjects))
+        Assert.Equal(2, Track.Segments.Count)
+        Dim pts As List(Of String) = Points(LastGroup)
+        Assert.Equal(3, pts.Count)
+        Assert.EndsWith("|Fix: 3D|46.55470|15.64590", pts(0))
+        Dim First As cPoint = CType(CType(Track.Segments(0), cSegment).Points(0), cPoint)
+        Assert.Equal(New DateTime(2026, 5, 1, 10, 0, 0), First.DateTime)
+        Assert.Equal(4.5, First.Speed, 3)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceDialogListsTheLogsAndFilesAndWantsOneTicked()
+        Dim Root As String = Path.GetDirectoryName(TempFile(""))
+        Directory.CreateDirectory(Path.Combine(Root, "layers", "gps_logs"))
+        Directory.CreateDirectory(Path.Combine(Root, "files"))
+        For Each n As String In {"layers/gps_logs/b.pl", "layers/gps_logs/a.pl", "layers/gps_logs/a.txt", "files/walk.pf"}
+            File.WriteAllText(Path.Combine(Root, n), "")
+        Next
+        ' As ImportFromBrasatorMobileXTDevice shows it once the device's folder is found.
+        Dim dlg As New frmImportFromQmxt
+        Assert.True(dlg.Init(Root))
+        Dim Result As DialogResult, Stayed As Boolean = False, Answered As Integer = BehindTheGate.MessageBoxTexts.Count
+        Dim boxes As Integer = WhileShown(Of frmImportFromQmxt)(
+            Sub() Result = dlg.ShowDialog(P.GetMainForm),
+            Sub(frm)
+                Dim Logs As CheckedListBox = Find(Of CheckedListBox)(frm, "lstGpsLogs")
+                Assert.Equal({"a.pl", "b.pl"}, Logs.Items.Cast(Of String).ToArray)
+                Assert.Equal({"walk.pf"}, Find(Of CheckedListBox)(frm, "lstGpxFiles").Items.Cast(Of String).ToArray)
+                ' Nothing ticked: a message, and the dialog stays.
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+                Stayed = frm.Visible
+                Logs.SetItemChecked(1, True)
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+            End Sub)
+        ' Its box may be answered by either timer.
+        Assert.True(Stayed AndAlso boxes + BehindTheGate.MessageBoxTexts.Count - Answered >= 1)
+        Assert.Equal(DialogResult.OK, Result)
+        Assert.Equal("b.pl", Find(Of CheckedListBox)(dlg, "lstGpsLogs").CheckedItems(0))
+        dlg.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ShapefileExportWritesInTheCoordinateSystemPickedInItsDialog()
+        Dim pt As New cPoint(15.6459, 46.5547)
+        Dim out As String = TempFile(".shp")
+        ' ExportToFile's shapefile type hands no system (-1): frmExportShape asks for it.
+        WhileShown(Of frmExportShape)(
+            Sub() Assert.True(P.ExportToShapeFile(New ArrayList From {pt}, out, True, -1)),
+            Sub(frm)
+                PickCrdSys(Find(Of ComboBox)(frm, "cmbCrdSys"), 200)
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+            End Sub)
+        Dim E, N As Double
+        Assert.True(P.WorldConverter.MathConvert(100, 200, 15.6459, 46.5547, E, N))
+        Dim At As Coordinate = Assert.Single(Shapefile.ReadAllGeometries(out)).Coordinate
+        Assert.Equal(E, At.X, 3)
+        Assert.Equal(N, At.Y, 3)
+
+        ' Cancelled, nothing is written.
+        Dim Cancelled As String = TempFile(".shp")
+        WhileShown(Of frmExportShape)(
+            Sub() Assert.False(P.ExportToShapeFile(New ArrayList From {pt}, Cancelled, True, -1)),
+            Sub(frm) Find(Of Button)(frm, "btnCancel").PerformClick())
+        Assert.False(File.Exists(Cancelled))
+    End Sub
+
+    <Fact>
+    Public Sub DelimitedTextExportWithAnEmptyOtherSeparatorWaitsForOne()
+        Dim pt As New cPoint(15.6459, 46.5547) With {.Name = "Bridge"}
+        Dim out As String = TempFile(".txt")
+        Dim WrittenAtFirst As Boolean = True, Answered As Integer = BehindTheGate.MessageBoxTexts.Count
+        Dim boxes As Integer = WhileShown(Of frmExportTextDelimited)(
+            Sub()
+                Dim frm As New frmExportTextDelimited
+                frm.Init(New ArrayList From {pt}, out)
+                frm.ShowDialog()
+                frm.Dispose()
+            End Sub,
+            Sub(frm)
+                Find(Of RadioButton)(frm, "rbD5").Checked = True
+                Find(Of CheckBox)(frm, "chkHeader").Checked = False
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+                WrittenAtFirst = File.Exists(out)
+                Find(Of TextBox)(frm, "txtOther").Text = "|"
+                Find(Of Button)(frm, "btnFinish").PerformClick()
+            End Sub)
+        Assert.True(boxes + BehindTheGate.MessageBoxTexts.Count - Answered >= 1)
+        Assert.False(WrittenAtFirst)
+        Assert.StartsWith("Bridge|||15.6459|46.5547|", File.ReadAllLines(out)(0).Replace(",", "."))
+    End Sub
+
+    <Fact>
+    Public Sub BatchConverterWithoutTheTypesListOffersNoTypeAndConvertsNothing()
+        Dim InDir As String = Path.GetDirectoryName(TempFile("")), OutDir As String = Path.GetDirectoryName(TempFile(""))
+        File.WriteAllText(Path.Combine(InDir, "walk.gpx"), Gpx11)
+        Dim Bar = CType(P.GetMainForm.Controls.Find("mnuMain", False)(0), Crownwood.DotNetMagic.Menus.MenuControl)
+        Dim Types As Integer = -1, Answered As Integer = BehindTheGate.MessageBoxTexts.Count
+        ' File > Batch conversion. The types come from the import types list, whose file name is hidden.
+        Dim boxes As Integer = WhileShown(Of frmBatchConverter)(
+            Sub() P.FindMenuCommand(Bar, "str55814").OnClick(EventArgs.Empty),
+            Sub(frm)
+                Types = Find(Of ComboBox)(frm, "cmbInputFileType").Items.Count
+                Find(Of TextBox)(frm, "txtInputFolder").Text = InDir
+                Find(Of TextBox)(frm, "txtOutputFolder").Text = OutDir
+                Find(Of Button)(frm, "btnConvert").PerformClick()
+                Find(Of Button)(frm, "btnClose").PerformClick()
+            End Sub)
+        Assert.Equal(0, Types)
+        ' Its box (no type chosen) may be answered by either timer.
+        Assert.True(boxes + BehindTheGate.MessageBoxTexts.Count - Answered >= 1)
+        Assert.Empty(Directory.GetFiles(OutDir))
     End Sub
 
 End Class

@@ -353,4 +353,188 @@ Public Class MapTests
         Assert.Equal(P.DefaultEmptyValue, D.GiveMeAlt(800, 0, 0))
     End Sub
 
+    ''' <summary>Stands for the property grid's drop-down: it shows the editor's form and lets the test act on it.</summary>
+    Private Class DropDown
+        Implements System.Windows.Forms.Design.IWindowsFormsEditorService, IServiceProvider
+
+        Public Act As Action(Of Control)
+        Public Closed As Boolean
+
+        Public Sub DropDownControl(ByVal c As Control) Implements System.Windows.Forms.Design.IWindowsFormsEditorService.DropDownControl
+            Using Holder As New Form With {.ShowInTaskbar = False}
+                Holder.Controls.Add(c)
+                Holder.Show()
+                c.Visible = True
+                Act(c)
+                Holder.Controls.Remove(c)
+            End Using
+        End Sub
+
+        Public Sub CloseDropDown() Implements System.Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
+            Closed = True
+        End Sub
+
+        Public Function ShowDialog(ByVal dialog As Form) As DialogResult Implements System.Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
+            Return DialogResult.Cancel
+        End Function
+
+        Public Function GetService(ByVal serviceType As Type) As Object Implements IServiceProvider.GetService
+            If serviceType Is GetType(System.Windows.Forms.Design.IWindowsFormsEditorService) Then Return Me
+            Return Nothing
+        End Function
+    End Class
+
+    Private Shared Function Find(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True)(0), T)
+    End Function
+
+    Private Shared Sub Raise(ByVal Target As Object, ByVal OnEvent As String, ByVal e As EventArgs)
+        Target.GetType.GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {e.GetType}, Nothing).Invoke(Target, New Object() {e})
+    End Sub
+
+    <Fact>
+    Public Sub MiniMapOfALoadedMapMovesTheViewWhereItIsClicked()
+        Dim P = Started()
+        Dim Folder As String = NewFolder()
+        File.WriteAllBytes(Path.Combine(Folder, "h16.mxm"), New Byte() {})
+        File.WriteAllBytes(Path.Combine(Folder, "h16.mxt"), New Byte() {})
+        Dim Logo As String
+        Using b As New Bitmap(40, 20), ms As New MemoryStream
+            b.Save(ms, ImageFormat.Png)
+            Logo = Convert.ToBase64String(ms.ToArray)
+        End Using
+        ' A raster map's description with its overview image (Logo) and the extent that the image covers.
+        Dim Doc As New XPathDocument(New StringReader("<Map><Name" & P.Settings.Language & ">h16 raster</Name" & P.Settings.Language & ">" &
+            "<Key>h16mini</Key><CrdSysId>800</CrdSysId><FileName>h16.mxm</FileName><DataPath>" & Folder & Path.DirectorySeparatorChar & "</DataPath>" &
+            "<GridSysId>800</GridSysId><Logo>" & Logo & "</Logo><BorderPointMinX>400000</BorderPointMinX><BorderPointMinY>300000</BorderPointMinY>" &
+            "<BorderPointMaxX>402000</BorderPointMaxX><BorderPointMaxY>301000</BorderPointMaxY></Map>"))
+        Dim Nav As XPathNavigator = Doc.CreateNavigator()
+        Nav.MoveToFirstChild()
+        Dim M As New Zennoza.cMxRasterMap_v2
+        M.ReadQPFile("", Folder, Doc, Nav)
+        Dim CreateMapsMenu As MethodInfo = GetType(Zennoza.frmMain).GetMethod("CreateMapsMenu", BindingFlags.NonPublic Or BindingFlags.Instance)
+        CreateMapsMenu.Invoke(P.frmMain, Nothing)
+        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = P.frmMain.GetMapMenuCommand("h16mini")
+        Dim Explorer As Zennoza.frmExplorer = P.frmMain.fExplorer
+        Dim ExplorerCommand = P.FindMenuCommand(P.frmMain.GetMainMenu(), "Shows or hides explorer tool window")
+        If ExplorerCommand.Checked Then ExplorerCommand.OnClick(EventArgs.Empty)
+        SetView(P, 401000, 300500, 25)
+        Try
+            ' A map opened from the Maps menu shows the explorer and, with no mini map chosen, its own.
+            Item.OnClick(EventArgs.Empty)
+            Assert.True(P.IsMapLoaded("h16mini"))
+            Assert.True(Explorer.Visible)
+            Assert.Equal("h16mini", P.Settings.MiniMapKey)
+            Dim MiniMaps = CType(GetType(Zennoza.frmExplorer).GetProperty("cmdMiniMaps1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Explorer), Crownwood.DotNetMagic.Menus.MenuCommand)
+            Dim Listed As Crownwood.DotNetMagic.Menus.MenuCommand = MiniMaps.MenuCommands.Cast(Of Crownwood.DotNetMagic.Menus.MenuCommand).Single
+            Assert.Equal("h16mini", Listed.Description)
+            Assert.True(Listed.Checked)
+            ' A click on the mini map centres the view on the point under it.
+            Find(Of Crownwood.DotNetMagic2005.Controls.TabPage)(Explorer, "tabMiniMaps").Selected = True
+            Application.DoEvents()
+            Dim Pic As PictureBox = Find(Of PictureBox)(Explorer, "picMiniMap")
+            Dim W As Integer = Pic.ClientSize.Width, H As Integer = Pic.ClientSize.Height
+            Raise(Pic, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, W \ 4, H \ 4, 0))
+            Assert.Equal(400000 + 2000.0 * (W \ 4) / W, P.MapScreen.Xc, 6)
+            Assert.Equal(301000 - 1000.0 * (H \ 4) / H, P.MapScreen.Yc, 6)
+        Finally
+            If P.IsMapLoaded("h16mini") Then P.UnloadMap("h16mini", True, False)
+            P.Maps.Remove(M)
+            CreateMapsMenu.Invoke(P.frmMain, Nothing)
+            Explorer.PopulateMiniMapsMenu()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GpsIconChosenInItsPickerIsSetOnThePoint()
+        Started()
+        Dim Pt As New Zennoza.cPoint
+        Dim pd As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(Pt)("PointImage")
+        Dim Editor = CType(pd.GetEditor(GetType(Drawing.Design.UITypeEditor)), Drawing.Design.UITypeEditor)
+        ' The picker lists the built-in icons of QResources; a double click on one takes it and closes the picker.
+        Dim Service As New DropDown With {.Act = Sub(c)
+                                                     Dim List = Find(Of ListView)(c, "lstvIconsInternal")
+                                                     Dim Flag As ListViewItem = List.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "flag")
+                                                     Flag.Selected = True
+                                                     Raise(List, "OnDoubleClick", EventArgs.Empty)
+                                                 End Sub}
+        pd.SetValue(Pt, Editor.EditValue(Service, pd.GetValue(Pt)))
+        Assert.True(Service.Closed)
+        Assert.NotNull(Pt.PointImage)
+        Assert.Equal("flag", Pt.PointImage.Tag)
+        ' The point keeps the icon as PNG bytes (what a project file stores).
+        Using ms As New MemoryStream(Pt.PointImageBytes), Img As Image = Image.FromStream(ms)
+            Assert.Equal(ImageFormat.Png.Guid, Img.RawFormat.Guid)
+            Assert.Equal(Pt.PointImage.Size, Img.Size)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GoogleMapsWindowOpensFromTheWindowMenuAndItsMapMovesTheView()
+        Dim P = Started()
+        Dim Mc As Crownwood.DotNetMagic.Menus.MenuCommand = P.FindMenuCommand(P.frmMain.GetMainMenu(), "Shows or hides the Google Earth tool")
+        Dim F As Zennoza.frmGoogleMaps = P.frmMain.fGoogleMaps
+        Dim Browser = Find(Of Microsoft.Web.WebView2.WinForms.WebView2)(F, "WebBrowser1")
+        Dim SyncZoom As Boolean = P.Settings.GoogleMapsSyncZoom
+        If Mc.Checked Then Mc.OnClick(EventArgs.Empty)
+        SetView(P, 401000, 300500, 25)
+        Try
+            ' The window opens on its local page; the map is not active until a page from the web has come.
+            Mc.OnClick(EventArgs.Empty)
+            Application.DoEvents()
+            Assert.True(F.Visible)
+            Assert.Equal("file:///Map.html", Browser.Source.OriginalString)
+            Assert.False(P.GoogleMapsActive)
+            Assert.False(P.ExecuteGoogleMapsScripts(New ArrayList From {"maps.setZoom(3);"}))
+            Browser.Source = New Uri("http://127.0.0.1/")
+            Application.DoEvents()
+            Assert.True(P.GoogleMapsActive)
+            Assert.True(P.ExecuteGoogleMapsScripts(New ArrayList From {"maps.setZoom(3);"}))
+            ' The map reports its new bounds, ((south, west), (north, east)): the view follows.
+            P.Settings.GoogleMapsSyncZoom = True
+            Call New Zennoza.frmGoogleMaps.ScriptInterface().zoomChangedEvent("((52.49, -1.51), (52.51, -1.49))")
+            Dim X1, Y1, X2, Y2 As Double
+            P.WorldConverter.MathConvert(100, 800, -1.51, 52.49, X1, Y1)
+            P.WorldConverter.MathConvert(100, 800, -1.49, 52.51, X2, Y2)
+            Assert.Equal((X1 + X2) / 2, P.MapScreen.Xc, 6)
+            Assert.Equal((Y1 + Y2) / 2, P.MapScreen.Yc, 6)
+            Assert.Equal((X2 - X1) / 200, P.MapScreen.ZoomFactor, 6)
+        Finally
+            P.Settings.GoogleMapsSyncZoom = SyncZoom
+            If Mc.Checked Then Mc.OnClick(EventArgs.Empty)
+            P.GoogleMapsActive = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DistanceUnitChosenInTheUnitsMenuShowsOnThePoints()
+        Dim P = Started()
+        ' The unit tables' names are hidden: two distance units as the table would give them.
+        Dim Metrics() As Zennoza.cPublic.sMetricConversion = P.Metrics, Keep As Integer = P.Settings.DisplayDistanceId
+        P.Metrics = {Nothing, New Zennoza.cPublic.sMetricConversion With {.Id = 1, .Name = "m", .DisplayName = "metres", .Factor = 1, .Unit = "m", .DecPlaces = 0},
+                     New Zennoza.cPublic.sMetricConversion With {.Id = 2, .Name = "km", .DisplayName = "kilometres", .Factor = 0.001, .Unit = "km", .DecPlaces = 1}}
+        P.Settings.DisplayDistanceId = 1
+        Dim Pt As New Zennoza.cPoint With {.Distance = 1500}
+        Dim W As New Zennoza.cWpts : W.Points.Add(Pt)
+        Dim L As New Zennoza.cLayer : L.MapObjects.Add(W)
+        Dim G As New Zennoza.cGroup : G.Name = "h16" : G.Layers.Add(L)
+        P.Groups.Add(G)
+        Try
+            Assert.Equal("1500m", Pt.DisplayDistance)
+            P.frmMain.CreateDisplayMenus()
+            Dim Units = P.frmMain.mnuDisplayDistance.MenuCommands.Cast(Of Crownwood.DotNetMagic.Menus.MenuCommand).ToList
+            Assert.Equal({"metres", "kilometres"}, Units.Select(Function(u) u.Text))
+            Assert.True(Units(0).Checked)
+            Units(1).OnClick(EventArgs.Empty)
+            Assert.Equal(2, P.Settings.DisplayDistanceId)
+            Assert.False(Units(0).Checked)
+            Assert.Equal("1.5km", Pt.DisplayDistance.Replace(",", "."))
+        Finally
+            P.Groups.Remove(G)
+            P.Metrics = Metrics
+            P.Settings.DisplayDistanceId = Keep
+            P.frmMain.CreateDisplayMenus()
+        End Try
+    End Sub
+
 End Class

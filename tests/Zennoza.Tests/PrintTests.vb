@@ -3,7 +3,7 @@ Imports Zennoza
 
 ''' <summary>
 ''' Issue 17: printing. Print (cPublic.PreparePrint: frmPreparePrint, frmPrintToolbar, cPrintDocument,
-''' frmPrintPreview), the view area (PrintViewArea) and the advanced print's script. The pages go to
+''' frmPrintPreview), the view area (PrintViewArea), the advanced print and the route card (also issue 14). The pages go to
 ''' Mono's print system (a CUPS printer must exist); here they are rendered to images with a
 ''' PreviewPrintController.
 ''' The map view is in the British National Grid (800), where the grid is drawn; the paper is A4.
@@ -394,6 +394,137 @@ Public Class PrintTests
         Finally
             P.LoadedMaps.AddRange(Maps)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedPrintTurnsTheOverlapBorderGray()
+        ' One page at the view's centre: the map 100 x 100 mm at 20 mm from the paper's top left
+        ' corner, with an overlap of 10 mm on each side, printed in black and white (PixTwix).
+        SetView(False)
+        AddMap()
+        P.PrepareAdvancedPrint()
+        Dim F As frmAdvancedPrint = P.AdvancedPrintForm
+        Dim pc As New PageCounter
+        Dim ZoomCorrection As Double = P.MapScreen.ZoomCorrectionY
+        Dim Doc = CType(GetType(frmAdvancedPrint).GetProperty("printDoc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F), PrintDocument)
+        Try
+            Doc.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169)
+            Find(Of RadioButton)(F, "rbSourceEmpty").Checked = True
+            For Each c As String In {"chkMapSharpenLevel", "chkReliefShadingIntensity", "chkMapBrightness", "chkMapRuler", "chkMapGrid", "chkTitlePageEnabled", "chkHeaderEnabled", "chkFooterEnabled", "chkPrintMapScale", "chkPrintPageNumber", "chkPrintMapCornerCoordinates", "chkPrintPunchMarks"}
+                Find(Of CheckBox)(F, c).Checked = False
+            Next
+            Find(Of CheckBox)(F, "chkMapOverlapEnabled").Checked = True
+            Find(Of CheckBox)(F, "chkMapOverlapBW").Checked = True
+            For Each n As String In {"numMapOverlapLeft", "numMapOverlapRight", "numMapOverlapTop", "numMapOverlapBottom"}
+                Find(Of NumericUpDown)(F, n).Value = 10
+            Next
+            Find(Of NumericUpDown)(F, "numPositionLeft").Value = 20
+            Find(Of NumericUpDown)(F, "numPositionTop").Value = 20
+            Find(Of NumericUpDown)(F, "numMapWidth").Value = 100
+            Find(Of NumericUpDown)(F, "numMapHeight").Value = 100
+            Find(Of NumericUpDown)(F, "numMapScale").Value = 25000
+            Dim Maps = Find(Of CheckedListBox)(F, "lstMaps")
+            For i As Integer = 0 To Maps.Items.Count - 1
+                Maps.SetItemChecked(i, CType(Maps.Items(i), cMap).Key = "h17map")
+            Next
+            Dim Bar As ToolStrip = Find(Of ToolStrip)(F, "barAdvancedPrint")
+            ' Generate pages, then Print (Open, Save, -, Generate, Clear, -, Preview, Print); the pages go to the counter.
+            Assert.Equal(0, BoxesWhile(Sub() Bar.Items(3).PerformClick()))
+            Doc.PrintController = pc
+            ' The page stops once its map is drawn: the caption above the map reads the script by a
+            ' hidden name.
+            Assert.Throws(Of MissingMemberException)(Sub() BoxesWhile(Sub() Bar.Items(7).PerformClick()))
+        Finally
+            P.MapScreen.ZoomCorrectionY = ZoomCorrection
+            Find(Of CheckBox)(F, "chkMapOverlapEnabled").Checked = False
+            F.Close()
+        End Try
+        Assert.Equal(1, pc.Pages)
+        ' The page is drawn from the paper's edge less the printer's hard margins; 10 mm are 39 units.
+        Dim Page As Bitmap = CType(pc.GetPreviewPageInfo()(0).Image, Bitmap)
+        Dim x0 As Integer = CInt(79 - Doc.DefaultPageSettings.HardMarginX), y0 As Integer = CInt(79 - Doc.DefaultPageSettings.HardMarginY)
+        Dim Gray As Color = Color.FromArgb(53, 53, 53)
+        Assert.True(Has(Page, MapColour, New Rectangle(x0 + 60, y0 + 60, 350, 350)))
+        Assert.False(Has(Page, Gray, New Rectangle(x0 + 60, y0 + 60, 350, 350)))
+        ' The left and the top overlap: gray, no green.
+        For Each Border As Rectangle In {New Rectangle(x0 + 6, y0 + 100, 28, 200), New Rectangle(x0 + 100, y0 + 6, 200, 28)}
+            Assert.True(Has(Page, Gray, Border))
+            Assert.False(Has(Page, MapColour, Border))
+        Next
+    End Sub
+
+    ''' <summary>The route's points: due north from 52.70 N 2 W, 0.01 and then 0.02 degrees.</summary>
+    Private Shared ReadOnly RoutePoints As Double()() = {New Double() {-2, 52.7}, New Double() {-2, 52.71}, New Double() {-2, 52.73}}
+
+    ''' <summary>
+    ''' Opens the route card from a route's context menu (no terrain model is usable: the DMTs are not
+    ''' activated) and finishes it; the card comes up in the browser window, which Act gets (it runs
+    ''' outside the timer's tick, so its dialogs are answered) before it is closed. Mono's print
+    ''' dialog is accepted. Returns the card.
+    ''' </summary>
+    Private Shared Function RouteCard(Optional Act As Action(Of frmBrowser) = Nothing) As String
+        SetView(False)
+        Dim R As New cRoute With {.Name = "Ridge"}
+        For Each ll As Double() In RoutePoints
+            R.Points.Add(New cPoint(ll(0), ll(1), 0, False) With {.Name = "P" & R.Points.Count})
+        Next
+        R.AfterEdit(False)
+        Dim L As New cLayer : L.MapObjects.Add(R)
+        Dim G As New cGroup : G.Name = "h17" : G.Layers.Add(L)
+        P.Groups.Add(G)
+        Dim Html As String = Nothing
+        Dim Browser As frmBrowser = Nothing
+        Dim Accepted As Boolean = False
+        BoxesWhile(Sub() R.OnRightClickMenuClick(New ToolStripMenuItem With {.Tag = cRoute.RightClickCommandEnum.CreateRouteCard}, EventArgs.Empty),
+                   Sub(f)
+                       If TypeOf f Is frmRouteCard AndAlso Html Is Nothing Then
+                           Html = ""
+                           Find(Of Button)(f, "btnFinish").PerformClick()
+                           Html = CType(f, frmRouteCard).RouteCardHtml
+                           If f.Visible Then f.Close()
+                       ElseIf TypeOf f Is frmBrowser AndAlso Browser Is Nothing Then
+                           Browser = CType(f, frmBrowser)
+                           f.BeginInvoke(Sub()
+                                             Try
+                                                 If Act IsNot Nothing Then Act(Browser)
+                                             Finally
+                                                 Browser.Close()
+                                             End Try
+                                         End Sub)
+                       ElseIf f.GetType.Name = "DialogForm" AndAlso Not Accepted Then
+                           Accepted = True
+                           CType(f.AcceptButton, Button).PerformClick()
+                       End If
+                   End Sub)
+        Assert.NotNull(Browser)
+        Assert.True(Browser.IsDisposed)
+        Return Html
+    End Function
+
+    <Fact>
+    Public Sub RouteCardShowsTheLegsOfTheRoute()
+        Dim Html As String = RouteCard()
+        Dim Leg1 As Double = P.CalculateDistanceWgs(-2, 52.7, -2, 52.71)
+        Dim Leg2 As Double = P.CalculateDistanceWgs(-2, 52.71, -2, 52.73)
+        Dim D = Function(m As Double) P.ConvertDistanceToString(m, P.Settings.DisplayDistanceId)
+        ' Each point's line: the distance so far and, in brackets, the leg to it; then the total.
+        Assert.Contains(">" & D(Leg1) & " (" & D(Leg1) & ")<", Html)
+        Assert.Contains(">" & D(Leg1 + Leg2) & " (" & D(Leg2) & ")<", Html)
+        Assert.Contains(">" & D(Leg1 + Leg2) & "<", Html)
+        Assert.InRange(Leg1 + Leg2, 3300, 3400)
+    End Sub
+
+    <Fact>
+    Public Sub RouteCardIsPrintedFromTheBrowserWindow()
+        Dim pc As New PageCounter
+        RouteCard(Sub(b)
+                      CType(b.Controls.Find("WebBrowser", True)(0), exBrowser).PrintDocument.PrintController = pc
+                      ' Print (the toolbar: Refresh, -, Save, -, Print, Preview).
+                      Find(Of ToolStrip)(b, "tbarBrowser").Items(4).PerformClick()
+                  End Sub)
+        Assert.Equal(1, pc.Pages)
+        ' The card's text is on the page.
+        Assert.True(Has(CType(pc.GetPreviewPageInfo()(0).Image, Bitmap), Color.Black, New Rectangle(100, 100, 627, 300)))
     End Sub
 
 End Class

@@ -48,26 +48,22 @@ Public Class ProjectTests
 
     ''' <summary>
     ''' Runs a step that opens modal windows; each new window is handed to onForm (from a timer on
-    ''' this thread) until onForm closes it. Message boxes are answered Yes/OK and their text kept.
+    ''' this thread) until onForm closes it; returns onForm's errors. Message boxes are left to
+    ''' BehindTheGate, the one answerer.
     ''' </summary>
     Private Shared Function WithDialogs(ByVal stepToRun As Action, Optional ByVal onForm As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New List(Of Form)(Application.OpenForms.Cast(Of Form))
-        Dim boxes As New List(Of String)
+        Dim errors As New List(Of String)
         Dim t As New Timer With {.Interval = 20}
         AddHandler t.Tick, Sub()
                                For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If seen.Contains(fm) OrElse Not fm.Visible Then Continue For
-                                   If fm.GetType().Name = "MessageBoxForm" Then
-                                       seen.Add(fm)
-                                       boxes.Add(String.Join("|", AllTexts(fm)))
-                                       Dim yes = AllControls(fm).OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes" OrElse b.Text = "OK")
-                                       If yes IsNot Nothing Then yes.PerformClick() Else fm.Close()
-                                   ElseIf onForm IsNot Nothing Then
+                                   If seen.Contains(fm) OrElse Not fm.Visible OrElse fm.GetType().Name = "MessageBoxForm" Then Continue For
+                                   If onForm IsNot Nothing Then
                                        seen.Add(fm)
                                        Try
                                            onForm(fm)
                                        Catch ex As Exception
-                                           boxes.Add("error: " & ex.ToString())
+                                           errors.Add(ex.ToString())
                                            fm.Close()
                                        End Try
                                    End If
@@ -80,24 +76,7 @@ Public Class ProjectTests
             t.Stop()
             t.Dispose()
         End Try
-        Return boxes
-    End Function
-
-    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
-        Dim l As New List(Of Control)
-        For Each ch As Control In c.Controls
-            l.Add(ch)
-            l.AddRange(AllControls(ch))
-        Next
-        Return l
-    End Function
-
-    Private Shared Function AllTexts(ByVal f As Form) As IEnumerable(Of String)
-        Dim l As New List(Of String) From {f.Text}
-        For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
-            If fi.FieldType Is GetType(String) Then l.Add(CStr(fi.GetValue(f)))
-        Next
-        Return l
+        Return errors
     End Function
 
     Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal name As String) As T
@@ -172,7 +151,7 @@ Public Class ProjectTests
         Assert.Equal(3, route().Points.Count)
     End Sub
 
-    <Fact(Skip:="Flaky under Mono: the delete confirmation is sometimes closed before the test answers it Yes")>
+    <Fact>
     Public Sub SelectedPointIsDeletedFromTheExplorerAndComesBackWithUndo()
         Dim f = StartMain()
         Dim P = goPublic
@@ -184,8 +163,8 @@ Public Class ProjectTests
         DirectCast(r.Points(1), cPoint).Selected = True
         P.Edit.EditControl = Ctl(Of Control)(f.fExplorer, "DataGridPoints")
         P.Edit.EnableEdit(True, True, False, True)
-        Dim boxes = WithDialogs(Sub() P.Edit.Action(Enums.EditTypes.Delete))
-        Assert.True(2 = r.Points.Count, String.Join(" / ", boxes) & " / " & String.Join(" / ", BehindTheGate.MessageBoxTexts))
+        BehindTheGate.AnsweringMessageBoxes(Sub() P.Edit.Action(Enums.EditTypes.Delete), DialogResult.Yes)
+        Assert.True(2 = r.Points.Count, String.Join(" / ", BehindTheGate.MessageBoxTexts))
         Assert.Equal(14.54, DirectCast(r.Points(1), cPoint).Longitude, 6)
         Click(f, "btnUndo_Click", Nothing)
         Dim again = DirectCast(DirectCast(DirectCast(P.Groups(0), cGroup).Layers(0), cLayer).MapObjects(0), cMapObject)
@@ -238,7 +217,7 @@ Public Class ProjectTests
         Dim P = goPublic
         Dim shown As New List(Of Boolean)
         Dim answered As Integer = BehindTheGate.MessageBoxTexts.Count
-        Dim boxes = WithDialogs(Sub() P.OnMainPopupMenuClick(Command("JumpToCoordinate"), EventArgs.Empty),
+        Dim errors = WithDialogs(Sub() P.OnMainPopupMenuClick(Command("JumpToCoordinate"), EventArgs.Empty),
                                 Sub(fm)
                                     If TypeOf fm Is frmJumpToCoordinate Then
                                         Ctl(Of TextBox)(fm, "txtX").Text = "abc"
@@ -248,8 +227,133 @@ Public Class ProjectTests
                                     End If
                                 End Sub)
         Assert.Equal({True}, shown)
-        ' The warning: a message box answered here or by BehindTheGate.
-        Assert.Equal(1, boxes.Count + BehindTheGate.MessageBoxTexts.Count - answered)
+        Assert.Empty(errors)
+        ' The warning: a message box, which BehindTheGate closes.
+        Assert.Equal(1, BehindTheGate.MessageBoxTexts.Count - answered)
+    End Sub
+
+    ''' <summary>A menu's commands and those of its submenus.</summary>
+    Private Shared Function MenuItems(ByVal commands As MenuCommandCollection) As List(Of MenuCommand)
+        Dim l As New List(Of MenuCommand)
+        For Each c As MenuCommand In commands
+            l.Add(c)
+            l.AddRange(MenuItems(c.MenuCommands))
+        Next
+        Return l
+    End Function
+
+    ''' <summary>The right-click menu of project objects as the explorer opens it (frmExplorer DataGridPoints_MouseUp, treeProject).</summary>
+    Private Shared Function ObjectMenu(ByVal f As frmMain, ByVal selected As cMapObject, ByVal objects As ArrayList) As List(Of MenuCommand)
+        Dim P = goPublic
+        P.SelectionProject.Clear()
+        P.SelectionProject.Add(selected)
+        P.CreateMapObjectsRightClickMenu(objects, False, Ctl(Of Control)(f.fExplorer, "DataGridPoints"), New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        P.MapPopupMenu.Dismiss()
+        Return MenuItems(P.MapPopupMenu.MenuCommands)
+    End Function
+
+    <Fact>
+    Public Sub MapMenuPreviousViewGoesBackToTheViewBefore()
+        Dim f = StartMain()
+        Dim P = goPublic
+        Dim x0 As Double = P.MapScreen.Xc
+        P.MoveMap(2)
+        Assert.NotEqual(x0, P.MapScreen.Xc)
+        P.CreateMainRightClickMenu(Ctl(Of Control)(f, "picMap"), New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
+        P.MapPopupMenu.Dismiss()
+        Dim previous = MenuItems(P.MapPopupMenu.MenuCommands).Single(Function(c) c.Description = "PreviousMapView")
+        Assert.True(previous.Enabled)
+        previous.OnClick(EventArgs.Empty)
+        Assert.Equal(x0, P.MapScreen.Xc, 6)
+    End Sub
+
+    <Fact>
+    Public Sub PointMenuCentresTheMapOnThePoint()
+        Dim f = StartMain()
+        Dim P = goPublic
+        NewProject(f)
+        Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06, 14.54, 46.07)
+        Dim pt = DirectCast(r.Points(1), cPoint)
+        ObjectMenu(f, r, New ArrayList From {pt}).Single(Function(c) "2".Equals(c.Tag)).OnClick(EventArgs.Empty)
+        Assert.Equal(pt.LocalX, P.MapScreen.Xc, 3)
+        Assert.Equal(pt.LocalY, P.MapScreen.Yc, 3)
+    End Sub
+
+    <Fact>
+    Public Sub ChangeCoordinateMovesThePointToTheTypedPosition()
+        Dim f = StartMain()
+        NewProject(f)
+        Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06, 14.54, 46.07)
+        Dim pt = DirectCast(r.Points(1), cPoint)
+        Dim target = DirectCast(r.Points(2), cPoint)
+        Dim change = ObjectMenu(f, r, New ArrayList From {pt}).Single(Function(c) "4".Equals(c.Tag))
+        Dim errors = WithDialogs(Sub() change.OnClick(EventArgs.Empty),
+                                 Sub(fm)
+                                     If TypeOf fm Is frmChangeCoordinate Then
+                                         Ctl(Of TextBox)(fm, "txtX").Text = target.DisplayX
+                                         Ctl(Of TextBox)(fm, "txtY").Text = target.DisplayY
+                                         Ctl(Of Button)(fm, "btnOK").PerformClick()
+                                     End If
+                                     If fm.Visible Then fm.Close()
+                                 End Sub)
+        Assert.Empty(errors)
+        Assert.Equal(14.54, pt.Longitude, 3)
+        Assert.Equal(46.07, pt.Latitude, 3)
+    End Sub
+
+    <Fact>
+    Public Sub QuickDistanceMeasuresBetweenTwoClicksOnTheMap()
+        Dim f = StartMain()
+        Dim P = goPublic
+        Dim options = DirectCast(GetType(frmMain).GetProperty("mnuOptions", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), MenuCommand)
+        P.FindMenuCommand(options, "Quo options").OnClick(EventArgs.Empty)
+        Dim tool = Application.OpenForms.OfType(Of frmQuickDistance).Single()
+        Try
+            For Each lon As Double In {0.0, 1 / 60}
+                P.MouseInfo = New DravaRex.MouseInfo With {.PointOnPosWgsX = lon, .PointOnPosWgsY = 0.0}
+                f.SendMapMessage(cQWinMapMessage.QWinMapMouseDown, MouseButtons.Left, Nothing)
+            Next
+            ' One minute of arc of a great circle on the 6,371 km sphere: 1,853.2 m.
+            Assert.Contains(P.ConvertDistanceToString(6371000.0 * Math.PI / 10800, P.Settings.DisplayDistanceId), Ctl(Of TextBox)(tool, "txtResult").Text)
+        Finally
+            tool.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrackProfileIsDrawnFromItsPointsElevations()
+        Dim f = StartMain()
+        NewProject(f)
+        Dim seg = Draw("cTrack", 14.5, 46.0, 14.51, 46.01, 14.52, 46.0)
+        Dim heights = {300.0, 700.0, 500.0}
+        For i As Integer = 0 To 2
+            DirectCast(seg.Points(i), cPoint).Altitude = heights(i)
+        Next
+        ' The profile's own setting: the points' elevations rather than a terrain model's.
+        CallByName(seg, "ProfileDmtInterpolation", CallType.Let, False)
+        Dim add = ObjectMenu(f, seg, New ArrayList From {seg}).Single(Function(c) c.Description = "AddToProfile")
+        ' The profile is computed and drawn; its HTML summary then stops at the template's hidden names.
+        Dim ex = Record.Exception(Sub() add.OnClick(EventArgs.Empty))
+        Assert.True(TypeOf ex Is ArgumentException AndAlso ex.StackTrace.Contains("GetSummary"), If(ex Is Nothing, "no error", ex.ToString()))
+        Dim profile = Application.OpenForms.OfType(Of frmProfile).Single()
+        Try
+            Dim data = DirectCast(profile.ProfileData(0), frmProfile.sProfileData)
+            Assert.Same(seg, data.MapObject)
+            Assert.Equal(heights, data.Points.Cast(Of cPoint).Select(Function(p) p.Altitude).ToArray())
+            Assert.Equal(300.0, data.MinAltitude)
+            Assert.Equal(700.0, data.MaxAltitude)
+        Finally
+            profile.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RouteMenuReversesTheRoutesPoints()
+        Dim f = StartMain()
+        NewProject(f)
+        Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06, 14.54, 46.07)
+        ObjectMenu(f, r, New ArrayList From {r}).Single(Function(c) cRoute.RightClickCommandEnum.ReversePoints.Equals(c.Tag)).OnClick(EventArgs.Empty)
+        Assert.Equal({14.54, 14.52, 14.5}, r.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
     End Sub
 
 End Class

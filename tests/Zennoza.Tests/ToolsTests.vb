@@ -50,7 +50,11 @@ Public Class ToolsTests
     Private Shared Function Dialogs(act As Action, Optional answer As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New List(Of String)
         Dim t As New Timer With {.Interval = 100}
+        Dim busy As Boolean = False
         AddHandler t.Tick, Sub()
+                               ' An answer's own message box (closed by BehindTheGate) runs a loop that ticks again.
+                               If busy Then Return
+                               busy = True
                                For Each f As Form In Application.OpenForms
                                    If Not f.Modal Then Continue For
                                    Dim msg As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -59,6 +63,7 @@ Public Class ToolsTests
                                    If f.Visible Then f.Close()
                                    Exit For
                                Next
+                               busy = False
                            End Sub
         t.Start()
         Try
@@ -136,6 +141,7 @@ Public Class ToolsTests
     Public Sub LiveGpsWithoutAPortStaysStopped()
         Dim f As New frmLiveGps
         f.Show(Main)
+        Dim boxes As Integer = BehindTheGate.MessageBoxTexts.Count
         Dim seen As List(Of String) = Dialogs(Sub()
                                                   Raise(Tool(f, 2))
                                                   Raise(Tool(f, 0))
@@ -145,8 +151,9 @@ Public Class ToolsTests
                                                   Find(Of ComboBox)(s, "cmbPort").SelectedIndex = 0
                                                   Click(s, "btnOK")
                                               End Sub)
-        ' The port cannot be opened: the form says so and stays ready to start.
-        Assert.StartsWith("MessageBoxForm", seen.Last)
+        ' The port cannot be opened: the form says so (a message box, answered here or by BehindTheGate)
+        ' and stays ready to start.
+        Assert.Equal(1, seen.FindAll(Function(x) x.StartsWith("MessageBoxForm")).Count + BehindTheGate.MessageBoxTexts.Count - boxes)
         Assert.Equal("start", CStr(Tool(f, 0).Tag))
         f.Close()
     End Sub
@@ -193,8 +200,8 @@ Public Class ToolsTests
         Assert.False(f.Visible)
     End Sub
 
-    <Fact>
-    Public Sub ExchangeOfGpxStopsAtTheRefusedSignIn()
+    ''' <summary>Runs act against the exchange stand-in (which refuses sign-in); returns the requests it logged.</summary>
+    Private Shared Function Exchange(act As Action) As String
         Using Server As New ExchangeServer.Server(18739, "")
             Server.Start()
             Dim Settings As Configuration.ApplicationSettingsBase = CType(GetType(VeldaRix.cScript).Assembly.GetType("VeldaRix.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
@@ -203,16 +210,25 @@ Public Class ToolsTests
             Dim out As TextWriter = Console.Out
             Console.SetOut(TextWriter.Synchronized(requests))
             Try
-                Dim bar As Object = Main.fExplorer.Controls.Find("barProject", True)(0)
-                Dim export As Object = CType(bar.Items, IEnumerable).Cast(Of Object).First(Function(i) i.Name = "btnExportMXMobileData")
-                Dialogs(Sub() Raise(export))
+                act()
             Finally
                 Console.SetOut(out)
             End Try
-            ' The device list is refused, so no device is chosen and nothing is pushed.
-            Assert.Contains("GetDevicesForUser", requests.ToString)
-            Assert.DoesNotContain("PushGpx", requests.ToString)
+            Return requests.ToString
         End Using
+    End Function
+
+    Private Shared Function BarItem(bar As String, name As String) As Object
+        Dim b As Object = Main.fExplorer.Controls.Find(bar, True)(0)
+        Return CType(b.Items, IEnumerable).Cast(Of Object).First(Function(i) i.Name = name)
+    End Function
+
+    <Fact>
+    Public Sub ExchangeOfGpxStopsAtTheRefusedSignIn()
+        Dim requests As String = Exchange(Sub() Dialogs(Sub() Raise(BarItem("barProject", "btnExportMXMobileData"))))
+        ' The device list is refused, so no device is chosen and nothing is pushed.
+        Assert.Contains("GetDevicesForUser", requests)
+        Assert.DoesNotContain("PushGpx", requests)
     End Sub
 
     <Fact>
@@ -223,6 +239,185 @@ Public Class ToolsTests
         Dim seen As List(Of String) = Dialogs(Sub() P.ExportToMobile(New ArrayList))
         Assert.Single(seen)
         Assert.False(P.MobileActive)
+    End Sub
+
+    ''' <summary>A map for mobiles that covers what it is asked to draw in one colour.</summary>
+    Private Class MobileMap
+        Inherits cMap
+        Public Overrides Function DrawMap(Source As String, ZoomFactor As Double, X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, Xpix As Integer, Ypix As Integer, g As Graphics, Optional OverrideForceZoom As Boolean = False, Optional UseTileBuffer As Boolean = True, Optional IgnoreEscapeKey As Boolean = False, Optional ByRef DrawnTilesCount As Integer = 0) As Boolean
+            g.Clear(Color.Olive)
+            Return True
+        End Function
+        Public Overrides Sub LoadTilesInfoFile() : End Sub
+        Public Overrides Sub PopulateMapTiles(MapNode As Crownwood.DotNetMagic2005.Controls.Node) : End Sub
+        Public Overrides Sub DrawCrossInMapTileCenter(MapKey As String, mtIndx As Integer) : End Sub
+        Public Overrides Sub CenterMapTile(MapKey As String, mtIndx As Integer) : End Sub
+        Public Overrides Function Load() As Boolean
+            Return True
+        End Function
+        Public Overrides Function Unload() As Boolean
+            Return True
+        End Function
+        Public Overrides Function GetCopyright(ByRef MapSource As String, ByRef cImage As Image) As Boolean
+            Return False
+        End Function
+        Public Overrides Function GetNavigator(ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double) As Image
+            Return Nothing
+        End Function
+        Public Overrides Sub DrawMapTilesAreas(g As Graphics) : End Sub
+        Public Overrides Sub DrawMapTilesLabels(g As Graphics) : End Sub
+        Public Overrides Function GetMapTileQmsPath(TileIndex As Integer) As String
+            Return ""
+        End Function
+        Public Overrides Function GetMapQmsPaths() As ArrayList
+            Return New ArrayList
+        End Function
+        Public Overrides ReadOnly Property Xc As Double = 0
+        Public Overrides ReadOnly Property Yc As Double = 0
+        Public Overrides ReadOnly Property ZoomFactor As Double = 1
+        Public Overrides Property Visible As Boolean = True
+        Public Overrides Property ForceZoomIn As Boolean
+        Public Overrides Property ForceZoomOut As Boolean
+        Public Overrides Property Opacity As Integer = 100
+        Public Overrides Property UseInPicture As Boolean
+        Public Overrides ReadOnly Property MapHasTiles As Boolean = False
+        Public Overrides Property DrawTiles As Boolean
+        Public Overrides Property DrawLabels As Boolean
+        Public Overrides Property OfflineMode As Boolean
+    End Class
+
+    <Fact>
+    Public Sub MobileExportWritesThePackageOfTheMapsTiles()
+        For Each m As cMap In P.LoadedMaps
+            m.ExportToMobile = False
+        Next
+        ' A map not for mobiles ahead of it: the window preselects the map of its last run in its own list.
+        Dim other As New MobileMap With {.Key = "h19other", .ExportToMobile = False}
+        Dim map As New MobileMap
+        map.Key = "h19mobile" : map.Name = "h19 mobile" : map.Activated = True : map.Subscription = New cSubscription("")
+        P.Maps.Add(map)
+        P.LoadedMaps.AddRange({other, map})
+        Dim name As String = "h19" & Guid.NewGuid.ToString("N")
+        Try
+            Dialogs(Sub() P.ExportToMobile(New ArrayList),
+                    Sub(f)
+                        If Not TypeOf f Is frmPrepareMobile Then Return
+                        Find(Of TextBox)(f, "txtMapName").Text = name
+                        Find(Of TextBox)(f, "txtDeviceId").Text = "device 7"
+                        Find(Of CheckBox)(f, "chkExportMapOnly").Checked = False
+                        Click(f, "btnNext")
+                    End Sub)
+            Dim bar As frmMobileToolbar = Application.OpenForms.OfType(Of frmMobileToolbar).Single
+            Assert.True(P.MobileActive)
+            ' One tile round the view's centre; Export renders it (progress window) and sends it to no device.
+            Assert.Equal(1, bar.MobileDocument.ExportLayer.MapObjects.Count)
+            Raise(Find(Of Object)(bar, "tbarMobile").Commands(0))
+            WaitFor(Function() Not bar.Visible)
+            Assert.False(P.MobileActive)
+        Finally
+            P.LoadedMaps.Remove(other)
+            P.LoadedMaps.Remove(map)
+            P.Maps.Remove(map)
+        End Try
+        Dim folder As String = Path.Combine(Path.GetTempPath, "QuoMobile")
+        Dim tiles As Byte() = File.ReadAllBytes(Path.Combine(folder, name & ".dat"))
+        Assert.Equal({&HFF, &HD8}, tiles.Take(2).Select(Function(b) CInt(b)))
+        Dim index As New MemoryStream
+        Assert.True(New cSecurityMobile().DecryptStreamFromFile(Path.Combine(folder, name & ".qsm"), "YOUR_MOBILE_PASSWORD", index))
+        Dim xml As String = Text.Encoding.Unicode.GetString(index.ToArray)
+        Assert.Contains("DeviceID=""device 7""", xml)
+        ' The tile of 2048 pixels is cut into 8 x 8 JPEGs, one after the other in the .dat.
+        Assert.Equal(64, xml.Split({"<Tile "}, StringSplitOptions.None).Length - 1)
+        Assert.Contains("Begin=""0""", xml)
+    End Sub
+
+    <Fact>
+    Public Sub MapTransfersToAMobileFindNoDevice()
+        ' To a storage card: no removable drive holds the mobile's folder.
+        Assert.Single(Dialogs(Sub() Raise(BarItem("barLoadedMaps", "btnLMapsTransferMaps"))))
+        ' To a device of the account: the refused device list ends it before the transfer window.
+        Dim seen As List(Of String) = Nothing
+        Dim requests As String = Exchange(Sub() seen = Dialogs(Sub() Raise(BarItem("barLoadedMaps", "btnTransferMXMobileMaps"))))
+        Assert.Contains("GetDevicesForUser", requests)
+        Assert.DoesNotContain(seen, Function(s) s.StartsWith("frmMXMapMobileTransfer|"))
+    End Sub
+
+    <Fact>
+    Public Sub DeactivationListsThisDeviceAsNotActivated()
+        Dim f As New frmMyQuo
+        f.Show(Main)
+        Dim items As String() = Nothing, remaining As String = Nothing, enabled As Boolean = True
+        Dialogs(Sub() Click(f, "btnDeactivation"),
+                Sub(d)
+                    If Not TypeOf d Is frmDeactivation Then Return
+                    Dim list As ListBox = Find(Of ListBox)(d, "lstDiskIDs")
+                    items = list.Items.Cast(Of Object).Select(Function(i) i.ToString).ToArray
+                    If list.Items.Count > 0 Then list.SelectedIndex = 0
+                    enabled = Find(Of Button)(d, "btnDeactivate").Enabled
+                    remaining = Find(Of Label)(d, "lblRemaining").Text
+                End Sub)
+        f.Close()
+        Assert.Equal({"This Device (current) (deactivated)"}, items)
+        Assert.Equal("Remaining Licenses: 0 of 0", remaining)
+        Assert.False(enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ProfileSettingsTakeTheAxesAndRefuseAnEmptyRange()
+        Command("QuoSaves options").OnClick(EventArgs.Empty)
+        Dim f As frmProfile = Application.OpenForms.OfType(Of frmProfile).Single
+        Dim boxes As Integer = BehindTheGate.MessageBoxTexts.Count
+        Dialogs(Sub() Raise(Find(Of Object)(f, "toolProfile").Commands(6)),
+                Sub(s)
+                    If Not TypeOf s Is frmProfileSettings Then Return
+                    Find(Of CheckBox)(s, "chkDynamicY").Checked = False
+                    Find(Of NumericUpDown)(s, "numStartY").Value = 500
+                    Find(Of NumericUpDown)(s, "numEndY").Value = 500
+                    Click(s, "btnOK")
+                    ' Start = end is refused with a message and the window stays.
+                    Assert.True(s.Visible)
+                    Find(Of NumericUpDown)(s, "numEndY").Value = 1500
+                    Click(s, "btnOK")
+                End Sub)
+        Dim ps As frmProfile.sProfileSettings = f.PS
+        f.Close()
+        Assert.Equal(boxes + 1, BehindTheGate.MessageBoxTexts.Count)
+        Assert.False(ps.DynamicY)
+        Assert.Equal(500.0, ps.StartY)
+        Assert.Equal(1500.0, ps.EndY)
+    End Sub
+
+    ''' <summary>Issue 11: the SRTM import zips the terrain model's description with a password.</summary>
+    <Fact>
+    Public Sub SrtmImportZipsTheTerrainDescriptionWithAPassword()
+        Dim folder As String = Path.Combine(Path.GetTempPath, "h11srtm" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim grid As String = Path.Combine(folder, "h11.dmt.asc")
+        File.WriteAllLines(grid, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 1", "nodata_value -9999", "1 2 ", "3 -9999 "})
+        Dim old As String = P.Settings.DataFolder
+        P.Settings.DataFolder = folder
+        Try
+            Dialogs(Sub() P.ImportSrtm(),
+                    Sub(d)
+                        If d.GetType.Name <> "DialogForm" Then Return
+                        ' Mono's file dialog fills its view on a thread of its own first.
+                        Dim until As Date = Now.AddMilliseconds(800)
+                        WaitFor(Function() Now > until)
+                        d.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = grid
+                        CType(d.AcceptButton, Button).PerformClick()
+                    End Sub)
+        Finally
+            P.Settings.DataFolder = old
+        End Try
+        Assert.Equal(8, New FileInfo(Path.Combine(folder, "h11.dmt")).Length)
+        Dim zip As String = Path.Combine(folder, "h11.zip")
+        Dim packed As New MemoryStream, info As New MemoryStream
+        Assert.True(P.Zip.UncompressFromFileToStream(zip, "QuoPublicCertificate", packed))
+        Assert.True(P.Security.DecryptStreamFromMemory(packed, "QuoPrivatePem", info))
+        Assert.Contains("<Rows>2</Rows>", Text.Encoding.Unicode.GetString(info.ToArray))
+        ' A wrong password fails the unzip, and LastError says why (its callers log that message).
+        Assert.False(P.Zip.UncompressFromFileToStream(zip, "QuoPrivatePem", New MemoryStream))
+        Assert.NotEmpty(P.Zip.LastError.Message)
     End Sub
 
 End Class

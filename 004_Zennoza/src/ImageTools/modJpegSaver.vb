@@ -12,7 +12,7 @@ Module modJpegSaver
     Public Sub SaveJpegToFile(path As String, image As Image, quality As Long)
         If quality < 0 Or quality > 100 Then Throw New ArgumentOutOfRangeException("")
         Dim qualityParam As New EncoderParameter(Encoder.Quality, quality)
-        Dim codec As ImageCodecInfo = GetEncoderInfo("")
+        Dim codec As ImageCodecInfo = GetEncoderInfo("image/jpeg")
         Dim encoderParams As New EncoderParameters(1)
         encoderParams.Param(0) = qualityParam
         image.Save(path, codec, encoderParams)
@@ -21,7 +21,7 @@ Module modJpegSaver
     Public Sub SaveJpegToStream(stream As Stream, image As Image, quality As Long)
         If quality < 0 Or quality > 100 Then Throw New ArgumentOutOfRangeException("")
         Dim qualityParam As New EncoderParameter(Encoder.Quality, quality)
-        Dim codec As ImageCodecInfo = GetEncoderInfo("")
+        Dim codec As ImageCodecInfo = GetEncoderInfo("image/jpeg")
         Dim encoderParams As New EncoderParameters(1)
         encoderParams.Param(0) = qualityParam
         image.Save(stream, codec, encoderParams)
