@@ -258,6 +258,13 @@ Friend Module Dialogs
                                 End Sub))
                         Next
                     End Sub
+                ' Mono's double buffer now and then fails to paint a list view's header (GDI+
+                ' InvalidParameter in Region.Exclude): that paint is lost, not the job.
+                Dim OnError As Threading.ThreadExceptionEventHandler =
+                    Sub(s, e)
+                        If Failure Is Nothing AndAlso Not e.Exception.StackTrace.Contains("DoubleBuffer.End") Then Failure = e.Exception
+                    End Sub
+                AddHandler Application.ThreadException, OnError
                 Tick.Start()
                 Try
                     Work()
@@ -266,6 +273,7 @@ Friend Module Dialogs
                 Finally
                     Tick.Stop()
                     Tick.Dispose()
+                    RemoveHandler Application.ThreadException, OnError
                 End Try
             End Sub)
         T.SetApartmentState(Threading.ApartmentState.STA)

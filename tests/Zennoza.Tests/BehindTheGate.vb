@@ -19,6 +19,7 @@ Public Module BehindTheGate
         ' windowing system is shut down.
         AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf CloseMainWindow
         AnswerMessageBoxes.Start()
+        AddHandler Application.ThreadException, AddressOf WindowThreadException
         With P
             .LoadingApplication = True
             .Script = New VeldaRix.cScript
@@ -61,6 +62,15 @@ Public Module BehindTheGate
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
             f.Dispose()
         Next
+    End Sub
+
+    ''' <summary>
+    ''' An exception that a window's message loop catches is written out, where Mono would show its
+    ''' exception dialog and stop the run; Mono's double buffer now and then fails to paint a list
+    ''' view's header (GDI+ InvalidParameter in Region.Exclude): that paint is only lost.
+    ''' </summary>
+    Private Sub WindowThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        If Not e.Exception.StackTrace.Contains("DoubleBuffer.End") Then Console.WriteLine(e.Exception)
     End Sub
 
     ''' <summary>

@@ -28,53 +28,6 @@ Public Class PrintTests
     Private Shared ReadOnly MapColour As Color = Color.FromArgb(0, 160, 0)
     Private Shared ReadOnly GridColour As Color = Color.FromArgb(0, 0, 255)
 
-    ''' <summary>A map that covers what it is asked to draw in one colour.</summary>
-    Private Class PlainMap
-        Inherits cMap
-        Public Overrides Function DrawMap(Source As String, ZoomFactor As Double, X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, Xpix As Integer, Ypix As Integer, g As Graphics, Optional OverrideForceZoom As Boolean = False, Optional UseTileBuffer As Boolean = True, Optional IgnoreEscapeKey As Boolean = False, Optional ByRef DrawnTilesCount As Integer = 0) As Boolean
-            Using b As New SolidBrush(MapColour)
-                g.FillRectangle(b, 0, 0, Xpix, Ypix)
-            End Using
-            Return True
-        End Function
-        Public Overrides Sub LoadTilesInfoFile() : End Sub
-        Public Overrides Sub PopulateMapTiles(MapNode As Crownwood.DotNetMagic2005.Controls.Node) : End Sub
-        Public Overrides Sub DrawCrossInMapTileCenter(MapKey As String, mtIndx As Integer) : End Sub
-        Public Overrides Sub CenterMapTile(MapKey As String, mtIndx As Integer) : End Sub
-        Public Overrides Function Load() As Boolean
-            Return True
-        End Function
-        Public Overrides Function Unload() As Boolean
-            Return True
-        End Function
-        Public Overrides Function GetCopyright(ByRef MapSource As String, ByRef cImage As Image) As Boolean
-            Return False
-        End Function
-        Public Overrides Function GetNavigator(ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double) As Image
-            Return Nothing
-        End Function
-        Public Overrides Sub DrawMapTilesAreas(g As Graphics) : End Sub
-        Public Overrides Sub DrawMapTilesLabels(g As Graphics) : End Sub
-        Public Overrides Function GetMapTileQmsPath(TileIndex As Integer) As String
-            Return ""
-        End Function
-        Public Overrides Function GetMapQmsPaths() As ArrayList
-            Return New ArrayList
-        End Function
-        Public Overrides ReadOnly Property Xc As Double = 0
-        Public Overrides ReadOnly Property Yc As Double = 0
-        Public Overrides ReadOnly Property ZoomFactor As Double = 1
-        Public Overrides Property Visible As Boolean = True
-        Public Overrides Property ForceZoomIn As Boolean
-        Public Overrides Property ForceZoomOut As Boolean
-        Public Overrides Property Opacity As Integer = 100
-        Public Overrides Property UseInPicture As Boolean
-        Public Overrides ReadOnly Property MapHasTiles As Boolean = False
-        Public Overrides Property DrawTiles As Boolean
-        Public Overrides Property DrawLabels As Boolean
-        Public Overrides Property OfflineMode As Boolean
-    End Class
-
     ''' <summary>A PreviewPrintController that keeps the rendered pages.</summary>
     Private Class PageCounter
         Inherits PreviewPrintController
@@ -176,7 +129,7 @@ Public Class PrintTests
     ''' <summary>Loads the map as the program keeps a loaded map: in LoadedMaps, with its node in the maps tree.</summary>
     Private Shared Sub AddMap()
         If P.LoadedMaps.Cast(Of cMap).Any(Function(x) x.Key = "h17map") Then Return
-        P.LoadedMaps.Add(New PlainMap With {.Key = "h17map", .Name = "h17 map", .Activated = True, .Subscription = New cSubscription("")})
+        P.LoadedMaps.Add(New PlainMap With {.Colour = MapColour, .Key = "h17map", .Name = "h17 map", .Activated = True, .Subscription = New cSubscription("")})
         Find(Of Crownwood.DotNetMagic2005.Controls.TreeControl)(P.frmMain.fExplorer, "treeMaps").Nodes.Add(New Crownwood.DotNetMagic2005.Controls.Node("h17 map") With {.Key = "h17map"})
     End Sub
 

@@ -257,7 +257,7 @@ Public Class ProjectTests
         Dim f = StartMain()
         Dim P = goPublic
         Dim x0 As Double = P.MapScreen.Xc
-        P.MoveMap(2)
+        P.CenterMap(P.MapScreen.CrdSysId, x0 + 5000, P.MapScreen.Yc, False)
         Assert.NotEqual(x0, P.MapScreen.Xc)
         P.CreateMainRightClickMenu(Ctl(Of Control)(f, "picMap"), New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
         P.MapPopupMenu.Dismiss()
