@@ -356,4 +356,102 @@ Public Class ProjectTests
         Assert.Equal({14.54, 14.52, 14.5}, r.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub EditPointsDateTimeMovesEveryPointByTheTypedHours()
+        Dim f = StartMain()
+        NewProject(f)
+        Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06, 14.54, 46.07)
+        Dim before = r.Points.Cast(Of cPoint).Select(Function(p) p.DateTime).ToArray()
+        Dim edit = ObjectMenu(f, r, New ArrayList From {r}).Single(Function(c) cRoute.RightClickCommandEnum.EditPointsDateTime.Equals(c.Tag))
+        Dim errors = WithDialogs(Sub() edit.OnClick(EventArgs.Empty),
+                                 Sub(fm)
+                                     If TypeOf fm Is frmEditPointsDateTime Then
+                                         Ctl(Of NumericUpDown)(fm, "numHours").Value = -3
+                                         Ctl(Of Button)(fm, "btnOK").PerformClick()
+                                     End If
+                                     If fm.Visible Then fm.Close()
+                                 End Sub)
+        Assert.Empty(errors)
+        Assert.Equal(before.Select(Function(d) d.AddHours(-3)).ToArray(), r.Points.Cast(Of cPoint).Select(Function(p) p.DateTime).ToArray())
+        Assert.False(goPublic.ProjectSaved)
+    End Sub
+
+    <Fact>
+    Public Sub DistanceAndBearingAddThePointFromTheLastOne()
+        Dim f = StartMain()
+        Dim P = goPublic
+        NewProject(f)
+        P.MapObjectTools.ActivateDrawing("cRoute")
+        Dim r = P.ActiveMapObject
+        Dim answered As Integer = BehindTheGate.MessageBoxTexts.Count
+        Try
+            P.UpdateActiveContent(r.ActiveMouseDown(New cPoint(0.0, 0.0, 0, False), False, True))
+            ' The active route's right-click menu (cRoute.ActiveMouseUp), as the map opens it.
+            Dim menu As New PopupMenu
+            r.ActiveMouseUp(menu, Nothing, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            Dim distBearing = MenuItems(menu.MenuCommands).Single(Function(c) c.Description = "MenuActiveDistBearing")
+            Dim errors = WithDialogs(Sub() distBearing.OnClick(EventArgs.Empty),
+                                     Sub(fm)
+                                         If TypeOf fm Is frmUserPointDistBearing Then
+                                             Ctl(Of CheckBox)(fm, "chkCenterMap").Checked = False
+                                             ' No distance: refused with a warning.
+                                             Ctl(Of TextBox)(fm, "txtDistance").Text = ""
+                                             Ctl(Of Button)(fm, "btnAdd").PerformClick()
+                                             Assert.Equal(1, r.Points.Count)
+                                             ' One nautical mile east: one minute of arc of the sphere.
+                                             Ctl(Of TextBox)(fm, "txtDistance").Text = "1852"
+                                             Ctl(Of TextBox)(fm, "txtBearing").Text = "90"
+                                             Ctl(Of Button)(fm, "btnAdd").PerformClick()
+                                         End If
+                                         If fm.Visible Then fm.Close()
+                                     End Sub)
+            Assert.Empty(errors)
+        Finally
+            P.MapObjectTools.DeactiveActiveMapObject(False)
+        End Try
+        Assert.Equal(2, r.Points.Count)
+        Assert.Equal(1 / 60, DirectCast(r.Points(1), cPoint).Longitude, 6)
+        Assert.Equal(0.0, DirectCast(r.Points(1), cPoint).Latitude, 6)
+        Assert.Equal(1, BehindTheGate.MessageBoxTexts.Count - answered)
+    End Sub
+
+    <Fact>
+    Public Sub ContentWindowAddsTheChosenFileToTheRoute()
+        Dim f = StartMain()
+        NewProject(f)
+        Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "h14_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim file As String = Path.Combine(dir, "photo.txt")
+        IO.File.WriteAllBytes(file, {1, 2, 3})
+        Dim manage = ObjectMenu(f, r, New ArrayList From {r}).Single(Function(c) cRoute.RightClickCommandEnum.ManageContent.Equals(c.Tag))
+        Try
+            Dim errors = WithDialogs(Sub() manage.OnClick(EventArgs.Empty),
+                                     Sub(fm)
+                                         If TypeOf fm Is frmContent Then
+                                             ' Add opens the file dialog (Mono's own form): the file is typed in and accepted
+                                             ' once its file view has filled.
+                                             Dim inner = WithDialogs(Sub() Click(fm, "btnAdd_Click", Nothing),
+                                                                     Sub(d)
+                                                                         Dim t0 = Date.Now
+                                                                         While (Date.Now - t0).TotalMilliseconds < 300
+                                                                             Application.DoEvents()
+                                                                         End While
+                                                                         d.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                                                                         CType(d.AcceptButton, Button).PerformClick()
+                                                                     End Sub)
+                                             Assert.Empty(inner)
+                                         End If
+                                         If fm.Visible Then fm.Close()
+                                     End Sub)
+            Assert.Empty(errors)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+        Dim item = Assert.IsType(Of cContent)(Assert.Single(r.Content))
+        Assert.Equal("photo.txt", item.FileName)
+        Assert.Equal(goPublic.ConvertFileSizeToString(3), item.FileSize)
+        Assert.False(goPublic.ProjectSaved)
+    End Sub
+
 End Class
