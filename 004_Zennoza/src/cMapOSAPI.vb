@@ -35,7 +35,7 @@ Public Class cMapOSAPI
   Public Overrides Function Load() As Boolean
     LastError = Nothing
 
-    DiskCache = Script.Settings.TempDownloadFolder & "OSAPI\"
+    DiskCache = Script.Settings.TempDownloadFolder & "\OSAPI\"
     If IO.Directory.Exists(DiskCache) = False Then
       Try
         IO.Directory.CreateDirectory(DiskCache)
@@ -386,9 +386,9 @@ Public Class cMapOSAPI
           If Math.Abs(DateDiff(DateInterval.Day, fi.LastWriteTime, Date.Now)) > ExpireDays Then Return (Nothing)
         End If
 
-        ' Copying into a new bitmap lets tmp be disposed, which releases the lock Image.FromFile
-        ' keeps on the file until disposal.
-        Dim tmp As Image = Image.FromFile(DiskCacheFile)
+        ' Copying into a new bitmap lets tmp be disposed. The file is read through the file system's own
+        ' paths (as DownloadFile wrote it), so the path's separators are those of the file system.
+        Dim tmp As Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(DiskCacheFile)))
         Dim bmp As New Bitmap(tmp.Width, tmp.Height, PixelFormat.Format32bppPArgb)
         Dim g2 As Graphics = Graphics.FromImage(bmp)
         g2.DrawImage(tmp, 0, 0, bmp.Width, bmp.Height)

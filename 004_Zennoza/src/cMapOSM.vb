@@ -373,9 +373,9 @@ Public Class cMapOSM
                 End If
 
                 Dim _gif As Bitmap
-                ' Image.FromFile keeps the file locked until disposed. Copying into a new bitmap
-                ' and disposing the source frees the file, so a later download can overwrite it.
-                Dim cImage As Image = Image.FromFile(cImageFile)
+                ' The file is read through the file system's own paths (as DownloadFile wrote it), so
+                ' the path's separators are those of the file system; its image is copied into a new bitmap.
+                Dim cImage As Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(cImageFile)))
                 _gif = New Bitmap(cImage.Width, cImage.Height, Imaging.PixelFormat.Format32bppPArgb)
                 Dim _whiteBmpGr As Graphics
                 _whiteBmpGr = Graphics.FromImage(_gif)

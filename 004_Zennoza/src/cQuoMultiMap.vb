@@ -79,7 +79,7 @@ Public Class cQuoMultiMap
         Next
         If CurChildMap Is Nothing Then
             CurMgr.LogError(CurMgr.Script.GetName, _
-                CurMgr.Script.GetVersion, _
+                CurMgr.Script.Version, _
                 "Err1279", _
                 "Err1277", _
                 "Err1278", _

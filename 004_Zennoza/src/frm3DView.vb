@@ -782,7 +782,7 @@ SetDefaults:
         frmMain.AddToLoadedForms(Me)
 
         'Check menu as part of file
-        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = Zennoza.MainClass.FindMenuCommand(frmMain.View3DMenuCommandName, "Quo.mnuView")
+        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = Zennoza.MainClass.FindMenuCommand(frmMain.View3DMenuCommandName, "Map tile options")
         ' The View menu item is checked while this form is open and unchecked again in FormClosed.
         If mc Is Nothing = False Then mc.Checked = True
 
@@ -844,7 +844,7 @@ SetDefaults:
         frmMain.RemoveFromLoadedForms(CStr(Me.Tag))
 
         'check menu as part of file
-        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = Zennoza.MainClass.FindMenuCommand(frmMain.View3DMenuCommandName, "Quo.mnuView")
+        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = Zennoza.MainClass.FindMenuCommand(frmMain.View3DMenuCommandName, "Map tile options")
         If mc Is Nothing = False Then mc.Checked = False
     End Sub
 

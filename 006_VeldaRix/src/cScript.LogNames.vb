@@ -127,6 +127,10 @@ Partial Public Class cScript
         Return Build()
     End Function
 
+    Public Function Description() As String
+        Return Name()
+    End Function
+
     Public Function EndLog() As String
         Return Build()
     End Function

@@ -74,7 +74,11 @@ Public Class PropertyGridTests
         Dim note As PropertyDescriptor = TypeDescriptor.GetProperties(New cPoint)("Note")
 
         Assert.Equal("02. - Note", note.DisplayName)
-        Assert.Equal("A. - General", note.Category)
+        ' A category attribute reads its text once, and the type descriptor keeps its attributes for
+        ' the run: a grid shown earlier (with BehindTheGate's empty language) fixed that text. The
+        ' attribute is read afresh from the property.
+        Dim category = DirectCast(Attribute.GetCustomAttribute(GetType(cPoint).GetProperty("Note"), GetType(CategoryAttribute)), CategoryAttribute)
+        Assert.Equal("A. - General", category.Category)
     End Sub
 
     <Fact>
