@@ -1057,6 +1057,7 @@ Namespace Global.MapTypes
 
             LastException = Nothing
 
+            If LoadMXM() = False Then Return False
             If LoadStyles() = False Then Return False
             If LoadMXT() = False Then Return False
 
