@@ -38,9 +38,9 @@ Public Class cEdit
   End Sub
   Public Sub EnableUndoRedo(ByVal boolUndo As Boolean, ByVal boolRedo As Boolean)
     Dim bc As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-    bc = FindMenuCommand(frmMain.MainMenu(), "Edit")
+    bc = FindMenuCommand(frmMain.MainMenu(), MenuConst.MnuEditUndo)
     If Not bc Is Nothing Then bc.Enabled = boolUndo
-    bc = FindMenuCommand(frmMain.MainMenu(), "Undo")
+    bc = FindMenuCommand(frmMain.MainMenu(), MenuConst.MnuEditRedo)
     If Not bc Is Nothing Then bc.Enabled = boolRedo
     frmMain.btnUndo.Enabled = boolUndo
     frmMain.btnRedo.Enabled = boolRedo
@@ -51,13 +51,13 @@ Public Class cEdit
   End Sub
   Public Sub EnableEdit(ByVal boolCut As Boolean, ByVal boolCopy As Boolean, ByVal boolPaste As Boolean, ByVal boolDelete As Boolean)
     Dim bc As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-    bc = FindMenuCommand(frmMain.MainMenu(), "Cut")
+    bc = FindMenuCommand(frmMain.MainMenu(), MenuConst.MnuEditCut)
     If Not bc Is Nothing Then bc.Enabled = boolCut
-    bc = FindMenuCommand(frmMain.MainMenu(), "Copy")
+    bc = FindMenuCommand(frmMain.MainMenu(), MenuConst.MnuEditCopy)
     If Not bc Is Nothing Then bc.Enabled = boolCopy
-    bc = FindMenuCommand(frmMain.MainMenu(), "Paste")
+    bc = FindMenuCommand(frmMain.MainMenu(), MenuConst.MnuEditPaste)
     If Not bc Is Nothing Then bc.Enabled = boolPaste
-    bc = FindMenuCommand(frmMain.MainMenu(), "Delete")
+    bc = FindMenuCommand(frmMain.MainMenu(), MenuConst.MnuEditDelete)
     If Not bc Is Nothing Then bc.Enabled = boolDelete
     mCutEnabled = boolCut
     mCopyEnabled = boolCopy

@@ -126,8 +126,8 @@ Public Class cMapObjectTools
 			MapObject.NameEx = MapObjectName
 		Else
 			' Auto-numbering counts the objects of this type already in the layer, e.g. two
-			' routes give " 3". ActivateDrawing passes "$NEW$", which is not the sentinel, so
-			' it goes to NameEx as given.
+			' routes give " 3". The drawing tools (ActivateDrawing) leave the name to this
+			' numbering.
 			MapObject.NameEx &= " " & g.GetMapObjectsCountFromLayer(ParentLayer, MapObjectType) + 1
 		End If
 
@@ -228,7 +228,7 @@ ReadyForCreate:
 
 		Dim PreviousActiveMapObjectIndex As Integer = 0
 
-		g.ActiveMapObject = CreateMapObject(MapObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0, "$NEW$")
+		g.ActiveMapObject = CreateMapObject(MapObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0)
 
 		' DrawingActive follows HasActiveDrawing of the new object and is False if creation
 		' failed.
@@ -277,7 +277,7 @@ ReadyForCreate:
 					ActiveObject.CreateSegment()
 				Else
 					Dim PreviousActiveMapObjectIndex As Integer = 0
-					g.ActiveMapObject = CreateMapObject(oi.ObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0, "$NEW$")
+					g.ActiveMapObject = CreateMapObject(oi.ObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0)
 					If g.ActiveMapObject IsNot Nothing Then
 						g.ActiveMapObject.Activate()
 						g.DrawingActive = g.ActiveMapObject.HasActiveDrawing

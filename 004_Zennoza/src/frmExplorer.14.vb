@@ -195,6 +195,25 @@ Partial Public Class frmExplorer
         DataGridPoints_SelectionChanged(sender, e)
     End Sub
 
+    ''' <summary>
+    ''' A node renamed in the tree (F2: frmMain.ProcessKeyborad begins the edit) renames its group,
+    ''' layer, map object or segment, as a name typed into the property grid does. A protected
+    ''' object keeps its name and its node the old text; a cancelled edit brings no label.
+    ''' </summary>
+    Private Sub treeProject_AfterLabelEdit(ByVal sender As Object, ByVal e As NodeLabelEditEventArgs) Handles treeProject.AfterLabelEdit
+        If e.Label Is Nothing Then Exit Sub
+        Dim o As Object = GetProjectObject(CType(e.Node, Node).Key)
+        If o Is Nothing Then Exit Sub
+        o.Name = e.Label
+        If o.Name <> e.Label Then
+            e.CancelEdit = True
+            Exit Sub
+        End If
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(335, System.ComponentModel.TypeDescriptor.GetProperties(o)("Name").DisplayName, "", "", "", "", "", ""))
+    End Sub
+
 #End Region
 
 #Region "Edit commands"

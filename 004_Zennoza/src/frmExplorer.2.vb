@@ -116,10 +116,10 @@ Partial Public Class frmExplorer
             Exit Sub
         End If
 
-        ' These names must match the grid controls' Name values. A renamed grid falls to Case Else
-        ' and its edit commands stay disabled.
+        ' The project tree (its selection: groups, layers, areas and other map objects) and the
+        ' points grid take edit commands; any other control falls to Case Else, all disabled.
         Select Case Freqity.Modules.Map.Edit.EditControl.Name
-            Case "DataGridAreas"
+            Case "DataGridAreas", treeProject.Name
                 If Freqity.Modules.Map.SelectionProject.Count > 0 Then
                     ' Paste keeps its current state whatever the selection. The other three
                     ' commands need at least one selected area.
@@ -149,9 +149,9 @@ Partial Public Class frmExplorer
         Freqity.Modules.Map.ActiveMapObject = Nothing
         Freqity.Modules.Map.DrawingActive = False
 
-        ' Only the two grids act on edit commands. Any other control does nothing.
+        ' Only the project tree and the points grid act on edit commands. Any other control does nothing.
         Select Case Freqity.Modules.Map.Edit.EditControl.Name
-            Case "DataGridAreas"
+            Case "DataGridAreas", treeProject.Name
 
                 Select Case a
                     Case EDIT_CUT

@@ -54,7 +54,7 @@ Partial Public Class frmExplorer
 		Select Case xDestinationProjectPath
 			Case MainForm.Script.IsProjectGroup
 				If MainForm.SelectionProject.Count > 0 Then
-					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).Tag.GetObjectHandle))
+					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).ProjectNode.Key))
 				Else
 					' With no selection this becomes Count - 1, and the increment below makes it
 					' Count, so the groups are appended. With 4 groups they start at index 4.
@@ -68,7 +68,7 @@ Partial Public Class frmExplorer
 				RefreshProjectView(Nothing, Nothing)
 			Case MainForm.Script.IsProjectLayer
 				If MainForm.SelectionProject.Count > 0 Then
-					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).Tag.GetObjectHandle))
+					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).ProjectNode.Key))
 				Else
 					MessageBox.Show(MainForm.GetLanguageValue(286, "", "", "", "", "", "", ""), MainForm.Script.ApplicationName + MainForm.GetLanguageValue(285, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 					GoTo ResetInfo
@@ -83,7 +83,7 @@ Partial Public Class frmExplorer
 				RefreshProjectView(Nothing, Nothing)
 			Case MainForm.Script.IsProjectMapObject
 				If MainForm.SelectionProject.Count > 0 Then
-					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).Tag.GetObjectHandle))
+					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).ProjectNode.Key))
 					If xDestinationInfo.MapObjectIndex < 0 Then
 						MessageBox.Show(MainForm.GetLanguageValue(288, "", "", "", "", "", "", ""), MainForm.Script.ApplicationName + MainForm.GetLanguageValue(285, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 						GoTo ResetInfo
@@ -122,7 +122,7 @@ Partial Public Class frmExplorer
 				RefreshPointsView(Nothing, Nothing)
 			Case Else
 				If MainForm.SelectionProject.Count > 0 Then
-					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).Tag.GetObjectHandle))
+					xDestinationInfo = GetProjectObjectInfo(CStr(MainForm.SelectionProject(0).ProjectNode.Key))
 					If xDestinationInfo.LayerIndex < 0 Then
 						MessageBox.Show(MainForm.GetLanguageValue(287, "", "", "", "", "", "", ""), MainForm.Script.ApplicationName + MainForm.GetLanguageValue(285, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 						GoTo ResetInfo

@@ -166,31 +166,37 @@ Partial Public Class frmMain
 
         menuItem = New MenuCommand(GetLanguageValue(19, "", "", "", "", "", "", ""), Shortcut.CtrlZ, New EventHandler(AddressOf MenuEdit_Click))
         menuItem.Description = "str26890"
+        menuItem.Tag = Enums.EditTypes.Undo
         MenuEditBar.MenuCommands.Add(menuItem)
 
         menuItem = New MenuCommand(GetLanguageValue(20, "", "", "", "", "", "", ""), Shortcut.CtrlShiftZ, New EventHandler(AddressOf MenuEdit_Click))
         menuItem.Description = "str26902"
+        menuItem.Tag = Enums.EditTypes.Redo
         MenuEditBar.MenuCommands.Add(menuItem)
 
         MenuEditBar.MenuCommands.Add(New MenuCommand("str13550"))
 
         menuItem = New MenuCommand(GetLanguageValue(21, "", "", "", "", "", "", ""), Shortcut.CtrlX, New EventHandler(AddressOf MenuEdit_Click))
         menuItem.Description = "str26914"
+        menuItem.Tag = Enums.EditTypes.Cut
         menuItem.Image = ImageList.Images("str55872")
         MenuEditBar.MenuCommands.Add(menuItem)
 
         menuItem = New MenuCommand(GetLanguageValue(22, "", "", "", "", "", "", ""), Shortcut.CtrlC, New EventHandler(AddressOf MenuEdit_Click))
         menuItem.Description = "str26924"
+        menuItem.Tag = Enums.EditTypes.Copy
         menuItem.Image = ImageList.Images("str55882")
         MenuEditBar.MenuCommands.Add(menuItem)
 
         menuItem = New MenuCommand(GetLanguageValue(23, "", "", "", "", "", "", ""), Shortcut.CtrlV, New EventHandler(AddressOf MenuEdit_Click))
         menuItem.Description = "str26936"
+        menuItem.Tag = Enums.EditTypes.Paste
         menuItem.Image = ImageList.Images("str55894")
         MenuEditBar.MenuCommands.Add(menuItem)
 
         menuItem = New MenuCommand(GetLanguageValue(24, "", "", "", "", "", "", ""), Shortcut.Del, New EventHandler(AddressOf MenuEdit_Click))
         menuItem.Description = "str13748"
+        menuItem.Tag = Enums.EditTypes.Delete
         MenuEditBar.MenuCommands.Add(menuItem)
 
         ' The F12 shortcut belongs to the preferences item, so a locked application has neither
@@ -213,8 +219,8 @@ Partial Public Class frmMain
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub MenuEdit_Click(ByVal sender As Object, ByVal e As EventArgs)
-        ' Only the preferences item is matched by its tag. Every other item is passed on by its
-        ' caption.
+        ' Only the preferences item is matched by its Description. Every other item is passed on by
+        ' the command in its Tag.
         Dim item As Object = sender.Description
 
         If item = "str55620" Then
@@ -225,9 +231,8 @@ Partial Public Class frmMain
             preferences.ShowDialog(GetMainForm())
             preferences.Dispose()
         Else
-            ' Text here is the translated caption from GetLanguageValue, so the value handed to
-            ' Edit.Action depends on the current language.
-            Edit.Action(sender.Text)
+            ' Each edit item carries its command (Enums.EditTypes) in its Tag, whatever the caption's language.
+            Edit.Action(sender.Tag)
         End If
 
     End Sub
