@@ -286,6 +286,9 @@ Partial Public Class frmExplorer
         DataGridPoints.SuspendLayout()
         ' The grid is cleared first, so it stays empty when nothing suitable is selected or the
         ' object has no points.
+        ' Its rows still belong to the old object while it is rebound, so SelectionChanged waits
+        ' until the selection is cleared below.
+        mSuppressPointsSelection = True
         DataGridPoints.DataSource = Nothing
 
         If mapQuo.SelectionProject.Count > 0 Then
@@ -304,6 +307,7 @@ Partial Public Class frmExplorer
 
         '--- remove selection from all points 
         DataGridPoints.ClearSelection()
+        mSuppressPointsSelection = False
         ' Each point's own Selected flag is reset before the list is emptied. Clearing the list
         ' alone would leave the points marked as selected.
         Dim oPoint As cPoint = Nothing

@@ -198,6 +198,45 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub LayerIsCopiedAndPastedBesideTheSelectedLayerWithItsObjects()
+        Dim f = StartMain()
+        Dim route = Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
+        Tree(f).SelectedNode = Layer(0).ProjectNode
+        Press(f, Keys.Control Or Keys.C)
+        Press(f, Keys.Control Or Keys.V)
+        Dim layers = DirectCast(goPublic.Groups(0), cGroup).Layers
+        Assert.Equal(2, layers.Count)
+        Assert.NotSame(Layer(0), Layer(1))
+        Dim pasted = Assert.IsType(Of cRoute)(Assert.Single(Layer(1).MapObjects))
+        Assert.NotSame(route, pasted)
+        Assert.Equal({14.5, 14.52}, pasted.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.Same(route, Assert.Single(Layer(0).MapObjects))
+        Assert.False(goPublic.ProjectSaved)
+    End Sub
+
+    <Fact>
+    Public Sub PointsCopiedInThePointsGridArePastedIntoAnotherRoute()
+        Dim f = StartMain()
+        Dim source = Draw("cRoute", 14.5, 46.05, 14.51, 46.06, 14.52, 46.07)
+        Dim target = Draw("cRoute", 15.0, 46.0)
+        Dim grid = DirectCast(f.fExplorer.Controls.Find("DataGridPoints", True)(0), DataGridView)
+        Tree(f).SelectedNode = source.ProjectNode
+        ' PopulateContent lists a route's points only for type names that are hidden strings, so
+        ' the test binds the grid as it would; the rest runs through the explorer's own handlers.
+        grid.DataSource = source.Points
+        grid.ClearSelection()
+        grid.Rows(1).Selected = True
+        grid.Rows(2).Selected = True
+        Press(f, Keys.Control Or Keys.C)
+        Tree(f).SelectedNode = target.ProjectNode
+        grid.ClearSelection()
+        Press(f, Keys.Control Or Keys.V)
+        Assert.Equal({15.0, 14.51, 14.52}, target.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.NotSame(source.Points(1), target.Points(1))
+        Assert.Equal(3, source.Points.Count)
+    End Sub
+
+    <Fact>
     Public Sub DeleteKeyWithNothingSelectedDoesNothing()
         Dim f = StartMain()
         Dim area = Draw("cArea", 0.0, 0.0, 0.01, 0.0, 0.01, 0.01)
