@@ -11,23 +11,10 @@ Public Class MapTests
     Implements IDisposable
 
     ' Each test leaves the shared map view as it found it.
-    Private ReadOnly SavedCrdSysId As Integer
-    Private ReadOnly Saved() As Double
-
-    Public Sub New()
-        Dim S = BehindTheGate.Start().MapScreen
-        SavedCrdSysId = S.CrdSysId
-        Saved = New Double() {S.Xc, S.Yc, S.ZoomFactor, S.Xpix, S.Ypix, S.ZoomMin, S.ZoomMax, S.ZoomStep}
-    End Sub
+    Private ReadOnly View As New SavedView
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim P = BehindTheGate.Start()
-        With P.MapScreen
-            .CrdSysId = SavedCrdSysId
-            .Xc = Saved(0) : .Yc = Saved(1) : .ZoomFactor = Saved(2) : .Xpix = CSng(Saved(3)) : .Ypix = CSng(Saved(4))
-            .ZoomMin = Saved(5) : .ZoomMax = Saved(6) : .ZoomStep = Saved(7)
-        End With
-        P.CalculateMapScreenCoordinates()
+        View.Dispose()
         For Each d As String In Folders
             Try
                 Directory.Delete(d, True)
@@ -38,7 +25,7 @@ Public Class MapTests
     End Sub
 
     ''' <summary>The program behind its gate with its main window shown (the map view's picture and menus).</summary>
-    Private Shared Function Started() As Zennoza.cPublic
+    Friend Shared Function Started() As Zennoza.cPublic
         Dim P = BehindTheGate.Start()
         Dim f As Form = P.GetMainForm()
         If Not f.Visible Then f.Show()
@@ -68,7 +55,7 @@ Public Class MapTests
         Return f
     End Function
 
-    Private Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double)
+    Friend Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double)
         With P.MapScreen
             .CrdSysId = 800
             .Xpix = 200
@@ -282,7 +269,7 @@ Public Class MapTests
     End Sub
 
     ''' <summary>A 3 x 3 grid of heights in metres, nodes 100 m apart at E 400000..400200, N 300100..300300.</summary>
-    Private Shared Function MakeDmt(ByVal Folder As String) As Zennoza.cQuoDmt
+    Friend Shared Function MakeDmt(ByVal Folder As String) As Zennoza.cQuoDmt
         Dim D As New Zennoza.cQuoDmt
         D.Name = "h16" : D.Key = "h16" : D.FileName = "h16.dmt" : D.DataFolder = Folder
         D.CrdSysId = 800 : D.X1 = 400000 : D.Y1 = 300000 : D.X2 = 400300 : D.Y2 = 300300
@@ -388,7 +375,7 @@ Public Class MapTests
         Return CType(Parent.Controls.Find(Name, True)(0), T)
     End Function
 
-    Private Shared Sub Raise(ByVal Target As Object, ByVal OnEvent As String, ByVal e As EventArgs)
+    Friend Shared Sub Raise(ByVal Target As Object, ByVal OnEvent As String, ByVal e As EventArgs)
         Target.GetType.GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {e.GetType}, Nothing).Invoke(Target, New Object() {e})
     End Sub
 

@@ -1,5 +1,29 @@
 Imports Zennoza
 
+''' <summary>The shared map view's system, place, scale and size as a test found them; Dispose puts them back.</summary>
+Friend Class SavedView
+    Implements IDisposable
+    Private ReadOnly CrdSysId As Integer
+    Private ReadOnly Saved() As Double
+
+    Public Sub New()
+        With BehindTheGate.Start().MapScreen
+            CrdSysId = .CrdSysId
+            Saved = New Double() {.Xc, .Yc, .ZoomFactor, .Xpix, .Ypix, .ZoomMin, .ZoomMax, .ZoomStep}
+        End With
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim P = BehindTheGate.Start()
+        With P.MapScreen
+            .CrdSysId = CrdSysId
+            .Xc = Saved(0) : .Yc = Saved(1) : .ZoomFactor = Saved(2) : .Xpix = CSng(Saved(3)) : .Ypix = CSng(Saved(4))
+            .ZoomMin = Saved(5) : .ZoomMax = Saved(6) : .ZoomStep = Saved(7)
+        End With
+        P.CalculateMapScreenCoordinates()
+    End Sub
+End Class
+
 ''' <summary>A map that covers what it is asked to draw in one colour (PrintTests, ToolsTests).</summary>
 Friend Class PlainMap
     Inherits cMap

@@ -11,27 +11,18 @@ Imports System.Xml.XPath
 Public Class QuoMapTests
     Implements IDisposable
 
-    Private ReadOnly Saved() As Double
+    Private ReadOnly View As New SavedView
+    Private ReadOnly SavedTilesAreas As Boolean
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "h16quo_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
     Public Sub New()
-        Dim P = BehindTheGate.Start()
-        If Not P.GetMainForm().Visible Then P.GetMainForm().Show()
-        Application.DoEvents()
-        With P.MapScreen
-            Saved = New Double() {.CrdSysId, .Xc, .Yc, .ZoomFactor, .Xpix, .Ypix, .ZoomMin, .ZoomMax, .ZoomStep, If(P.Settings.DrawMapsTilesAreas, 1, 0)}
-        End With
+        SavedTilesAreas = MapTests.Started().Settings.DrawMapsTilesAreas
         Directory.CreateDirectory(Folder)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim P = BehindTheGate.Start()
-        With P.MapScreen
-            .CrdSysId = CInt(Saved(0)) : .Xc = Saved(1) : .Yc = Saved(2) : .ZoomFactor = Saved(3) : .Xpix = CSng(Saved(4)) : .Ypix = CSng(Saved(5))
-            .ZoomMin = Saved(6) : .ZoomMax = Saved(7) : .ZoomStep = Saved(8)
-        End With
-        P.Settings.DrawMapsTilesAreas = Saved(9) = 1
-        P.CalculateMapScreenCoordinates()
+        BehindTheGate.Start().Settings.DrawMapsTilesAreas = SavedTilesAreas
+        View.Dispose()
         Directory.Delete(Folder, True)
     End Sub
 

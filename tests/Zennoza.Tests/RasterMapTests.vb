@@ -11,15 +11,14 @@ Imports System.Xml.XPath
 Public Class RasterMapTests
     Implements IDisposable
 
-    Private ReadOnly Saved() As Double
+    Private ReadOnly View As New SavedView
+    Private ReadOnly SavedTilesAreas As Boolean
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "h16mx_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
     Public Sub New()
-        Dim P = BehindTheGate.Start()
-        If Not P.GetMainForm().Visible Then P.GetMainForm().Show()
-        Application.DoEvents()
+        Dim P = MapTests.Started()
+        SavedTilesAreas = P.Settings.DrawMapsTilesAreas
         With P.MapScreen
-            Saved = New Double() {.CrdSysId, .Xc, .Yc, .ZoomFactor, .Xpix, .Ypix, If(P.Settings.DrawMapsTilesAreas, 1, 0)}
             .CrdSysId = 100 : .Xpix = 200 : .Ypix = 100 : .Xc = -3 : .Yc = 54 : .ZoomFactor = 0.001
         End With
         P.CalculateMapScreenCoordinates()
@@ -27,12 +26,8 @@ Public Class RasterMapTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim P = BehindTheGate.Start()
-        With P.MapScreen
-            .CrdSysId = CInt(Saved(0)) : .Xc = Saved(1) : .Yc = Saved(2) : .ZoomFactor = Saved(3) : .Xpix = CSng(Saved(4)) : .Ypix = CSng(Saved(5))
-        End With
-        P.Settings.DrawMapsTilesAreas = Saved(6) = 1
-        P.CalculateMapScreenCoordinates()
+        BehindTheGate.Start().Settings.DrawMapsTilesAreas = SavedTilesAreas
+        View.Dispose()
         Directory.Delete(Folder, True)
     End Sub
 

@@ -21,8 +21,8 @@ Public Class ReliefTests
         ' The 3D view keeps its settings here; each test starts from none.
         SettingsFile = P.ApplicationDataFolder() & "\3d.dat"
         If File.Exists(SettingsFile) Then File.Delete(SettingsFile)
-        FromMapTests("SetView", P, 400150.0, 300150.0, 5.0)
-        Dmt = CType(FromMapTests("MakeDmt", Folder), Zennoza.cQuoDmt)
+        MapTests.SetView(P, 400150.0, 300150.0, 5.0)
+        Dmt = MapTests.MakeDmt(Folder)
         Assert.True(Dmt.Load())
         Dmt.Subscription = P.ReadSubVal(Dmt.Key)
         Dmt.Activated = True
@@ -36,11 +36,6 @@ Public Class ReliefTests
         If File.Exists(SettingsFile) Then File.Delete(SettingsFile)
         Directory.Delete(Folder, True)
     End Sub
-
-    ''' <summary>MapTests' helpers: SetView(P, Xc, Yc, Zoom), MakeDmt(Folder), Raise(Target, OnEvent, e).</summary>
-    Private Shared Function FromMapTests(ByVal Name As String, ParamArray Args() As Object) As Object
-        Return GetType(MapTests).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Args)
-    End Function
 
     Private Shared Function Member(ByVal Target As Object, ByVal Name As String) As Object
         Dim Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
@@ -58,7 +53,7 @@ Public Class ReliefTests
         Try
             ' The program has the heights that the relief is made from.
             Assert.Equal(165, P.GetAltitude(800, 400150, 300150, True), 6)
-            FromMapTests("Raise", Panel, "OnClick", EventArgs.Empty)
+            MapTests.Raise(Panel, "OnClick", EventArgs.Empty)
             Assert.True(P.MapScreen.ReliefEnabled)
             Assert.Equal(SystemColors.ControlText.ToArgb, Panel.ForeColor.ToArgb)
             ' The grid step for the view comes from the relief's configuration, whose file, resource
@@ -71,7 +66,7 @@ Public Class ReliefTests
                     Assert.Equal(First, B.GetPixel(x, y).ToArgb)
                 Next
             Next
-            FromMapTests("Raise", Panel, "OnClick", EventArgs.Empty)
+            MapTests.Raise(Panel, "OnClick", EventArgs.Empty)
             Assert.False(P.MapScreen.ReliefEnabled)
         Finally
             P.MapScreen.ReliefEnabled = Keep
@@ -106,7 +101,7 @@ Public Class ReliefTests
             Assert.True(ViewCommand().Checked)
             ' Its Create button builds the view about the map view's centre.
             Dim Told As Integer = BehindTheGate.MessageBoxTexts.Count
-            FromMapTests("Raise", Member(F, "btnCreate3DView"), "OnClick", EventArgs.Empty)
+            MapTests.Raise(Member(F, "btnCreate3DView"), "OnClick", EventArgs.Empty)
             Assert.Equal(Told, BehindTheGate.MessageBoxTexts.Count)
             Assert.True(Member(F, "btnResetView").Enabled)
             Dim R As Object = Member(F, "TheDisplay3D")
@@ -178,7 +173,7 @@ Public Class ReliefTests
                                         CType(C("rbLightsFromDirection"), RadioButton).Checked = True
                                         ' The light from the east: a click on the right edge of the light box.
                                         Dim Pic As Control = C("picLight")
-                                        FromMapTests("Raise", Pic, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Pic.Width, Pic.Height \ 2, 0))
+                                        MapTests.Raise(Pic, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Pic.Width, Pic.Height \ 2, 0))
                                         CType(C("btnOK"), Button).PerformClick()
                                     Finally
                                         If S.Visible Then S.Close()
@@ -190,7 +185,7 @@ Public Class ReliefTests
             Dim Marks As Zennoza.cLayer = P.AppGroups.Cast(Of Zennoza.cGroup).Single(Function(g) CStr(g.Tag) = "3DView").Layers(0)
             Assert.Equal(2, Marks.MapObjects.Count)
             Answer.Start()
-            FromMapTests("Raise", Member(F, "btnSettings"), "OnClick", EventArgs.Empty)
+            MapTests.Raise(Member(F, "btnSettings"), "OnClick", EventArgs.Empty)
             Answer.Stop()
             Assert.Equal(2000, F.VS.ViewArea)
             ' The view is built again with them.

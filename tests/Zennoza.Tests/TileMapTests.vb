@@ -11,44 +11,26 @@ Public Class TileMapTests
     Implements IDisposable
 
     ' Each test leaves the shared map view and the download folder as it found them.
-    Private ReadOnly SavedCrdSysId As Integer
-    Private ReadOnly Saved() As Double
+    Private ReadOnly View As New SavedView
     Private ReadOnly SavedDownloads As String
     Private ReadOnly Downloads As String = Path.Combine(Path.GetTempPath(), "h16tiles_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Dim P = BehindTheGate.Start()
-        With P.MapScreen
-            SavedCrdSysId = .CrdSysId
-            Saved = New Double() {.Xc, .Yc, .ZoomFactor, .Xpix, .Ypix, .ZoomMin, .ZoomMax, .ZoomStep}
-        End With
         SavedDownloads = P.Settings.TempDownloadFolder
         Directory.CreateDirectory(Downloads)
         P.Settings.TempDownloadFolder = Downloads
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        View.Dispose()
         Dim P = BehindTheGate.Start()
-        With P.MapScreen
-            .CrdSysId = SavedCrdSysId
-            .Xc = Saved(0) : .Yc = Saved(1) : .ZoomFactor = Saved(2) : .Xpix = CSng(Saved(3)) : .Ypix = CSng(Saved(4))
-            .ZoomMin = Saved(5) : .ZoomMax = Saved(6) : .ZoomStep = Saved(7)
-        End With
-        P.CalculateMapScreenCoordinates()
         P.Settings.TempDownloadFolder = SavedDownloads
         Try
             Directory.Delete(Downloads, True)
         Catch ex As IOException
         End Try
     End Sub
-
-    Private Shared Function Started() As Zennoza.cPublic
-        Dim P = BehindTheGate.Start()
-        Dim f As Form = P.GetMainForm()
-        If Not f.Visible Then f.Show()
-        Application.DoEvents()
-        Return P
-    End Function
 
     Private Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal CrdSysId As Integer, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double)
         With P.MapScreen
@@ -100,7 +82,7 @@ Public Class TileMapTests
 
     <Fact>
     Public Sub OSAPIMapOpensFromTheMapsMenuAndDrawsTheStandInsTiles()
-        Dim P = Started()
+        Dim P = MapTests.Started()
         Using Server As New TileServer
             Dim M As New Zennoza.cMapOSAPI
             ReadDefinition(P, M, "h16osapi", "<DataFolder>" & Server.Url & ".z./.x./.y./</DataFolder>")
@@ -140,7 +122,7 @@ Public Class TileMapTests
 
     <Fact>
     Public Sub OSMMapOpensFromTheMapsMenuAndDrawsTheStandInsTilesWhereTheyBelong()
-        Dim P = Started()
+        Dim P = MapTests.Started()
         Using Server As New TileServer
             Dim M As New Zennoza.cMapOSM
             ' The tile host is "a", "b" or "c" followed by DataFolder: here the user name of an address on this machine.
@@ -176,7 +158,7 @@ Public Class TileMapTests
 
     <Fact>
     Public Sub OSOSMapOpensFromTheMapsMenuAtItsCentreAndItsTileListStopsAtItsEmptyLevelLists()
-        Dim P = Started()
+        Dim P = MapTests.Started()
         Using Server As New TileServer
             Dim M As New Zennoza.cMapOSOS
             ReadDefinition(P, M, "h16osos", "<DataFolder>" & Server.Url & "{ZOOM}/{SERVER}</DataFolder>")
@@ -207,7 +189,7 @@ Public Class TileMapTests
 
     <Fact>
     Public Sub OSAPITilesComeFromTheBufferThenTheDiskForNinetyDaysThenTheServerUnlessOffline()
-        Dim P = Started()
+        Dim P = MapTests.Started()
         Using Server As New TileServer
             Dim M As New Zennoza.cMapOSAPI
             ReadDefinition(P, M, "h16osapi2", "<DataFolder>" & Server.Url & "</DataFolder>")
@@ -249,7 +231,7 @@ Public Class TileMapTests
 
     <Fact>
     Public Sub OSAPIMapWhoseTileFolderCannotBeMadeIsNotOpened()
-        Dim P = Started()
+        Dim P = MapTests.Started()
         Dim M As New Zennoza.cMapOSAPI
         ReadDefinition(P, M, "h16osapi3", "<DataFolder>http://127.0.0.1:9/</DataFolder>")
         CreateMapsMenu(P)
