@@ -9,15 +9,10 @@ Imports Zennoza
 ''' </summary>
 Public Class ExplorerTests
 
+    ''' <summary>The main window on a new project.</summary>
     Private Shared Function StartMain() As frmMain
-        Dim P As cPublic = BehindTheGate.Start()
-        Dim f As frmMain = P.frmMain
-        If Not f.Visible Then f.Show()
-        Application.DoEvents()
-        ' File > New (frmMain.MenuFile_Click "str55448").
-        P.ProjectDefault = True
-        Dim cmd As New Crownwood.DotNetMagic.Menus.MenuCommand("") With {.Description = "str55448"}
-        Invoke(f, "MenuFile_Click", cmd, EventArgs.Empty)
+        Dim f As frmMain = ProjectTests.StartMain()
+        ProjectTests.NewProject(f)
         Return f
     End Function
 
@@ -32,17 +27,6 @@ Public Class ExplorerTests
 
     Private Shared Function Layer(ByVal index As Integer) As cLayer
         Return DirectCast(DirectCast(goPublic.Groups(0), cGroup).Layers(index), cLayer)
-    End Function
-
-    ''' <summary>A route drawn with the drawing tool, as frmUserPointXY adds its points.</summary>
-    Private Shared Function DrawRoute() As cMapObject
-        Dim P As cPublic = goPublic
-        P.MapObjectTools.ActivateDrawing("cRoute")
-        Dim mo As cMapObject = P.ActiveMapObject
-        P.UpdateActiveContent(mo.ActiveMouseDown(New cPoint(14.5, 46.05, 0, False), False, True))
-        P.UpdateActiveContent(mo.ActiveMouseDown(New cPoint(14.52, 46.06, 0, False), False, True))
-        P.MapObjectTools.DeactiveActiveMapObject(False)
-        Return mo
     End Function
 
     ''' <summary>
@@ -60,7 +44,7 @@ Public Class ExplorerTests
     <Fact>
     Public Sub ShiftDragMovesAnObjectToAnotherLayer()
         Dim f = StartMain()
-        Dim route = DrawRoute()
+        Dim route = ProjectTests.Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
         Invoke(f.fExplorer, "btnProjectNewLayer_Click", Nothing, EventArgs.Empty)
         Dim target = Layer(1)
         Dim name = route.NameEx
@@ -78,7 +62,7 @@ Public Class ExplorerTests
     <Fact>
     Public Sub DropOntoTheLayerThatHoldsTheObjectIsRefused()
         Dim f = StartMain()
-        Dim route = DrawRoute()
+        Dim route = ProjectTests.Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
         Tree(f).SelectedNode = route.ProjectNode
         Assert.Equal(DragDropEffects.None, Drag(f, Layer(0).ProjectNode, 1))
         Assert.Same(route, Assert.Single(Layer(0).MapObjects))
@@ -162,18 +146,6 @@ Public Class ExplorerTests
         Assert.Empty(wpts.Points)
     End Sub
 
-    ''' <summary>Starts the drawing tool and adds the points as frmUserPointXY adds them (lon, lat).</summary>
-    Private Shared Function Draw(ByVal type As String, ParamArray lonLat As Double()) As cMapObject
-        Dim P As cPublic = goPublic
-        P.MapObjectTools.ActivateDrawing(type)
-        Dim mo As cMapObject = P.ActiveMapObject
-        For i As Integer = 0 To lonLat.Length - 1 Step 2
-            P.UpdateActiveContent(mo.ActiveMouseDown(New cPoint(lonLat(i), lonLat(i + 1), 0, False), False, True))
-        Next
-        P.MapObjectTools.DeactiveActiveMapObject(False)
-        Return mo
-    End Function
-
     ''' <summary>A key pressed in the explorer (frmExplorer.ProcessCmdKey hands it to frmMain.ProcessKeyborad).</summary>
     Private Shared Sub Press(ByVal f As frmMain, ByVal key As Keys)
         f.ActiveFormChanged(f.fExplorer)
@@ -183,7 +155,7 @@ Public Class ExplorerTests
     <Fact>
     Public Sub AreaIsCopiedPastedAndDeletedWithTheEditKeys()
         Dim f = StartMain()
-        Dim area = Draw("cArea", 0.0, 0.0, 0.01, 0.0, 0.01, 0.01)
+        Dim area = ProjectTests.Draw("cArea", 0.0, 0.0, 0.01, 0.0, 0.01, 0.01)
         Tree(f).SelectedNode = area.ProjectNode
         Press(f, Keys.Control Or Keys.C)
         Press(f, Keys.Control Or Keys.V)
@@ -200,7 +172,7 @@ Public Class ExplorerTests
     <Fact>
     Public Sub LayerIsCopiedAndPastedBesideTheSelectedLayerWithItsObjects()
         Dim f = StartMain()
-        Dim route = Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
+        Dim route = ProjectTests.Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
         Tree(f).SelectedNode = Layer(0).ProjectNode
         Press(f, Keys.Control Or Keys.C)
         Press(f, Keys.Control Or Keys.V)
@@ -217,8 +189,8 @@ Public Class ExplorerTests
     <Fact>
     Public Sub PointsCopiedInThePointsGridArePastedIntoAnotherRoute()
         Dim f = StartMain()
-        Dim source = Draw("cRoute", 14.5, 46.05, 14.51, 46.06, 14.52, 46.07)
-        Dim target = Draw("cRoute", 15.0, 46.0)
+        Dim source = ProjectTests.Draw("cRoute", 14.5, 46.05, 14.51, 46.06, 14.52, 46.07)
+        Dim target = ProjectTests.Draw("cRoute", 15.0, 46.0)
         Dim grid = DirectCast(f.fExplorer.Controls.Find("DataGridPoints", True)(0), DataGridView)
         Tree(f).SelectedNode = source.ProjectNode
         ' PopulateContent lists a route's points only for type names that are hidden strings, so
@@ -239,7 +211,7 @@ Public Class ExplorerTests
     <Fact>
     Public Sub DeleteKeyWithNothingSelectedDoesNothing()
         Dim f = StartMain()
-        Dim area = Draw("cArea", 0.0, 0.0, 0.01, 0.0, 0.01, 0.01)
+        Dim area = ProjectTests.Draw("cArea", 0.0, 0.0, 0.01, 0.0, 0.01, 0.01)
         Tree(f).SelectedNode = area.ProjectNode
         Tree(f).SelectedNode = Nothing
         Assert.Empty(goPublic.SelectionProject)
@@ -252,9 +224,9 @@ Public Class ExplorerTests
     <Fact>
     Public Sub DrawnObjectsAreNumberedByTypeInTheirLayer()
         StartMain()
-        Dim first = Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
-        Draw("cWpts", 14.5, 46.05)
-        Dim second = Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
+        Dim first = ProjectTests.Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
+        ProjectTests.Draw("cWpts", 14.5, 46.05)
+        Dim second = ProjectTests.Draw("cRoute", 14.5, 46.05, 14.52, 46.06)
         Assert.EndsWith(" 1", first.NameEx)
         Assert.EndsWith(" 2", second.NameEx)
         Assert.Equal(first.NameEx.Replace(" 1", " 2"), second.NameEx)

@@ -8,7 +8,7 @@ Imports Zennoza
 ''' </summary>
 Public Class ProjectTests
 
-    Private Shared Function StartMain() As frmMain
+    Friend Shared Function StartMain() As frmMain
         Dim P As cPublic = BehindTheGate.Start()
         Dim f As frmMain = P.frmMain
         If Not f.Visible Then f.Show()
@@ -28,13 +28,13 @@ Public Class ProjectTests
     End Function
 
     ''' <summary>File > New (frmMain.MenuFile_Click "str55448").</summary>
-    Private Shared Sub NewProject(ByVal f As frmMain)
+    Friend Shared Sub NewProject(ByVal f As frmMain)
         goPublic.ProjectDefault = True
         Click(f, "MenuFile_Click", Command("str55448"))
     End Sub
 
     ''' <summary>Starts the drawing tool and adds the points as frmUserPointXY adds them (lon, lat).</summary>
-    Private Shared Function Draw(ByVal type As String, ParamArray lonLat As Double()) As cMapObject
+    Friend Shared Function Draw(ByVal type As String, ParamArray lonLat As Double()) As cMapObject
         Dim P As cPublic = goPublic
         P.MapObjectTools.ActivateDrawing(type)
         Dim mo As cMapObject = P.ActiveMapObject

@@ -560,7 +560,8 @@ namespace Crownwood.DotNetMagic2005.Controls
             }
             if (!imageIndex.TryGetValue(node.Image, out int index))
             {
-                images.Images.Add(node.Image);
+                // The list keeps its own copy: the program may dispose its image while the list still draws it.
+                images.Images.Add(new Bitmap(node.Image));
                 index = images.Images.Count - 1;
                 imageIndex.Add(node.Image, index);
             }
