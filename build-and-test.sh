@@ -4,15 +4,21 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# A native crash ends at once instead of waiting for a debugger to print its stack.
+export MONO_DEBUG=no-gdb-backtrace
 dotnet build All.sln -v q -nologo || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
 
 RUNNER="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0; errors=0
 for dll in tests/*.Tests/bin/Debug/*.Tests.dll; do
   log=$(mktemp)
-  # Tests that open windows need a display: run them under Xvfb.
-  timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -noappdomain 2>&1 | tee "$log"
-  line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$log" | tail -1)
+  # Tests that open windows need a display: run them under Xvfb. Mono's native graphics library now and then
+  # aborts the whole process (a double free); a run that ends without its summary is run once more.
+  for attempt in 1 2; do
+    timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -noappdomain 2>&1 | tee "$log"
+    line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$log" | tail -1)
+    [ -n "$line" ] && break
+  done
   if [ -z "$line" ]; then errors=$((errors + 1)); echo "no result from $dll"; continue; fi
   t=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line")
   e=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
