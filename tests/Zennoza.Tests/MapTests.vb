@@ -55,16 +55,16 @@ Public Class MapTests
         Return f
     End Function
 
-    Friend Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double)
+    Friend Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double, Optional ByVal CrdSysId As Integer = 800)
         With P.MapScreen
-            .CrdSysId = 800
+            .CrdSysId = CrdSysId
             .Xpix = 200
             .Ypix = 100
             .Xc = Xc
             .Yc = Yc
             .ZoomFactor = Zoom
-            P.GetZoomMinMax(800, .ZoomMin, .ZoomMax)
-            .ZoomStep = P.GetZoomStep(800, Zoom)
+            P.GetZoomMinMax(CrdSysId, .ZoomMin, .ZoomMax)
+            .ZoomStep = P.GetZoomStep(CrdSysId, Zoom)
         End With
         P.CalculateMapScreenCoordinates()
     End Sub

@@ -32,20 +32,6 @@ Public Class TileMapTests
         End Try
     End Sub
 
-    Private Shared Sub SetView(ByVal P As Zennoza.cPublic, ByVal CrdSysId As Integer, ByVal Xc As Double, ByVal Yc As Double, ByVal Zoom As Double)
-        With P.MapScreen
-            .CrdSysId = CrdSysId
-            .Xpix = 200
-            .Ypix = 100
-            .Xc = Xc
-            .Yc = Yc
-            .ZoomFactor = Zoom
-            P.GetZoomMinMax(CrdSysId, .ZoomMin, .ZoomMax)
-            .ZoomStep = P.GetZoomStep(CrdSysId, Zoom)
-        End With
-        P.CalculateMapScreenCoordinates()
-    End Sub
-
     ''' <summary>The map read from its definition (cMap.ReadQPFile), as the program reads a map package's Map.xml.</summary>
     Private Shared Sub ReadDefinition(ByVal P As Zennoza.cPublic, ByVal M As Zennoza.cMap, ByVal Key As String, ByVal Fields As String, Optional ByVal CrdSysId As Integer = 800)
         Dim L As String = P.Settings.Language
@@ -88,7 +74,7 @@ Public Class TileMapTests
             ReadDefinition(P, M, "h16osapi", "<DataFolder>" & Server.Url & ".z./.x./.y./</DataFolder>")
             CreateMapsMenu(P)
             Dim Item = P.frmMain.GetMapMenuCommand("h16osapi")
-            SetView(P, 800, 270377, 1146880, 1200)
+            MapTests.SetView(P, 270377, 1146880, 1200, 800)
             Try
                 ' In the map's own system the view keeps its centre and takes the map's zoom level.
                 Item.OnClick(EventArgs.Empty)
@@ -131,7 +117,7 @@ Public Class TileMapTests
             Dim Item = P.frmMain.GetMapMenuCommand("h16osm2")
             ' At zoom level 5 (0.04392 degrees a pixel) a tile is 11.25 degrees wide: longitude 0, where column 16
             ' begins, falls at pixel 50; latitude 52.4 lies within row 10 (N 49.02 to 55.78).
-            SetView(P, 100, 2.196, 52.4, 0.04392)
+            MapTests.SetView(P, 2.196, 52.4, 0.04392, 100)
             Try
                 Item.OnClick(EventArgs.Empty)
                 Assert.True(P.IsMapLoaded("h16osm2"))
@@ -164,7 +150,7 @@ Public Class TileMapTests
             ReadDefinition(P, M, "h16osos", "<DataFolder>" & Server.Url & "{ZOOM}/{SERVER}</DataFolder>")
             CreateMapsMenu(P)
             Dim Item = P.frmMain.GetMapMenuCommand("h16osos")
-            SetView(P, 100, -1.5, 52.5, 0.0005)
+            MapTests.SetView(P, -1.5, 52.5, 0.0005, 100)
             Try
                 ' From another system the view moves to the map's centre, at the zoom band of its old zoom.
                 Item.OnClick(EventArgs.Empty)
@@ -193,7 +179,7 @@ Public Class TileMapTests
         Using Server As New TileServer
             Dim M As New Zennoza.cMapOSAPI
             ReadDefinition(P, M, "h16osapi2", "<DataFolder>" & Server.Url & "</DataFolder>")
-            SetView(P, 800, 270377, 1146880, 1000)
+            MapTests.SetView(P, 270377, 1146880, 1000, 800)
             Dim Cached As String = Path.Combine(Downloads, "OSAPI", TileFile)
             Assert.True(M.Load())
             Try
@@ -239,7 +225,7 @@ Public Class TileMapTests
         ' The download folder is a file.
         P.Settings.TempDownloadFolder = Path.Combine(Downloads, "file")
         File.WriteAllText(P.Settings.TempDownloadFolder, "")
-        SetView(P, 800, 270377, 1146880, 1000)
+        MapTests.SetView(P, 270377, 1146880, 1000, 800)
         Dim Told As Integer = BehindTheGate.MessageBoxTexts.Count
         Try
             Item.OnClick(EventArgs.Empty)
