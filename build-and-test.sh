@@ -10,12 +10,16 @@ dotnet build All.sln -v q -nologo || { echo "build failed"; echo "0 passed, 1 fa
 
 RUNNER="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0; errors=0
+# Mono and the program keep their settings in the home folder (the file dialogs' last folder among them): the tests
+# run in a home of their own, made afresh, with the Desktop folder that Mono's file dialogs fall back to.
+TESTHOME=$(mktemp -d); mkdir -p "$TESTHOME/Desktop"; trap 'rm -rf "$TESTHOME"' EXIT
 for dll in tests/*.Tests/bin/Debug/*.Tests.dll; do
   log=$(mktemp)
   # Tests that open windows need a display: run them under Xvfb. Mono's native graphics library now and then
   # aborts the whole process (a double free); a run that ends without its summary is run once more.
   for attempt in 1 2; do
-    timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -noappdomain 2>&1 | tee "$log"
+    HOME=$TESTHOME XDG_CONFIG_HOME=$TESTHOME/.config XDG_DATA_HOME=$TESTHOME/.local/share \
+      timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -noappdomain 2>&1 | tee "$log"
     line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$log" | tail -1)
     [ -n "$line" ] && break
   done

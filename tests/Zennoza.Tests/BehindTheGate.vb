@@ -103,6 +103,21 @@ Public Module BehindTheGate
     End Sub
 
     ''' <summary>
+    ''' Accepts Mono's file dialog with FileName typed in its name box, once its file view has filled (on a thread of
+    ''' its own). A dialog that stays up (its box said that the folder it shows doesn't exist) is cancelled, so that
+    ''' the step ends.
+    ''' </summary>
+    Public Sub AcceptFileDialog(ByVal D As Form, ByVal FileName As String)
+        Dim Filled As Date = Date.Now.AddMilliseconds(500)
+        While Date.Now < Filled
+            Application.DoEvents()
+        End While
+        D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
+        CType(D.AcceptButton, Button).PerformClick()
+        If D.DialogResult = DialogResult.None Then CType(D.CancelButton, Button).PerformClick()
+    End Sub
+
+    ''' <summary>
     ''' A step whose file and query names are hidden strings fails, and then so does its Catch: it
     ''' reads its log names off the script by hidden names (CallByName(Script, "")). The start goes on.
     ''' </summary>

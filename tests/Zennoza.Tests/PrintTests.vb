@@ -256,18 +256,12 @@ Public Class PrintTests
         Assert.True(Has(CType(pc.GetPreviewPageInfo()(0).Image, Bitmap), MapColour, New Rectangle(100, 100, 627, 300)))
     End Sub
 
-    Private Shared ReadOnly DialogTicks As New Dictionary(Of Form, Integer)
+    Private Shared ReadOnly Accepted As New HashSet(Of Form)
 
-    ''' <summary>
-    ''' Accepts Mono's file dialog with the path typed in its file name box, once it has been up for a
-    ''' few ticks (its file view fills on a thread of its own), and again while it stays up. True when
-    ''' accepted.
-    ''' </summary>
+    ''' <summary>Accepts Mono's file dialog once (BehindTheGate.AcceptFileDialog). True when accepted.</summary>
     Private Shared Function AcceptFileDialog(D As Form, FileName As String) As Boolean
-        DialogTicks(D) = If(DialogTicks.ContainsKey(D), DialogTicks(D), 0) + 1
-        If DialogTicks(D) < 6 Then Return False
-        D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
-        CType(D.AcceptButton, Button).PerformClick()
+        If Not Accepted.Add(D) Then Return False
+        BehindTheGate.AcceptFileDialog(D, FileName)
         Return True
     End Function
 

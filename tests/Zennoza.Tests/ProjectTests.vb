@@ -429,17 +429,9 @@ Public Class ProjectTests
             Dim errors = WithDialogs(Sub() manage.OnClick(EventArgs.Empty),
                                      Sub(fm)
                                          If TypeOf fm Is frmContent Then
-                                             ' Add opens the file dialog (Mono's own form): the file is typed in and accepted
-                                             ' once its file view has filled.
+                                             ' Add opens the file dialog (Mono's own form): the file is typed in and accepted.
                                              Dim inner = WithDialogs(Sub() Click(fm, "btnAdd_Click", Nothing),
-                                                                     Sub(d)
-                                                                         Dim t0 = Date.Now
-                                                                         While (Date.Now - t0).TotalMilliseconds < 300
-                                                                             Application.DoEvents()
-                                                                         End While
-                                                                         d.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                                                         CType(d.AcceptButton, Button).PerformClick()
-                                                                     End Sub)
+                                                                     Sub(d) AcceptFileDialog(d, file))
                                              Assert.Empty(inner)
                                          End If
                                          If fm.Visible Then fm.Close()

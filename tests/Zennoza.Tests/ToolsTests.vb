@@ -354,12 +354,7 @@ Public Class ToolsTests
         Try
             Dialogs(Sub() P.ImportSrtm(),
                     Sub(d)
-                        If d.GetType.Name <> "DialogForm" Then Return
-                        ' Mono's file dialog fills its view on a thread of its own first.
-                        Dim until As Date = Now.AddMilliseconds(800)
-                        WaitFor(Function() Now > until)
-                        d.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = grid
-                        CType(d.AcceptButton, Button).PerformClick()
+                        If d.GetType.Name = "DialogForm" Then AcceptFileDialog(d, grid)
                     End Sub)
         Finally
             P.Settings.DataFolder = old
