@@ -435,20 +435,20 @@ ExitFunction:
                 ' Tag is matched as a string, so it must equal exactly what frmImport sets. An
                 ' unmatched tag or a cancelled dialog imports nothing, but the windows are still
                 ' refreshed.
-                Case "File" 'From file
+                Case "file" 'From file
                     ImportFromFile()
 
-                Case "Gps" 'GPS device
+                Case "gps" 'GPS device
                     ImportFromGps()
 
-                Case "Quo1x" 'From old Quo1.x file
+                Case "quo1x" 'From old Quo1.x file
                     ImportFromQuo1x()
 
-                Case "MapImage" 'Map from image file
+                Case "mapImage" 'Map from image file
                     ImportMapImage()
 
                 ' The SRTM case takes the HGT elevation tiles downloaded from that service.
-                Case "Srtm" 'From HGT files downloaded from SRTM
+                Case "srtm" 'From HGT files downloaded from SRTM
 
                     ImportSrtm()
 

@@ -79,7 +79,7 @@ Partial Public Class cPublic
     End Function
 
     Public Function UncompressToFolderEx(ByVal ZipPath As String, ByVal UnzipPath As String, ByRef ErrEx As Exception) As Boolean
-        If Zip.UncompressToFolder(ZipPath, UnzipPath) Then
+        If Zip.UnZip(ZipPath, UnzipPath) Then
             ' ErrEx is set on both paths, so a caller never sees a stale exception.
             ErrEx = Nothing
             Return True

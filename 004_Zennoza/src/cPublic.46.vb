@@ -134,6 +134,20 @@ Partial Public Class cPublic
         LogError(ApplicationName, ApplicationBuild, ClassName, ProcedureName, ErrorNumber, ErrorMessage, ExtraDescription, Verbose)
     End Sub
 
+    ''' <summary>Without arguments, what the script's forms file their log lines under: the script's name and build.</summary>
+    Public Function ErrorLog() As cLogSource
+        Return New cLogSource(CStr(Script.Name()), CStr(Script.Build()))
+    End Function
+
+    Public Class cLogSource
+        Public ReadOnly Source As String
+        Public ReadOnly Target As String
+        Public Sub New(ByVal ScriptName As String, ByVal ScriptBuild As String)
+            Source = ScriptName
+            Target = ScriptBuild
+        End Sub
+    End Class
+
     Public Sub ErrorString(ByVal ApplicationName As String, ByVal ApplicationBuild As String, ByVal ClassName As String, ByVal ProcedureName As String, ByVal ErrorNumber As String, ByVal ErrorMessage As String, ByVal ExtraDescription As String, ByVal Verbose As Boolean)
         LogError(ApplicationName, ApplicationBuild, ClassName, ProcedureName, ErrorNumber, ErrorMessage, ExtraDescription, Verbose)
     End Sub
@@ -562,6 +576,85 @@ Partial Public Class cPublic
 
 #End Region
 
+#Region "Script host: tile shop"
+
+    ''' <summary>
+    ''' A file of the shop's server, which lies beside the exchange service (its address in the settings),
+    ''' downloaded to the temporary folder: the path there, or "" when the download fails.
+    ''' </summary>
+    Public Function GetString(ByVal ServerFile As String) As String
+        Return DownloadFile(New Uri(New Uri(New VeldaRix.com.braririo.exchange.QuoExchangeService().Url), ServerFile).ToString)
+    End Function
+
+    ''' <summary>The script, whose shop is open: the tile selector reports to it (ExitCurrentState, FinishTileOrder).</summary>
+    Public ReadOnly Property ActiveShop() As Object
+        Get
+            Return Script
+        End Get
+    End Property
+
+    Public ReadOnly Property PluginHost() As cScriptWindowHost
+        Get
+            Return New cScriptWindowHost
+        End Get
+    End Property
+
+    Public ReadOnly Property WindowManager() As cScriptWindowHost
+        Get
+            Return New cScriptWindowHost
+        End Get
+    End Property
+
+    Public ReadOnly Property ActiveMap() As cScriptWindowHost
+        Get
+            Return New cScriptWindowHost
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The main window as the script's windows reach it: their messages and keys go where this
+    ''' program's own tool windows send theirs, and Window is the coordinate system of the map that
+    ''' SetMapLocation and ShowMapLocation place points on.
+    ''' </summary>
+    Public Class cScriptWindowHost
+        Public Sub WndProc(ByVal SenderForm As Form, ByRef m As Message)
+            goPublic.frmMain.ProcessWindowMessage(SenderForm, m)
+        End Sub
+
+        Public Sub ProcessCmdKey(ByVal SenderForm As Form, ByRef msg As Message, ByVal KeyData As Keys)
+            goPublic.frmMain.ProcessKeyborad(SenderForm, msg, KeyData)
+        End Sub
+
+        ''' <summary>The program hands the script's windows no map provider, so there is none to let go.</summary>
+        Public Sub Release(ByVal MapProvider As Object)
+        End Sub
+
+        Public ReadOnly Property Window() As Integer
+            Get
+                Return goPublic.MapScreen.CrdSysId
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A plug-in window that opens becomes the active window, as the program's own do.</summary>
+    Public Sub ActivatePluginWindow(ByVal f As Form)
+        frmMain.ActiveFormChanged(f)
+    End Sub
+
+    Public Sub RefreshMap(ByVal bDrawMaps As Boolean, ByVal bDrawLayers1 As Boolean, ByVal bDrawLayers2 As Boolean, ByVal bDrawPlugins As Boolean, ByVal bShowGUI As Boolean)
+        RedrawScreen(bDrawMaps, bDrawLayers1, bDrawLayers2, bDrawPlugins, bShowGUI)
+    End Sub
+
+    Public Sub SetMapLocation(ByVal CrdSysId As Integer, ByVal X As Double, ByVal Y As Double, ByVal DrawSelectionCross As Boolean)
+        CenterMap(CrdSysId, X, Y, DrawSelectionCross)
+    End Sub
+
+    Public Sub ShowMapLocation(ByVal CrdSysId As Integer, ByVal X As Double, ByVal Y As Double)
+        DrawCross(CrdSysId, X, Y)
+    End Sub
+
+#End Region
+
 #Region "Script host: packed and encrypted data"
 
     Private mScriptData As cScriptData = Nothing
@@ -765,6 +858,20 @@ Partial Public Class cSettings
             ShowWelcomeScreenAtStartup = value
         End Set
     End Property
+
+    ''' <summary>The tile shop of this edition: its data lies on the shop's server under the edition's id.</summary>
+    Public ReadOnly Property TileShop() As cTileShop
+        Get
+            Return New cTileShop(goPublic.LongProjectValue.scriptid)
+        End Get
+    End Property
+
+    Public Class cTileShop
+        Public ReadOnly Id As String
+        Public Sub New(ByVal ShopId As String)
+            Id = ShopId
+        End Sub
+    End Class
 
     Public Property SHOW_SPECIAL_OFFERS() As Boolean
         Get

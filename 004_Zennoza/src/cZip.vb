@@ -237,7 +237,7 @@ Public Class cZip
     ''' Any existing UnzipPath is deleted with all its contents, so the folder ends up holding only
     ''' this archive's files. If the delete fails, the method stops before the zip is opened.
     ''' </summary>
-    Public Function UncompressToFolder(ByVal ZipPath As String, ByVal UnzipPath As String) As Boolean
+    Public Function UnZip(ByVal ZipPath As String, ByVal UnzipPath As String) As Boolean
 
         LastError = Nothing
         Try

@@ -174,7 +174,6 @@ Partial Public Class frmMain
             mnuCommand = New MenuCommand(m_PluginString(I).MenuTextEN, AddressOf OnPluginMenuClick)
             mnuCommand.Description = m_PluginString(I).MenuTextEN
             mnuCommand.Text = m_PluginString(I).MenuTextEN
-            ' The click handler passes Text, not this Key, to LoadPluginWithFocus.
             mnuCommand.Tag = m_PluginString(I).Key
             mnuPlugins.MenuCommands.Add(mnuCommand)
 
@@ -182,7 +181,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OnPluginMenuClick(ByVal sender As Object, ByVal e As EventArgs)
-        LoadPluginWithFocus(sender.Text) ''Every plugin must have a unique name !
+        LoadPluginWithFocus(sender.Tag) ''Every plugin must have a unique key !
     End Sub
 
     Private Sub OnOptionsMenuClick(ByVal sender As Object, ByVal e As EventArgs)

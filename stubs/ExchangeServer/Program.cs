@@ -4,12 +4,14 @@
 // proxies in their own document/literal format. As a licence server it always refuses
 // (activation, login, subscriptions, deactivation, disk ids, vouchers); as a billing service it
 // answers unpaid (EShopURL, AddToCart lead to its own unpaid cart page); CheckForUpdates answers
-// "no update"; GetMapTilesData answers from TilePrices.txt.
+// "no update"; GetMapTilesData answers from TilePrices.txt. The tile shop's data
+// (tileshop/<id>/bodies.zip, the same for every shop id) is the zip of its TileShop folder.
 // Start: mono ExchangeServer.exe [port]   (default port 8731)
 using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
+using System.IO.Compression;
 using System.Linq;
 using System.Net;
 using System.Text;
@@ -92,6 +94,8 @@ namespace ExchangeServer
             else if (path.StartsWith("/cart") || path.StartsWith("/shop"))
                 Write(ctx.Response, 200, "text/html", "<html><body><h1>Order not paid</h1><p>Items: "
                     + WebUtility.HtmlEncode(req.QueryString["items"] ?? "") + "</p><p>Payment: unpaid. Nothing is charged or unlocked.</p></body></html>");
+            else if (path.Contains("/tileshop/") && path.EndsWith("/bodies.zip"))
+                WriteZip(ctx.Response, Path.Combine(Path.GetDirectoryName(typeof(Server).Assembly.Location), "TileShop"));
             else if (path.StartsWith("/special"))
                 Write(ctx.Response, 200, "text/html", "<html><body><h1>Special offers</h1><p>No offers on this server.</p></body></html>");
             else                                               // the connection check
@@ -147,9 +151,22 @@ namespace ExchangeServer
                 new XElement(Soap + "Body", new XElement(ns + (name + "Response"), items)));
         }
 
+        static void WriteZip(HttpListenerResponse resp, string folder)
+        {
+            var ms = new MemoryStream();
+            using (var zip = new ZipArchive(ms, ZipArchiveMode.Create, true))
+                foreach (var file in Directory.GetFiles(folder))
+                    zip.CreateEntryFromFile(file, Path.GetFileName(file));
+            Write(resp, 200, "application/zip", ms.ToArray());
+        }
+
         static void Write(HttpListenerResponse resp, int code, string type, string text)
         {
-            var bytes = Encoding.UTF8.GetBytes(text);
+            Write(resp, code, type, Encoding.UTF8.GetBytes(text));
+        }
+
+        static void Write(HttpListenerResponse resp, int code, string type, byte[] bytes)
+        {
             resp.StatusCode = code;
             resp.ContentType = type;
             resp.ContentLength64 = bytes.Length;

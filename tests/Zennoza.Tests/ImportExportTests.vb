@@ -500,6 +500,30 @@ Public Class ImportExportTests
         Assert.Equal("15.600 46.600 15.800 46.600 15.800 46.500 15.600 46.500", Corners(CType(P.UserMaps(n), cUserMap)))
     End Sub
 
+    ''' <summary>File > Import: the kind chosen, on Next, reaches its importer (the device dialog, which names its ports with text 464, or the file dialog titled with text 396).</summary>
+    <Fact>
+    Public Sub ImportKindChosenReachesItsImporter()
+        Dim Menu = CType(P.GetMainForm.Controls.Find("mnuMain", True)(0), Crownwood.DotNetMagic.Menus.MenuControl)
+        Dim Reached = Function(Choice As String) As String
+                          Dim Seen As New List(Of Form), Shown As String = Nothing
+                          WithLanguage("<en396>Import file</en396><en464>COM</en464>", Function() BoxesWhile(Sub() P.FindMenuCommand(Menu, "str22220").OnClick(EventArgs.Empty),
+                              Sub(f)
+                                  If Not f.Modal OrElse Not f.Visible OrElse Seen.Contains(f) Then Return
+                                  Seen.Add(f)
+                                  If TypeOf f Is frmImport Then
+                                      Find(Of RadioButton)(f, Choice).Checked = True
+                                      Find(Of Button)(f, "btnNext").PerformClick()
+                                  Else
+                                      Shown = f.GetType.Name & " " & f.Text
+                                      f.Close()
+                                  End If
+                              End Sub))
+                          Return Shown
+                      End Function
+        Assert.StartsWith("frmGpsImportExport ", Reached("rbGps"))
+        Assert.Equal("DialogForm Import file", Reached("rbFile"))
+    End Sub
+
     <Fact>
     Public Sub GpsDeviceDialogListsThePortsAndOffersNoDeviceWithoutTheTypesList()
         Dim n As Integer = P.Groups.Count

@@ -3,7 +3,7 @@ Imports Crownwood.DotNetMagic.Menus
 Imports Zennoza
 
 ''' <summary>
-''' Issue 19: preferences, live GPS, mobile export, plug-ins, help and account, and the web exchange of GPX files.
+''' Issue 19: preferences, live GPS, mobile export, plug-ins, help and account, and the web exchange of GPX files; the tile shop.
 ''' </summary>
 Public Class ToolsTests
 
@@ -166,15 +166,16 @@ Public Class ToolsTests
         P.Settings.PluginsFolder = folder
         File.Copy(Path.Combine(Path.GetDirectoryName(GetType(ToolsTests).Assembly.Location), "ExamplePlugin.dll"), folder & "\ExamplePlugin.dll")
         ' The package: the plug-in's description, encrypted and zipped as FindPlugins reads it.
+        ' Its menu text differs from its key, which the click hands on.
         Dim xml As New MemoryStream(Text.Encoding.UTF8.GetBytes("<AVAILABLE_PLUGIN><ASSEMBLY_PATH>$PluginsDir\ExamplePlugin.dll</ASSEMBLY_PATH>" &
-            "<MenuTextEN>ExamplePlugin</MenuTextEN><Key>ExamplePlugin</Key><ActKey>Example</ActKey></AVAILABLE_PLUGIN>"))
+            "<MenuTextEN>Example plug-in</MenuTextEN><Key>ExamplePlugin</Key><ActKey>Example</ActKey></AVAILABLE_PLUGIN>"))
         Dim encrypted As New MemoryStream
         Assert.True(P.Security.EncryptStreamToMemory(xml, "<DECRYPT_PASSWORD>", encrypted))
         Assert.True(P.Zip.CompressFromStreamToFile(New MemoryStream(encrypted.ToArray), Path.Combine(folder, "Example.qpf"), "<ZIP_PASSWORD>"))
         ' The main menu's builder lists the plug-ins (frmMain's first Shown runs it).
         GetType(frmMain).GetMethod("m_InitAvailablePlugins", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, Nothing)
         P.Settings.PluginsFolder = old
-        Command("ExamplePlugin").OnClick(EventArgs.Empty)
+        Command("Example plug-in").OnClick(EventArgs.Empty)
         Dim plugin As Form = Application.OpenForms.Cast(Of Form).Single(Function(x) x.GetType.FullName = "ExamplePlugin.frm1")
         Assert.True(plugin.Visible)
         ' Run asked the host, through its cWrapper, for the data folder.
@@ -368,6 +369,45 @@ Public Class ToolsTests
         ' A wrong password fails the unzip, and LastError says why (its callers log that message).
         Assert.False(P.Zip.UncompressFromFileToStream(zip, "QuoPrivatePem", New MemoryStream))
         Assert.NotEmpty(P.Zip.LastError.Message)
+    End Sub
+
+    <Fact>
+    Public Sub TileShopListsTheServersMapsAndOpensTheChosenMapsTilesBesideTheMap()
+        Dim bar As Object = Find(Of Control)(Main, "mainBar")
+        Dim maps As New List(Of String), chosen As VeldaRix.cListItem = Nothing, failure As Exception = Nothing
+        Exchange(Sub() Dialogs(Sub()
+                                   Try
+                                       Raise(CType(bar.Items, IEnumerable).Cast(Of Object).First(Function(i) i.Name = "btnTileShop"))
+                                   Catch ex As TargetInvocationException
+                                       failure = ex.InnerException
+                                   End Try
+                               End Sub,
+                               Sub(f)
+                                   If Not TypeOf f Is VeldaRix.frmTileShopMapSelector Then Return
+                                   Dim list As ComboBox = Find(Of ComboBox)(f, "cmbTileShopMap")
+                                   maps.AddRange(list.Items.Cast(Of Object).Select(Function(m) m.ToString))
+                                   list.SelectedIndex = 1
+                                   chosen = CType(list.SelectedItem, VeldaRix.cListItem)
+                                   Find(Of Button)(f, "btnOK").PerformClick()
+                               End Sub))
+        Assert.Equal({"Spain", "Portugal", "United Kingdom", "Ireland", "Greece"}, maps)
+        ' The chosen map goes on to its prices, which the script asks the exchange service for through
+        ' CreateWebService: that names its host member in a hidden string, and the shop stops there.
+        Assert.IsType(Of MissingMemberException)(failure)
+        ' The chosen map's tiles as RunTileShop opens them beside the map window, at least and at most 2.
+        Dim tiles As New VeldaRix.frmTileShopTileSelector
+        Assert.True(tiles.Init(chosen.Name, chosen.Key, P.CacheFolder & P.Settings.TileShop.Id & "\" & chosen.TileFile, 2.0F, 2, 2, "EUR", chosen.TileFolder))
+        tiles.Show(P.OwnerWindow)
+        Dim orderable As New List(Of Boolean)
+        BehindTheGate.AnsweringMessageBoxes(Sub()
+                                                For n As Integer = 1 To 3
+                                                    Find(Of ListBox)(tiles, "lstTileList").SelectedIndex = 0
+                                                    Click(tiles, "btnAdd")
+                                                    orderable.Add(Find(Of Button)(tiles, "btnContinueToEShop").Enabled)
+                                                Next
+                                            End Sub, DialogResult.Yes, DialogResult.Yes, DialogResult.Yes)
+        tiles.Close()
+        Assert.Equal({False, True, False}, orderable)
     End Sub
 
 End Class
