@@ -80,10 +80,12 @@ Public Module BehindTheGate
     Public ReadOnly MessageBoxTexts As New List(Of String)
     Public ReadOnly MessageBoxAnswers As New Queue(Of DialogResult)
     Private WithEvents AnswerMessageBoxes As New Timer With {.Interval = 200}
+    ' A box answered stays visible until its loop ends: it is answered, and counted, once.
+    Private ReadOnly Answered As New HashSet(Of Form)
 
     Private Sub AnswerMessageBoxes_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles AnswerMessageBoxes.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If f.GetType.Name = "MessageBoxForm" AndAlso f.Visible Then
+            If f.GetType.Name = "MessageBoxForm" AndAlso f.Visible AndAlso Answered.Add(f) Then
                 MessageBoxTexts.Add(f.Text)
                 If MessageBoxAnswers.Count > 0 Then f.DialogResult = MessageBoxAnswers.Dequeue() Else f.Close()
             End If

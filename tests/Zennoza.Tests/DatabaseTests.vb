@@ -9,40 +9,24 @@ Imports Zennoza
 Public Class DatabaseTests
 
     ''' <summary>
-    ''' Closes the message boxes that the code shows on this test's thread, and counts them with those
-    ''' that BehindTheGate answers.
+    ''' Counts the message boxes that BehindTheGate answers (closes) from the start or the last Clear.
     ''' </summary>
     Private Class MessageBoxes
         Implements IDisposable
-        Private ReadOnly Shown As New List(Of String)
-        Private ReadOnly mTimer As New Timer With {.Interval = 100}
         Private mAnswered As Integer
         Public Sub New()
             BehindTheGate.Start()
             Clear()
-            AddHandler mTimer.Tick, AddressOf CloseThem
-            mTimer.Start()
         End Sub
         Public ReadOnly Property Count As Integer
             Get
-                Return Shown.Count + BehindTheGate.MessageBoxTexts.Count - mAnswered
+                Return BehindTheGate.MessageBoxTexts.Count - mAnswered
             End Get
         End Property
         Public Sub Clear()
-            Shown.Clear()
             mAnswered = BehindTheGate.MessageBoxTexts.Count
         End Sub
-        Private Sub CloseThem(sender As Object, e As EventArgs)
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                If f.GetType.Name = "MessageBoxForm" Then
-                    Shown.Add(f.Text)
-                    f.Close()
-                End If
-            Next
-        End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
-            mTimer.Stop()
-            mTimer.Dispose()
         End Sub
     End Class
 
