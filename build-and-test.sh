@@ -16,12 +16,13 @@ TESTHOME=$(mktemp -d); mkdir -p "$TESTHOME/Desktop"; trap 'rm -rf "$TESTHOME"' E
 for dll in tests/*.Tests/bin/Debug/*.Tests.dll; do
   log=$(mktemp)
   # Tests that open windows need a display: run them under Xvfb. Mono's native graphics library now and then
-  # aborts the whole process (a double free); a run that ends without its summary is run once more.
+  # aborts the whole process (a double free), and a busy machine may start Xvfb too late for the run: a run that ends
+  # without its summary, or found no display, is run once more.
   for attempt in 1 2; do
     HOME=$TESTHOME XDG_CONFIG_HOME=$TESTHOME/.config XDG_DATA_HOME=$TESTHOME/.local/share \
       timeout 1500 xvfb-run -a mono "$RUNNER" "$dll" -noshadow -noappdomain 2>&1 | tee "$log"
     line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$log" | tail -1)
-    [ -n "$line" ] && break
+    [ -n "$line" ] && ! grep -q "Could not open display" "$log" && break
   done
   if [ -z "$line" ]; then errors=$((errors + 1)); echo "no result from $dll"; continue; fi
   t=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line")

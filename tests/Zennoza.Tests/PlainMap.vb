@@ -1,6 +1,10 @@
 Imports Zennoza
 
-''' <summary>The shared map view's system, place, scale and size as a test found them; Dispose puts them back.</summary>
+''' <summary>
+''' The shared map view's system, place, scale and size as a test found them; Dispose puts them back. A size
+''' of 0 (the main window not yet shown) goes back as 1 pixel, as frmMain_Resize keeps it: a redraw of a
+''' 0-pixel view fails with a message box.
+''' </summary>
 Friend Class SavedView
     Implements IDisposable
     Private ReadOnly CrdSysId As Integer
@@ -17,7 +21,7 @@ Friend Class SavedView
         Dim P = BehindTheGate.Start()
         With P.MapScreen
             .CrdSysId = CrdSysId
-            .Xc = Saved(0) : .Yc = Saved(1) : .ZoomFactor = Saved(2) : .Xpix = CSng(Saved(3)) : .Ypix = CSng(Saved(4))
+            .Xc = Saved(0) : .Yc = Saved(1) : .ZoomFactor = Saved(2) : .Xpix = CSng(Math.Max(1, Saved(3))) : .Ypix = CSng(Math.Max(1, Saved(4)))
             .ZoomMin = Saved(5) : .ZoomMax = Saved(6) : .ZoomStep = Saved(7)
         End With
         P.CalculateMapScreenCoordinates()

@@ -45,10 +45,11 @@ Public Class ToolsTests
 
     ''' <summary>
     ''' Runs act; each modal window that opens meanwhile is handed to answer (which may press its buttons)
-    ''' and closed. Returns each one's type name, title and (for a message box) text.
+    ''' and closed. Returns each one's type name, title and (for a message box) text; a message box that
+    ''' BehindTheGate answered first is there with its title.
     ''' </summary>
     Private Shared Function Dialogs(act As Action, Optional answer As Action(Of Form) = Nothing) As List(Of String)
-        Dim seen As New List(Of String)
+        Dim seen As New List(Of String), boxes As Integer = BehindTheGate.MessageBoxTexts.Count
         Dim t As New Timer With {.Interval = 100}
         Dim busy As Boolean = False
         AddHandler t.Tick, Sub()
@@ -71,6 +72,7 @@ Public Class ToolsTests
         Finally
             t.Dispose()
         End Try
+        seen.AddRange(BehindTheGate.MessageBoxTexts.Skip(boxes).Select(Function(title) "MessageBoxForm|" & title & "|"))
         Return seen
     End Function
 
@@ -141,7 +143,6 @@ Public Class ToolsTests
     Public Sub LiveGpsWithoutAPortStaysStopped()
         Dim f As New frmLiveGps
         f.Show(Main)
-        Dim boxes As Integer = BehindTheGate.MessageBoxTexts.Count
         Dim seen As List(Of String) = Dialogs(Sub()
                                                   Raise(Tool(f, 2))
                                                   Raise(Tool(f, 0))
@@ -151,9 +152,8 @@ Public Class ToolsTests
                                                   Find(Of ComboBox)(s, "cmbPort").SelectedIndex = 0
                                                   Click(s, "btnOK")
                                               End Sub)
-        ' The port cannot be opened: the form says so (a message box, answered here or by BehindTheGate)
-        ' and stays ready to start.
-        Assert.Equal(1, seen.FindAll(Function(x) x.StartsWith("MessageBoxForm")).Count + BehindTheGate.MessageBoxTexts.Count - boxes)
+        ' The port cannot be opened: the form says so (a message box) and stays ready to start.
+        Assert.Equal(1, seen.FindAll(Function(x) x.StartsWith("MessageBoxForm")).Count)
         Assert.Equal("start", CStr(Tool(f, 0).Tag))
         f.Close()
     End Sub
