@@ -135,18 +135,9 @@ Partial Public Class cPublic
     End Sub
 
     ''' <summary>Without arguments, what the script's forms file their log lines under: the script's name and build.</summary>
-    Public Function ErrorLog() As cLogSource
-        Return New cLogSource(CStr(Script.Name()), CStr(Script.Build()))
+    Public Function ErrorLog() As cProductInfo
+        Return Info
     End Function
-
-    Public Class cLogSource
-        Public ReadOnly Source As String
-        Public ReadOnly Target As String
-        Public Sub New(ByVal ScriptName As String, ByVal ScriptBuild As String)
-            Source = ScriptName
-            Target = ScriptBuild
-        End Sub
-    End Class
 
     Public Sub ErrorString(ByVal ApplicationName As String, ByVal ApplicationBuild As String, ByVal ClassName As String, ByVal ProcedureName As String, ByVal ErrorNumber As String, ByVal ErrorMessage As String, ByVal ExtraDescription As String, ByVal Verbose As Boolean)
         LogError(ApplicationName, ApplicationBuild, ClassName, ProcedureName, ErrorNumber, ErrorMessage, ExtraDescription, Verbose)
@@ -447,6 +438,19 @@ Partial Public Class cPublic
             Name = ProductName
             Version = ProductVersion
         End Sub
+
+        ''' <summary>The name and build again, as ErrorLog's callers read them.</summary>
+        Public ReadOnly Property Source() As String
+            Get
+                Return Name
+            End Get
+        End Property
+
+        Public ReadOnly Property Target() As String
+            Get
+                Return Version
+            End Get
+        End Property
     End Class
 
     Public ReadOnly Property ProductName() As String
