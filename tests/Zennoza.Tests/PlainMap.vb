@@ -1,17 +1,20 @@
 Imports Zennoza
 
 ''' <summary>
-''' The shared map view's system, place, scale and size as a test found them; Dispose puts them back. A size
-''' of 0 (the main window not yet shown) goes back as 1 pixel, as frmMain_Resize keeps it: a redraw of a
-''' 0-pixel view fails with a message box.
+''' The shared map view's system, place, scale and size, and whether the maps' tile outlines are drawn, as a test
+''' found them; Dispose puts them back. A size of 0 (the main window not yet shown) goes back as 1 pixel, as
+''' frmMain_Resize keeps it: a redraw of a 0-pixel view fails with a message box.
 ''' </summary>
 Friend Class SavedView
     Implements IDisposable
     Private ReadOnly CrdSysId As Integer
     Private ReadOnly Saved() As Double
+    Private ReadOnly TilesAreas As Boolean
 
     Public Sub New()
-        With BehindTheGate.Start().MapScreen
+        Dim P = BehindTheGate.Start()
+        TilesAreas = P.Settings.DrawMapsTilesAreas
+        With P.MapScreen
             CrdSysId = .CrdSysId
             Saved = New Double() {.Xc, .Yc, .ZoomFactor, .Xpix, .Ypix, .ZoomMin, .ZoomMax, .ZoomStep}
         End With
@@ -25,6 +28,7 @@ Friend Class SavedView
             .ZoomMin = Saved(5) : .ZoomMax = Saved(6) : .ZoomStep = Saved(7)
         End With
         P.CalculateMapScreenCoordinates()
+        P.Settings.DrawMapsTilesAreas = TilesAreas
     End Sub
 End Class
 

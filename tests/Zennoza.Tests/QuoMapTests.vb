@@ -12,16 +12,14 @@ Public Class QuoMapTests
     Implements IDisposable
 
     Private ReadOnly View As New SavedView
-    Private ReadOnly SavedTilesAreas As Boolean
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "h16quo_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
     Public Sub New()
-        SavedTilesAreas = MapTests.Started().Settings.DrawMapsTilesAreas
+        MapTests.Started()
         Directory.CreateDirectory(Folder)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        BehindTheGate.Start().Settings.DrawMapsTilesAreas = SavedTilesAreas
         View.Dispose()
         Directory.Delete(Folder, True)
     End Sub
@@ -93,11 +91,8 @@ Public Class QuoMapTests
     End Sub
 
     ''' <summary>A 200 x 100 pixel view in latitude/longitude, away from the maps.</summary>
-    Private Shared Sub SetView(ByVal P As Zennoza.cPublic)
-        With P.MapScreen
-            .CrdSysId = 100 : .Xpix = 200 : .Ypix = 100 : .Xc = -3 : .Yc = 54 : .ZoomFactor = 0.001
-        End With
-        P.CalculateMapScreenCoordinates()
+    Friend Shared Sub SetView(ByVal P As Zennoza.cPublic)
+        MapTests.SetView(P, -3, 54, 0.001, 100)
     End Sub
 
     Private Shared Sub Close(ByVal P As Zennoza.cPublic, ByVal Map As Zennoza.cMap)

@@ -12,21 +12,14 @@ Public Class RasterMapTests
     Implements IDisposable
 
     Private ReadOnly View As New SavedView
-    Private ReadOnly SavedTilesAreas As Boolean
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "h16mx_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
     Public Sub New()
-        Dim P = MapTests.Started()
-        SavedTilesAreas = P.Settings.DrawMapsTilesAreas
-        With P.MapScreen
-            .CrdSysId = 100 : .Xpix = 200 : .Ypix = 100 : .Xc = -3 : .Yc = 54 : .ZoomFactor = 0.001
-        End With
-        P.CalculateMapScreenCoordinates()
+        QuoMapTests.SetView(MapTests.Started())
         Directory.CreateDirectory(Folder)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        BehindTheGate.Start().Settings.DrawMapsTilesAreas = SavedTilesAreas
         View.Dispose()
         Directory.Delete(Folder, True)
     End Sub
