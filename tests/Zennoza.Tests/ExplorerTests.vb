@@ -54,7 +54,7 @@ Public Class ExplorerTests
         Assert.Empty(Layer(0).MapObjects)
         Dim moved = Assert.IsType(Of cRoute)(Assert.Single(target.MapObjects))
         Assert.Equal(name, moved.NameEx)
-        Assert.Equal({14.5, 14.52}, moved.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.Equal({14.5, 14.52}, ProjectTests.Longitudes(moved))
         Assert.Same(moved.ProjectNode.Parent, target.ProjectNode)
         Assert.False(goPublic.ProjectSaved)
     End Sub
@@ -162,7 +162,7 @@ Public Class ExplorerTests
         Assert.Equal(2, Layer(0).MapObjects.Count)
         Dim pasted = Assert.IsType(Of cArea)(Layer(0).MapObjects(1))
         Assert.NotSame(area, pasted)
-        Assert.Equal({0.0, 0.01, 0.01}, pasted.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.Equal({0.0, 0.01, 0.01}, ProjectTests.Longitudes(pasted))
         ' The pasted area is selected; Delete asks first.
         Assert.Same(pasted, Assert.Single(goPublic.SelectionProject))
         BehindTheGate.AnsweringMessageBoxes(Sub() Press(f, Keys.Delete), DialogResult.Yes)
@@ -181,7 +181,7 @@ Public Class ExplorerTests
         Assert.NotSame(Layer(0), Layer(1))
         Dim pasted = Assert.IsType(Of cRoute)(Assert.Single(Layer(1).MapObjects))
         Assert.NotSame(route, pasted)
-        Assert.Equal({14.5, 14.52}, pasted.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.Equal({14.5, 14.52}, ProjectTests.Longitudes(pasted))
         Assert.Same(route, Assert.Single(Layer(0).MapObjects))
         Assert.False(goPublic.ProjectSaved)
     End Sub
@@ -203,7 +203,7 @@ Public Class ExplorerTests
         Tree(f).SelectedNode = target.ProjectNode
         grid.ClearSelection()
         Press(f, Keys.Control Or Keys.V)
-        Assert.Equal({15.0, 14.51, 14.52}, target.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.Equal({15.0, 14.51, 14.52}, ProjectTests.Longitudes(target))
         Assert.NotSame(source.Points(1), target.Points(1))
         Assert.Equal(3, source.Points.Count)
     End Sub

@@ -33,6 +33,11 @@ Public Class ProjectTests
         Click(f, "MenuFile_Click", Command("str55448"))
     End Sub
 
+    ''' <summary>The longitudes of an object's points, to 6 places.</summary>
+    Friend Shared Function Longitudes(ByVal o As cMapObject) As Double()
+        Return o.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray()
+    End Function
+
     ''' <summary>Starts the drawing tool and adds the points as frmUserPointXY adds them (lon, lat).</summary>
     Friend Shared Function Draw(ByVal type As String, ParamArray lonLat As Double()) As cMapObject
         Dim P As cPublic = goPublic
@@ -353,7 +358,7 @@ Public Class ProjectTests
         NewProject(f)
         Dim r = Draw("cRoute", 14.5, 46.05, 14.52, 46.06, 14.54, 46.07)
         ObjectMenu(f, r, New ArrayList From {r}).Single(Function(c) cRoute.RightClickCommandEnum.ReversePoints.Equals(c.Tag)).OnClick(EventArgs.Empty)
-        Assert.Equal({14.54, 14.52, 14.5}, r.Points.Cast(Of cPoint).Select(Function(p) Math.Round(p.Longitude, 6)).ToArray())
+        Assert.Equal({14.54, 14.52, 14.5}, Longitudes(r))
     End Sub
 
     <Fact>
