@@ -66,6 +66,11 @@ public class Run3DTests : IDisposable
         // 900 lies outside the window; 600 is the highest sample inside it.
         Assert.Equal(600f, main.max_alt);
         string err = "";
+        // A window deeper than wide (3 x 4 samples) loads too: each row of vertices is 3 long.
+        using (var tex = Texture())
+            Assert.True(main.LoadTerrain(10, 10, 40, 50, tex, ref err), err);
+        Assert.Equal(3, main.rawX);
+        Assert.Equal(4, main.rawZ);
         Assert.True(main.CloseDmt(ref err), err);
     }
 

@@ -467,11 +467,11 @@ namespace Braririo.Run3D
                         {
                             max_alt = alt;
                         }
-                        // Vertices are indexed by j*rawZ+i, which matches the row-major layout
-                        // only when rawX equals rawZ; the index buffer uses the same stride.
+                        // Vertices are indexed by j*rawX+i, the row-major layout; the index
+                        // buffer uses the same stride.
                         // Integer division centres the grid on the origin, and U runs from 1 down
                         // because i counts from the right.
-                        frame[j * rawZ + i] = new VertexS(
+                        frame[j * rawX + i] = new VertexS(
                             i - (rawX - 1) / 2, alt / alt_scale, j - (rawZ - 1) / 2, 0.0f, 0.0f, 0.0f,
                             1.0f - (float)i / (float)rawX, (float)j / (float)rawZ                                                                          
                             );
@@ -499,13 +499,13 @@ namespace Braririo.Run3D
                         // Each cell is split into two triangles sharing the diagonal between (i,
                         // j+1) and (i+1, j); the vertex order sets the winding that culling and
                         // normals depend on.
-                        indexes[offset] = i * rawZ + j; offset++;
-                        indexes[offset] = ((i + 1) * rawZ) + j; offset++;
-                        indexes[offset] = i * rawZ + (j + 1); offset++;
+                        indexes[offset] = i * rawX + j; offset++;
+                        indexes[offset] = ((i + 1) * rawX) + j; offset++;
+                        indexes[offset] = i * rawX + (j + 1); offset++;
 
-                        indexes[offset] = i * rawZ + (j + 1); offset++;
-                        indexes[offset] = (i + 1) * rawZ + j; offset++;
-                        indexes[offset] = ((i + 1) * rawZ) + (j + 1); offset++;
+                        indexes[offset] = i * rawX + (j + 1); offset++;
+                        indexes[offset] = (i + 1) * rawX + j; offset++;
+                        indexes[offset] = ((i + 1) * rawX) + (j + 1); offset++;
                     }
                 }
                 meshes.UnlockIndexBuffer();
