@@ -144,9 +144,9 @@ namespace Braririo.GraphicsDX
             x += mx * (float)Math.Cos(heading) + mz * (float)Math.Sin(heading);
             y += my;
             // Moves relative to the heading. With heading 0, mz goes along +Z and mx along +X;
-            // with heading pi/2, mz goes along +X. The mx terms do not form a true rotation, so
-            // sideways motion is only exact at heading 0 or pi.
-            z += mz * (float)Math.Cos(heading) + mx * (float)Math.Sin(heading);
+            // with heading pi/2, mz goes along +X. The mx terms keep sideways motion
+            // perpendicular to the heading.
+            z += mz * (float)Math.Cos(heading) - mx * (float)Math.Sin(heading);
         }
 
         /// <summary>
@@ -335,9 +335,8 @@ namespace Braririo.GraphicsDX
         {
             get { return vecPosition; }
             
-            // The setter does not move x, y and z, so the next Update or ResetToDefault overwrites
-            // it.
-            set { vecPosition = value; } 
+            // The setter also moves x, y and z, so the next Update keeps it.
+            set { vecPosition = value; x = value.X; y = value.Y; z = value.Z; } 
         }
 
         /// <summary>

@@ -98,6 +98,17 @@ public class Run3DTests : IDisposable
         Assert.Equal(720.0, main.Get2dCameraAltitude(), 3);
         Assert.Equal(10.0, main.Get2dCameraDirection(true), 3);
         Assert.Equal(2.0, main.Get2dCameraPitch(), 3);
+
+        // Facing east on the map, a step right (2 units of 10 m) goes 20 m south.
+        main.MoveCameraView(400, 0);
+        Assert.True(main.Render(1f, ref err), err);
+        double x0 = 0, y0 = 0, x1 = 0, y1 = 0;
+        main.Get2dCameraPosition(ref x0, ref y0);
+        main.MoveCameraPosition("D", 1);
+        Assert.True(main.Render(1f, ref err), err);
+        main.Get2dCameraPosition(ref x1, ref y1);
+        Assert.Equal(x0, x1, 3);
+        Assert.Equal(y0 - 20, y1, 3);
     }
 
     [Fact]
