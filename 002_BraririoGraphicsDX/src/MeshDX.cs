@@ -50,12 +50,12 @@ namespace Braririo.GraphicsDX
 
         ~MeshDX()
         {
-            // The catch also covers a mesh that was never assigned or a material list that was
-            // never created.
+            // The catch also covers a mesh that was never assigned; a material list that was
+            // never created is skipped.
             try { myMesh.Dispose(); }
             catch { }
             
-            for (int i = 0; i < materialList.Length; i++)
+            for (int i = 0; materialList != null && i < materialList.Length; i++)
             {
                 // Each material is disposed separately, so one failure does not stop the rest.
                 try { materialList[i].dispose(); }
