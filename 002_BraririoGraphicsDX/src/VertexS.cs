@@ -30,9 +30,9 @@ namespace Braririo.GraphicsDX
         {
             get
             {
-                // This format has no texture coordinate flag, so it does not describe the 32-byte
-                // struct. Draw with GetVertexElements when the texture coordinate is needed.
-                return VertexFormats.Position | VertexFormats.Normal;
+                // This format carries position, normal and one texture coordinate set, so it
+                // describes the 32-byte struct.
+                return VertexFormats.Position | VertexFormats.Normal | VertexFormats.Texture1;
             }
         }
 

@@ -21,6 +21,7 @@ namespace Microsoft.DirectX.Direct3D
     {
         Position = 0x2,
         Normal = 0x10,
+        Texture1 = 0x100,
     }
 
     public enum LockFlags { None = 0 }
