@@ -410,6 +410,7 @@ namespace QuareRo
             Result.eVisible = orgEnt.eVisible;
             Result.lBackBrush.Color1 = orgEnt.lBackBrush.Color1;
             Result.lBackBrush.Color2 = orgEnt.lBackBrush.Color2;
+            Result.lBackBrush.Style = orgEnt.lBackBrush.Style;
             Result.lDrawAtrIndex = orgEnt.lDrawAtrIndex;
             Result.lDrawLabelId = orgEnt.lDrawLabelId;
             Result.lFont.Name = orgEnt.lFont.Name;
@@ -417,6 +418,7 @@ namespace QuareRo
             Result.lFont.Style = orgEnt.lFont.Style;
             Result.lFrontBrush.Color1 = orgEnt.lFrontBrush.Color1;
             Result.lFrontBrush.Color2 = orgEnt.lFrontBrush.Color2;
+            Result.lFrontBrush.Style = orgEnt.lFrontBrush.Style;
             Result.lPen.Color = orgEnt.lPen.Color;
             Result.lPen.DashStyle = orgEnt.lPen.DashStyle;
             Result.lPen.EndCap = orgEnt.lPen.EndCap;
