@@ -234,10 +234,10 @@ namespace AreaCalculator
     /// </summary>
     public double angleHaversine(CPoint2D point2)
     {
-      double deltaLon = (point2.X - this.X) * 0.017453292519943295;
-      double deltaLat = (point2.Y - this.Y) * 0.017453292519943295;
-      double lat1 = this.Y * 0.017453292519943295;
-      double lat2 = point2.Y * 0.017453292519943295;
+      double deltaLon = (point2.X - this.X) * ConstantValue.DEG_2_RAD;
+      double deltaLat = (point2.Y - this.Y) * ConstantValue.DEG_2_RAD;
+      double lat1 = this.Y * ConstantValue.DEG_2_RAD;
+      double lat2 = point2.Y * ConstantValue.DEG_2_RAD;
       double sinHalfLat = Math.Sin(deltaLat / 2.0);
       double sinHalfLatSquared = sinHalfLat * sinHalfLat;
       double sinHalfLon = Math.Sin(deltaLon / 2.0);
@@ -258,8 +258,8 @@ namespace AreaCalculator
       double k0 = 0.9996;
       // Wraps longitude into [-180, 180); 190 becomes -170.
       double lonTemp = lon + 180.0 - (int) ((lon + 180.0) / 360.0) * 360 - 180.0;
-      double latRad = lat * 0.017453292519943295;
-      double lonRad = lonTemp * 0.017453292519943295;
+      double latRad = lat * ConstantValue.DEG_2_RAD;
+      double lonRad = lonTemp * ConstantValue.DEG_2_RAD;
       // Six-degree zones from -180; lon 10 gives (190/6)+1 = 32.
       int zoneNumber = (int) ((lonTemp + 180.0) / 6.0) + 1;
       // Exceptions to the plain zone rule for the 56-64 and 72-84 latitude bands.
@@ -278,7 +278,7 @@ namespace AreaCalculator
       }
       // Central meridian of the zone; zone 32 gives 9 degrees.
       double lonOrigin = (zoneNumber - 1) * 6 - 180 + 3;
-      double lonOriginRad = lonOrigin * 0.017453292519943295;
+      double lonOriginRad = lonOrigin * ConstantValue.DEG_2_RAD;
       UTMZone = zoneNumber.ToString() + this.UTMLetterDesignator(lat);
       double eccPrimeSquared = eccentricitySquared / (1.0 - eccentricitySquared);
       double n = equatorialRadius / Math.Sqrt(1.0 - eccentricitySquared * Math.Sin(latRad) * Math.Sin(latRad));
