@@ -33,7 +33,7 @@ namespace AreaCalculator
       double dot = vector1.X * vector2.X + vector1.Y * vector2.Y;
       // Math.Abs is never below 0, so this branch is never taken; Atan2(0, 0) returns 0.
       if (Math.Abs(cross) < 0.0 && Math.Abs(dot) < 0.0)
-        return 1.5707963267948966;
+        return ConstantValue.PI_2;
       else
         return Math.Atan2(cross, dot);
     }
