@@ -155,7 +155,7 @@ namespace AreaCalculator
                 pDiff = p1 - p0;
                 // Only outlines whose last point repeats the first within 1e-16 count as closed.
                 // Open ones get no segment list at all.
-                if (pDiff.module() < 1.0e-16)
+                if (pDiff.module() < ConstantValue.SmallValue)
                 {
                     ix = m_arrlSegmentArrLst.Add(new CSegmentList());
                     listRef = (CSegmentList)m_arrlSegmentArrLst[ix];
@@ -178,11 +178,11 @@ namespace AreaCalculator
                         pDiff = p1 - p0;
                         // Consecutive duplicate points are skipped, so no segment ever has zero
                         // length.
-                        if (pDiff.module() > 1.0e-16)
+                        if (pDiff.module() > ConstantValue.SmallValue)
                         {
                             // The repeated closing point is not turned into a node. The closing
                             // edge back to nFirst is added once after the loop instead.
-                            if (ix != arrIntTabSz[i] - 1 || (p1 - pFirst).module() > 1.0e-16)
+                            if (ix != arrIntTabSz[i] - 1 || (p1 - pFirst).module() > ConstantValue.SmallValue)
                             {
                                 if (pHash.ContainsKey(p1))
                                 {
@@ -206,7 +206,7 @@ namespace AreaCalculator
                     pDiff = p1 - p0;
                     // If every point was a duplicate, nPrev is still nFirst and no closing segment
                     // is added. The list can then be empty.
-                    if (pDiff.module() > 1.0e-16)
+                    if (pDiff.module() > ConstantValue.SmallValue)
                     {
                         refSeg = new CSegment(nPrev, nFirst, null, null);
                         listRef.Add(refSeg);
@@ -230,7 +230,7 @@ namespace AreaCalculator
                     p0 = pSegRef.GetLeftNodeRef();
                     p1 = pSegRef.GetRightNodeRef();
                     pDiff = p1 - p0;
-                    if (pDiff.module() < 1e-16) break;
+                    if (pDiff.module() < ConstantValue.SmallValue) break;
                 }
             }
         }

@@ -111,7 +111,7 @@ namespace AreaCalculator
     {
       double diffX = Math.Abs(Point1.X - Point2.X);
       double diffY = Math.Abs(Point1.Y - Point2.Y);
-      if (diffX < 1e-16 && diffY < 1e-16)
+      if (diffX < ConstantValue.SmallValue && diffY < ConstantValue.SmallValue)
         return true;
       else
         return false;
@@ -185,16 +185,16 @@ namespace AreaCalculator
     /// </summary>
     public static bool operator <(CPoint2D Point1, CPoint2D Point2)
     {
-      if (Math.Abs(Point1.X - Point2.X) > 1e-16)
+      if (Math.Abs(Point1.X - Point2.X) > ConstantValue.SmallValue)
       {
-        if (Point1.X + 1e-16 < Point2.X)
+        if (Point1.X + ConstantValue.SmallValue < Point2.X)
           return true;
         else
           return false;
       }
-      else if (Math.Abs(Point1.Y - Point2.Y) > 1e-16)
+      else if (Math.Abs(Point1.Y - Point2.Y) > ConstantValue.SmallValue)
       {
-        if (Point1.Y + 1e-16 < Point2.Y)
+        if (Point1.Y + ConstantValue.SmallValue < Point2.Y)
           return true;
         else
           return false;
@@ -205,16 +205,16 @@ namespace AreaCalculator
 
     public static bool operator >(CPoint2D Point1, CPoint2D Point2)
     {
-      if (Math.Abs(Point1.X - Point2.X) > 1e-16)
+      if (Math.Abs(Point1.X - Point2.X) > ConstantValue.SmallValue)
       {
-        if (Point2.X + 1e-16 < Point1.X)
+        if (Point2.X + ConstantValue.SmallValue < Point1.X)
           return true;
         else
           return false;
       }
-      else if (Math.Abs(Point1.Y - Point2.Y) > 1e-16)
+      else if (Math.Abs(Point1.Y - Point2.Y) > ConstantValue.SmallValue)
       {
-        if (Point2.Y + 1e-16 < Point1.Y)
+        if (Point2.Y + ConstantValue.SmallValue < Point1.Y)
           return true;
         else
           return false;

@@ -192,12 +192,12 @@ namespace AreaCalculator
 
             // The perpendicular-bisector slopes below divide by (By - Ay) and (Cy - Ay). A node
             // whose y matches A's is therefore moved out of the A slot before those divisions.
-            if (Math.Abs(fAy - fBy) < 1E-16)
+            if (Math.Abs(fAy - fBy) < ConstantValue.SmallValue)
             {
                 dSwap(ref fAx, ref fCx);
                 dSwap(ref fAy, ref fCy);
             }
-            else if (Math.Abs(fAy - fCy) < 1E-16)
+            else if (Math.Abs(fAy - fCy) < ConstantValue.SmallValue)
             {
                 dSwap(ref fAx, ref fBx);
                 dSwap(ref fAy, ref fBy);
@@ -206,7 +206,7 @@ namespace AreaCalculator
 
             // If a zero y-difference is still left after the swap, the slopes cannot be formed, so
             // the triangle is reported as degenerate.
-            if (Math.Abs(fAy - fBy) < 1E-16 || Math.Abs(fAy - fCy) < 1E-16)
+            if (Math.Abs(fAy - fBy) < ConstantValue.SmallValue || Math.Abs(fAy - fCy) < ConstantValue.SmallValue)
             {
                 return true;
             }
@@ -217,7 +217,7 @@ namespace AreaCalculator
             // Equal bisector slopes mean the bisectors never meet, so the points are collinear.
             // Returning here also keeps the division by (dSlope2 - dSlope1) below from being by
             // zero.
-            if (Math.Abs(dSlope1 - dSlope2) < 1E-16)
+            if (Math.Abs(dSlope1 - dSlope2) < ConstantValue.SmallValue)
             {
                 return true;
             }
@@ -264,7 +264,7 @@ namespace AreaCalculator
             CPoint2D refVectSide1 = GetNodeRef1() - GetNodeRef0();
             CPoint2D refVectSide2 = GetNodeRef2() - GetNodeRef0();
             double d = refVectSide1.X * refVectSide2.Y - refVectSide1.Y * refVectSide2.X;
-            if (Math.Abs(d) < 1E-16) return false;
+            if (Math.Abs(d) < ConstantValue.SmallValue) return false;
             return true;
         }
 
@@ -397,7 +397,7 @@ namespace AreaCalculator
             double fDescr2 = (refTriangVect2.X * refTriangPntVect.Y - refTriangVect2.Y * refTriangPntVect.X);
             fDescr1 = fDescr1 / refTriangPntVect.module();
             fDescr2 = fDescr2 / refTriangPntVect.module();
-            if (fDescr2 > 1E-16 && fDescr1 < -1E-16)
+            if (fDescr2 > ConstantValue.SmallValue && fDescr1 < -ConstantValue.SmallValue)
             {
                 return false;
             }
