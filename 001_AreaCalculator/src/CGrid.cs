@@ -351,7 +351,7 @@ namespace AreaCalculator
             CTriangle refTriangCurrent;
             CTriangle refTriangNext = null;
 
-            CPoint2D refPntIn = new CPoint2D((CPoint2D)refNodeIn);
+            CPoint2D refPntIn = new CPoint2D(refNodeIn);
 
             // Walks from triangle 0 through neighbours toward the point until the triangle holding
             // it is reached.
@@ -562,7 +562,7 @@ namespace AreaCalculator
                         (pRight.Y > refPntIn.Y && pLeft.Y <= refPntIn.Y))
                     {
                         x = (pRight.X - pLeft.X) * (refPntIn.Y - pLeft.Y) / (pRight.Y - pLeft.Y) + pLeft.X;
-                        if (x > (double)refPntIn.X)
+                        if (x > refPntIn.X)
                             iCntLeft++;
                     }
                 }
@@ -633,14 +633,14 @@ namespace AreaCalculator
                                     bFire = true;
                                 pntTriCenter = triang.GetTriangCenterPnt();
 
-                                if ((pLeft.Y > (double)pntTriCenter.Y && pRight.Y <= (double)pntTriCenter.Y) ||
-                                    (pRight.Y > (double)pntTriCenter.Y && pLeft.Y <= (double)pntTriCenter.Y))
+                                if ((pLeft.Y > pntTriCenter.Y && pRight.Y <= pntTriCenter.Y) ||
+                                    (pRight.Y > pntTriCenter.Y && pLeft.Y <= pntTriCenter.Y))
                                 {
 
-                                    x = (pRight.X - pLeft.X) * (double)(pntTriCenter.Y - pLeft.Y) / (pRight.Y - pLeft.Y) +
+                                    x = (pRight.X - pLeft.X) * (pntTriCenter.Y - pLeft.Y) / (pRight.Y - pLeft.Y) +
                                         pLeft.X;
 
-                                    if (x > (double)pntTriCenter.X)
+                                    if (x > pntTriCenter.X)
                                         triang.SetTriangCross(triang.GetTriangCross() + 1);
                                 }
                             }
