@@ -150,8 +150,7 @@ namespace AreaCalculator
             double fSideNode0Node1 = GetNodeRef0().DistanceTo(GetNodeRef1());
             double fSideNode1Node2 = GetNodeRef1().DistanceTo(GetNodeRef2());
             double fSideNode0Node2 = GetNodeRef0().DistanceTo(GetNodeRef2());
-            double fAreaTriang = fSideNode0Node1 * fSideNode1Node2 * fSideNode0Node2 / (4 * fRadCentNodeRef0);
-            return fAreaTriang;
+            return fSideNode0Node1 * fSideNode1Node2 * fSideNode0Node2 / (4 * fRadCentNodeRef0);
         }
 
         /// <summary>
@@ -169,8 +168,7 @@ namespace AreaCalculator
                                  Math.Tan((fAngleSemiSum - fAngl0To1) / 2) *
                                  Math.Tan((fAngleSemiSum - fAngl1To2) / 2) *
                                  Math.Tan((fAngleSemiSum - fAng0To2) / 2);
-            double fAreaTriang = 4 * CNode.m_fEarthMeanRadius * Math.Atan(Math.Sqrt(fExpression)) * CNode.m_fEarthMeanRadius;
-            return fAreaTriang;
+            return 4 * CNode.m_fEarthMeanRadius * Math.Atan(Math.Sqrt(fExpression)) * CNode.m_fEarthMeanRadius;
         }
 
         /// <summary>
