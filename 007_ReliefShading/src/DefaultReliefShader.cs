@@ -41,8 +41,7 @@ namespace ReliefShading {
 
 		private UKRasterDem LoadDem(string demDataFileName) {
 			UKDemLoader loader = new UKDemLoader();
-			UKRasterDem dem = loader.LoadDem(demDataFileName);
-			return dem;
+			return loader.LoadDem(demDataFileName);
 		}
 
 		private Image GenerateShading(IRasterDem dem) {
@@ -50,8 +49,7 @@ namespace ReliefShading {
 			shadingParameters.ShadingIntensity = this.shadingIntensity;
 			// The shading method is passed as it stands, so a null method set through the property
 			// reaches the library.
-			Image shadedImage = DemProcessor.GenerateShadedReliefImage(dem, this.shadingMethod, shadingParameters);
-			return shadedImage;
+			return DemProcessor.GenerateShadedReliefImage(dem, this.shadingMethod, shadingParameters);
 		}
 	}
 }
