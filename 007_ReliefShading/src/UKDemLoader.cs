@@ -70,8 +70,8 @@ namespace ReliefShading {
 			// Metres per degree are taken from a sphere of radius 6360 km; longitude is scaled by
 			// the cosine of the centre latitude.
 			double earthCircumInLatitude = 6360 * 1000 * 2 * Math.PI;
-			double earthCircumInLatitudeInLatitude = Math.Cos(GeometryUtils.Deg2Rad(lat)) * earthCircumInLatitude;
-			double earthCircumDegreeInLatitude = earthCircumInLatitudeInLatitude / 360;
+			double earthCircumAtLatitude = Math.Cos(GeometryUtils.Deg2Rad(lat)) * earthCircumInLatitude;
+			double earthCircumDegreeInLatitude = earthCircumAtLatitude / 360;
 			double earthCircumDegreeInLongitude = earthCircumInLatitude / 360;
 			dem = new UKRasterDem(
 				resolutionInMeters,
