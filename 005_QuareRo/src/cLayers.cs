@@ -318,10 +318,9 @@ namespace QuareRo
                 {
                     // A null entry is cloned as a zeroed entity. Its pWgsPts is null, so CloneEnt
                     // will throw on it.
-                    cLayers.sEntities defaultValue = default;
                     // Each item must be a boxed sEntities. Any other type throws
                     // InvalidCastException on unboxing.
-                    Result.Ent.Add(this.CloneEnt((cLayers.sEntities)(orgLayer.Ent[i] ?? defaultValue)));
+                    Result.Ent.Add(this.CloneEnt((cLayers.sEntities)(orgLayer.Ent[i] ?? default(cLayers.sEntities))));
                 }
             }
             Result.pChangeVisible = orgLayer.pChangeVisible;
