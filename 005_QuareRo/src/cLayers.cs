@@ -340,8 +340,8 @@ namespace QuareRo
         {
             cLayers.sEntAttrib tmpAtr = default;
             cLayers.sEntAttrib dstAtr = default;
-            cLayers.sEntPoint TmpPts = default, TmpPts2 = default;
-            cLayers.sEntPoint tmpPts = default;
+            cLayers.sEntPoint wgsPts = default, localPts = default;
+            cLayers.sEntPoint dstPts = default;
             cLayers.sEntities Result = default;
 
             Result.dAngle = orgEnt.dAngle;
@@ -443,60 +443,60 @@ namespace QuareRo
             {
                 // A null list item becomes a zeroed point with no attributes. Any other item must
                 // be a boxed sEntPoint, or the unboxing cast throws InvalidCastException.
-                TmpPts = (cLayers.sEntPoint)(orgEnt.pWgsPts[i] ?? default(cLayers.sEntPoint));
-                tmpPts.X = TmpPts.X;
-                tmpPts.Y = TmpPts.Y;
-                tmpPts.Z = TmpPts.Z;
-                if (TmpPts.pAtr != null)
+                wgsPts = (cLayers.sEntPoint)(orgEnt.pWgsPts[i] ?? default(cLayers.sEntPoint));
+                dstPts.X = wgsPts.X;
+                dstPts.Y = wgsPts.Y;
+                dstPts.Z = wgsPts.Z;
+                if (wgsPts.pAtr != null)
                 {
-                    tmpPts.pAtr = new ArrayList();
-                    var loopTo2 = TmpPts.pAtr.Count - 1;
+                    dstPts.pAtr = new ArrayList();
+                    var loopTo2 = wgsPts.pAtr.Count - 1;
                     for (int j = 0; j <= loopTo2; j++)
                     {
-                        tmpAtr = (cLayers.sEntAttrib)(TmpPts.pAtr[j] ?? default(cLayers.sEntAttrib));
+                        tmpAtr = (cLayers.sEntAttrib)(wgsPts.pAtr[j] ?? default(cLayers.sEntAttrib));
                         dstAtr.Id = tmpAtr.Id;
                         dstAtr.Name = tmpAtr.Name;
                         dstAtr.Tag = tmpAtr.Tag;
                         dstAtr.Type = tmpAtr.Type;
                         dstAtr.Data = tmpAtr.Data;
-                        tmpPts.pAtr.Add(dstAtr);
+                        dstPts.pAtr.Add(dstAtr);
                     }
                 }
                 else
                 {
-                    tmpPts.pAtr = null;
+                    dstPts.pAtr = null;
                 }
-                // Add boxes a copy of the struct, so reusing tmpPts for the local point below
+                // Add boxes a copy of the struct, so reusing dstPts for the local point below
                 // leaves this stored WGS point unchanged.
-                Result.pWgsPts.Add(tmpPts);
+                Result.pWgsPts.Add(dstPts);
                 // Read at the same index i as the WGS point, so the two lists stay paired one to
                 // one. For example, with 3 WGS points, local items 0 to 2 are read.
-                TmpPts2 = (cLayers.sEntPoint)(orgEnt.pLocalPts[i] ?? default(cLayers.sEntPoint));
-                tmpPts.X = TmpPts2.X;
-                tmpPts.Y = TmpPts2.Y;
-                tmpPts.Z = TmpPts2.Z;
-                // pAtr is reset in both branches because tmpPts still holds the WGS point's list
+                localPts = (cLayers.sEntPoint)(orgEnt.pLocalPts[i] ?? default(cLayers.sEntPoint));
+                dstPts.X = localPts.X;
+                dstPts.Y = localPts.Y;
+                dstPts.Z = localPts.Z;
+                // pAtr is reset in both branches because dstPts still holds the WGS point's list
                 // from above. Without the reset, the local point would share it.
-                if (TmpPts2.pAtr != null)
+                if (localPts.pAtr != null)
                 {
-                    tmpPts.pAtr = new ArrayList();
-                    var loopTo3 = TmpPts2.pAtr.Count - 1;
+                    dstPts.pAtr = new ArrayList();
+                    var loopTo3 = localPts.pAtr.Count - 1;
                     for (int j = 0; j <= loopTo3; j++)
                     {
-                        tmpAtr = (cLayers.sEntAttrib)(TmpPts2.pAtr[j] ?? default(cLayers.sEntAttrib));
+                        tmpAtr = (cLayers.sEntAttrib)(localPts.pAtr[j] ?? default(cLayers.sEntAttrib));
                         dstAtr.Id = tmpAtr.Id;
                         dstAtr.Name = tmpAtr.Name;
                         dstAtr.Tag = tmpAtr.Tag;
                         dstAtr.Type = tmpAtr.Type;
                         dstAtr.Data = tmpAtr.Data;
-                        tmpPts.pAtr.Add(dstAtr);
+                        dstPts.pAtr.Add(dstAtr);
                     }
                 }
                 else
                 {
-                    tmpPts.pAtr = null;
+                    dstPts.pAtr = null;
                 }
-                Result.pLocalPts.Add(tmpPts);
+                Result.pLocalPts.Add(dstPts);
             }
             Result.eAllowMapEdit = orgEnt.eAllowMapEdit;
             Result.lLabelInCentroid = orgEnt.lLabelInCentroid;
