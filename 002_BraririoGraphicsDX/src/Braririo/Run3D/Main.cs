@@ -115,14 +115,14 @@ namespace Braririo.Run3D
             try
             {
                 // --- устанавливаем режим показа
-                device.device.RenderState.FillMode = (FillMode)devFillMode;
+                device.device.RenderState.FillMode = devFillMode;
 
                 // --- устанавливаем освещение
-                device.device.RenderState.Lighting = (bool)devLighting;
+                device.device.RenderState.Lighting = devLighting;
 
                 // --- устанавливаем обработчик текстуры
-                device.device.SamplerState[0].MagFilter = (TextureFilter)devTextureFilter;
-                device.device.SamplerState[0].MinFilter = (TextureFilter)devTextureFilter;
+                device.device.SamplerState[0].MagFilter = devTextureFilter;
+                device.device.SamplerState[0].MinFilter = devTextureFilter;
 
                 // Fog state is applied on every frame so that changes to the public fields take
                 // effect without a reset.
