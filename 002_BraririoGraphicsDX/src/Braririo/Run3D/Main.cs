@@ -183,7 +183,7 @@ namespace Braririo.Run3D
 
 
         // athemetic to show the DeviceState
-        bool TestCooperativeLevel(float b)
+        bool TestCooperativeLevel(float ratio)
         {
             try
             {
@@ -203,7 +203,7 @@ namespace Braririo.Run3D
                     string err = "";
                     // Any failure inside Reset is caught there and reported only through its error
                     // string, which is discarded here.
-                    Reset(b, ref err);
+                    Reset(ratio, ref err);
                     return true;
                 }
                 catch (DeviceLostException dd)
