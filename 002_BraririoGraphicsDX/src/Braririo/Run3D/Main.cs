@@ -302,7 +302,7 @@ namespace Braririo.Run3D
         // Load a terrain grid
         public bool LoadTerrain(double x1, double y1, double x2, double y2, Stream s, ref string err)
         {
-            int vec1, vec2, vecSize;
+            int faceCount, vertexCount, sampleSize;
 
             try
             {
@@ -318,8 +318,8 @@ namespace Braririo.Run3D
                 rawZ = (int)Math.Floor((y2 - y1) / resolution);
                 // Two triangles per grid cell: a 100 by 50 sample grid has 99*49 cells, giving
                 // 9702 faces and 5000 vertices.
-                vec1 = (rawX - 1) * (rawZ - 1) * 2;
-                vec2 = rawX * rawZ;
+                faceCount = (rawX - 1) * (rawZ - 1) * 2;
+                vertexCount = rawX * rawZ;
             }
             catch (Exception e)
             {
@@ -348,8 +348,8 @@ namespace Braririo.Run3D
                 // 32-bit indices are required because vertex counts of large grids exceed the
                 // 16-bit index range.
                 meshes.MyMesh = new Microsoft.DirectX.Direct3D.Mesh(
-                    vec1,
-                    vec2,
+                    faceCount,
+                    vertexCount,
                     MeshFlags.Managed | MeshFlags.Use32Bit,
                     VertexS.GetVertexElements,
                     device.device
@@ -361,8 +361,8 @@ namespace Braririo.Run3D
                 return false;
             }
             // --- variable declare
-            vecSize = 2;
-            bool left_i = false, inside_i = false, reseek = false;
+            sampleSize = 2;
+            bool rowOutside = false, colOutside = false, reseek = false;
 
             // Bytes per sample in the elevation file: DTED1 stores 16-bit integers and DTED2
             // stores 32-bit floats; any other type keeps 2 and reads no heights.
@@ -370,21 +370,21 @@ namespace Braririo.Run3D
             {
                 case "DTED1":
                 case "short":
-                    vecSize = 2;
+                    sampleSize = 2;
                     break;
                 case "DTED2":
                 case "float":
-                    vecSize = 4;
+                    sampleSize = 4;
                     break;
             }
 
             // --- write our heightmap data
-            int baseX, baseZ;
+            int baseRow, baseCol;
             try
             {
                 // --- определям координаты считывания
-                baseX = (int)Math.Floor((this.y2 - y2) / resolution);
-                baseZ = (int)Math.Floor((x1 - this.x1) / resolution);
+                baseRow = (int)Math.Floor((this.y2 - y2) / resolution);
+                baseCol = (int)Math.Floor((x1 - this.x1) / resolution);
             }
             catch (Exception e)
             {
@@ -395,23 +395,23 @@ namespace Braririo.Run3D
             try
             {
                 // --- заполнение вершин данными
-                VertexS[] frame = meshes.LockVertexBuffer<VertexS>();
+                VertexS[] vertices = meshes.LockVertexBuffer<VertexS>();
                 float alt = 0.0f; int zigrid;
-                zigrid = baseX - 1;
+                zigrid = baseRow - 1;
                 for (int j = 0; j < rawZ; j++)
                 {
                     zigrid++;
                     // A row outside the file grid leaves every height in that row at zero.
                     if (zigrid >= 0 && zigrid < rows)
                     {
-                        left_i = false;
+                        rowOutside = false;
                     }
                     else
                     {
-                        left_i = true; // --- для проверки непопадания в сетку
+                        rowOutside = true; // --- для проверки непопадания в сетку
                     }
 
-                    int xigrid = baseZ - 1;
+                    int xigrid = baseCol - 1;
 
                     // --- сделанный когда-то ужас - вычитание поинтов с права
                     for (int i = rawX - 1; i >= 0; i--)
@@ -421,20 +421,20 @@ namespace Braririo.Run3D
                         // before it is read.
                         reseek = false; // --- только один переход
                         alt = 0.0f;
-                        if (left_i == false)
+                        if (rowOutside == false)
                         {
                             xigrid++;
                             if (xigrid >= 0 && xigrid < cols)
                             {
-                                inside_i = false;
+                                colOutside = false;
                             }
                             else
                             {
-                                inside_i = true;
+                                colOutside = true;
                             }
 
                             // --- выборка данных только если в зоне поиска
-                            if (inside_i == false)
+                            if (colOutside == false)
                             {
                                 if (reseek == false)
                                 {
@@ -442,7 +442,7 @@ namespace Braririo.Run3D
                                     // Byte offset of the sample: row-major index times the sample
                                     // size, e.g. row 2, column 3 of 100 columns with DTED2 gives
                                     // (2*100+3)*4 = 812.
-                                    long pos = (zigrid * cols + xigrid) * vecSize;
+                                    long pos = (zigrid * cols + xigrid) * sampleSize;
                                     br.BaseStream.Seek(pos, SeekOrigin.Begin);
                                     reseek = true;
                                 }
@@ -471,7 +471,7 @@ namespace Braririo.Run3D
                         // buffer uses the same stride.
                         // Integer division centres the grid on the origin, and U runs from 1 down
                         // because i counts from the right.
-                        frame[j * rawX + i] = new VertexS(
+                        vertices[j * rawX + i] = new VertexS(
                             i - (rawX - 1) / 2, alt / alt_scale, j - (rawZ - 1) / 2, 0.0f, 0.0f, 0.0f,
                             1.0f - (float)i / (float)rawX, (float)j / (float)rawZ                                                                          
                             );
