@@ -18,8 +18,7 @@ namespace Braririo.GraphicsDX
         {
             // Only adapter 0 is reported, which is the same adapter the constructor creates the
             // device on.
-            String selectedAdapterName = Manager.Adapters[0].Information.Description;
-            return selectedAdapterName;
+            return Manager.Adapters[0].Information.Description;
         }
 
         /// <summary>

@@ -18,8 +18,7 @@ namespace Braririo.GraphicsDX
         {
             // The texture belongs to the device given here and is not valid on another device or
             // after that device is disposed.
-            Texture t = TextureLoader.FromFile(dev.device,filename);
-            return t;
+            return TextureLoader.FromFile(dev.device,filename);
         }
 
         /// <summary>
@@ -31,8 +30,7 @@ namespace Braririo.GraphicsDX
         {
             // The stream is read from its current position, so the caller must position it at the
             // start of the image data.
-            Texture t = TextureLoader.FromStream(dev.device, s);
-            return t;
+            return TextureLoader.FromStream(dev.device, s);
         }
     }
 }

@@ -65,11 +65,10 @@ namespace Braririo.GraphicsDX
             { 
                 // Offsets 0, 12 and 24 match the field order of the struct, so reordering the
                 // fields means updating these offsets.
-                VertexElement[] decl = new VertexElement[] {  new VertexElement(0, 0, DeclarationType.Float3, DeclarationMethod.Default, DeclarationUsage.Position, 0),
+                return new VertexElement[] {  new VertexElement(0, 0, DeclarationType.Float3, DeclarationMethod.Default, DeclarationUsage.Position, 0),
 													new VertexElement(0, 12, DeclarationType.Float3, DeclarationMethod.Default, DeclarationUsage.Normal, 0),
 													new VertexElement(0, 24, DeclarationType.Float2, DeclarationMethod.Default, DeclarationUsage.TextureCoordinate, 0),
 													VertexElement.VertexDeclarationEnd  };
-                return decl;
             }
         }
 
