@@ -142,8 +142,7 @@ Public Class YesNoTypeConverter: Inherits TypeConverter
 	''' </summary>
 	Public Overloads Overrides Function GetStandardValues(ByVal context As ITypeDescriptorContext) As StandardValuesCollection
 		Dim bools As Boolean() = New Boolean() {True, False}
-		Dim valuesCollection As TypeConverter.StandardValuesCollection = New TypeConverter.StandardValuesCollection(bools)
-		Return valuesCollection
+		Return New TypeConverter.StandardValuesCollection(bools)
 	End Function
 
 End Class

@@ -961,8 +961,7 @@ Imports System.Drawing.Design
 
 
         Dim oGoogleMapsScript As ArrayList = GetGoogleMapScripts()
-        Dim bResult As Boolean = oPublic.ExecuteGoogleMapsScripts(oGoogleMapsScript)
-        Return bResult
+        Return oPublic.ExecuteGoogleMapsScripts(oGoogleMapsScript)
     End Function
 #End Region
 

@@ -96,8 +96,7 @@ Public Class cTrack
             Dim Segment As cSegment = DirectCast(Segments(mo_SegmentIndexOnPosition), cSegment)
             ' With a segment under the mouse, the tooltip is "name/distance/segment text".
             ' Otherwise every segment is marked and only the track text is returned.
-            Dim MarkOnMap_Result As String = mo_Name & "/" & TotalAirDistance & "/" & Segment.MarkOnMap(g)
-            Return MarkOnMap_Result
+            Return mo_Name & "/" & TotalAirDistance & "/" & Segment.MarkOnMap(g)
         Else
             For Each Segment As cSegment In Segments
                 Segment.MarkOnMap(g)
