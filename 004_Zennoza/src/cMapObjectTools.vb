@@ -203,7 +203,7 @@ Public Class cMapObjectTools
 			MessageBox.Show(g.GetLanguageValue(184), g.Script.SctName + g.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Exit Sub
 		End If
-		oi = frmMain.fExplorer.GetProjectObjectInfo(CType(selNode.Key, String))
+		oi = frmMain.fExplorer.GetProjectObjectInfo(selNode.Key)
 		If (oi.LayerIndex < 0) Then
 			' We don't know where to store new route
 			MessageBox.Show(g.GetLanguageValue(184), g.Script.SctName + g.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -255,7 +255,7 @@ ReadyForCreate:
 
 			' Find the group and layer to create MapObject from Selected MapObject in The Tree
 			If g.ActiveMapObject IsNot Nothing Then
-				oi = frmMain.fExplorer.GetProjectObjectInfo(CType(g.ActiveMapObject.ProjectNode.Key, String))
+				oi = frmMain.fExplorer.GetProjectObjectInfo(g.ActiveMapObject.ProjectNode.Key)
 				g.ActiveMapObject.Deactivate()
 			End If
 			g.ActiveMapObject = Nothing
@@ -500,7 +500,7 @@ ReadyForCreate:
 			newMapObject.AfterEdit(False)
 		End If
 		'
-		Dim objInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CType(oldMapObject.ProjectNode.Key, String))
+		Dim objInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(oldMapObject.ProjectNode.Key)
 		Dim group As cGroup = CType(g.Groups(objInfo.GroupIndex), cGroup)
 		Dim layer As cLayer = CType(group.Layers(objInfo.LayerIndex), cLayer)
 		' The new object goes right after the source, which stays in place. Insert shifts the
@@ -585,7 +585,7 @@ ReadyForCreate:
 		End If
 		'
 		Dim obj1 As cMapObject = CType(objects(0), cMapObject)
-		Dim objInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CType(obj1.ProjectNode.Key, String))
+		Dim objInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(obj1.ProjectNode.Key)
 		Dim group As cGroup = CType(g.Groups(objInfo.GroupIndex), cGroup)
 		Dim layer As cLayer = CType(group.Layers(objInfo.LayerIndex), cLayer)
 		' Added at the end of the first selected object's layer, whatever layers the other
