@@ -375,7 +375,7 @@ Imports DravaRex
                 ' The copy is appended, so newIndex is always the last index.
                 Dim newIndex As Integer = Me.Layers.Add(newLayer)
 
-                Dim info As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(Me.ProjectNode.Key))
+                Dim info As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(Me.ProjectNode.Key)
 
                 ' The tree key is built from the group index and the new layer's index. For
                 ' example, group 2 with the copy added at index 5 gives "G2_5_". The group index

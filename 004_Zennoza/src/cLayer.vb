@@ -529,7 +529,7 @@ Public Class cLayer
                 SetMouseCursor(Cursors.WaitCursor)
                 SetInfoText(GetLanguageValue(1301))
 
-                Dim LayerInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+                Dim LayerInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
                 Dim WorkGroup As cGroup = CType(Groups.Item(LayerInfo.GroupIndex), cGroup)
 
                 Dim myLayer As New cLayer

@@ -779,7 +779,7 @@ Public MustInherit Class cMapObject
         Temp.AfterEdit(False)
 
         ' ProjectNode must be set; an object without a tree node cannot be simplified.
-        Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+        Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
         Dim Group As cGroup = CType(Groups(ObjectInfo.GroupIndex), cGroup)
         Dim Layer As cLayer = CType(Group.Layers(ObjectInfo.LayerIndex), cLayer)
 

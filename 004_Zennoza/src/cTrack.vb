@@ -357,7 +357,7 @@ Public Class cTrack
                 NewSegment.AfterEdit(False)
                 Segments.Add(NewSegment)
 
-                Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+                Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
                 ' The points are cloned before the old segments are disposed, so the merged
                 ' segment never holds point objects owned by a disposed segment. Segments are
                 ' joined in list order: segments of 3 and 5 points give one segment of 8 points,
@@ -382,7 +382,7 @@ Public Class cTrack
                 ' Removes this whole track from its layer, but only after the user answers Yes.
                 ' The group, layer and object indexes come from the explorer node key, so they
                 ' must be read before the removal and the tree rebuilt afterwards.
-                Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+                Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
                 Dim Group As cGroup = DirectCast(rQuo.Groups(ObjectInfo.GroupIndex), cGroup)
                 Dim Layer As cLayer = DirectCast(Group.Layers(ObjectInfo.LayerIndex), cLayer)
                 Layer.MapObjects.RemoveAt(ObjectInfo.MapObjectIndex)
@@ -483,7 +483,7 @@ Public Class cTrack
         ' named with " 3" and gets index 2.
         Dim SegmentIndex As Integer = Segments.Add(NewSegment)
 
-        Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+        Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
         NewSegment.ProjectNode = New Crownwood.DotNetMagic2005.Controls.Node(NewSegment.Name)
         NewSegment.ProjectNode.Image = NewSegment.TreeImage
         NewSegment.ProjectNode.Key = "GroupIndex_" & ObjectInfo.GroupIndex.ToString & "-LayerIndex_" & ObjectInfo.LayerIndex.ToString & "-MapObjectIndex_" & ObjectInfo.MapObjectIndex.ToString & "-SegmentIndex_" & SegmentIndex.ToString

@@ -820,7 +820,7 @@ Public Class cWpts
                     frmMain.Cursor = Cursors.WaitCursor
                     p_Public.SetInfoText(p_Public.GetLanguageValue(455, "", "", "", "", "", "", ""), False)
                     'Delete MapObject
-                    Dim ObjInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(Me.ProjectNode.Key))
+                    Dim ObjInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(Me.ProjectNode.Key)
                     Dim gO As cGroup = CType(p_Public.Groups.Item(ObjInfo.GroupIndex), cGroup)
                     Dim lO As cLayer = CType(gO.Layers.Item(ObjInfo.LayerIndex), cLayer)
                     lO.MapObjects.RemoveAt(ObjInfo.MapObjectIndex)
