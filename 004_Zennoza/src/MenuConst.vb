@@ -28,10 +28,10 @@ Public NotInheritable Class MenuConst
     ' Help menu
     Public Const TopicHelp As String = "About"                  'F1
     ' Window menu
-    Public Const MnuFunctionsJumpToCoordinateNumber As String = "Shows or hides search form"     'F3
-    Public Const MnuFunctionsGridProperties As String = "Shows or hides explorer tool window"    'F5
-    Public Const MnuFunctionsMapObjectReview As String = "Makes the next tool window closable"   'F9
-    Public Const MnuFunctionsMeasureNeigborArea As String = "Closes the focused tool window"     'F10
+    Public Const MnuWindowSearch As String = "Shows or hides search form"                      'F3
+    Public Const MnuWindowExplorer As String = "Shows or hides explorer tool window"           'F5
+    Public Const MnuWindowNextClosable As String = "Makes the next tool window closable"       'F9
+    Public Const MnuWindowCloseFocused As String = "Closes the focused tool window"            'F10
     ' View menu
-    Public Const MnuFunctionsMapView As String = "Switches to full screen view"                  'F11
+    Public Const MnuViewFullScreen As String = "Switches to full screen view"                  'F11
 End Class

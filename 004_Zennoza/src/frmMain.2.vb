@@ -149,26 +149,26 @@ Partial Public Class frmMain
                     End If
 
                 Case Keys.F3
-                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuFunctionsJumpToCoordinateNumber)
+                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuWindowSearch)
                     MenuBarFunctions(aMenu, Nothing)
 
                 Case Keys.F4
                     MainForm.ShowJumpToCoordinateForm()
 
                 Case Keys.F5
-                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuFunctionsGridProperties)
+                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuWindowExplorer)
                     MenuBarFunctions(aMenu, Nothing)
 
                 Case Keys.F9
-                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuFunctionsMapObjectReview)
+                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuWindowNextClosable)
                     MenuBarFunctions(aMenu, Nothing)
 
                 Case Keys.F10
-                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuFunctionsMeasureNeigborArea)
+                    aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuWindowCloseFocused)
                     MenuBarFunctions(aMenu, Nothing)
 
                 Case Keys.F11
-                    aMenu = FindMenuCommand(MenuViewPopOut, MenuConst.MnuFunctionsMapView)
+                    aMenu = FindMenuCommand(MenuViewPopOut, MenuConst.MnuViewFullScreen)
                     MenuFunctionsMapView(aMenu, Nothing)
 
                 Case Keys.F12
