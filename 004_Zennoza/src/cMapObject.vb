@@ -159,7 +159,7 @@ Public MustInherit Class cMapObject
         mo_Name = ""
         mo_Note = ""
         mo_TreeImage = Nothing
-        mo_PointDefaultName = gen.GetLanguageValue(gen.mcLanguage_LabelPointAbbreviation) & gen.chr64 & gen.mcEmptyString
+        mo_PointDefaultName = gen.GetLanguageValue(gen.mcLanguage_LabelPointAbbreviation) & gen.mcParamPointsCount & gen.mcEmptyString
         mo_Visible = True
         mo_Detectable = True
         mo_Moveable = True
@@ -847,7 +847,7 @@ Public MustInherit Class cMapObject
             If Distance >= 0 And Distance <= mo_LineWidth / 2 + settings.MouseMoveSensitivityPix Then
 
                 Index = i
-                Point.Name = PointA.Name & gen.chr47 & PointB.Name
+                Point.Name = PointA.Name & gen.mcPointNameSeparator & PointB.Name
                 ' Inserting at index i puts the new point between PointA (i - 1) and PointB (i),
                 ' which keeps the order along the line.
                 Points.Insert(Index, Point)

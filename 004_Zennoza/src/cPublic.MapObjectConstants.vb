@@ -9,12 +9,11 @@ Partial Public Class cPublic
 
 #Region "Map object texts"
     Public Const mcEmptyString As String = ""
-    ''' <summary>Chr(64), the counter slot of a new object's default point name ("Pt@" gives Pt001, Pt002...).</summary>
-    Public Const chr64 As String = "@"
-    ''' <summary>Chr(47), between the two neighbour names of a point inserted into a line.</summary>
-    Public Const chr47 As String = "/"
-    ''' <summary>What AfterEdit replaces by the point's number in the default point name: the chr64 slot.</summary>
-    Public Const mcParamPointsCount As String = chr64
+    ''' <summary>Between the two neighbour names of a point inserted into a line.</summary>
+    Public Const mcPointNameSeparator As String = "/"
+    ''' <summary>The counter slot of a new object's default point name ("Pt@" gives Pt001, Pt002...), which
+    ''' AfterEdit replaces by the point's number.</summary>
+    Public Const mcParamPointsCount As String = "@"
     Public Const mcDecimalPoint As String = "."
     Public Const mcValueSeparator As String = ";"
     ''' <summary>PointsToString trims a trailing "#", so the item separator is "#".</summary>
