@@ -782,20 +782,15 @@ ReadyForCreate:
 		'
 		Select Case MapObjectType
 			Case "cRoute"
-				Dim route As New cRoute()
-				Return route
+				Return New cRoute()
 			Case "cWpts"
-				Dim Waypoint As New cWpts()
-				Return Waypoint
+				Return New cWpts()
 			Case "cArea"
-				Dim area As New cArea()
-				Return area
+				Return New cArea()
 			Case "cTrack"
-				Dim Track As New cTrack()
-				Return Track
+				Return New cTrack()
 			Case "cSegment"
-				Dim Segment As New cSegment()
-				Return Segment
+				Return New cSegment()
 			Case Else
 				Return Nothing
 		End Select

@@ -567,8 +567,7 @@ Public Class cQuo1x
     ''' </summary>
     Private Function GetFont(ByVal xEnt As sEntities) As Font
         Try
-            Dim f As New Font(xEnt.lFont.Name, xEnt.lFont.Size, CType(xEnt.lFont.Style, FontStyle))
-            Return f
+            Return New Font(xEnt.lFont.Name, xEnt.lFont.Size, CType(xEnt.lFont.Style, FontStyle))
         Catch ex As Exception
             Return Pub.FontRegular
         End Try
