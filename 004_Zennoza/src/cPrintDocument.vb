@@ -5,16 +5,16 @@ Imports System.Drawing.Printing
 Public Class cPrintDocument
 
   '#Region "Page setup variables"
-  Private PrintAreaMargin_Left_mm As Integer = 100 'Potencially printed area, cutted area margins
-  Private PrintAreaMargin_Top_mm As Integer = 100  'Potencially printed area, cutted area margins
-  Private PrintAreaMargin_Right_mm As Integer = 100 'Potencially printed area, cutted area margins
-  Private PrintAreaMargin_Bottom_mm As Integer = 100 'Potencially printed area, cutted area margins
-  Private LimitLineLength_MM As Integer = 10 'Length of the limit lines at the page corners
-  Private LimitLineDistance_MM As Integer = 10 'Distance of the ruler title from the printed area
-  Private CornerCoordDistance_MM As Integer = 2 'Distance of the corner coordinates from the printed area
+  Private PrintAreaMargin_Left As Integer = 100 'Potencially printed area, cutted area margins
+  Private PrintAreaMargin_Top As Integer = 100  'Potencially printed area, cutted area margins
+  Private PrintAreaMargin_Right As Integer = 100 'Potencially printed area, cutted area margins
+  Private PrintAreaMargin_Bottom As Integer = 100 'Potencially printed area, cutted area margins
+  Private LimitLineLength As Integer = 10 'Length of the limit lines at the page corners
+  Private LimitLineDistance As Integer = 10 'Distance of the ruler title from the printed area
+  Private CornerCoordDistance As Integer = 2 'Distance of the corner coordinates from the printed area
 
-  Private PrintMaxWidthMM As Integer = 827 'Max. A4 width (1/100 inch)
-  Private PrintMaxHeightMM As Integer = 1169 'Max. A4 height (1/100 inch)
+  Private PrintMaxWidth As Integer = 827 'Max. A4 width (1/100 inch)
+  Private PrintMaxHeight As Integer = 1169 'Max. A4 height (1/100 inch)
 
   ''' <summary>
   ''' WithEvents is what lets p_PrintDoc_PrintPage attach through Handles.
@@ -111,18 +111,18 @@ Public Class cPrintDocument
     ' limits are swapped too. A landscape A4 sheet of 1169 x 827 keeps both sides, and larger
     ' paper is cut down to A4.
     If p_PrintDoc.DefaultPageSettings.Landscape = False Then
-      If m_PrintAreaWidth > PrintMaxWidthMM Then
-        m_PrintAreaWidth = PrintMaxWidthMM
+      If m_PrintAreaWidth > PrintMaxWidth Then
+        m_PrintAreaWidth = PrintMaxWidth
       End If
-      If m_PrintAreaHeight > PrintMaxHeightMM Then
-        m_PrintAreaHeight = PrintMaxHeightMM
+      If m_PrintAreaHeight > PrintMaxHeight Then
+        m_PrintAreaHeight = PrintMaxHeight
       End If
     Else
-      If m_PrintAreaWidth > PrintMaxHeightMM Then
-        m_PrintAreaWidth = PrintMaxHeightMM
+      If m_PrintAreaWidth > PrintMaxHeight Then
+        m_PrintAreaWidth = PrintMaxHeight
       End If
-      If m_PrintAreaHeight > PrintMaxWidthMM Then
-        m_PrintAreaHeight = PrintMaxWidthMM
+      If m_PrintAreaHeight > PrintMaxWidth Then
+        m_PrintAreaHeight = PrintMaxWidth
       End If
     End If
 
@@ -136,10 +136,10 @@ Public Class cPrintDocument
     Else
       ' Margins are in hundredths of an inch like PageSettings.Bounds, so 100 is one inch per
       ' side. Portrait A4 then leaves 827 - 200 = 627 by 1169 - 200 = 969 units for the map.
-      m_PrintLeft = PrintAreaMargin_Left_mm
-      m_PrintTop = PrintAreaMargin_Top_mm
-      m_PrintRight = PrintAreaMargin_Right_mm
-      m_PrintBottom = PrintAreaMargin_Bottom_mm
+      m_PrintLeft = PrintAreaMargin_Left
+      m_PrintTop = PrintAreaMargin_Top
+      m_PrintRight = PrintAreaMargin_Right
+      m_PrintBottom = PrintAreaMargin_Bottom
     End If
 
     'm_PrintAreaWidth: Nutzgrösse in x-Richtung (bedruckbarer Bereich)
@@ -958,7 +958,7 @@ Public Class cPrintDocument
       g.FillRectangle(Brushes.White, New Rectangle(X1 + 1, Y1 + 1, mySize.Width, mySize.Height))
       g.DrawString(s0, Fnt, Brushes.Black, X1 + 1, (Y1 + 1))
     Else
-      g.DrawString(s0, Fnt, Brushes.Black, X1 + CornerCoordDistance_MM, Y1 - mySize.Height - CornerCoordDistance_MM)
+      g.DrawString(s0, Fnt, Brushes.Black, X1 + CornerCoordDistance, Y1 - mySize.Height - CornerCoordDistance)
     End If
 
     mySize = g.MeasureString(s1, Fnt)
@@ -966,7 +966,7 @@ Public Class cPrintDocument
       g.FillRectangle(Brushes.White, New Rectangle(X1 + m_PrintAreaWidth - mySize.Width - 1, Y1 + 1, mySize.Width, mySize.Height))
       g.DrawString(s1, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width - 1, (Y1 + 1))
     Else
-      g.DrawString(s1, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width - CornerCoordDistance_MM, Y1 - mySize.Height - CornerCoordDistance_MM)
+      g.DrawString(s1, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width - CornerCoordDistance, Y1 - mySize.Height - CornerCoordDistance)
     End If
 
     mySize = g.MeasureString(s2, Fnt)
@@ -974,7 +974,7 @@ Public Class cPrintDocument
       g.FillRectangle(Brushes.White, New Rectangle(X1 + 1, Y1 + m_PrintAreaHeight - mySize.Height - 1, mySize.Width, mySize.Height))
       g.DrawString(s2, Fnt, Brushes.Black, X1 + 1, Y1 + m_PrintAreaHeight - mySize.Height - 1)
     Else
-      g.DrawString(s2, Fnt, Brushes.Black, X1 + CornerCoordDistance_MM, Y1 + m_PrintAreaHeight + CornerCoordDistance_MM)
+      g.DrawString(s2, Fnt, Brushes.Black, X1 + CornerCoordDistance, Y1 + m_PrintAreaHeight + CornerCoordDistance)
     End If
 
     mySize = g.MeasureString(s3, Fnt)
@@ -982,7 +982,7 @@ Public Class cPrintDocument
       g.FillRectangle(Brushes.White, New Rectangle(X1 + m_PrintAreaWidth - mySize.Width - 1, Y1 + m_PrintAreaHeight - mySize.Height - 1, mySize.Width, mySize.Height))
       g.DrawString(s3, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width - 1, Y1 + m_PrintAreaHeight - mySize.Height - 1)
     Else
-      g.DrawString(s3, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width - CornerCoordDistance_MM, Y1 + m_PrintAreaHeight + CornerCoordDistance_MM)
+      g.DrawString(s3, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width - CornerCoordDistance, Y1 + m_PrintAreaHeight + CornerCoordDistance)
     End If
 
     Fnt.Dispose()
@@ -990,24 +990,24 @@ Public Class cPrintDocument
   End Sub
 
   ''' <summary>
-  ''' Crop marks: at each frame corner, two lines point outward, LimitLineLength_MM units long.
+  ''' Crop marks: at each frame corner, two lines point outward, LimitLineLength units long.
   ''' </summary>
   Private Sub PrintLimitLines(ByVal g As Graphics, ByVal X1 As Single, ByVal Y1 As Single)
     '-Top-left
-    g.DrawLine(Pens.Black, X1 - LimitLineLength_MM, Y1, X1, Y1)
-    g.DrawLine(Pens.Black, X1, Y1 - LimitLineLength_MM, X1, Y1)
+    g.DrawLine(Pens.Black, X1 - LimitLineLength, Y1, X1, Y1)
+    g.DrawLine(Pens.Black, X1, Y1 - LimitLineLength, X1, Y1)
 
     '-Top-right
-    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1, X1 + m_PrintAreaWidth + LimitLineLength_MM, Y1)
-    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1 - LimitLineLength_MM, X1 + m_PrintAreaWidth, Y1)
+    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1, X1 + m_PrintAreaWidth + LimitLineLength, Y1)
+    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1 - LimitLineLength, X1 + m_PrintAreaWidth, Y1)
 
     '-Bottom-left
-    g.DrawLine(Pens.Black, X1 - LimitLineLength_MM, Y1 + m_PrintAreaHeight, X1, Y1 + m_PrintAreaHeight)
-    g.DrawLine(Pens.Black, X1, Y1 + m_PrintAreaHeight, X1, Y1 + m_PrintAreaHeight + LimitLineLength_MM)
+    g.DrawLine(Pens.Black, X1 - LimitLineLength, Y1 + m_PrintAreaHeight, X1, Y1 + m_PrintAreaHeight)
+    g.DrawLine(Pens.Black, X1, Y1 + m_PrintAreaHeight, X1, Y1 + m_PrintAreaHeight + LimitLineLength)
 
     '-Bottom-right
-    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1 + m_PrintAreaHeight, X1 + m_PrintAreaWidth + LimitLineLength_MM, Y1 + m_PrintAreaHeight)
-    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1 + m_PrintAreaHeight, X1 + m_PrintAreaWidth, Y1 + m_PrintAreaHeight + LimitLineLength_MM)
+    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1 + m_PrintAreaHeight, X1 + m_PrintAreaWidth + LimitLineLength, Y1 + m_PrintAreaHeight)
+    g.DrawLine(Pens.Black, X1 + m_PrintAreaWidth, Y1 + m_PrintAreaHeight, X1 + m_PrintAreaWidth, Y1 + m_PrintAreaHeight + LimitLineLength)
 
     '-Ruler title
     Dim RulerTitle As String = ""
@@ -1025,7 +1025,7 @@ Public Class cPrintDocument
     If RulerTitle <> "" Then
       Dim Fnt As New Font("Arial", 5.0, FontStyle.Regular)
       Dim mySize As SizeF = g.MeasureString(RulerTitle, Fnt)
-      g.DrawString(RulerTitle, Fnt, Brushes.Black, CType(X1 + (Me.m_PrintAreaWidth / 2) - (mySize.Width / 2), Single), CType(Y1 + m_PrintAreaHeight + LimitLineDistance_MM, Single))
+      g.DrawString(RulerTitle, Fnt, Brushes.Black, CType(X1 + (Me.m_PrintAreaWidth / 2) - (mySize.Width / 2), Single), CType(Y1 + m_PrintAreaHeight + LimitLineDistance, Single))
       Fnt.Dispose()
       Fnt = Nothing
     End If
