@@ -64,16 +64,16 @@ Public Class frmGpsIcons
     End Sub
 
     Private Sub frmIcons1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        tabInternal.Text = Form1.GetLanguageValue(CInt(1634))
-        tabCustom.Text = Form1.GetLanguageValue(CInt(1635))
+        tabInternal.Text = Form1.GetLanguageValue(1634)
+        tabCustom.Text = Form1.GetLanguageValue(1635)
 
-        btnBrowse.Text = Form1.GetLanguageValue(CInt(663))
-        btnClear.Text = Form1.GetLanguageValue(CInt(1331))
-        btnClose.Text = Form1.GetLanguageValue(CInt(CInt(215)))
+        btnBrowse.Text = Form1.GetLanguageValue(663)
+        btnClear.Text = Form1.GetLanguageValue(1331)
+        btnClose.Text = Form1.GetLanguageValue(215)
 
-        rbSmall.Text = Form1.GetLanguageValue(CInt(1384))
-        rbMedium.Text = Form1.GetLanguageValue(CInt(1385))
-        rbLarge.Text = Form1.GetLanguageValue(CInt(1386))
+        rbSmall.Text = Form1.GetLanguageValue(1384)
+        rbMedium.Text = Form1.GetLanguageValue(1385)
+        rbLarge.Text = Form1.GetLanguageValue(1386)
 
         ' Only 16, 32 and 48 map to a size. Any other saved value falls back to small.
         Select Case Form1.Settings.DefaultGpsIconSize
@@ -117,8 +117,8 @@ Public Class frmGpsIcons
 
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Dim ofd As New OpenFileDialog()
-        ofd.Title = Form1.GetLanguageValue(CInt(664))
-        ofd.Filter = Form1.GetLanguageValue(CInt(665))
+        ofd.Title = Form1.GetLanguageValue(664)
+        ofd.Filter = Form1.GetLanguageValue(665)
         ofd.FilterIndex = 1
         ofd.InitialDirectory = Form1.Settings.LastFolderBrowseGpsIcon
         ' RestoreDirectory is set only when the saved folder no longer exists.
