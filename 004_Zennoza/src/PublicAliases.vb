@@ -1130,22 +1130,6 @@ Partial Public Class cMapObjectTools
     End Property
 End Class
 
-Partial Public Class frmBrowser
-    Private Shared ReadOnly Property G() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmQuickDistance
-    Private Shared ReadOnly Property d() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
 Partial Public Class frmImport
     Private Shared ReadOnly Property Q() As cPublic
         Get

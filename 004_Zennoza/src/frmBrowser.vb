@@ -11,10 +11,10 @@ Public Class frmBrowser
     Private Sub frmNewspaper_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Overrides the designer tooltips with language-table texts.
-        btnSave.Tooltip = G.GetLanguageValue(797)
-        btnPrintPreview.Tooltip = G.GetLanguageValue(798)
-        btnPrint.Tooltip = G.GetLanguageValue(799)
-        btnRefresh.Tooltip = G.GetLanguageValue(1357)
+        btnSave.Tooltip = goPublic.GetLanguageValue(797)
+        btnPrintPreview.Tooltip = goPublic.GetLanguageValue(798)
+        btnPrint.Tooltip = goPublic.GetLanguageValue(799)
+        btnRefresh.Tooltip = goPublic.GetLanguageValue(1357)
 
     End Sub
 
@@ -39,7 +39,7 @@ Public Class frmBrowser
         If arr.Length > 0 Then
             Select Case arr(0)
                 Case GMKAT_HPGR
-                    G.CenterMap(100, Val(arr(1)), Val(arr(2)), True)
+                    goPublic.CenterMap(100, Val(arr(1)), Val(arr(2)), True)
             End Select
         End If
         ' Cancels every link holding the marker, even one with an unhandled category, so such

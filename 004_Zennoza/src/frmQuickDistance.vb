@@ -73,8 +73,8 @@ Public Class frmQuickDistance
             'Draw Route (only first/last line part)
             If MultipleVisbilty = False Then
 
-              Dim g2 As Graphics = Graphics.FromImage(d.Img.Drawing)
-              g2.SmoothingMode = d.Settings.DrawingSmoothing
+              Dim g2 As Graphics = Graphics.FromImage(goPublic.Img.Drawing)
+              g2.SmoothingMode = goPublic.Settings.DrawingSmoothing
 
               g2.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
@@ -83,33 +83,33 @@ Public Class frmQuickDistance
                 Dim ToPix As cPoint = pRoute.Points(1)
                 '(on map screen)
                 Dim tox1 As Single, toy1 As Single, tox2 As Single, toy2 As Single
-                d.MapScreenXYToPix(Frompix.LocalX, Frompix.LocalY, tox1, toy1)
-                d.MapScreenXYToPix(ToPix.LocalX, ToPix.LocalY, tox2, toy2)
+                goPublic.MapScreenXYToPix(Frompix.LocalX, Frompix.LocalY, tox1, toy1)
+                goPublic.MapScreenXYToPix(ToPix.LocalX, ToPix.LocalY, tox2, toy2)
 
                 'cut off the change line cap
-                Dim dir As Integer = d.StringToDirectionStyle(pRoute.ShowDirection)
+                Dim dir As Integer = goPublic.StringToDirectionStyle(pRoute.ShowDirection)
                 ' Alpha is 255 minus the route transparency, so a transparency of 55 gives alpha
                 ' 200.
                 Dim col As Color = Drawing.Color.FromArgb(255 - pRoute.LineTransparency, CInt(pRoute.LineColor.R), CInt(pRoute.LineColor.G), CInt(pRoute.LineColor.B))
                 Dim LinePen As New Pen(col, CSng(pRoute.LineWidth))
-                LinePen.DashStyle = d.StringToDashStyle(pRoute.LineStyle)
+                LinePen.DashStyle = goPublic.StringToDashStyle(pRoute.LineStyle)
                 LinePen.LineJoin = Drawing.Drawing2D.LineJoin.Bevel
-                If dir > 0 Then LinePen.CustomEndCap = d.GetCustomLineCap(pRoute.LineCapSize)
+                If dir > 0 Then LinePen.CustomEndCap = goPublic.GetCustomLineCap(pRoute.LineCapSize)
                 'draw
                 g2.DrawLine(LinePen, tox1, toy1, tox2, toy2)
                 LinePen.Dispose()
               End If
 
               ' On the first click only this point is drawn, because the line needs two points.
-              EP.Draw(d.MapScreen.ZoomFactor, d.MapScreen.X1, d.MapScreen.Y1, d.MapScreen.X2, d.MapScreen.Y2,
-              CInt(d.MapScreen.Xpix), CInt(d.MapScreen.Ypix), g2, pRoute.PointWidth, pRoute.PointColor, pRoute.PointTransparency)
+              EP.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2,
+              CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g2, pRoute.PointWidth, pRoute.PointColor, pRoute.PointTransparency)
 
               g2.Dispose()
               'display results
               frmQuickDistance_RefreshEditControls()
             Else
               'full draw
-              d.RedrawScreen(False, True, True, False, True)
+              goPublic.RedrawScreen(False, True, True, False, True)
               frmQuickDistance_ClearEditControls()
             End If
           End If
@@ -121,34 +121,34 @@ Public Class frmQuickDistance
             Dim EP As cPoint = GetMousePoint(MouseInfo)
             Dim FP As cPoint = pRoute.Points(0)
 
-            Dim dist As Double = d.CalculateDistanceWgs(FP.Longitude, FP.Latitude, EP.Longitude, EP.Latitude)
-            Dim bear As Double = d.CalculateBearingWgs(FP.Longitude, FP.Latitude, EP.Longitude, EP.Latitude, True)
+            Dim dist As Double = goPublic.CalculateDistanceWgs(FP.Longitude, FP.Latitude, EP.Longitude, EP.Latitude)
+            Dim bear As Double = goPublic.CalculateBearingWgs(FP.Longitude, FP.Latitude, EP.Longitude, EP.Latitude, True)
 
             'cut off change line cap
-            Dim Direction As Integer = d.StringToDirectionStyle(pRoute.ShowDirection)
+            Dim Direction As Integer = goPublic.StringToDirectionStyle(pRoute.ShowDirection)
             Dim LinePen As New Pen(Color.Black, 1)
             LinePen.DashStyle = Drawing2D.DashStyle.Solid
             LinePen.LineJoin = Drawing2D.LineJoin.Bevel
-            If Direction > 0 Then LinePen.CustomEndCap = d.GetCustomLineCap(pRoute.LineCapSize)
+            If Direction > 0 Then LinePen.CustomEndCap = goPublic.GetCustomLineCap(pRoute.LineCapSize)
             'midlle points
             Dim tofp As Single, tofy As Single, toep As Single, toey As Single
-            d.MapScreenXYToPix(FP.LocalX, FP.LocalY, tofp, tofy)
-            d.MapScreenXYToPix(EP.LocalX, EP.LocalY, toep, toey)
+            goPublic.MapScreenXYToPix(FP.LocalX, FP.LocalY, tofp, tofy)
+            goPublic.MapScreenXYToPix(EP.LocalX, EP.LocalY, toep, toey)
             'draw
             g.DrawLine(LinePen, tofp, tofy, toep, toey)
 
             'show cursor movement distance and bearing when creating a route
-            Dim txt As String = d.Ln3038 + d.ConvertDistanceToString(dist, d.Settings.DisplayDistanceId) + " " + d.ConvertBearingToString(bear, 0)
-            Dim txts As Drawing.SizeF = g.MeasureString(txt, d.FontRegular)
+            Dim txt As String = goPublic.Ln3038 + goPublic.ConvertDistanceToString(dist, goPublic.Settings.DisplayDistanceId) + " " + goPublic.ConvertBearingToString(bear, 0)
+            Dim txts As Drawing.SizeF = g.MeasureString(txt, goPublic.FontRegular)
             Dim cb As New SolidBrush(Color.White)
             ' The black box starts one pixel before the text and is one pixel larger, leaving a
             ' thin border around the white text.
             g.FillRectangle(Brushes.Black, toep + 14, toey + 14, txts.Width + 1, txts.Height + 1)
-            g.DrawString(txt, d.FontRegular, cb, toep + 15, toey + 15)
+            g.DrawString(txt, goPublic.FontRegular, cb, toep + 15, toey + 15)
             cb.Dispose()
           End If
           'draw routes text (always visible, start point)
-          g.DrawString(d.Ln3037, d.FontRegular, Brushes.Black, MouseInfo.OrgXpix + 10, MouseInfo.OrgYpix - 5)
+          g.DrawString(goPublic.Ln3037, goPublic.FontRegular, Brushes.Black, MouseInfo.OrgXpix + 10, MouseInfo.OrgYpix - 5)
         End If
       Case 3
 
@@ -189,15 +189,15 @@ Public Class frmQuickDistance
   End Sub
 
   Public Sub PrepareEdit()
-    d.Edit.EnableEdit(False, False, False, False)
+    goPublic.Edit.EnableEdit(False, False, False, False)
   End Sub
 
   'application defined finctions and subs
   Private Sub MyLanguageChanged()
 
 #Region "TEXTS"
-    Me.Text = d.GetLanguageValue(1563, "", "", "", "", "", "", "")
-    chkActive.Text = d.GetLanguageValue(1614, "", "", "", "", "", "", "")
+    Me.Text = goPublic.GetLanguageValue(1563, "", "", "", "", "", "", "")
+    chkActive.Text = goPublic.GetLanguageValue(1614, "", "", "", "", "", "", "")
 #End Region
 
   End Sub
@@ -206,7 +206,7 @@ Public Class frmQuickDistance
     Dim x As Integer, y As Integer, w As Integer, h As Integer
     ' Only the position is restored. The width and height are ignored because the form has a fixed
     ' size.
-    If d.Settings.LoadFormSettings(Me, x, y, w, h) Then
+    If goPublic.Settings.LoadFormSettings(Me, x, y, w, h) Then
       Me.Left = x
       Me.Top = y
     Else
@@ -216,7 +216,7 @@ Public Class frmQuickDistance
   End Sub
 
   Private Sub SaveSettings()
-    d.Settings.SaveFormSettings(Me)
+    goPublic.Settings.SaveFormSettings(Me)
   End Sub
 
   Private Sub frmQuickDistance_LoadEditControls()
@@ -226,7 +226,7 @@ Public Class frmQuickDistance
     pGroup = New cGroup
     pGroup.Animated = False
     pGroup.AppGroupPrint = True
-    d.AppGroups.Add(pGroup)
+    goPublic.AppGroups.Add(pGroup)
 
     pLayer = New cLayer
     pGroup.Layers.Add(pLayer)
@@ -243,13 +243,13 @@ Public Class frmQuickDistance
   Private Sub frmQuickDistance_ClearEditor()
     ' The group is unregistered before its contents are cleared, so a redraw no longer sees this
     ' route.
-    d.AppGroups.Remove(pGroup)
+    goPublic.AppGroups.Remove(pGroup)
     pRoute.Points.Clear()
     pLayer.MapObjects.Clear()
     pGroup.Layers.Clear()
     'redraw map only when the application is not unloading
-    If Not d.UnloadingApplication Then
-      d.RedrawScreen(False, True, True, False, True)
+    If Not goPublic.UnloadingApplication Then
+      goPublic.RedrawScreen(False, True, True, False, True)
     End If
   End Sub
 
@@ -260,11 +260,11 @@ Public Class frmQuickDistance
       Dim EP As cPoint = pRoute.Points(1)
 
 
-      txtResult.Text = d.GetLanguageValue(1564, "", "", "", "", "", "", "") + vbNewLine + FP.DisplayXY + ", " +
+      txtResult.Text = goPublic.GetLanguageValue(1564, "", "", "", "", "", "", "") + vbNewLine + FP.DisplayXY + ", " +
       FP.DisplayBearing + vbNewLine
 
       txtResult.Text = txtResult.Text +
-      d.GetLanguageValue(1565, "", "", "", "", "", "", "") + vbNewLine + EP.DisplayXY + ", " +
+      goPublic.GetLanguageValue(1565, "", "", "", "", "", "", "") + vbNewLine + EP.DisplayXY + ", " +
       EP.DisplayTotalDistance
       txtResult.Refresh()
       ' This overwrites the clipboard on every refresh, including refreshes triggered by system
@@ -286,18 +286,18 @@ Public Class frmQuickDistance
     LoadSettings()
     frmQuickDistance_LoadEditControls()
 
-    If Not d.LoadingApplication Then d.RedrawScreen(False, True, True, False, True)
+    If Not goPublic.LoadingApplication Then goPublic.RedrawScreen(False, True, True, False, True)
 
     frmMain.AddToLoadedForms(Me)
 
     'set the checked status of the menu
-    Dim c As Crownwood.DotNetMagic.Menus.MenuCommand = d.FindMenuCommand(frmMain.QuoQuickExtrasCommand, clsMenuName.QuoQuickExtras_QuickDistance)
+    Dim c As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.QuoQuickExtrasCommand, clsMenuName.QuoQuickExtras_QuickDistance)
     If Not (c Is Nothing) Then
       c.Checked = True
     End If
 
     'check it
-    d.PrepareFixedSizeFormAutoScroll(Me)
+    goPublic.PrepareFixedSizeFormAutoScroll(Me)
     ' This sets the text box height once after the auto-scroll preparation.
     frmQuickDistance_Resize(sender, e)
   End Sub
@@ -310,7 +310,7 @@ Public Class frmQuickDistance
     frmMain.RemoveFromLoadedForms(Me.Tag)
 
     'set the checked status of the menu
-    Dim c As Crownwood.DotNetMagic.Menus.MenuCommand = d.FindMenuCommand(frmMain.QuoQuickExtrasCommand, clsMenuName.QuoQuickExtras_QuickDistance)
+    Dim c As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.QuoQuickExtrasCommand, clsMenuName.QuoQuickExtras_QuickDistance)
     If Not (c Is Nothing) Then
       c.Checked = False
     End If
