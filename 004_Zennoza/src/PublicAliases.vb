@@ -1146,22 +1146,6 @@ Partial Public Class frmAdvancedPrint
     End Property
 End Class
 
-Partial Public Class frmPrintPreview
-    Private Shared ReadOnly Property Lang() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmUserPointXY
-    Private Shared ReadOnly Property LANG() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
 ' Names of goPublic inside one class: cPrintDocument calls it MapScreen, cProfile calls it frmMain,
 ' frmTransferMobileMapsProgress calls it QuoGlobals.
 Partial Public Class cPrintDocument

@@ -109,16 +109,16 @@ Public Class frmPrintPreview
 #Region "Own functions"
     Private Sub setTexts()
         ' Form
-        Me.Text = Lang.GetLanguageValue(906, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(906, "", "", "", "", "", "", "")
 
         ' Toolbar
-        btnPrint.Text = Lang.GetLanguageValue(904, "", "", "", "", "", "", "")
-        btnPrint.Tooltip = Lang.GetLanguageValue(904, "", "", "", "", "", "", "")
-        btnZoomIn.Tooltip = Lang.GetLanguageValue(907, "", "", "", "", "", "", "")
-        btnZoomOut.Tooltip = Lang.GetLanguageValue(908, "", "", "", "", "", "", "")
-        btnZoom100.Tooltip = Lang.GetLanguageValue(909, "", "", "", "", "", "", "")
-        btnPrevPage.Tooltip = Lang.GetLanguageValue(910, "", "", "", "", "", "", "")
-        btnNextPage.Tooltip = Lang.GetLanguageValue(911, "", "", "", "", "", "", "")
+        btnPrint.Text = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "")
+        btnPrint.Tooltip = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "")
+        btnZoomIn.Tooltip = goPublic.GetLanguageValue(907, "", "", "", "", "", "", "")
+        btnZoomOut.Tooltip = goPublic.GetLanguageValue(908, "", "", "", "", "", "", "")
+        btnZoom100.Tooltip = goPublic.GetLanguageValue(909, "", "", "", "", "", "", "")
+        btnPrevPage.Tooltip = goPublic.GetLanguageValue(910, "", "", "", "", "", "", "")
+        btnNextPage.Tooltip = goPublic.GetLanguageValue(911, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub setStatusPanels()
@@ -127,7 +127,7 @@ Public Class frmPrintPreview
         sbarZoom.Text = FormatPercent(_sngZoomValue, 0)
         ' Shows StartPage + 1 because StartPage counts from zero; text 1552 takes the current page
         ' and the page count.
-        sbarPages.Text = Lang.GetLanguageValue(1552, (ctrlPreview.StartPage + 1).ToString, PagesCount.ToString, "", "", "", "", "")
+        sbarPages.Text = goPublic.GetLanguageValue(1552, (ctrlPreview.StartPage + 1).ToString, PagesCount.ToString, "", "", "", "", "")
         sbarPrintPreview.Refresh()
     End Sub
 

@@ -6,12 +6,12 @@ Public Class frmUserPointXY
 
 #Region " Form Handling "
     Private Sub frmUserPointXY_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Me.Text = LANG.GetLanguageValue(228)
+        Me.Text = goPublic.GetLanguageValue(228)
 
-        btnAdd.Text = LANG.GetLanguageValue(230)
-        btnClose.Text = LANG.GetLanguageValue(231)
-        lbCrdSys.Text = LANG.GetLanguageValue(232)
-        chkCenterMap.Text = LANG.GetLanguageValue(233)
+        btnAdd.Text = goPublic.GetLanguageValue(230)
+        btnClose.Text = goPublic.GetLanguageValue(231)
+        lbCrdSys.Text = goPublic.GetLanguageValue(232)
+        chkCenterMap.Text = goPublic.GetLanguageValue(233)
 
         ' Coordinate Systems
         Dim chk As Integer = 0
@@ -19,11 +19,11 @@ Public Class frmUserPointXY
         cmbCrdSys.Items.Clear()
         For i As Integer = 0 To frmMain.mnuDispCrdSys.MenuCommands.Count - 1
             If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text <> "-" Then
-                If LANG.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description, "ID") Then
+                If goPublic.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description, "ID") Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text, frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description))
                     ' chk counts only the items actually added, so chkActive is the combo index of
                     ' the active system; separators and unused systems are skipped.
-                    If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description = LANG.MapScreen.DisplayCrdSysId.ToString Then chkActive = chk
+                    If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description = goPublic.MapScreen.DisplayCrdSysId.ToString Then chkActive = chk
                     chk += 1
                 End If
             End If
@@ -35,7 +35,7 @@ Public Class frmUserPointXY
         cmbCrdSys.SelectedIndex = chkActive
 
         ' PrepareFixedSizeFormAutoScroll
-        LANG.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
     ''' <summary>
     ''' This fires even when a text box has focus because KeyPreview is set on the form.
@@ -50,7 +50,7 @@ Public Class frmUserPointXY
         Dim crdSysId As Integer = Val(DirectCast(cmbCrdSys.SelectedItem, cListItem).ItemData)
         Dim labelX As String = ""
         Dim labelY As String = ""
-        LANG.GetCoordSysName(LANG.CoordSysNameKey(crdSysId), labelX, labelY)
+        goPublic.GetCoordSysName(goPublic.CoordSysNameKey(crdSysId), labelX, labelY)
         lbX.Text = labelX
         lbY.Text = labelY
 
@@ -74,28 +74,28 @@ Public Class frmUserPointXY
         Dim yText As String = Trim(txtY.Text)
         Dim errMsg As String = ""
 
-        If LANG.ValidateCoordinates(CrdSys, xText, yText, lbX.Text, lbY.Text, errMsg) Then
+        If goPublic.ValidateCoordinates(CrdSys, xText, yText, lbX.Text, lbY.Text, errMsg) Then
             Dim dtmY As Double
             Dim dtmX As Double
             ' Output comes back Y first, matching the cPoint argument order; the same 100 is
             ' passed to GetAltitude and CenterMap.
-            LANG.WorldConverter.MathConvert(CrdSys, 100, xText, yText, dtmY, dtmX)
+            goPublic.WorldConverter.MathConvert(CrdSys, 100, xText, yText, dtmY, dtmX)
 
-            Dim pnt = New cPoint(dtmY, dtmX, LANG.GetAltitude(100, dtmY, dtmX, False), False)
+            Dim pnt = New cPoint(dtmY, dtmX, goPublic.GetAltitude(100, dtmY, dtmX, False), False)
             ' The point joins the drawing only while a drawing is active, but the map is still
             ' centred or refreshed.
-            If LANG.DrawingActive And LANG.ActiveMapObject IsNot Nothing Then
-                Dim intUpdType = LANG.ActiveMapObject.ActiveMouseDown(pnt, False, True)
-                LANG.UpdateActiveContent(intUpdType)
+            If goPublic.DrawingActive And goPublic.ActiveMapObject IsNot Nothing Then
+                Dim intUpdType = goPublic.ActiveMapObject.ActiveMouseDown(pnt, False, True)
+                goPublic.UpdateActiveContent(intUpdType)
             End If
 
             If chkCenterMap.Checked Then
-                LANG.CenterMap(100, dtmY, dtmX, True)
+                goPublic.CenterMap(100, dtmY, dtmX, True)
             Else
                 frmMain.picMap.Refresh()
             End If
         Else
-            MessageBox.Show(errMsg, LANG.Script.Title + LANG.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(errMsg, goPublic.Script.Title + goPublic.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
         Me.Cursor = Cursors.Default
     End Sub
