@@ -1146,8 +1146,7 @@ Partial Public Class frmAdvancedPrint
     End Property
 End Class
 
-' Names of goPublic inside one class: cPrintDocument calls it MapScreen, cProfile calls it frmMain,
-' frmTransferMobileMapsProgress calls it QuoGlobals.
+' Names of goPublic inside one class: cPrintDocument calls it MapScreen, cProfile calls it frmMain.
 Partial Public Class cPrintDocument
     Private Shared ReadOnly Property MapScreen() As cPublic
         Get
@@ -1158,14 +1157,6 @@ End Class
 
 Partial Public Class cProfile
     Private Shared ReadOnly Property frmMain() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmTransferMobileMapsProgress
-    Private Shared ReadOnly Property QuoGlobals() As cPublic
         Get
             Return goPublic
         End Get
@@ -1217,14 +1208,6 @@ Partial Public Class cPublic
     Public ReadOnly Property frmMain() As frmMain
         Get
             Return My.Forms.frmMain
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmPrepareMobile
-    Private Shared ReadOnly Property Globals() As cPublic
-        Get
-            Return goPublic
         End Get
     End Property
 End Class

@@ -104,7 +104,7 @@ Public Class frmPrepareMobile
 
         ' One installer per UI language, e.g. Language "en" gives
         ' \Mobile\BrasatorMobileCe.Installer.en.msi.
-        Dim fileFullName As String = ApplicationFolder() & "\Mobile\BrasatorMobileCe.Installer." & Globals.Settings.Language & ".msi"
+        Dim fileFullName As String = ApplicationFolder() & "\Mobile\BrasatorMobileCe.Installer." & goPublic.Settings.Language & ".msi"
 
         If File.Exists(fileFullName) = False Then
             LogError(Script.ToString, Script.GetCodeLineNumber, "frmPrepareMobile", "btnInstall_Click", "MsgBox", "BrasatorStrings.BrasatorMobileInstaller_NotExist", "", False)

@@ -39,7 +39,7 @@ Public Class frmTransferMobileMapsProgress
             ' Example: with MapsFolder "C:\Maps" and file "C:\Maps\Region\A\x.mj", this gives
             ' ["region","a"]. A file directly in MapsFolder gives [""], which sends it to the root
             ' branch below. The names are lowercased before lookup on the device.
-            Dim dirs() = IO.Path.GetDirectoryName(file).ToLower.Replace(QuoGlobals.Settings.MapsFolder.ToLower, "").Replace("/", "\").Trim("\").Split("\")
+            Dim dirs() = IO.Path.GetDirectoryName(file).ToLower.Replace(goPublic.Settings.MapsFolder.ToLower, "").Replace("/", "\").Trim("\").Split("\")
 
             Dim currentFolder As QuoMtp.PortableDeviceFolder = folder 't.e. Samsung GT-S7560M\Phone\Vectormaps\Mx_Images
             ' Split always returns at least one element, so dirs(0) can be read here even though
@@ -99,7 +99,7 @@ Public Class frmTransferMobileMapsProgress
     Public Sub DoTransfer()
 
         Me.Cursor = Cursors.WaitCursor
-        lbInfo.Text = QuoGlobals.GetLanguageValue(955)  'copying files
+        lbInfo.Text = goPublic.GetLanguageValue(955)  'copying files
         pbarMain.Minimum = 0
         ' An empty list gives Maximum 0, both loops do nothing, and "Transfer complete." is shown.
         pbarMain.Maximum = TransferFiles.Count
@@ -116,7 +116,7 @@ Public Class frmTransferMobileMapsProgress
 
             lbInfo.Text = "Copy file: " & System.IO.Path.GetFileName(file)
             'resolve subfolders < /Phone/Vectormaps/..Mx_images/ >
-            Dim dirs() = IO.Path.GetDirectoryName(file).ToLower.Replace(QuoGlobals.Settings.MapsFolder.ToLower, "").Replace("/", "\").Trim("\").Split("\")
+            Dim dirs() = IO.Path.GetDirectoryName(file).ToLower.Replace(goPublic.Settings.MapsFolder.ToLower, "").Replace("/", "\").Trim("\").Split("\")
 
             Dim currentFolder As QuoMtp.PortableDeviceFolder = folder 't.e. Samsung GT-S7560M\Phone\Vectormaps\Mx_Images
             If dirs.Length > 0 And dirs(0) <> "" Then
@@ -127,12 +127,12 @@ Public Class frmTransferMobileMapsProgress
                         currentFolder = Device.GetFolder(currentFolder, sDir)
                         If currentFolder Is Nothing Then
                             ' Each missing level is logged and marks the run as failed.
-                            QuoGlobals.LogError(QuoGlobals.Script.Name, QuoGlobals.Script.FileName, "TransferMobileMaps", "DoTransfer", "CreateDirectory", "Folder not found: " & file & " ", "", False)
+                            goPublic.LogError(goPublic.Script.Name, goPublic.Script.FileName, "TransferMobileMaps", "DoTransfer", "CreateDirectory", "Folder not found: " & file & " ", "", False)
                             success = False
                         End If
                     Next
                 Else
-                    QuoGlobals.LogError(QuoGlobals.Script.Name, QuoGlobals.Script.FileName, "TransferMobileMaps", "DoTransfer", "CreateDirectory", "Folder not found: " & file & " ", "", False)
+                    goPublic.LogError(goPublic.Script.Name, goPublic.Script.FileName, "TransferMobileMaps", "DoTransfer", "CreateDirectory", "Folder not found: " & file & " ", "", False)
                     success = False
                 End If
             Else
@@ -178,7 +178,7 @@ Public Class frmTransferMobileMapsProgress
                 Catch ex As Exception
                     ' Only failures outside the inner Try reach this point, such as enumerating
                     ' the folder or uploading a new file.
-                    QuoGlobals.LogError(QuoGlobals.Script.Name, QuoGlobals.Script.FileName, "TransferMobileMaps", "DoTransfer", "FileDeleteGPS", "File Not Deleted from Device: " & file, ex.Message, False)
+                    goPublic.LogError(goPublic.Script.Name, goPublic.Script.FileName, "TransferMobileMaps", "DoTransfer", "FileDeleteGPS", "File Not Deleted from Device: " & file, ex.Message, False)
                     success = False
                 End Try
 
@@ -202,8 +202,8 @@ Public Class frmTransferMobileMapsProgress
     End Sub
 
     Private Sub Localize()
-        Me.Text = QuoGlobals.GetLanguageValue(1608)
-        btnCancel.Text = QuoGlobals.GetLanguageValue(374)
+        Me.Text = goPublic.GetLanguageValue(1608)
+        btnCancel.Text = goPublic.GetLanguageValue(374)
         lbInfo.Text = ""
 
     End Sub
@@ -214,7 +214,7 @@ Public Class frmTransferMobileMapsProgress
         Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
         Dr = System.Windows.Forms.DialogResult.Cancel
         Cancelled = False
-        oMain = QuoGlobals.GetMainForm()
+        oMain = goPublic.GetMainForm()
         Thread = New Thread(AddressOf DoTransfer)
         Thread.Start()
     End Sub
@@ -243,7 +243,7 @@ Public Class frmTransferMobileMapsProgress
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        lbInfo.Text = QuoGlobals.GetLanguageValue(934)
+        lbInfo.Text = goPublic.GetLanguageValue(934)
         Cancelled = True
     End Sub
 
