@@ -1249,62 +1249,6 @@ Partial Public Class cMxRasterMap
     End Property
 End Class
 
-Partial Public Class frmExportTextDelimited
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmImportMapImage
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmImportTextDelimited
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmLiveGps
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmProjectSearch
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmDatabaseSearch
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmRouteCard
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
 Partial Public Class frmAdvancedPrint
     Private Shared ReadOnly Property Script() As cPublic
         Get

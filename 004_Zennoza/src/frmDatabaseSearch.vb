@@ -32,9 +32,9 @@ Public Class frmDatabaseSearch
         gridNew.Column(2).Width = 60
         gridNew.Column(3).Width = 150
         'set header ------------------------------------------
-        gridNew.Cell(0, 1).Text = script.GetLanguageValue(968, "", "", "", "", "", "", "")        'attribute
-        gridNew.Cell(0, 2).Text = script.GetLanguageValue(1033, "", "", "", "", "", "", "")        'operator
-        gridNew.Cell(0, 3).Text = script.GetLanguageValue(969, "", "", "", "", "", "", "")        'value
+        gridNew.Cell(0, 1).Text = goPublic.GetLanguageValue(968, "", "", "", "", "", "", "")        'attribute
+        gridNew.Cell(0, 2).Text = goPublic.GetLanguageValue(1033, "", "", "", "", "", "", "")        'operator
+        gridNew.Cell(0, 3).Text = goPublic.GetLanguageValue(969, "", "", "", "", "", "", "")        'value
         For i = 0 To Attributes.Count - 1
             a = Attributes(i)
             gridNew.Cell(i + 1, 0).Tag = i.ToString
@@ -110,7 +110,7 @@ Public Class frmDatabaseSearch
             Case 3    'values
                 Select Case a1.VarType
                     Case "System.Double"
-                        m = cm.MenuItems.Add(script.GetLanguageValue(978, "", "", "", "", "", "", ""))
+                        m = cm.MenuItems.Add(goPublic.GetLanguageValue(978, "", "", "", "", "", "", ""))
                         m.Enabled = False
                     Case Else    'same values already stored in db column
                         If a1.Values Is Nothing Then : Exit Sub : End If
@@ -130,20 +130,20 @@ Public Class frmDatabaseSearch
     End Sub
 
     Private Sub dlg_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Text = script.GetLanguageValue(921, "", "", "", "", "", "", "")        'database search
-        gbDateTime.Text = script.GetLanguageValue(970, "", "", "", "", "", "", "")        'date filter
-        chkDTFrom.Text = script.GetLanguageValue(1031, "", "", "", "", "", "", "")        'From
-        chkDTTo.Text = script.GetLanguageValue(1032, "", "", "", "", "", "", "")        'To
-        gbData.Text = script.GetLanguageValue(971, "", "", "", "", "", "", "")        'filter by attributes
-        lbInfo.Text = script.GetLanguageValue(1181, "", "", "", "", "", "", "")
-        btnOK.Text = script.GetLanguageValue(384, "", "", "", "", "", "", "")        'ok
-        btnCancel.Text = script.GetLanguageValue(374, "", "", "", "", "", "", "")        'cancel
+        Me.Text = goPublic.GetLanguageValue(921, "", "", "", "", "", "", "")        'database search
+        gbDateTime.Text = goPublic.GetLanguageValue(970, "", "", "", "", "", "", "")        'date filter
+        chkDTFrom.Text = goPublic.GetLanguageValue(1031, "", "", "", "", "", "", "")        'From
+        chkDTTo.Text = goPublic.GetLanguageValue(1032, "", "", "", "", "", "", "")        'To
+        gbData.Text = goPublic.GetLanguageValue(971, "", "", "", "", "", "", "")        'filter by attributes
+        lbInfo.Text = goPublic.GetLanguageValue(1181, "", "", "", "", "", "", "")
+        btnOK.Text = goPublic.GetLanguageValue(384, "", "", "", "", "", "", "")        'ok
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")        'cancel
         Me.dtpDateFrom.Value = Date.Now()
         Me.dtpTimeFrom.Value = New Date(Date.Now.Year, Date.Now.Month, Date.Now.Day, 0, 0, 0)
         Me.dtpDateTo.Value = Date.Now()
         Me.dtpTimeTo.Value = New Date(Date.Now.Year, Date.Now.Month, Date.Now.Day, 23, 59, 59)
         Call oneDbAttributes()
-        Call script.PrepareFixedSizeFormAutoScroll(Me)
+        Call goPublic.PrepareFixedSizeFormAutoScroll(Me)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -197,7 +197,7 @@ Public Class frmDatabaseSearch
                     End Select
                 Case "System.Double"
                     'change decimalseparator with .
-                    s = s.Replace(script.DecimalSeparator, ".")
+                    s = s.Replace(goPublic.DecimalSeparator, ".")
             End Select
 
             'delete next row after return query "or following value ....."
@@ -220,8 +220,8 @@ Jump_to_next:
             Dim createCmd As SQLite.SQLiteCommand = New SQLite.SQLiteCommand(SQL, ConnDb)
             createCmd.ExecuteReader()
         Catch x As Exception
-            script.LogError(script.Script.BeginLog, script.Script.EndLog, "System.Data", "2511", "", x.Message, SQL, False)
-            MessageBox.Show(script.GetLanguageValue(1011, "", "", "", "", "", "", ""), script.Script.MsgBoxTitle + script.GetLanguageValue(1012, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            goPublic.LogError(goPublic.Script.BeginLog, goPublic.Script.EndLog, "System.Data", "2511", "", x.Message, SQL, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1011, "", "", "", "", "", "", ""), goPublic.Script.MsgBoxTitle + goPublic.GetLanguageValue(1012, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End Try
 

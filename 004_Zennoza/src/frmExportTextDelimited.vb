@@ -15,16 +15,16 @@ Public Class frmExportTextDelimited
     End Sub
 
     Private Sub ActivateLanguageSupport()
-        Me.Text = Script.GetLanguageValue(444, IO.Path.GetFileName(mDestinationFile))
-        Me.btnFinish.Text = Script.GetLanguageValue(400)
-        Me.btnCancel.Text = Script.GetLanguageValue(374)
-        Me.gbDelimiterExportOptions.Text = Script.GetLanguageValue(414)
-        Me.rbD1.Text = Script.GetLanguageValue(403)
-        Me.rbD2.Text = Script.GetLanguageValue(404)
-        Me.rbD3.Text = Script.GetLanguageValue(405)
-        Me.rbD4.Text = Script.GetLanguageValue(406)
-        Me.rbD5.Text = Script.GetLanguageValue(407)
-        Me.chkHeader.Text = Script.GetLanguageValue(408)
+        Me.Text = goPublic.GetLanguageValue(444, IO.Path.GetFileName(mDestinationFile))
+        Me.btnFinish.Text = goPublic.GetLanguageValue(400)
+        Me.btnCancel.Text = goPublic.GetLanguageValue(374)
+        Me.gbDelimiterExportOptions.Text = goPublic.GetLanguageValue(414)
+        Me.rbD1.Text = goPublic.GetLanguageValue(403)
+        Me.rbD2.Text = goPublic.GetLanguageValue(404)
+        Me.rbD3.Text = goPublic.GetLanguageValue(405)
+        Me.rbD4.Text = goPublic.GetLanguageValue(406)
+        Me.rbD5.Text = goPublic.GetLanguageValue(407)
+        Me.chkHeader.Text = goPublic.GetLanguageValue(408)
 
     End Sub
 
@@ -56,10 +56,10 @@ Public Class frmExportTextDelimited
         frmMain.Cursor = Cursors.WaitCursor
 
         'uppdatera verktygsraden med info om åtgärden
-        Script.SetInfoText(Script.GetLanguageValue(434))
+        goPublic.SetInfoText(goPublic.GetLanguageValue(434))
         ' The range matches the loop index. For 10 objects it is 0 to 9, and Progress.Value runs 0
         ' to 9.
-        Script.SetProgressBar(0, mProjectObjects.Count - 1)
+        goPublic.SetProgressBar(0, mProjectObjects.Count - 1)
 
         Dim tmpResult As Boolean = False
 
@@ -67,7 +67,7 @@ Public Class frmExportTextDelimited
         ' An empty delimiter only happens with "Others" and no character. Returning False keeps
         ' the dialog open so the user can correct it.
         If tmpDelimiter = "" Then
-            MessageBox.Show(Script.GetLanguageValue(445), Script.Script.Script & Script.GetLanguageValue(436), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(445), goPublic.Script.Script & goPublic.GetLanguageValue(436), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             tmpResult = False
 
         Else
@@ -79,7 +79,7 @@ Public Class frmExportTextDelimited
                 swa.AutoFlush = True
 
             Catch ex As Exception
-                Script.LogError(Script.Script.Script, Script.Script.SubName, "frmExportTextDelimited", "FinishExport", "Create file", ex.Message, "", True)
+                goPublic.LogError(goPublic.Script.Script, goPublic.Script.SubName, "frmExportTextDelimited", "FinishExport", "Create file", ex.Message, "", True)
                 tmpResult = False
                 ' Jumping here still resets the progress bar, the info text and the cursor, and
                 ' returns False.
@@ -96,17 +96,17 @@ Public Class frmExportTextDelimited
                 Dim tmpAreaSystemVariant As String = ""
                 ' The lookup key joins the id and the language. For example, id 3 and language
                 ' "de" give "AreaSystem3-de".
-                Script.GetCoordSysName("AreaSystem" & Script.MapScreen.DisplayCrdSysId.ToString & "-" & Script.Settings.Language, tmpAreaSystem, tmpAreaSystemVariant)
+                goPublic.GetCoordSysName("AreaSystem" & goPublic.MapScreen.DisplayCrdSysId.ToString & "-" & goPublic.Settings.Language, tmpAreaSystem, tmpAreaSystemVariant)
                 Dim tmpLine As String = ""
                 Select Case mProjectObjects.Item(0).GetType.Name
                     Case "cGroup"
-                        tmpLine = Script.GetLanguageValue(446, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
+                        tmpLine = goPublic.GetLanguageValue(446, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
                     Case "cLayer"
-                        tmpLine = Script.GetLanguageValue(447, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
+                        tmpLine = goPublic.GetLanguageValue(447, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
                     Case "cPoint"
-                        tmpLine = Script.GetLanguageValue(449, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
+                        tmpLine = goPublic.GetLanguageValue(449, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
                     Case Else
-                        tmpLine = Script.GetLanguageValue(448, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
+                        tmpLine = goPublic.GetLanguageValue(448, tmpAreaSystem, tmpAreaSystemVariant, , , , , tmpDelimiter)
                 End Select
 
                 swa.WriteLine(tmpLine)
@@ -139,7 +139,7 @@ Public Class frmExportTextDelimited
                             If ocMapObject.Copyright < 1 And ocMapObject.IsGhost = False Then ocMapObject.ExportDelimitedText(swa, tmpDelimiter, "", "", "")
                         End If
                 End Select
-                Script.Progress.Value = i
+                goPublic.Progress.Value = i
             Next
             ' A failure while closing is logged, but the export still counts as done.
             Try
@@ -149,7 +149,7 @@ Public Class frmExportTextDelimited
                 fs.Dispose()
 
             Catch ex As Exception
-                Script.LogError(Script.Script.Script, Script.Script.SubName, "frmExportTextDelimited", "FinishExport", "Close file", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Script, goPublic.Script.SubName, "frmExportTextDelimited", "FinishExport", "Close file", ex.Message, "", False)
             End Try
             tmpResult = True
         End If
@@ -157,9 +157,9 @@ Public Class frmExportTextDelimited
 CloseObjects:
 
         'anpassa progressbar
-        Script.SetProgressBar(0, 0, 0, True)
+        goPublic.SetProgressBar(0, 0, 0, True)
         'återställ verktygsraden om aktiv
-        Script.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
 
         frmMain.Cursor = Cursors.Default
         Return tmpResult
@@ -167,7 +167,7 @@ CloseObjects:
 
 
     Private Sub frmExportDBF_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Script.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     ''' <summary>

@@ -77,13 +77,13 @@ Public Class frmImportMapImage
 
         If imgmapFileName = "" Then
             Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "" & Path.GetFileNameWithoutExtension(MapImageFile) & NormalizeString(Path.GetExtension(MapImageFile))
-            tURL = Script.PrepareFolder(tURL)
+            tURL = goPublic.PrepareFolder(tURL)
             If File.Exists(tURL) Then imgmapFileName = tURL
         End If
 
         If imgmapFileName = "" Then
             Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "\" & Path.GetFileNameWithoutExtension(MapImageFile) & ".map"
-            tURL = Script.PrepareFolder(tURL)
+            tURL = goPublic.PrepareFolder(tURL)
             If File.Exists(tURL) Then imgmapFileName = tURL
         End If
 
@@ -93,14 +93,14 @@ Public Class frmImportMapImage
                 ' Val parses only "." as the decimal mark, so the locale separator is swapped
                 ' first; the six lines follow world-file order: cell size X, two rotation terms,
                 ' cell size Y, then the top-left X and Y.
-                Dim cellX As Double = Val(rFile.ReadLine.Replace(Script.DecimalSeparator, "."))
-                Dim rotY As Double = Val(rFile.ReadLine.Replace(Script.DecimalSeparator, "."))
-                Dim rotX As Double = Val(rFile.ReadLine.Replace(Script.DecimalSeparator, "."))
+                Dim cellX As Double = Val(rFile.ReadLine.Replace(goPublic.DecimalSeparator, "."))
+                Dim rotY As Double = Val(rFile.ReadLine.Replace(goPublic.DecimalSeparator, "."))
+                Dim rotX As Double = Val(rFile.ReadLine.Replace(goPublic.DecimalSeparator, "."))
                 ' World files usually store cell size Y as negative; taking the absolute value
                 ' lets the subtraction below always go downward from the top edge.
-                Dim cellY As Double = Math.Abs(Val(rFile.ReadLine.Replace(Script.DecimalSeparator, ".")))      '2022.04.12
-                Dim offsetX As Double = Val(rFile.ReadLine.Replace(Script.DecimalSeparator, "."))
-                Dim offsetY As Double = Val(rFile.ReadLine.Replace(Script.DecimalSeparator, "."))
+                Dim cellY As Double = Math.Abs(Val(rFile.ReadLine.Replace(goPublic.DecimalSeparator, ".")))      '2022.04.12
+                Dim offsetX As Double = Val(rFile.ReadLine.Replace(goPublic.DecimalSeparator, "."))
+                Dim offsetY As Double = Val(rFile.ReadLine.Replace(goPublic.DecimalSeparator, "."))
                 rFile.Close()
                 rFile.Dispose()
 
@@ -114,14 +114,14 @@ Public Class frmImportMapImage
 
                 ' Text boxes always hold "." as the separator, matching what the saj branch
                 ' writes.
-                txtX1.Text = X1Val.ToString.Replace(Script.DecimalSeparator, ".")
-                txtX2.Text = X2Val.ToString.Replace(Script.DecimalSeparator, ".")
-                txtY1.Text = Y1Val.ToString.Replace(Script.DecimalSeparator, ".")
-                txtY2.Text = Y2Val.ToString.Replace(Script.DecimalSeparator, ".")
+                txtX1.Text = X1Val.ToString.Replace(goPublic.DecimalSeparator, ".")
+                txtX2.Text = X2Val.ToString.Replace(goPublic.DecimalSeparator, ".")
+                txtY1.Text = Y1Val.ToString.Replace(goPublic.DecimalSeparator, ".")
+                txtY2.Text = Y2Val.ToString.Replace(goPublic.DecimalSeparator, ".")
 
                 registrationFileOk = True
             Catch ex As Exception
-                Script.LogError(Script.Script.ScriptName, Script.Script.ScriptLine, "Zennoza", "frmImportMapImage", "CheckForMapRegistrationFile", ex.Message, imgmapFileName, False)          '70.8.9
+                goPublic.LogError(goPublic.Script.ScriptName, goPublic.Script.ScriptLine, "Zennoza", "frmImportMapImage", "CheckForMapRegistrationFile", ex.Message, imgmapFileName, False)          '70.8.9
                 registrationFileOk = False
             End Try
         End If
@@ -137,7 +137,7 @@ Public Class frmImportMapImage
 
         If sajFileName = "" Then
             Dim tURL As String = Path.GetDirectoryName(MapImageFile) & "\" & Path.GetFileNameWithoutExtension(MapImageFile) & ".saj"
-            tURL = Script.PrepareFolder(tURL)
+            tURL = goPublic.PrepareFolder(tURL)
             If File.Exists(tURL) Then sajFileName = tURL
         End If
 
@@ -156,17 +156,17 @@ Public Class frmImportMapImage
                 If txtTL.IndexOf("TL") > -1 And txtBL.IndexOf("BL") > -1 And
             txtTR.IndexOf("TR") > -1 And txtBR.IndexOf("BR") > -1 Then
                     ' Each tagged line feeds one box: TL to X1, BL to X2, TR to Y1, BR to Y2.
-                    txtX1.Text = txtTL.Replace("TL=", "").Replace(Script.DecimalSeparator, ".")
-                    txtX2.Text = txtBL.Replace("BL=", "").Replace(Script.DecimalSeparator, ".")
-                    txtY1.Text = txtTR.Replace("TR=", "").Replace(Script.DecimalSeparator, ".")
-                    txtY2.Text = txtBR.Replace("BR=", "").Replace(Script.DecimalSeparator, ".")
+                    txtX1.Text = txtTL.Replace("TL=", "").Replace(goPublic.DecimalSeparator, ".")
+                    txtX2.Text = txtBL.Replace("BL=", "").Replace(goPublic.DecimalSeparator, ".")
+                    txtY1.Text = txtTR.Replace("TR=", "").Replace(goPublic.DecimalSeparator, ".")
+                    txtY2.Text = txtBR.Replace("BR=", "").Replace(goPublic.DecimalSeparator, ".")
                     sajFileOk = True
                 Else
-                    LogError(Script.Script.ScriptName, Script.Script.ScriptLine, "Zennoza", "frmImportMapImage", "CheckForMapRegistrationFile", "Invalid saj file format", sajFileName, False)       '70.5.1.1
+                    LogError(goPublic.Script.ScriptName, goPublic.Script.ScriptLine, "Zennoza", "frmImportMapImage", "CheckForMapRegistrationFile", "Invalid saj file format", sajFileName, False)       '70.5.1.1
                     sajFileOk = False
                 End If
             Catch ex As Exception
-                LogError(Script.Script.ScriptName, Script.Script.ScriptLine, "Zennoza", "frmImportMapImage", "CheckForMapRegistrationFile", ex.Message, sajFileName, False)       '70.8.9
+                LogError(goPublic.Script.ScriptName, goPublic.Script.ScriptLine, "Zennoza", "frmImportMapImage", "CheckForMapRegistrationFile", ex.Message, sajFileName, False)       '70.8.9
                 sajFileOk = False
             End Try
 
@@ -189,16 +189,16 @@ Public Class frmImportMapImage
         ' The first corner pair (X1, Y2) is validated before the second, and each failure names
         ' its own row label in the message.
         If Not ValidateCoordinates(SrsId, sox1, soy2, lbX.Text, lbY.Text, errMsg) Then        '70.4.10_03
-            LogError(Script.Script.ScriptName, Script.Script.ScriptLine, "Zennoza", "frmImportMapImage", "Import", errMsg, sox1 & ", " & soy2, False)       '70.5.1.1
-            MessageBox.Show(GetLanguageValue(1117, lbX1Y2.Text, errMsg, "", "", "", "", ""), Script.Script.ScriptName + GetLanguageValue(1112, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            LogError(goPublic.Script.ScriptName, goPublic.Script.ScriptLine, "Zennoza", "frmImportMapImage", "Import", errMsg, sox1 & ", " & soy2, False)       '70.5.1.1
+            MessageBox.Show(GetLanguageValue(1117, lbX1Y2.Text, errMsg, "", "", "", "", ""), goPublic.Script.ScriptName + GetLanguageValue(1112, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Import = False
         Else
             Dim sox2 As String = txtX2.Text
             Dim soy1 As String = txtY1.Text
 
             If Not ValidateCoordinates(SrsId, sox2, soy1, lbX.Text, lbY.Text, errMsg) Then        '70.4.10_03
-                LogError(Script.Script.ScriptName, Script.Script.ScriptLine, "Zennoza", "frmImportMapImage", "Import", errMsg, sox2 & ", " & soy1, False)       '70.5.1.1
-                MessageBox.Show(GetLanguageValue(1117, lbX2Y1.Text, errMsg, "", "", "", "", ""), Script.Script.ScriptName + GetLanguageValue(1112, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                LogError(goPublic.Script.ScriptName, goPublic.Script.ScriptLine, "Zennoza", "frmImportMapImage", "Import", errMsg, sox2 & ", " & soy1, False)       '70.5.1.1
+                MessageBox.Show(GetLanguageValue(1117, lbX2Y1.Text, errMsg, "", "", "", "", ""), goPublic.Script.ScriptName + GetLanguageValue(1112, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Import = False
             Else
                 Dim TLX As Double = 0
@@ -226,7 +226,7 @@ Public Class frmImportMapImage
                     RedrawScreen(True, False, False, False, True)
                     Import = True
                 Else            '70.5_c
-                    MessageBox.Show(GetLanguageValue(1111, "", "", "", "", "", "", ""), Script.Script.ScriptName + GetLanguageValue(1112, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)        '70.4.16_06       '70.5.1.1
+                    MessageBox.Show(GetLanguageValue(1111, "", "", "", "", "", "", ""), goPublic.Script.ScriptName + GetLanguageValue(1112, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)        '70.4.16_06       '70.5.1.1
                     Import = False
                 End If
             End If

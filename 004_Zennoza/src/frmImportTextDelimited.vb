@@ -51,40 +51,40 @@ Public Class frmImportTextDelimited
 
     Private Sub LoadLanguage()
         'sets culture specific strings
-        Me.Text = Script.GetLanguageValue(399, System.IO.Path.GetFileName(Pathname), "", "", "", "", "", "") 'Import Data
-        btnFinish.Text = Script.GetLanguageValue(400, "", "", "", "", "", "", "") 'Finished
-        btnCancel.Text = Script.GetLanguageValue(374, "", "", "", "", "", "", "") 'Cancel
-        btnApplyOptions.Text = Script.GetLanguageValue(420, "", "", "", "", "", "", "") 'Apply selected options
-        btnTrueFalse.Text = Script.GetLanguageValue(418, "", "", "", "", "", "", "") 'Toggle true/false
-        gbDelimiterImportOptions.Text = Script.GetLanguageValue(402, "", "", "", "", "", "", "") 'Delimited Importoptions
-        rbD1.Text = Script.GetLanguageValue(403, "", "", "", "", "", "", "") 'Tab
-        rbD2.Text = Script.GetLanguageValue(404, "", "", "", "", "", "", "") 'Semicolon
-        rbD3.Text = Script.GetLanguageValue(405, "", "", "", "", "", "", "") 'Space
-        rbD4.Text = Script.GetLanguageValue(406, "", "", "", "", "", "", "") 'Colon
-        rbD5.Text = Script.GetLanguageValue(407, "", "", "", "", "", "", "") 'Other
-        chkHeader.Text = Script.GetLanguageValue(408, "", "", "", "", "", "", "") 'First line is header
-        lbTextQ.Text = Script.GetLanguageValue(409, "", "", "", "", "", "", "") 'Text qualifier
-        gbUnits.Text = Script.GetLanguageValue(75, "", "", "", "", "", "", "")
-        lbCrdSys.Text = Script.GetLanguageValue(232, "", "", "", "", "", "", "")
-        lbAltitudeUnitsCap.Text = Script.GetLanguageValue(634, "", "", "", "", "", "", "")
-        lbSpeedUnitsCap.Text = Script.GetLanguageValue(635, "", "", "", "", "", "", "")
-        gbFieldOptions.Text = Script.GetLanguageValue(419, "", "", "", "", "", "", "") 'Field options
-        lbName.Text = Script.GetLanguageValue(147, "", "", "", "", "", "", "")
-        lbNote.Text = Script.GetLanguageValue(149, "", "", "", "", "", "", "")
-        lbUrl.Text = Script.GetLanguageValue(1728, "", "", "", "", "", "", "")
-        lbAltitude.Text = Script.GetLanguageValue(207, "", "", "", "", "", "", "")
-        lbSpeed.Text = Script.GetLanguageValue(209, "", "", "", "", "", "", "")
-        lbDateTime.Text = Script.GetLanguageValue(211, "", "", "", "", "", "", "")
-        lbGrouping.Text = Script.GetLanguageValue(636, "", "", "", "", "", "", "")
-        gbData.Text = Script.GetLanguageValue(637, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(399, System.IO.Path.GetFileName(Pathname), "", "", "", "", "", "") 'Import Data
+        btnFinish.Text = goPublic.GetLanguageValue(400, "", "", "", "", "", "", "") 'Finished
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "") 'Cancel
+        btnApplyOptions.Text = goPublic.GetLanguageValue(420, "", "", "", "", "", "", "") 'Apply selected options
+        btnTrueFalse.Text = goPublic.GetLanguageValue(418, "", "", "", "", "", "", "") 'Toggle true/false
+        gbDelimiterImportOptions.Text = goPublic.GetLanguageValue(402, "", "", "", "", "", "", "") 'Delimited Importoptions
+        rbD1.Text = goPublic.GetLanguageValue(403, "", "", "", "", "", "", "") 'Tab
+        rbD2.Text = goPublic.GetLanguageValue(404, "", "", "", "", "", "", "") 'Semicolon
+        rbD3.Text = goPublic.GetLanguageValue(405, "", "", "", "", "", "", "") 'Space
+        rbD4.Text = goPublic.GetLanguageValue(406, "", "", "", "", "", "", "") 'Colon
+        rbD5.Text = goPublic.GetLanguageValue(407, "", "", "", "", "", "", "") 'Other
+        chkHeader.Text = goPublic.GetLanguageValue(408, "", "", "", "", "", "", "") 'First line is header
+        lbTextQ.Text = goPublic.GetLanguageValue(409, "", "", "", "", "", "", "") 'Text qualifier
+        gbUnits.Text = goPublic.GetLanguageValue(75, "", "", "", "", "", "", "")
+        lbCrdSys.Text = goPublic.GetLanguageValue(232, "", "", "", "", "", "", "")
+        lbAltitudeUnitsCap.Text = goPublic.GetLanguageValue(634, "", "", "", "", "", "", "")
+        lbSpeedUnitsCap.Text = goPublic.GetLanguageValue(635, "", "", "", "", "", "", "")
+        gbFieldOptions.Text = goPublic.GetLanguageValue(419, "", "", "", "", "", "", "") 'Field options
+        lbName.Text = goPublic.GetLanguageValue(147, "", "", "", "", "", "", "")
+        lbNote.Text = goPublic.GetLanguageValue(149, "", "", "", "", "", "", "")
+        lbUrl.Text = goPublic.GetLanguageValue(1728, "", "", "", "", "", "", "")
+        lbAltitude.Text = goPublic.GetLanguageValue(207, "", "", "", "", "", "", "")
+        lbSpeed.Text = goPublic.GetLanguageValue(209, "", "", "", "", "", "", "")
+        lbDateTime.Text = goPublic.GetLanguageValue(211, "", "", "", "", "", "", "")
+        lbGrouping.Text = goPublic.GetLanguageValue(636, "", "", "", "", "", "", "")
+        gbData.Text = goPublic.GetLanguageValue(637, "", "", "", "", "", "", "")
         '---
-        LibText_1 = Script.GetLanguageValue(410, "", "", "", "", "", "", "")
-        LibText_2 = Script.GetLanguageValue(415, "", "", "", "", "", "", "") 'Unselected in Column
-        LibText_3 = Script.GetLanguageValue(416, "", "", "", "", "", "", "") 'Selected in Column
-        lbImportDataAsCap.Text = Script.GetLanguageValue(1015, "", "", "", "", "", "", "")
-        rbOutputWpts.Text = Script.GetLanguageValue(369, "", "", "", "", "", "", "")
-        rbOutputRoute.Text = Script.GetLanguageValue(168, "", "", "", "", "", "", "")
-        rbOutputArea.Text = Script.GetLanguageValue(371, "", "", "", "", "", "", "")
+        LibText_1 = goPublic.GetLanguageValue(410, "", "", "", "", "", "", "")
+        LibText_2 = goPublic.GetLanguageValue(415, "", "", "", "", "", "", "") 'Unselected in Column
+        LibText_3 = goPublic.GetLanguageValue(416, "", "", "", "", "", "", "") 'Selected in Column
+        lbImportDataAsCap.Text = goPublic.GetLanguageValue(1015, "", "", "", "", "", "", "")
+        rbOutputWpts.Text = goPublic.GetLanguageValue(369, "", "", "", "", "", "", "")
+        rbOutputRoute.Text = goPublic.GetLanguageValue(168, "", "", "", "", "", "", "")
+        rbOutputArea.Text = goPublic.GetLanguageValue(371, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub LoadLibCoordSys()
@@ -95,10 +95,10 @@ Public Class frmImportTextDelimited
         iPos = 0
         Dim iSelected As Integer = 0
         For I = 0 To frmMain.mnuDispCrdSys.MenuCommands.Count - 1
-            If frmMain.mnuDispCrdSys.MenuCommands.Item(I).Text <> Script.GetLanguageValue(1692, "", "", "", "", "", "", "") Then
-                If Script.GetCoordSysUse(CInt(frmMain.mnuDispCrdSys.MenuCommands.Item(I).Description), "C") = True Then
+            If frmMain.mnuDispCrdSys.MenuCommands.Item(I).Text <> goPublic.GetLanguageValue(1692, "", "", "", "", "", "", "") Then
+                If goPublic.GetCoordSysUse(CInt(frmMain.mnuDispCrdSys.MenuCommands.Item(I).Description), "C") = True Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands.Item(I).Text, frmMain.mnuDispCrdSys.MenuCommands.Item(I).Description))
-                    If frmMain.mnuDispCrdSys.MenuCommands.Item(I).Description = Script.MapScreen.DisplayCrdSysId.ToString Then
+                    If frmMain.mnuDispCrdSys.MenuCommands.Item(I).Description = goPublic.MapScreen.DisplayCrdSysId.ToString Then
                         iSelected = iPos
                     End If
                     iPos = iPos + 1
@@ -128,8 +128,8 @@ Public Class frmImportTextDelimited
 
         Dim I As Integer
         ' Starts at 1, so entry 0 is never offered.
-        For I = 1 To Script.Metrics.Length - 1
-            Metric = Script.Metrics(I)
+        For I = 1 To goPublic.Metrics.Length - 1
+            Metric = goPublic.Metrics(I)
             cmbAltitudeUnits.Items.Add(Metric.Name)
         Next I
         cmbAltitudeUnits.SelectedIndex = 0
@@ -140,8 +140,8 @@ Public Class frmImportTextDelimited
         Dim Metric As cPublic.sMetricConversion
 
         Dim I As Integer
-        For I = 1 To Script.CSpeed.Length - 1
-            Metric = Script.CSpeed(I)
+        For I = 1 To goPublic.CSpeed.Length - 1
+            Metric = goPublic.CSpeed(I)
             cmbSpeedUnits.Items.Add(Metric.Name)
         Next I
         cmbSpeedUnits.SelectedIndex = 0
@@ -149,7 +149,7 @@ Public Class frmImportTextDelimited
 
     Public Sub Init(ByVal File As String)
         frmMain.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(398, "", "", "", "", "", "", ""), False) 'Initializing Form
+        goPublic.SetInfoText(goPublic.GetLanguageValue(398, "", "", "", "", "", "", ""), False) 'Initializing Form
         Pathname = File
         'fill dialog labels with necessary text
         LoadLanguage()
@@ -171,11 +171,11 @@ Public Class frmImportTextDelimited
             sr.Close()
             sr.Dispose()
         Catch ex As Exception
-            Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.Version), "frmImportDelimitedText.Init", "", "", ex.Message, "", True)
+            goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.Version), "frmImportDelimitedText.Init", "", "", ex.Message, "", True)
         End Try
         'Add Data to gris
         FillDataGrid()
-        Script.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Sub
 
@@ -197,8 +197,8 @@ Public Class frmImportTextDelimited
         If TextLines Is Nothing OrElse TextLines.Count < 1 Then Exit Sub
 
         frmMain.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(401, "", "", "", "", "", "", ""), False) 'Load Data
-        Script.SetProgressBar(0, TextLines.Count - 1, 0, False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(401, "", "", "", "", "", "", ""), False) 'Load Data
+        goPublic.SetProgressBar(0, TextLines.Count - 1, 0, False)
 
         Dim TextQ As String = GetSelectedTextQ()
         Dim Col As Integer = 0
@@ -218,7 +218,7 @@ Public Class frmImportTextDelimited
             ' empty delimiter makes Split return the whole line as one field.
             LineA = Split(Line, TextQ, , CompareMethod.Text)
             If LineA.Length > Col Then Col = LineA.Length
-            Script.Progress.Value = I
+            goPublic.Progress.Value = I
         Next I
         DataGridImport.SuspendLayout()
         DataGridImport.Columns.Clear()
@@ -227,7 +227,7 @@ Public Class frmImportTextDelimited
         ' field combos rely on this: their item 0 is LibText_1 and item N names grid column N, so
         ' a combo's SelectedIndex is used directly as a cell index and 0 means no column.
         DataGridImport.ColumnCount = Col + 1 'add one for checkbox
-        DataGridImport.Columns.Item(0).HeaderText = Script.GetLanguageValue(411, "", "", "", "", "", "", "") 'Import
+        DataGridImport.Columns.Item(0).HeaderText = goPublic.GetLanguageValue(411, "", "", "", "", "", "", "") 'Import
         DataGridImport.Columns.Item(0).Width = 70
 
         Dim J As Integer
@@ -240,12 +240,12 @@ Public Class frmImportTextDelimited
             R = 1
         Else
             For J = 1 To DataGridImport.Columns.Count - 1
-                DataGridImport.Columns.Item(J).HeaderText = Script.GetLanguageValue(412, "", "", "", "", "", "", "") & "_" & J.ToString 'Column
+                DataGridImport.Columns.Item(J).HeaderText = goPublic.GetLanguageValue(412, "", "", "", "", "", "", "") & "_" & J.ToString 'Column
             Next J
             R = 0
         End If
 
-        Script.SetInfoText(Script.GetLanguageValue(413, "", "", "", "", "", "", ""), False) 'Filling data grid with import values...
+        goPublic.SetInfoText(goPublic.GetLanguageValue(413, "", "", "", "", "", "", ""), False) 'Filling data grid with import values...
         Dim ID As Integer = 0
         For I = R To TextLines.Count - 1
             Line = TextLines(I)
@@ -261,7 +261,7 @@ Public Class frmImportTextDelimited
             For J = 0 To LineA.Length - 1
                 DataGridImport.Rows(ID).Cells(J + 1).Value = LineA(J)
             Next J
-            Script.Progress.Value = I
+            goPublic.Progress.Value = I
         Next I
         DataGridImport.ResumeLayout()
 
@@ -275,8 +275,8 @@ Public Class frmImportTextDelimited
         LoadColumnHeaders(cmbSpeed)
         LoadColumnHeaders(cmbDateTime)
         LoadColumnHeaders(cmbGrouping)
-        Script.SetProgressBar(0, 0, 0, True)
-        Script.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Sub
 
@@ -306,23 +306,23 @@ Public Class frmImportTextDelimited
         'return false if we need to keep the dialogue open...
 
         frmMain.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(424, "", "", "", "", "", "", ""), False) 'Do Import
-        Script.SetProgressBar(0, DataGridImport.Rows.Count - 1, 0, False)
-        Script.MapObjectTools.DeactiveActiveMapObject(False, False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(424, "", "", "", "", "", "", ""), False) 'Do Import
+        goPublic.SetProgressBar(0, DataGridImport.Rows.Count - 1, 0, False)
+        goPublic.MapObjectTools.DeactiveActiveMapObject(False, False)
 
         Dim ShowMessageBox As Boolean = False
 
         'check min field selection
         If ValidateFieldSelection() = False Then
-            MessageBox.Show(Script.GetLanguageValue(421, "", "", "", "", "", "", ""), CStr(Script.Script.ProductName + Script.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(421, "", "", "", "", "", "", ""), CStr(goPublic.Script.ProductName + goPublic.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             ShowMessageBox = False
         Else
 
             Dim CrdSys_Screen As Integer = Val(CType(cmbCrdSys.Items(cmbCrdSys.SelectedIndex), cListItem).ItemData)
             ' The unit combos list Metrics and CSpeed from index 1 on, so combo item N is array
             ' entry N+1.
-            Dim Dist As cPublic.sMetricConversion = Script.Metrics(cmbAltitudeUnits.SelectedIndex + 1)
-            Dim Speed As cPublic.sMetricConversion = Script.CSpeed(cmbSpeedUnits.SelectedIndex + 1)
+            Dim Dist As cPublic.sMetricConversion = goPublic.Metrics(cmbAltitudeUnits.SelectedIndex + 1)
+            Dim Speed As cPublic.sMetricConversion = goPublic.CSpeed(cmbSpeedUnits.SelectedIndex + 1)
 
             Dim iName As Integer = cmbName.SelectedIndex
             Dim iNote As Integer = cmbNote.SelectedIndex
@@ -338,10 +338,10 @@ Public Class frmImportTextDelimited
             ' axis whose label the coordinate system leaves empty, and that axis then reaches
             ' ValidateCoordinates as an empty string.
             If cmbX.Enabled = True And iX < 1 Then
-                MessageBox.Show(Script.GetLanguageValue(423, lbX.Text, "", "", "", "", "", ""), CStr(Script.Script.ProductName + Script.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(423, lbX.Text, "", "", "", "", "", ""), CStr(goPublic.Script.ProductName + goPublic.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 ShowMessageBox = False
             ElseIf cmbY.Enabled = True And iY < 1 Then
-                MessageBox.Show(Script.GetLanguageValue(423, lbY.Text, "", "", "", "", "", ""), CStr(Script.Script.ProductName + Script.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(423, lbY.Text, "", "", "", "", "", ""), CStr(goPublic.Script.ProductName + goPublic.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 ShowMessageBox = False
             Else
 
@@ -349,7 +349,7 @@ Public Class frmImportTextDelimited
                 Group.Name = System.IO.Path.GetFileName(Pathname)
                 Dim Layer As cLayer
                 Layer = New cLayer
-                Layer.Name = Script.GetLanguageValue(158, "", "", "", "", "", "", "") & "_" & CStr(Group.Layers.Count + 1)
+                Layer.Name = goPublic.GetLanguageValue(158, "", "", "", "", "", "", "") & "_" & CStr(Group.Layers.Count + 1)
                 Dim ObjectLoop As Integer = 0
                 Dim ObjectError As Integer = 0
                 Dim ErrorMessage As String = ""
@@ -370,17 +370,17 @@ Public Class frmImportTextDelimited
 
                 If rbOutputWpts.Checked = True Then
                     WayPoints = New cWpts
-                    WayPoints.Name = Script.GetLanguageValue(369, "", "", "", "", "", "", "") & "_" & CStr(Script.GetMapObjectsCountFromLayer(Layer, "??????") + 1)
+                    WayPoints.Name = goPublic.GetLanguageValue(369, "", "", "", "", "", "", "") & "_" & CStr(goPublic.GetMapObjectsCountFromLayer(Layer, "??????") + 1)
                 End If
 
                 If rbOutputRoute.Checked = True Then
                     Route = New cRoute 'create new route
-                    Route.Name = Script.GetLanguageValue(168, "", "", "", "", "", "", "") & "_" & CStr(Script.GetMapObjectsCountFromLayer(Layer, "??????????????") + 1)
+                    Route.Name = goPublic.GetLanguageValue(168, "", "", "", "", "", "", "") & "_" & CStr(goPublic.GetMapObjectsCountFromLayer(Layer, "??????????????") + 1)
                 End If
 
                 If rbOutputArea.Checked = True Then
                     Area = New cArea
-                    Area.Name = Script.GetLanguageValue(371, "", "", "", "", "", "", "") & "_" & CStr(Script.GetMapObjectsCountFromLayer(Layer, "??????") + 1)
+                    Area.Name = goPublic.GetLanguageValue(371, "", "", "", "", "", "", "") & "_" & CStr(goPublic.GetMapObjectsCountFromLayer(Layer, "??????") + 1)
                 End If
 
                 Dim idy As Integer
@@ -394,8 +394,8 @@ Public Class frmImportTextDelimited
                         Dim S4 As String = ""
                         If iX > 0 Then S1 = CStr(DataGridImport.Rows(idy).Cells(iX).Value)
                         If iY > 0 Then S2 = CStr(DataGridImport.Rows(idy).Cells(iY).Value)
-                        If Script.ValidateCoordinates(CrdSys_Screen, S1, S2, lbX.Text, lbY.Text, ErrorMessage) = True Then
-                            Script.WorldConverter.MathConvert(CrdSys_Screen, 100, S1, S2, dX, dY)
+                        If goPublic.ValidateCoordinates(CrdSys_Screen, S1, S2, lbX.Text, lbY.Text, ErrorMessage) = True Then
+                            goPublic.WorldConverter.MathConvert(CrdSys_Screen, 100, S1, S2, dX, dY)
                             bInGroup = True
                             Try
                                 If iName > 0 Then
@@ -406,7 +406,7 @@ Public Class frmImportTextDelimited
                                     ' ObjectLoop counts every included row, failed ones too, so
                                     ' the generated number follows the row's position among
                                     ' included rows.
-                                    Name = Script.GetLanguageValue(201, "", "", "", "", "", "", "") & "_" & CStr(ObjectLoop + 1)
+                                    Name = goPublic.GetLanguageValue(201, "", "", "", "", "", "", "") & "_" & CStr(ObjectLoop + 1)
                                 End If
                                 If Name Is Nothing = True Then Name = ""
 
@@ -428,7 +428,7 @@ Public Class frmImportTextDelimited
                                     ' A cell past the end of a short line holds Nothing, and
                                     ' ToString on it throws. The Catch below then counts the row
                                     ' as failed.
-                                    S3 = DataGridImport.Rows(idy).Cells(iAlt).Value.ToString.Replace(Script.DecimalSeparator, ".")
+                                    S3 = DataGridImport.Rows(idy).Cells(iAlt).Value.ToString.Replace(goPublic.DecimalSeparator, ".")
                                     S3 = Replace(S3.ToUpper, Dist.Unit.ToUpper, "", , , CompareMethod.Binary)
                                     S3 = Replace(S3, " ", "", , , CompareMethod.Binary)
                                     ' Val reads only a dot as the decimal separator and stops at
@@ -442,11 +442,11 @@ Public Class frmImportTextDelimited
                                 Else 'get from Dem
                                     ' Without an altitude column, the altitude is looked up at dX,
                                     ' dY, so MathConvert must have run first.
-                                    dAlt = Script.GetAltitude(100, dX, dY, False, "")
+                                    dAlt = goPublic.GetAltitude(100, dX, dY, False, "")
                                 End If
 
                                 If iSpeed > 0 Then 'get Speed
-                                    S4 = DataGridImport.Rows(idy).Cells(iSpeed).Value.ToString.Replace(Script.DecimalSeparator, ".")
+                                    S4 = DataGridImport.Rows(idy).Cells(iSpeed).Value.ToString.Replace(goPublic.DecimalSeparator, ".")
                                     S4 = Replace(S4.ToUpper, Speed.Unit.ToUpper, "", , , CompareMethod.Binary)
                                     S4 = Replace(S4, " ", "", , , CompareMethod.Binary)
                                     ' Parsed the same way as altitude, but divided by the speed
@@ -529,19 +529,19 @@ Public Class frmImportTextDelimited
                             Catch ex As Exception
                                 ObjectError += 1
                                 'Log error
-                                Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.Version), "frmImportDelimitedText.FinishImport", "", "", ex.Message, "", False)
+                                goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.Version), "frmImportDelimitedText.FinishImport", "", "", ex.Message, "", False)
                                 bInGroup = False
                             End Try
                         Else
                             ObjectError += 1
                             'Log error
-                            Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.Version), "frmImportDelimitedText.FinishImport", "", "", ErrorMessage, S1 + ";" + S2, False)
+                            goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.Version), "frmImportDelimitedText.FinishImport", "", "", ErrorMessage, S1 + ";" + S2, False)
                         End If
                         ' Counted for every included row, valid or not, so it equals ObjectError
                         ' when all of them fail.
                         ObjectLoop += 1
                     End If
-                    Script.Progress.Value = idy
+                    goPublic.Progress.Value = idy
                 Next idy
 
                 ' The last open object is added whether or not it received any points.
@@ -566,10 +566,10 @@ Public Class frmImportTextDelimited
                     Case 0
                         ShowMessageBox = True
                     Case ObjectLoop
-                        MessageBox.Show(Script.GetLanguageValue(425, "", "", "", "", "", "", ""), CStr(Script.Script.ProductName + Script.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(goPublic.GetLanguageValue(425, "", "", "", "", "", "", ""), CStr(goPublic.Script.ProductName + goPublic.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ShowMessageBox = False
                     Case Else
-                        MessageBox.Show(Script.GetLanguageValue(426, "", "", "", "", "", "", ""), CStr(Script.Script.ProductName + Script.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        MessageBox.Show(goPublic.GetLanguageValue(426, "", "", "", "", "", "", ""), CStr(goPublic.Script.ProductName + goPublic.GetLanguageValue(422, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         ShowMessageBox = True
                 End Select
 
@@ -577,23 +577,23 @@ Public Class frmImportTextDelimited
                 ' the project and lets btnFinish_Click close the dialog.
                 If ShowMessageBox = True Then
 
-                    ' The order is: layer into group, group into Script.Groups, then refresh the
+                    ' The order is: layer into group, group into goPublic.Groups, then refresh the
                     ' explorer and redraw, then mark the project unsaved and record history.
-                    Script.SetMapObjectsMoveableState(Layer, False)
+                    goPublic.SetMapObjectsMoveableState(Layer, False)
                     Group.Layers.Add(Layer)
-                    Script.Groups.Add(Group)
+                    goPublic.Groups.Add(Group)
                     frmMain.fExplorer.PopulateProject("", True)
-                    Script.RedrawScreen(False, True, True, False, True)
-                    Script.ProjectDefault = False
-                    Script.ProjectSaved = False
-                    Script.Edit.RecordHistory(Script.GetLanguageValue(427, System.IO.Path.GetFileName(Pathname), "", "", "", "", "", ""))
+                    goPublic.RedrawScreen(False, True, True, False, True)
+                    goPublic.ProjectDefault = False
+                    goPublic.ProjectSaved = False
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(427, System.IO.Path.GetFileName(Pathname), "", "", "", "", "", ""))
 
                 End If
             End If
         End If
 
-        Script.SetProgressBar(0, 0, 0, True)
-        Script.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
         Return ShowMessageBox
@@ -601,7 +601,7 @@ Public Class frmImportTextDelimited
     End Function
 
     Private Sub frmImportDelimitedText_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Script.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     Private Sub frmImportText_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -619,8 +619,8 @@ Public Class frmImportTextDelimited
     Private Sub btnTrueFalse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTrueFalse.Click
         If DataGridImport.SelectedRows.Count < 1 Then Exit Sub
         frmMain.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(417, "", "", "", "", "", "", ""), False) ' "Toggle true/false values"
-        Script.SetProgressBar(0, DataGridImport.SelectedRows.Count - 1, 0, False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(417, "", "", "", "", "", "", ""), False) ' "Toggle true/false values"
+        goPublic.SetProgressBar(0, DataGridImport.SelectedRows.Count - 1, 0, False)
         ' The first selected row decides the direction, and every selected row is set to the same
         ' value rather than each being flipped. Excluded rows are drawn in the dimmed colour.
         Dim InckludeText As String = CStr(DataGridImport.SelectedRows(0).Cells(0).Value)
@@ -643,11 +643,11 @@ Public Class frmImportTextDelimited
         For I = 0 To DataGridImport.SelectedRows.Count - 1
             DataGridImport.SelectedRows(I).Cells(0).Value = OutText
             DataGridImport.SelectedRows(I).DefaultCellStyle = CellStyle
-            Script.Progress.Value = I
+            goPublic.Progress.Value = I
         Next I
         DataGridImport.ResumeLayout()
-        Script.SetProgressBar(0, 0, 0, True)
-        Script.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Sub
 
@@ -656,7 +656,7 @@ Public Class frmImportTextDelimited
         Dim CrdSys_Screen As Integer = Val(CType(Me.cmbCrdSys.SelectedItem, cListItem).ItemData)
         Dim CoordX As String = ""
         Dim CoordY As String = ""
-        Script.GetCoordSysName(LibUnits_CoordSys & CrdSys_Screen.ToString & "" & Script.Settings.Language, CoordX, CoordY)
+        goPublic.GetCoordSysName(LibUnits_CoordSys & CrdSys_Screen.ToString & "" & goPublic.Settings.Language, CoordX, CoordY)
         lbX.Text = CoordX
         lbY.Text = CoordY
 

@@ -74,18 +74,18 @@ Public Class frmLiveGps
     Public Sub PrepareEdit()
         ' if new objects are created they are usualy created outside of this window even if opened (created) from it
 
-        Script.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
 
     End Sub
 
     Private Sub BuildLanguage()
 
-        Me.Text = Script.GetLanguageValue(597)
+        Me.Text = goPublic.GetLanguageValue(597)
 
-        Me.btnStartStop.Text = Script.GetLanguageValue(598)
+        Me.btnStartStop.Text = goPublic.GetLanguageValue(598)
         Me.btnStartStop.Tag = "start"
 
-        Me.btnSettings.Text = Script.GetLanguageValue(656)
+        Me.btnSettings.Text = goPublic.GetLanguageValue(656)
 
     End Sub
 
@@ -94,7 +94,7 @@ Public Class frmLiveGps
 
         ' Only the stored position is applied. Without stored form settings the window opens at
         ' 100,100.
-        If Script.Settings.LoadFormSettings(Me, Left, Top, Width, Height) = True Then
+        If goPublic.Settings.LoadFormSettings(Me, Left, Top, Width, Height) = True Then
             Me.Left = Left
             Me.Top = Top
         Else
@@ -103,7 +103,7 @@ Public Class frmLiveGps
         End If
 
         'load customer settings
-        Dim FileName As String = Script.ApplicationDataFolder() & "\livegps.xml"
+        Dim FileName As String = goPublic.ApplicationDataFolder() & "\livegps.xml"
         If System.IO.File.Exists(FileName) Then
             Dim fs As System.IO.FileStream = Nothing
             Try
@@ -116,7 +116,7 @@ Public Class frmLiveGps
                 xrs.XmlResolver = Nothing
                 Me.LGS = xser.Deserialize(Xml.XmlReader.Create(fs, xrs))
             Catch ex As Exception
-                Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "LoadSettings", "Error", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "LoadSettings", "Error", ex.Message, "", False)
                 ' Any open or parse failure falls back to the defaults below instead of keeping a
                 ' partly read structure.
                 GoTo DefaultSettings
@@ -151,9 +151,9 @@ SettingsLoaded:
 
     Private Sub SaveSettings()
 
-        Script.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
 
-        Dim FileName As String = Script.ApplicationDataFolder() & "\livegps.xml"
+        Dim FileName As String = goPublic.ApplicationDataFolder() & "\livegps.xml"
         Try
             ' A failed delete is ignored. FileMode.Create below overwrites the file anyway.
             If System.IO.File.Exists(FileName) Then
@@ -168,7 +168,7 @@ SettingsLoaded:
             Dim xser As New Xml.Serialization.XmlSerializer(GetType(sLiveGpsSettings))
             xser.Serialize(fs, Me.LGS)
         Catch ex As Exception
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "SaveSettings", "Error", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "SaveSettings", "Error", ex.Message, "", False)
         End Try
         Try
             fs.Close()
@@ -211,28 +211,28 @@ AddTrack:
             'Add Track to project
             Dim Node As Crownwood.DotNetMagic2005.Controls.Node = frmMain.fExplorer.treeProject.SelectedNode
             If Node Is Nothing Then
-                MessageBox.Show(Script.GetLanguageValue(184), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(184), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
             dinfo = frmMain.fExplorer.GetProjectObjectInfo(Node.Key)
             'Do we have a layer or group selected?
             If dinfo.LayerIndex < 0 Then
-                MessageBox.Show(Script.GetLanguageValue(184), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(184), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
-            Dim group As cGroup = Script.Groups(dinfo.GroupIndex)
+            Dim group As cGroup = goPublic.Groups(dinfo.GroupIndex)
             If group.Copyright > 0 Then
-                MessageBox.Show(Script.GetLanguageValue(301), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(301), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
             Dim layer As cLayer = group.Layers(dinfo.LayerIndex)
             If layer.Copyright > 0 Then
-                MessageBox.Show(Script.GetLanguageValue(302), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(302), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
 
             TmpTrack = New cTrack
-            TmpTrack.Name = Script.GetLanguageValue(597) & " " & DateTime.Now.ToString()
+            TmpTrack.Name = goPublic.GetLanguageValue(597) & " " & DateTime.Now.ToString()
             TmpTrack.Copyright = 0
             dinfo.MapObjectIndex = layer.MapObjects.Add(TmpTrack)
             TmpTrack.ProjectNode = New Crownwood.DotNetMagic2005.Controls.Node(TmpTrack.Name)
@@ -252,7 +252,7 @@ AddTrack:
             frmMain.fExplorer.treeProject.EnsureDisplayed(TmpTrack.ProjectNode)
             frmMain.fExplorer.treeProject.SelectSameLevel = True
 
-            NodeDesc = Script.GetLanguageValue(547, TmpTrack.Name)
+            NodeDesc = goPublic.GetLanguageValue(547, TmpTrack.Name)
         End If
 
         'Do we still have selected track???
@@ -284,14 +284,14 @@ AddTrack:
         frmMain.fExplorer.treeProject.EnsureDisplayed(Segment.ProjectNode)
         frmMain.fExplorer.treeProject.SelectSameLevel = True
 
-        Script.ProjectSaved = False
-        Script.ProjectDefault = False
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
 
         ' An empty description means only a segment was added, so the history entry names the
         ' segment rather than the track.
-        If NodeDesc = "" Then NodeDesc = Script.GetLanguageValue(557)
+        If NodeDesc = "" Then NodeDesc = goPublic.GetLanguageValue(557)
 
-        Script.Edit.RecordHistory(NodeDesc)
+        goPublic.Edit.RecordHistory(NodeDesc)
         ' Assigned last. The tick records nothing until this is set, so a failed call never leaves
         ' a half-prepared segment in use.
         TmpSegment = Segment
@@ -307,7 +307,7 @@ AddTrack:
 
         frmMain.AddToLoadedForms(Me)
 
-        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = Script.FindMenuCommand(frmMain.MainMenu1, "QuoTrails options")
+        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.MainMenu1, "QuoTrails options")
         If Not Item Is Nothing Then
             Item.Checked = True
         End If
@@ -335,7 +335,7 @@ AddTrack:
 
         frmMain.RemoveFromLoadedForms(Me.Tag)
 
-        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = Script.FindMenuCommand(frmMain.MainMenu1, "QuoTrails options")
+        Dim Item As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.MainMenu1, "QuoTrails options")
         If Not Item Is Nothing Then
             Item.Checked = False
         End If
@@ -349,15 +349,15 @@ AddTrack:
         If Me.btnStartStop.Tag = "start" Then
 
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
-            sbarInfo.Text = Script.GetLanguageValue(602)
+            sbarInfo.Text = goPublic.GetLanguageValue(602)
             Me.Refresh()
             ' The port is opened before the track and segment are created. This path runs even in
             ' Garmin USB mode.
             If OpenParser() = True Then
                 If AddTrackAndSegment() = True Then
-                    btnStartStop.Text = Script.GetLanguageValue(599)
+                    btnStartStop.Text = goPublic.GetLanguageValue(599)
                     btnStartStop.Tag = "stop"
-                    btnStartStop.Image = Script.ImageStop
+                    btnStartStop.Image = goPublic.ImageStop
                     btnSettings.Enabled = False
                     Me.tmrGps.Start()
                     ' Immediate tick, so the first point is recorded without waiting a full
@@ -376,15 +376,15 @@ AddTrack:
 
         Else
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
-            sbarInfo.Text = Script.GetLanguageValue(604)
+            sbarInfo.Text = goPublic.GetLanguageValue(604)
             Me.Refresh()
 
             ' If closing the port fails, the button stays in the stop state and the timer keeps
             ' running.
             If CloseParser() = True Then
-                btnStartStop.Text = Script.GetLanguageValue(598)
+                btnStartStop.Text = goPublic.GetLanguageValue(598)
                 btnStartStop.Tag = "start"
-                btnStartStop.Image = Script.ImagePlay
+                btnStartStop.Image = goPublic.ImagePlay
                 btnSettings.Enabled = True
                 Me.tmrGps.Stop()
             End If
@@ -400,7 +400,7 @@ AddTrack:
 
         Dim fls As New frmLiveGpsSettings
         fls.LGS = Me.LGS
-        If fls.ShowDialog(Script.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If fls.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             Me.LGS = fls.LGS
             SetTimer()
         End If
@@ -424,8 +424,8 @@ AddTrack:
         Try
             Parser.NoEvents = True
         Catch ex As System.Exception
-            MessageBox.Show(Script.GetLanguageValue(603, ex.Message), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(603, ex.Message), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
             Return False
         End Try
 
@@ -433,24 +433,24 @@ AddTrack:
         Try
             Parser.GpsDatum = GpsToolsNET.Datum.LL84
         Catch ex As Exception
-            MessageBox.Show(Script.GetLanguageValue(603, ex.Message), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(603, ex.Message), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
             Return False
         End Try
 
         Try
             Parser.ComPort = LGS.SerialPort
         Catch ex As Exception
-            MessageBox.Show(Script.GetLanguageValue(603, ex.Message), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(603, ex.Message), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
             Return False
         End Try
 
         Try
             Parser.BaudRate = LGS.PortBaudRate
         Catch ex As System.Exception
-            MessageBox.Show(Script.GetLanguageValue(603, ex.Message), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(603, ex.Message), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
             Return False
         End Try
 
@@ -461,8 +461,8 @@ AddTrack:
 
         Catch ex As Exception
 
-            MessageBox.Show(Script.GetLanguageValue(603, ex.Message), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(603, ex.Message), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "OpenParser", "Error", ex.Message, "", False)
             Return False
         End Try
 
@@ -475,8 +475,8 @@ AddTrack:
         Try
             Parser.PortEnabled = False
         Catch ex As System.Exception
-            MessageBox.Show(Script.GetLanguageValue(605, ex.Message), Script.Script.Title + Script.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "CloseParser", "Error", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(605, ex.Message), goPublic.Script.Title + goPublic.GetLanguageValue(600), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "CloseParser", "Error", ex.Message, "", False)
             Return False
         End Try
 
@@ -493,19 +493,19 @@ AddTrack:
 
         Select Case Precision
             Case Is < 2
-                Return Script.GetLanguageValue(610)
+                Return goPublic.GetLanguageValue(610)
             Case Is < 4
-                Return Script.GetLanguageValue(611)
+                Return goPublic.GetLanguageValue(611)
             Case Is < 7
-                Return Script.GetLanguageValue(612)
+                Return goPublic.GetLanguageValue(612)
             Case Is < 9
-                Return Script.GetLanguageValue(613)
+                Return goPublic.GetLanguageValue(613)
             Case Is < 21
-                Return Script.GetLanguageValue(614)
+                Return goPublic.GetLanguageValue(614)
             Case Is < 51
-                Return Script.GetLanguageValue(615)
+                Return goPublic.GetLanguageValue(615)
             Case Else
-                Return Script.GetLanguageValue(616)
+                Return goPublic.GetLanguageValue(616)
         End Select
 
     End Function
@@ -514,7 +514,7 @@ AddTrack:
 
         ' Shown when the timer ticks before a segment exists.
         If Me.TmpSegment Is Nothing Then
-            sbarInfo.Text = Script.GetLanguageValue(601)
+            sbarInfo.Text = goPublic.GetLanguageValue(601)
             ttMain.SetToolTip(sbarInfo, "")
             Me.Refresh()
             Exit Sub
@@ -531,14 +531,14 @@ AddTrack:
 
             Dim comstat As GpsToolsNET.ComStatus = Parser.GetComStatus()
             If comstat Is Nothing Then
-                sbarInfo.Text = Script.GetLanguageValue(606)
+                sbarInfo.Text = goPublic.GetLanguageValue(606)
                 ttMain.SetToolTip(sbarInfo, "")
                 Me.Refresh()
                 Exit Sub
             End If
 
             If comstat.ValidNmea = False Then
-                sbarInfo.Text = Script.GetLanguageValue(606)
+                sbarInfo.Text = goPublic.GetLanguageValue(606)
                 Me.Refresh()
                 ttMain.SetToolTip(sbarInfo, "")
                 Exit Sub
@@ -546,16 +546,16 @@ AddTrack:
 
             ' With -1 there is no port number to show, so a different message is used.
             If comstat.ComPort = -1 Then
-                sbarInfo.Text = Script.GetLanguageValue(607)
+                sbarInfo.Text = goPublic.GetLanguageValue(607)
                 Me.Refresh()
             Else
-                sbarInfo.Text = Script.GetLanguageValue(608, comstat.ComPort.ToString, comstat.BaudRate.ToString)
+                sbarInfo.Text = goPublic.GetLanguageValue(608, comstat.ComPort.ToString, comstat.BaudRate.ToString)
                 Me.Refresh()
             End If
 
             Dim TmpGpsFix As GpsFix = Parser.GetGpsFix(0, 2)
             If TmpGpsFix Is Nothing Then
-                sbarInfo.Text = Script.GetLanguageValue(609)
+                sbarInfo.Text = goPublic.GetLanguageValue(609)
                 ttMain.SetToolTip(sbarInfo, "")
                 Me.Refresh()
                 Exit Sub
@@ -575,7 +575,7 @@ AddTrack:
                 ' and keep the second.
                 If Me.TmpSegment.Points.Count > 0 Then
                     Dim TmpPoint As cPoint = Me.TmpSegment.Points(Me.TmpSegment.Points.Count - 1)
-                    Dim Distance As Double = Script.CalculateDistanceWgs(TmpPoint.Longitude, TmpPoint.Latitude, m_X, m_Y)
+                    Dim Distance As Double = goPublic.CalculateDistanceWgs(TmpPoint.Longitude, TmpPoint.Latitude, m_X, m_Y)
                     If Distance < Me.LGS.IntervalMeters Then
                         ttMain.SetToolTip(sbarInfo, "")
                         Me.Refresh()
@@ -625,10 +625,10 @@ AddTrack:
                 ' A missing device time comes back as DateTime.MinValue and is replaced by the PC
                 ' clock.
                 If m_UtcDate = DateTime.MinValue Then m_UtcDate = DateTime.Now
-                sbarInfo.Text = Script.GetLanguageValue(631)
+                sbarInfo.Text = goPublic.GetLanguageValue(631)
                 Me.Refresh()
             Else
-                sbarInfo.Text = Script.GetLanguageValue(629)
+                sbarInfo.Text = goPublic.GetLanguageValue(629)
                 ttMain.SetToolTip(sbarInfo, "")
                 Me.Refresh()
                 Exit Sub
@@ -640,7 +640,7 @@ AddTrack:
         If Not Me.TmpSegment.PointDefaultName = "" Then
             ' "#" becomes the 1-based point number in the configured format. With four points
             ' stored, "P#" becomes "P" followed by 5 formatted.
-            Point.Name = Replace(Me.TmpSegment.PointDefaultName, "#", (Me.TmpSegment.Points.Count + 1).ToString(Script.Settings.PointNameFormat))
+            Point.Name = Replace(Me.TmpSegment.PointDefaultName, "#", (Me.TmpSegment.Points.Count + 1).ToString(goPublic.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If
@@ -651,7 +651,7 @@ AddTrack:
         ' Distance to the previous point. The first point of a segment gets 0.
         If Me.TmpSegment.Points.Count > 0 Then
             Dim TmpPoint As cPoint = Me.TmpSegment.Points(Me.TmpSegment.Points.Count - 1)
-            Point.Distance = Script.CalculateDistanceWgs(TmpPoint.Longitude, TmpPoint.Latitude, Point.Longitude, Point.Latitude)
+            Point.Distance = goPublic.CalculateDistanceWgs(TmpPoint.Longitude, TmpPoint.Latitude, Point.Longitude, Point.Latitude)
         Else
             Point.Distance = 0
         End If
@@ -660,28 +660,28 @@ AddTrack:
         Me.TmpSegment.PrepareBounds(Point)
 
         ' The explorer list is refreshed only when this segment is what it currently shows.
-        If Script.SelectionProject.Count > 0 Then
-            If Script.SelectionProject(0) Is Me.TmpSegment Then
+        If goPublic.SelectionProject.Count > 0 Then
+            If goPublic.SelectionProject(0) Is Me.TmpSegment Then
                 frmMain.fExplorer.PopulateContent(Index, True)
             End If
         End If
 
-        Script.ProjectSaved = False
-        Script.ProjectDefault = False
-        Script.Edit.RecordHistory(Script.GetLanguageValue(336))
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(336))
 
         Select Case LGS.CenterMapType
 
             ' A full recentre, so the incremental drawing below is skipped.
             Case 1
-                Script.CenterMap(100, Point.Longitude, Point.Latitude, False)
+                goPublic.CenterMap(100, Point.Longitude, Point.Latitude, False)
                 Exit Sub
 
             Case 2
                 Dim xpix As Single = 0
                 Dim ypix As Single = 0
-                Script.MapScreenXYToPix(Point.LocalX, Point.Localy, xpix, ypix)
-                Dim Size As System.Drawing.SizeF = Script.GetMapWindowSizePix()
+                goPublic.MapScreenXYToPix(Point.LocalX, Point.Localy, xpix, ypix)
+                Dim Size As System.Drawing.SizeF = goPublic.GetMapWindowSizePix()
                 Dim OutOfTheFrame As Boolean = False
                 ' Recentres only when the point comes within 50 pixels of any window edge.
                 ' Otherwise it falls through to draw just the new piece.
@@ -691,7 +691,7 @@ AddTrack:
                 If xpix > Size.Width - fray Then OutOfTheFrame = True
                 If ypix > Size.Height - fray Then OutOfTheFrame = True
                 If OutOfTheFrame = True Then
-                    Script.CenterMap(100, Point.Longitude, Point.Latitude, False)
+                    goPublic.CenterMap(100, Point.Longitude, Point.Latitude, False)
                     Exit Sub
                 End If
 
@@ -702,31 +702,31 @@ AddTrack:
 
         ' Draws straight onto the cached map image, adding only the newest line piece and point
         ' instead of redrawing the whole map.
-        Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Script.Img.Drawing)
-        g.SmoothingMode = Script.Settings.DrawingSmoothing
+        Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(goPublic.Img.Drawing)
+        g.SmoothingMode = goPublic.Settings.DrawingSmoothing
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
         If Me.TmpSegment.ShowLine = True And Me.TmpSegment.Points.Count > 1 Then
             Dim TmpPoint As Zennoza.cPoint = Me.TmpSegment.Points(Me.TmpSegment.Points.Count - 2)
             Dim X1 As Single = 0
             Dim Y1 As Single = 0
-            Script.MapScreenXYToPix(TmpPoint.LocalX, TmpPoint.Localy, X1, Y1)
+            goPublic.MapScreenXYToPix(TmpPoint.LocalX, TmpPoint.Localy, X1, Y1)
             Dim X2 As Single = 0
             Dim Y2 As Single = 0
-            Script.MapScreenXYToPix(Point.LocalX, Point.Localy, X2, Y2)
+            goPublic.MapScreenXYToPix(Point.LocalX, Point.Localy, X2, Y2)
 
-            Dim style As Integer = Script.StringToDirectionStyle(Me.TmpSegment.ShowDirection)
+            Dim style As Integer = goPublic.StringToDirectionStyle(Me.TmpSegment.ShowDirection)
             ' Alpha is 255 minus transparency. For example, transparency 55 gives alpha 200.
             Dim c3 As Color = Color.FromArgb(255 - Me.TmpSegment.LineTransparency, CInt(Me.TmpSegment.LineColor.R), CInt(Me.TmpSegment.LineColor.G), CInt(Me.TmpSegment.LineColor.B))
             Dim Pen As New Pen(c3, CSng(Me.TmpSegment.LineWidth))
-            Pen.DashStyle = Script.StringToDashStyle(Me.TmpSegment.LineStyle)
+            Pen.DashStyle = goPublic.StringToDashStyle(Me.TmpSegment.LineStyle)
             Pen.LineJoin = Drawing.Drawing2D.LineJoin.Bevel
-            If style > 0 Then Pen.CustomEndCap = Script.GetCustomLineCap(Me.TmpSegment.LineCapSize)
+            If style > 0 Then Pen.CustomEndCap = goPublic.GetCustomLineCap(Me.TmpSegment.LineCapSize)
             g.DrawLine(Pen, X1, Y1, X2, Y2)
             Pen.Dispose()
         End If
 
-        If Me.TmpSegment.ShowPoints = True Then Point.Draw(Script.MapScreen.ZoomFactor, Script.MapScreen.X1, Script.MapScreen.Y1, Script.MapScreen.X2, Script.MapScreen.Y2, CInt(Script.MapScreen.Xpix), CInt(Script.MapScreen.Ypix), g, Me.TmpSegment.PointWidth, Me.TmpSegment.PointColor, Me.TmpSegment.PointTransparency)
+        If Me.TmpSegment.ShowPoints = True Then Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g, Me.TmpSegment.PointWidth, Me.TmpSegment.PointColor, Me.TmpSegment.PointTransparency)
 
         frmMain.picMap.Refresh()
 
@@ -742,7 +742,7 @@ AddTrack:
 
         Dim Tmp As String = "tmpintf.xml"
 
-        Dim gpx As DravaRex.gpx11.gpxType = Script.GpsBabelGpsDeviceToGpx(Tmp, False)
+        Dim gpx As DravaRex.gpx11.gpxType = goPublic.GpsBabelGpsDeviceToGpx(Tmp, False)
 
         Try
             If Not gpx Is Nothing Then
@@ -765,7 +765,7 @@ AddTrack:
             End If
 
         Catch ex As Exception
-            Script.LogError(Script.Script.Title, Script.Script.Version, "frmLiveGps", "GetPositionFromGarminUsb", "Error", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "GetPositionFromGarminUsb", "Error", ex.Message, "", False)
             ret = False
         End Try
 

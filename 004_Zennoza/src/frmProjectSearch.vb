@@ -22,7 +22,7 @@ Public Class frmProjectSearch
     ''' </summary>
     Public Function PrepareSearch() As Boolean
         frmMain.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(1191, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1191, "", "", "", "", "", "", ""), False)
         Dim cnt As Short = GetAsyncKeyState(Keys.Escape)
         Dim isOk As Boolean = True
 
@@ -35,7 +35,7 @@ Public Class frmProjectSearch
 
         ' Depth-first order: each group, then its layers, map objects and segments, so matches
         ' come up in tree order.
-        For Each group In Script.Groups
+        For Each group In goPublic.Groups
             ' A hidden group, or one without a node, is skipped with everything under it.
             If group.VisibleInProject And Not group.ProjectNode Is Nothing Then
                 mySearchList.Add(group.ProjectNode)
@@ -76,14 +76,14 @@ Public Class frmProjectSearch
         Next
 ' Both the normal end and a cancel come here so the cursor and info text are always restored.
 FinishLoading:
-        Script.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
         Return isOk
     End Function
 
     Private Sub Search()
         frmMain.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(1190, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1190, "", "", "", "", "", "", ""), False)
         Dim cnt As Short = GetAsyncKeyState(Keys.Escape)
 
         Dim searchText As String = txtSearchText.Text
@@ -112,31 +112,31 @@ FinishLoading:
         If Not isFound Then
             ' Nothing more found, so the next search starts again from the first node.
             myCnt = 0
-            MessageBox.Show(Script.GetLanguageValue(1192, "", "", "", "", "", "", ""), CStr(Script.Script.ProgramName + Script.GetLanguageValue(1189, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(goPublic.GetLanguageValue(1192, "", "", "", "", "", "", ""), CStr(goPublic.Script.ProgramName + goPublic.GetLanguageValue(1189, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
-        Script.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
         Exit Sub
 
 Cancelled:
         myCnt = 0
-        MessageBox.Show(Script.GetLanguageValue(1193, "", "", "", "", "", "", ""), CStr(Script.Script.ProgramName + Script.GetLanguageValue(1189, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Information)
-        Script.SetInfoText("", True)
+        MessageBox.Show(goPublic.GetLanguageValue(1193, "", "", "", "", "", "", ""), CStr(goPublic.Script.ProgramName + goPublic.GetLanguageValue(1189, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Information)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Sub
 
     Private Sub ProjectSearch_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Text = Script.GetLanguageValue(1186, "", "", "", "", "", "", "")
-        lbNameCap.Text = Script.GetLanguageValue(1188, "", "", "", "", "", "", "")
-        btnFindNext.Text = Script.GetLanguageValue(1187, "", "", "", "", "", "", "")
-        btnClose.Text = Script.GetLanguageValue(215, "", "", "", "", "", "", "")
+        Text = goPublic.GetLanguageValue(1186, "", "", "", "", "", "", "")
+        lbNameCap.Text = goPublic.GetLanguageValue(1188, "", "", "", "", "", "", "")
+        btnFindNext.Text = goPublic.GetLanguageValue(1187, "", "", "", "", "", "", "")
+        btnClose.Text = goPublic.GetLanguageValue(215, "", "", "", "", "", "", "")
 
         ' Stays disabled until text is typed; Enter checks it as well.
         btnFindNext.Enabled = False
 
-        Script.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
 
     End Sub
 
