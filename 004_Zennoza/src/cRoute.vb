@@ -670,7 +670,7 @@ Partial Public Class cRoute
     End Sub
 
 
-    ''' <summary>The name of the route's preset file (SaveDefaultProperties("Route") in cRoute.5).</summary>
+    ''' <summary>The name of the route's preset file (SaveDefaultProperties("Route") in cRoute.RightClickCommands).</summary>
     Private NotInheritable Class enMapObjectType
         Public Const eMOTRoute As String = "Route"
     End Class

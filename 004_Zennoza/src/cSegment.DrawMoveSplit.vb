@@ -360,7 +360,7 @@ Partial Public Class cSegment
         Return True
     End Function
 
-    ''' <summary>Language ids of Split, the same texts a route's split uses (cRoute.3): info text, part name, history.</summary>
+    ''' <summary>Language ids of Split, the same texts a route's split uses (cRoute.DrawMoveSplit): info text, part name, history.</summary>
     Private NotInheritable Class Constants
         Public NotInheritable Class Translations
             Public Const Splitting_Track As Integer = 317

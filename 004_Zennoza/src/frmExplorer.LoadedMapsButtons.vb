@@ -222,7 +222,7 @@ Partial Public Class frmExplorer
 
 
   ' The Tags of the maps tree's nodes: a map node's (GetType(cMap).Name) and a tile node's, as
-  ' PopulateLoadedMaps and frmExplorer.8 set and read them.
+  ' PopulateLoadedMaps and frmExplorer.FileContentLoadedMaps set and read them.
   Private Const CategoryNode As String = "cMap"
   Private Const ManagedMapsNode As String = "cMapTile"
 End Class

@@ -196,8 +196,8 @@ Partial Public Class frmExplorer
 
     ''' <summary>
     ''' The Tags of the maps tree's nodes (a map node's is GetType(cMap).Name, a tile node's
-    ''' "cMapTile", as frmExplorer.8 reads them) and the separator of a tile node's key before the
-    ''' tile's index (":", as frmExplorer.8 splits it).
+    ''' "cMapTile", as frmExplorer.FileContentLoadedMaps reads them) and the separator of a tile node's key before the
+    ''' tile's index (":", as frmExplorer.FileContentLoadedMaps splits it).
     ''' </summary>
     Private NotInheritable Class e
         Public Const ImageLoadedQmsMap As String = "cMap"

@@ -3,7 +3,7 @@ Imports Hk1IWL3jQT3IJnGgUst
 Partial Public Class frmExplorer
     Inherits System.Windows.Forms.Form
 
-    ' The mini-map's data is the field mMiniMap (frmExplorer.12.vb), which the explorer draws and reads.
+    ' The mini-map's data is the field mMiniMap (frmExplorer.MiniMapHistory.vb), which the explorer draws and reads.
 
     Private Sub lstUserMaps_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstUserMaps.SelectedIndexChanged
 
