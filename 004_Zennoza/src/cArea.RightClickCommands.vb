@@ -28,7 +28,7 @@ Partial Public Class cArea
                     HQ.SetInfoText(HQ.GetLanguageValue(465, "", "", "", "", "", "", ""), False)
                     ' The area is found through its project tree node key, which gives the group,
                     ' layer and list index that hold it.
-                    Dim eObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+                    Dim eObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
                     Dim eGroup As cGroup = CType(HQ.Groups(eObjectInfo.GroupIndex), cGroup)
                     Dim eLayer As cLayer = CType(eGroup.Layers(eObjectInfo.LayerIndex), cLayer)
                     eLayer.MapObjects.RemoveAt(eObjectInfo.MapObjectIndex)

@@ -49,7 +49,7 @@ Partial Public Class cSegment
                 ' The segment's place in the project is read from its explorer node key as group,
                 ' layer, track and segment indices. It is then removed from its owning track by
                 ' that index.
-                Dim Info As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(CStr(ProjectNode.Key))
+                Dim Info As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
                 Dim oGroup As cGroup = Pub.Groups.Item(Info.GroupIndex)
                 Dim oLayer As cLayer = oGroup.Layers.Item(Info.LayerIndex)
                 Dim oTrack As cTrack = oLayer.MapObjects.Item(Info.MapObjectIndex)

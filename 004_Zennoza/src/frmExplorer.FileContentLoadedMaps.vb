@@ -413,7 +413,7 @@ Partial Public Class frmExplorer
                     Dim cTileMap As cMap = Script.FindMap(cNodeMap.Key)
                     ' The tile key is split on ":". The first part is passed on as text. Val reads
                     ' the leading number of the second part, or 0 if there is none.
-                    Dim lMapTile() As String = Split(CStr(cNode.Key), ":", -1, CompareMethod.Text)
+                    Dim lMapTile() As String = Split(cNode.Key, ":", -1, CompareMethod.Text)
                     cTileMap.DrawCrossInMapTileCenter(lMapTile(0), Val(lMapTile(1)))
             End Select
             Script.SetInfoText("", True)

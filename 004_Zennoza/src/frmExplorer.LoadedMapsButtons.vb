@@ -14,7 +14,7 @@ Partial Public Class frmExplorer
       Select Case tNode.Tag
         Case CategoryNode
           Me.Cursor = Cursors.WaitCursor
-          Dim ThisMap As cMap = FindMap(CStr(tNode.Key))
+          Dim ThisMap As cMap = FindMap(tNode.Key)
           MapScreen.ZoomFactor = ThisMap.ZoomFactor
           MapScreen.ZoomStep = GetZoomStep(ThisMap.CrdSysId, ThisMap.ZoomFactor)
           CalculateMapScreenCoordinates()
@@ -28,7 +28,7 @@ Partial Public Class frmExplorer
           ' A managed-maps node hangs under its map's node, so the map is looked up by the
           ' parent's key.
           Dim tParent As Crownwood.DotNetMagic2005.Controls.Node = tNode.Parent
-          Dim ThisMap As cMap = FindMap(CStr(tParent.Key))
+          Dim ThisMap As cMap = FindMap(tParent.Key)
           MapScreen.ZoomFactor = ThisMap.ZoomFactor
           MapScreen.ZoomStep = GetZoomStep(ThisMap.CrdSysId, ThisMap.ZoomFactor)
           CalculateMapScreenCoordinates()
@@ -57,7 +57,7 @@ Partial Public Class frmExplorer
             For iIndex As Integer = 0 To treeMaps.SelectedNodes.Count - 1
               tNode = treeMaps.SelectedNodes(iIndex)
               ' A negative return from UnloadMap is counted as a failure.
-              If UnloadMap(CStr(tNode.Key), False, False) < 0 Then iErrors += 1
+              If UnloadMap(tNode.Key, False, False) < 0 Then iErrors += 1
             Next
             frmMain.CreateDisplayCrdSysMenu(False)
             ' An empty key with True rebuilds the list with nothing preselected, since the
@@ -134,7 +134,7 @@ Partial Public Class frmExplorer
       Select Case tNode.Tag
         Case CategoryNode
           Me.Cursor = Cursors.WaitCursor
-          Dim ThisMap As cMap = FindMap(CStr(tNode.Key))
+          Dim ThisMap As cMap = FindMap(tNode.Key)
           Try
             ' Opens the legend with the shell's default handler. A failure is logged and shown
             ' rather than thrown.

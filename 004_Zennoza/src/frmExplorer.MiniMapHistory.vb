@@ -296,8 +296,8 @@ Partial Public Class frmExplorer
         dialog.ShowDialog()
         ' Device ID and name are read only when the selection dialog returns OK.
         If dialog.DialogResult = DialogResult.OK Then
-            Dim DeviceID As String = CType(dialog, frmMXMapMobileSelectDevice).selected_device_id
-            Dim DeviceName As String = CType(dialog, frmMXMapMobileSelectDevice).selected_device_name
+            Dim DeviceID As String = dialog.selected_device_id
+            Dim DeviceName As String = dialog.selected_device_name
 
             Dim d As New frmMXMapMobileTransfer(DeviceID, DeviceName)
             d.ShowDialog()

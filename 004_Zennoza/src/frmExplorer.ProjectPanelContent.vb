@@ -25,7 +25,7 @@ Partial Public Class frmExplorer
         Dim sPath As String = ""
 
         Dim oNode As Crownwood.DotNetMagic2005.Controls.Node = treeProject.SelectedNodes(0)
-        Dim oObjectInfo As sObjectInfo = GetProjectObjectInfo(CStr(oNode.Key))
+        Dim oObjectInfo As sObjectInfo = GetProjectObjectInfo(oNode.Key)
 
         ' SegmentIndex -1 below means a map object is selected rather than one of its segments.
         Select Case oObjectInfo.ObjectType

@@ -152,7 +152,7 @@ Partial Public Class frmExplorer
         goPublic.SelectionProject.Clear()
 
         For Each n As Node In treeProject.SelectedNodes
-            Dim o As Object = GetProjectObject(CStr(n.Key))
+            Dim o As Object = GetProjectObject(n.Key)
             If o IsNot Nothing Then
                 o.Selected = True
                 goPublic.SelectionProject.Add(o)
