@@ -190,8 +190,7 @@ Namespace Global.MapTypes
             Private Function LoadImageFile(ByRef w As String) As Image
                 Dim fb() As Byte
                 fb = System.IO.File.ReadAllBytes(w)
-                Dim img As Image = ByteArrayToImage(fb)
-                Return img
+                Return ByteArrayToImage(fb)
             End Function
 
             Private Function ParseColor(ByRef C As String) As Color

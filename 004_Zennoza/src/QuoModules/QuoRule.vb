@@ -138,8 +138,7 @@ OldStyle:
         ' Loaded velocities are clamped to at least 0.1, but this guard still keeps a zero from
         ' dividing.
         If Velocity = 0 Then Return 0
-        Dim aTime As Double = myPoint.DmtDistance / Velocity
-        Return aTime
+        Return myPoint.DmtDistance / Velocity
 
     End Function
 
