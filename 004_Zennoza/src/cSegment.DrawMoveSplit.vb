@@ -314,8 +314,8 @@ Partial Public Class cSegment
 
         Main.SetInfoText(Main.GetLanguageValue(Constants.Translations.Splitting_Track, "", "", "", "", "", "", ""), False)
 
-        Dim Name1 As String = Name & " " & Main.GetLanguageValue(Constants.Translations._a, "", "", "", "", "", "", "") & " 1"
-        Dim Name2 As String = Name & " " & Main.GetLanguageValue(Constants.Translations._a, "", "", "", "", "", "", "") & " 2"
+        Dim Name1 As String = Name & " " & Main.GetLanguageValue(Constants.Translations.Part_Name, "", "", "", "", "", "", "") & " 1"
+        Dim Name2 As String = Name & " " & Main.GetLanguageValue(Constants.Translations.Part_Name, "", "", "", "", "", "", "") & " 2"
 
         ' The split point goes into both halves. Example: 5 points split at index 2 give points 0
         ' to 2 and points 2 to 4.
@@ -364,7 +364,7 @@ Partial Public Class cSegment
     Private NotInheritable Class Constants
         Public NotInheritable Class Translations
             Public Const Splitting_Track As Integer = 317
-            Public Const _a As Integer = 318
+            Public Const Part_Name As Integer = 318
             Public Const Split_Track As Integer = 340
         End Class
     End Class
