@@ -106,94 +106,94 @@ Module DmtLimits
 
         Dim aText2() As String = Split(DmtCategoriesText(0), "_")
 
-        ' Fix truncates toward zero, so test is the lower whole bound and test2 the upper one. For
+        ' Fix truncates toward zero, so lowerBound is the lower whole bound and upperBound the upper one. For
         ' a whole input the two are equal.
-        Dim test As Integer = Fix(Equidistance)
-        Dim test2 As Integer = 0
-        Dim testack As Single = Equidistance
+        Dim lowerBound As Integer = Fix(Equidistance)
+        Dim upperBound As Integer = 0
+        Dim exactEquidistance As Single = Equidistance
 
-        If Equidistance > test Then
-            test2 = test + 1
+        If Equidistance > lowerBound Then
+            upperBound = lowerBound + 1
         Else
-            test2 = test
+            upperBound = lowerBound
         End If
 
         ' Odd values from 11 to 23 are widened to their even neighbours, so 11.0 is bracketed by
         ' 10 and 12.
-        Select Case test
+        Select Case lowerBound
             Case 11
-                test = test - 1
+                lowerBound = lowerBound - 1
             Case 13
-                test = test - 1
+                lowerBound = lowerBound - 1
             Case 15
-                test = test - 1
+                lowerBound = lowerBound - 1
             Case 17
-                test = test - 1
+                lowerBound = lowerBound - 1
             Case 19
-                test = test - 1
+                lowerBound = lowerBound - 1
             Case 21
-                test = test - 1
+                lowerBound = lowerBound - 1
             Case 23
-                test = test - 1
+                lowerBound = lowerBound - 1
         End Select
 
-        Select Case test2
+        Select Case upperBound
             Case 11
-                test2 = test2 + 1
+                upperBound = upperBound + 1
             Case 13
-                test2 = test2 + 1
+                upperBound = upperBound + 1
             Case 15
-                test2 = test2 + 1
+                upperBound = upperBound + 1
             Case 17
-                test2 = test2 + 1
+                upperBound = upperBound + 1
             Case 19
-                test2 = test2 + 1
+                upperBound = upperBound + 1
             Case 21
-                test2 = test2 + 1
+                upperBound = upperBound + 1
             Case 23
-                test2 = test2 + 1
+                upperBound = upperBound + 1
         End Select
 
-        Dim testString As String = "_" & test
-        Dim testString2 As String = "_" & test2
+        Dim lowerKey As String = "_" & lowerBound
+        Dim upperKey As String = "_" & upperBound
 
 
-        Dim theVal As String = ""
-        Dim theval2 As String = ""
+        Dim lowerValue As String = ""
+        Dim upperValue As String = ""
 
         For w = 0 To UBound(aText2)
-            If aText2(w) = testString Then
-                theVal = aText(w)
+            If aText2(w) = lowerKey Then
+                lowerValue = aText(w)
                 Exit For
             End If
         Next
 
         For w = 0 To UBound(aText2)
-            If aText2(w) = testString2 Then
-                theval2 = aText(w)
+            If aText2(w) = upperKey Then
+                upperValue = aText(w)
                 Exit For
             End If
         Next
 
-        If testString = testString2 Then
-            ' When nothing matches, theVal stays empty and Val gives 0, so the empty value is
+        If lowerKey = upperKey Then
+            ' When nothing matches, lowerValue stays empty and Val gives 0, so the empty value is
             ' returned.
-            If Val(theVal) = 0 Then
+            If Val(lowerValue) = 0 Then
                 Return Common.Globals.Tools.DefaultEmptyValue
             Else
-                Return Val(theVal)
+                Return Val(lowerValue)
             End If
 
         Else
-            If Val(theVal) = 0 Or Val(theval2) = 0 Then Return Common.Globals.Tools.DefaultEmptyValue
+            If Val(lowerValue) = 0 Or Val(upperValue) = 0 Then Return Common.Globals.Tools.DefaultEmptyValue
             ' This is linear interpolation. Values of 30 at 10 and 40 at 12 with Equidistance 11
             ' give 30 + (10 / 2) * 1 = 35.
-            Dim devValue1 As Single = Val(theval2) - Val(theVal)
-            Dim devValue2 As Single = test2 - test
-            Dim devValue3 As Single = testack - test
-            Dim devValue4 As Single = (devValue1 / devValue2) * devValue3
+            Dim valueSpan As Single = Val(upperValue) - Val(lowerValue)
+            Dim boundSpan As Single = upperBound - lowerBound
+            Dim offset As Single = exactEquidistance - lowerBound
+            Dim increment As Single = (valueSpan / boundSpan) * offset
 
-            Return Val(theVal) + devValue4
+            Return Val(lowerValue) + increment
         End If
 
 
