@@ -114,52 +114,52 @@ Partial Class frmExplorer
             Dim LyO As cLayer = Nothing
             Dim MpO As cMapObject = Nothing
 
-            Dim PaN As DotNetMagicControls.Node = Nothing
+            Dim SourceNode As DotNetMagicControls.Node = Nothing
 
             ' Only the first selected item decides the source node and kind; the rest of the
             ' selection is assumed to match it.
             Select Case Main.SelectionProject(0).GetType.Name
                 Case "cGroup"
                     GpO = Main.SelectionProject(0)
-                    PaN = GpO.ProjectNode
+                    SourceNode = GpO.ProjectNode
                 Case "cLayer"
                     LyO = Main.SelectionProject(0)
-                    PaN = LyO.ProjectNode
+                    SourceNode = LyO.ProjectNode
                 Case Else
                     MpO = Main.SelectionProject(0)
-                    PaN = MpO.ProjectNode
+                    SourceNode = MpO.ProjectNode
             End Select
 
 
             Dim OK As Boolean = True
-            If PaN Is Node Then
+            If SourceNode Is Node Then
                 OK = False
             Else
-                Dim NodF As sObjectInfo = GetProjectObjectInfo(PaN.Key)
-                Dim NodT As sObjectInfo = GetProjectObjectInfo(Node.Key)
+                Dim SourceInfo As sObjectInfo = GetProjectObjectInfo(SourceNode.Key)
+                Dim TargetInfo As sObjectInfo = GetProjectObjectInfo(Node.Key)
 
 
                 ' A negative DropLevel marks a node that can neither be dragged nor dropped on.
-                If NodF.DropLevel < 0 Then OK = False
-                If NodT.DropLevel < 0 Then OK = False
+                If SourceInfo.DropLevel < 0 Then OK = False
+                If TargetInfo.DropLevel < 0 Then OK = False
                 ' The target must sit on the same level as the source or one level above it. For
                 ' example, a level 3 object may go onto a level 2 layer but not onto a level 1
                 ' group.
-                If NodF.DropLevel < NodT.DropLevel Then OK = False
-                If System.Math.Abs(NodF.DropLevel - NodT.DropLevel) > 1 Then OK = False
+                If SourceInfo.DropLevel < TargetInfo.DropLevel Then OK = False
+                If System.Math.Abs(SourceInfo.DropLevel - TargetInfo.DropLevel) > 1 Then OK = False
 
                 ' These checks reject a drop onto the node the source already belongs to, or onto
                 ' the source itself.
-                Select Case NodT.DropLevel
+                Select Case TargetInfo.DropLevel
                     Case 1
-                        If NodF.GroupIndex = NodT.GroupIndex Then OK = False
+                        If SourceInfo.GroupIndex = TargetInfo.GroupIndex Then OK = False
                     Case 2
-                        If NodF.GroupIndex = NodT.GroupIndex And
-                            NodF.LayerIndex = NodT.LayerIndex Then OK = False
+                        If SourceInfo.GroupIndex = TargetInfo.GroupIndex And
+                            SourceInfo.LayerIndex = TargetInfo.LayerIndex Then OK = False
                     Case 3
-                        If NodF.GroupIndex = NodT.GroupIndex And
-                            NodF.LayerIndex = NodT.LayerIndex And
-                            NodF.MapObjectIndex = NodT.MapObjectIndex Then OK = False
+                        If SourceInfo.GroupIndex = TargetInfo.GroupIndex And
+                            SourceInfo.LayerIndex = TargetInfo.LayerIndex And
+                            SourceInfo.MapObjectIndex = TargetInfo.MapObjectIndex Then OK = False
                 End Select
             End If
 
