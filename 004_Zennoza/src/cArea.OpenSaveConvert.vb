@@ -433,7 +433,7 @@ Partial Public Class cArea
         Dim ex_Error As Exception = Nothing
 
         Dim oCalc As New AreaCalculator.Engine()
-        Dim b As Boolean = oCalc.CalculateAreaWgs84(CType(polygon.ToArray(GetType(AreaCalculator.Coordinate)), System.Array), value, ex_Error)
+        Dim b As Boolean = oCalc.CalculateAreaWgs84(polygon.ToArray(GetType(AreaCalculator.Coordinate)), value, ex_Error)
 
         If b Then
             'no error calculating polygon area
