@@ -79,22 +79,22 @@ Partial Public Class cPublic
         Return ""
     End Function
 
-    ''' <summary>Decoder stand-in (cPublic.4.vb): decodes nothing, returns an empty string.</summary>
+    ''' <summary>Decoder stand-in (cPublic.FileTypes.vb): decodes nothing, returns an empty string.</summary>
     Private Shared Function cx(ByVal code As String) As String
         Return ""
     End Function
 
-    ''' <summary>Decoder stand-in (cPublic.32.vb): decodes nothing, returns an empty string.</summary>
+    ''' <summary>Decoder stand-in (cPublic.QT2Import.vb): decodes nothing, returns an empty string.</summary>
     Private Shared Function s240(ByVal id As Integer) As String
         Return ""
     End Function
 
-    ''' <summary>Decoder stand-in (cPublic.37.vb): decodes nothing, returns an empty string.</summary>
+    ''' <summary>Decoder stand-in (cPublic.OSGrid.vb): decodes nothing, returns an empty string.</summary>
     Private Shared Function qr(ByVal id As qm) As String
         Return ""
     End Function
 
-    ''' <summary>The ids that cPublic.37.vb hands to qr; their values are not known.</summary>
+    ''' <summary>The ids that cPublic.OSGrid.vb hands to qr; their values are not known.</summary>
     Private Enum qm
         HgB7ajmzj
         IQYqKJmGK

@@ -6,7 +6,7 @@ Option Explicit On
 ''' SystemMessage handlers (frmAdvancedPrint, frmQuickDistance) select on.
 ''' </summary>
 Public NotInheritable Class SystemMessages
-    ''' <summary>Sent by cPublic when the map changes (cPublic.44).</summary>
+    ''' <summary>Sent by cPublic when the map changes (cPublic.MainPopupMenuAndStructures).</summary>
     Public Const MapChanged As String = "Map changed."
     Public Const ProjectClosing As String = "ProjectClosing"
     Public Const SystemLanguageChanged As String = "LanguageChanged"

@@ -561,7 +561,7 @@ FoundRange:
     End Function
 
     ' The coordinate system definitions: the file in the application data folder and the embedded
-    ' resource it is made from (the same file that cPublic.9 reads).
+    ' resource it is made from (the same file that cPublic.MapScale reads).
     Private Const CoordSysDefinitionName As String = "CoordSys.xml"
     Private Const CoordSysDefinitionFile As String = "CoordSys.xml"
 End Class

@@ -163,7 +163,7 @@ Finish:
 
 
     ' The class name that the log entries above carry, and the folder under the program's folder
-    ' that holds gpsbabel.exe (as in cPublic.24).
+    ' that holds gpsbabel.exe (as in cPublic.GpsBabelToGpx).
     Private Const ModuleName As String = "cPublic"
     Private Const ApplicationDataPath As String = "\BABEL\"
 End Class

@@ -135,7 +135,7 @@ CleanUp:
 
     ''' <summary>
     ''' The nodes of a search database's description that ReadSearchDbs reads, named like those of
-    ''' the database descriptions (cPublic.16); Info is followed by the language code.
+    ''' the database descriptions (cPublic.Databases); Info is followed by the language code.
     ''' </summary>
     Private NotInheritable Class cSearchXml
         Public Const Info As String = "name_"
@@ -152,7 +152,7 @@ CleanUp:
     Public Const SpecVal As String = "qsr"
 
     Private NotInheritable Class cMsg
-        ' Marks an entry with neither activation nor a valid subscription, as cPublic.16 marks
+        ' Marks an entry with neither activation nor a valid subscription, as cPublic.Databases marks
         ' such databases.
         Public Const NotActivated As String = " *"
     End Class

@@ -168,7 +168,7 @@ Partial Public Class cPublic
 
     Public MouseInfo As MouseInfo
 
-    ' A repeat of sCoordSys and sMetricConversion in cPublic.44.vb, which every caller uses: left out of the build.
+    ' A repeat of sCoordSys and sMetricConversion in cPublic.MainPopupMenuAndStructures.vb, which every caller uses: left out of the build.
 #If False Then
     Structure sCoordSys
         Dim X As DemLibrary.clsPrgStart.CoordinateSystem  'DemLib coordinate systems

@@ -1,4 +1,4 @@
-' Members of cScript that 004's import and export read (cPublic.28's GPX header, frmImport,
+' Members of cScript that 004's import and export read (cPublic.GpxFileExport's GPX header, frmImport,
 ' frmImportShape's and frmImportFromQmxt's log and message captions), under the names it reads them by.
 Partial Public Class cScript
 

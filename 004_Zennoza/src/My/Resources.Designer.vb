@@ -72,7 +72,7 @@ Namespace My.Resources
             End Get
         End Property
 
-        ''' <summary>A grid-reference text that the grid labels skip (cPublic.38).</summary>
+        ''' <summary>A grid-reference text that the grid labels skip (cPublic.OSiGrid).</summary>
         Friend ReadOnly Property OSGridLegendRef() As String
             Get
                 Return ResourceManager.GetString("OSGridLegendRef", resourceCulture)
