@@ -29,12 +29,12 @@ Partial Public Class cPublic
         Dim n As Short = GetAsyncKeyState(Keys.Escape)
 
         'calculate meters per pixel
-        Dim Megalat As Double = -1
-        Dim Megalon As Double = -1
+        Dim MetersPerPixelX As Double = -1
+        Dim MetersPerPixelY As Double = -1
 
         Dim MetersPerPixel As Double = _
             CalculateMetersPerPixel(MapScreen.ZoomFactor, MapScreen.CrdSysId, _
-                                    MapScreen.X1, MapScreen.Y1, MapScreen.X2, MapScreen.Y2, CInt(MapScreen.Xpix), CInt(MapScreen.Ypix), Megalat, Megalon)
+                                    MapScreen.X1, MapScreen.Y1, MapScreen.X2, MapScreen.Y2, CInt(MapScreen.Xpix), CInt(MapScreen.Ypix), MetersPerPixelX, MetersPerPixelY)
 
         ' Map scale is updated only when a meters-per-pixel value above -1 comes back.
         If MetersPerPixel > -1 Then
