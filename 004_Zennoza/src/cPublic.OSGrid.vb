@@ -127,34 +127,34 @@ Partial Public Class cPublic
 
         ' linie siatki
         If MapScreen.OSGridLineWidthS > 0 Then
-            Dim mODnPen As Pen = New Pen(MapScreen.OSGridLineColorS, MapScreen.OSGridLineWidthS)
+            Dim GridPen As Pen = New Pen(MapScreen.OSGridLineColorS, MapScreen.OSGridLineWidthS)
             ' Minor spacing draws only 5 px ticks along all four edges, not lines across the map.
             For X As Double = GridX1 To GridX2 Step GridLineMinor
                 Dim x1pix As Single = Round((X - X1) / ZoomFactor, 2)
-                g.DrawLine(mODnPen, x1pix, 0, x1pix, 5)
-                g.DrawLine(mODnPen, x1pix, Ypix - 6, x1pix, Ypix - 1)
+                g.DrawLine(GridPen, x1pix, 0, x1pix, 5)
+                g.DrawLine(GridPen, x1pix, Ypix - 6, x1pix, Ypix - 1)
             Next X
             For Y As Double = GridY1 To GridY2 Step GridLineMinor
                 Dim y1pix As Single = Round((Y2 - Y) / (ZoomFactor / MapScreen.ZoomCorrectionY), 2)
-                g.DrawLine(mODnPen, 0, y1pix, 5, y1pix)
-                g.DrawLine(mODnPen, Xpix - 6, y1pix, Xpix - 1, y1pix)
+                g.DrawLine(GridPen, 0, y1pix, 5, y1pix)
+                g.DrawLine(GridPen, Xpix - 6, y1pix, Xpix - 1, y1pix)
             Next Y
             ' Each pen is created and disposed inside its own block, so a zero width skips both.
-            mODnPen.Dispose()
-            mODnPen = Nothing
+            GridPen.Dispose()
+            GridPen = Nothing
         End If
         If MapScreen.OSGridLineWidthL > 0 Then
-            Dim mODnPen As Pen = New Pen(MapScreen.OSGridLineColorL, MapScreen.OSGridLineWidthL)
+            Dim GridPen As Pen = New Pen(MapScreen.OSGridLineColorL, MapScreen.OSGridLineWidthL)
             For X As Double = GridX1 To GridX2 Step GridLineMajor
                 Dim x1pix As Single = Round((X - X1) / ZoomFactor, 2)
-                g.DrawLine(mODnPen, x1pix, 0, x1pix, Ypix)
+                g.DrawLine(GridPen, x1pix, 0, x1pix, Ypix)
             Next X
             For Y As Double = GridY1 To GridY2 Step GridLineMajor
                 Dim y1pix As Single = Round((Y2 - Y) / (ZoomFactor / MapScreen.ZoomCorrectionY), 2)
-                g.DrawLine(mODnPen, 0, y1pix, Xpix, y1pix)
+                g.DrawLine(GridPen, 0, y1pix, Xpix, y1pix)
             Next Y
-            mODnPen.Dispose()
-            mODnPen = Nothing
+            GridPen.Dispose()
+            GridPen = Nothing
         End If
 
         ' podpisy siatki
