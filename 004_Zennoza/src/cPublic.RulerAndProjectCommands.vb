@@ -57,7 +57,7 @@ Partial Public Class cPublic
         Dim BrushBlack As New SolidBrush(Color.FromArgb(255 - MapScreen.MapRulerTransparency, MapScreen.MapRulerColor.R, MapScreen.MapRulerColor.G, MapScreen.MapRulerColor.B))
         Dim BrushWhite As New SolidBrush(Color.FromArgb(255 - MapScreen.MapRulerTransparency, 255, 255, 255))
 
-        Dim BrushToRealla As Brush = BrushBlack
+        Dim SegmentBrush As Brush = BrushBlack
 
         For X As Double = X1Real To X2Real Step MapRulerValue
 
@@ -66,12 +66,12 @@ Partial Public Class cPublic
             Dim x_pix2_L As Single = CSng(Math.Round((X + MapRulerValue - X1) / ZoomFactor, 2))
 
             Dim RectTEMP As New Rectangle(CInt(x_pix1_L), Ypix - 6, CInt(Math.Abs(x_pix2_L - x_pix1_L)), 5)
-            g.FillRectangle(BrushToRealla, RectTEMP)
+            g.FillRectangle(SegmentBrush, RectTEMP)
 
-            If BrushToRealla Is BrushBlack Then
-                BrushToRealla = BrushWhite
+            If SegmentBrush Is BrushBlack Then
+                SegmentBrush = BrushWhite
             Else
-                BrushToRealla = BrushBlack
+                SegmentBrush = BrushBlack
             End If
 
         Next
@@ -87,7 +87,7 @@ Partial Public Class cPublic
 
         ' Reset so the vertical ruler always starts black, whatever count the horizontal loop
         ' ended on.
-        BrushToRealla = BrushBlack
+        SegmentBrush = BrushBlack
         For Y As Double = Y1Real To Y2Real Step MapRulerValue
 
             ' Map Y grows upward, so pixels are measured down from the top edge Y2, with the zoom
@@ -96,12 +96,12 @@ Partial Public Class cPublic
             Dim y_pix2_L_Factor As Single = CSng(Math.Round((Y2 - (Y + MapRulerValue)) / (ZoomFactor / MapScreen.ZoomCorrectionY), 2))
 
             Dim RectTEMP_Y As New Rectangle(0, CInt(y_pix1_L_Factor), 5, CInt(Math.Abs(y_pix2_L_Factor - y_pix1_L_Factor)))
-            g.FillRectangle(BrushToRealla, RectTEMP_Y)
+            g.FillRectangle(SegmentBrush, RectTEMP_Y)
 
-            If BrushToRealla Is BrushBlack Then
-                BrushToRealla = BrushWhite
+            If SegmentBrush Is BrushBlack Then
+                SegmentBrush = BrushWhite
             Else
-                BrushToRealla = BrushBlack
+                SegmentBrush = BrushBlack
             End If
 
         Next
