@@ -44,7 +44,7 @@ Partial Public Class cPublic
         Try
             vInStream = New StreamReader(Path)
         Catch excp As Exception
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not open drainage file:", excp.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not open drainage file:", excp.Message, Path, False)
             Return -1
         End Try
 
@@ -66,7 +66,7 @@ Partial Public Class cPublic
             vStep = Val(vInStream.ReadLine.Replace("cellsize", "").Trim)
             vNoDataVal = Val(vInStream.ReadLine.Replace("nodata_value", "").Trim)
         Catch excp As Exception
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not read drainage file header:", excp.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not read drainage file header:", excp.Message, Path, False)
             Return -1
         End Try
 
@@ -86,7 +86,7 @@ Partial Public Class cPublic
                 SetProgressBar(Progress.Value + 1)
             End While
         Catch excp As Exception
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not read drainage elevations:", excp.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not read drainage elevations:", excp.Message, Path, False)
             Return -1
         End Try
         vInStream.Close()
@@ -126,7 +126,7 @@ Partial Public Class cPublic
                 SetProgressBar(Progress.Value + 1)
             Next
         Catch excp As Exception
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not write drainage file:", excp.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not write drainage file:", excp.Message, Path, False)
             Return -1
         End Try
 
@@ -234,14 +234,14 @@ Partial Public Class cPublic
             vXmlWriter.Flush()
 
         Catch excp As Exception
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not save updated Dmt:", excp.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not save updated Dmt:", excp.Message, Path, False)
             Return -1
         End Try
 
         ' sign (encrypt) dmtinfo
         Dim vSignedXmlStream As New MemoryStream
         If (Not Me.Security.EncryptStreamToMemory(vOutXmlStream, _cQuoPrivatePemName, vSignedXmlStream)) Then
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not encrypt dmt file:", Me.Security.LastError.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not encrypt dmt file:", Me.Security.LastError.Message, Path, False)
             Return -1
         End If
 
@@ -259,7 +259,7 @@ Partial Public Class cPublic
 
         ' zip block file
         If (Not Me.Zip.CompressFromStreamToFile(vSignedXmlStream, vZipName, _cQuoPublicCertificateName)) Then
-            LogError(Me.Script.ClassName, Me.Script.ActName, _cCastEvent6, "", "Could not zip block file:", Me.Zip.LastError.Message, Path, False)
+            LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not zip block file:", Me.Zip.LastError.Message, Path, False)
             Return -1
         End If
 
@@ -275,7 +275,7 @@ Partial Public Class cPublic
 
 
     ' The class name of ImportSrtmAsciiFile's log entries.
-    Private Const _cCastEvent6 As String = "cPublic"
+    Private Const _cLogClassName As String = "cPublic"
 
     ' The elements and attributes of a terrain model's description (DmtInfo) that
     ' ImportSrtmAsciiFile writes.
