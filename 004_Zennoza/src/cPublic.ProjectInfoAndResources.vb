@@ -218,7 +218,7 @@ Partial Public Class cPublic
 
     Public Function GetEmbeddedResource(ByVal resName As String) As Stream
         Try
-            Dim asmName = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString()
+            Dim asmName = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
             ' Resources are looked up as "<assembly name>.Resources.<resName>".
             ' GetManifestResourceStream returns Nothing when no resource has that name, so callers
             ' must check for Nothing.
