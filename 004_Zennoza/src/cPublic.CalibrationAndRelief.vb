@@ -188,10 +188,10 @@ Partial Public Class cPublic
         Dim TopLeX, TopLeY, BotRiX, BotRiY, TopRiX, TopRiY, BotLeX, BotLeY As Double
         ' Each corner is converted on its own, so the placed map can be a non-rectangular
         ' quadrilateral in projection coordinates.
-        WorldConverter.MathConvert(MapProjectionCrdSysId, 100, LaTopLe, LoTopLe, TopLeX, TopLeY)
-        WorldConverter.MathConvert(MapProjectionCrdSysId, 100, LaBotRi, LoBotRi, BotRiX, BotRiY)
-        WorldConverter.MathConvert(MapProjectionCrdSysId, 100, LaTopRi, LoTopRi, TopRiX, TopRiY)
-        WorldConverter.MathConvert(MapProjectionCrdSysId, 100, LaBotLe, LoBotLe, BotLeX, BotLeY)
+        WorldConverter.MathConvert(MapProjectionCrdSysId, KoordinatniIndexi.WGS84, LaTopLe, LoTopLe, TopLeX, TopLeY)
+        WorldConverter.MathConvert(MapProjectionCrdSysId, KoordinatniIndexi.WGS84, LaBotRi, LoBotRi, BotRiX, BotRiY)
+        WorldConverter.MathConvert(MapProjectionCrdSysId, KoordinatniIndexi.WGS84, LaTopRi, LoTopRi, TopRiX, TopRiY)
+        WorldConverter.MathConvert(MapProjectionCrdSysId, KoordinatniIndexi.WGS84, LaBotLe, LoBotLe, BotLeX, BotLeY)
 
         'set result to true if we still have a user map or if we add a new one
         Dim res As Boolean = False

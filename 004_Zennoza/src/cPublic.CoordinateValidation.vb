@@ -114,7 +114,7 @@ Partial Public Class cPublic
             iY = Replace(iY, DecimalSeparator, mCoord.cDecSepDot)
             'check against coordinatesystem
             Select Case CrdSysId
-                Case 100 'wgs84 decimal
+                Case KoordinatniIndexi.WGS84 'wgs84 decimal
                     ' Val reads the leading number and ignores the rest, so "12.5abc" checks as
                     ' 12.5. Text with no leading number reads as 0.
                     Dim xiX As Double = Val(iX)
@@ -354,7 +354,7 @@ Partial Public Class cPublic
                     iX = mgrszone & " " & mgrsgrid & " " & mgrseasting
                     iY = mgrsnorthing
 
-                Case 300 'gk
+                Case KoordinatniIndexi.SIRAD_Gauss_Kruger 'gk
                     ' Limits are inclusive. Both values must lie within their 300000-wide windows,
                     ' for example 5340000..5640000 for X.
                     If Val(iX) < 5340000 Or Val(iX) > 5640000 Then

@@ -610,7 +610,7 @@ Exit_Sub:
 				SF.ShapeFileType = GpsShapeNET.ShapeFileType.PointZType
 				For Each Pt As cPoint In Points
 					Dim X As Double, Y As Double
-					WorldConverter.MathConvert(100, CrdSysId, Pt.Longitude, Pt.Latitude, X, Y)
+					WorldConverter.MathConvert(KoordinatniIndexi.WGS84, CrdSysId, Pt.Longitude, Pt.Latitude, X, Y)
 					Dim shp As New GpsShapeNET.Shape
 					shp.AddNode(X, Y, Pt.Altitude, 0)
 					SF.Write(shp)

@@ -74,13 +74,13 @@ Partial Public Class cPublic
             Dim txt As String = arr(1)
             Dim lat1, lon1, lat2, lon2 As Double
             ' The distance runs from the screen centre to the right edge along the centre row.
-            WorldConverter.MathConvert(MapScreen.CrdSysId, 100, MapScreen.Xc, MapScreen.Yc, lat1, lon1)
-            WorldConverter.MathConvert(MapScreen.CrdSysId, 100, MapScreen.X2, MapScreen.Yc, lat2, lon2)
+            WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, MapScreen.Xc, MapScreen.Yc, lat1, lon1)
+            WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, MapScreen.X2, MapScreen.Yc, lat2, lon2)
             Dim dis As Double = CalculateDistanceWgs(lat1, lon1, lat2, lon2)
             Dim x, y As Double
             Dim lat3, lon3 As Double
             MapScreenPixToXY(m1.X, m1.Y, x, y)
-            WorldConverter.MathConvert(MapScreen.CrdSysId, 100, x, y, lat3, lon3)
+            WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, x, y, lat3, lon3)
             ' The distance is divided by 1000 and kept to two places, e.g. 12345.6 becomes 12.35.
             lat3 = Math.Round(lat3, 8) : lon3 = Math.Round(lon3, 8) : dis = Math.Round(dis / 1000, 2)
             ' Both the culture separator and commas become points, e.g. "47,12345678" becomes
@@ -99,8 +99,8 @@ Partial Public Class cPublic
             ' The box has the size of the current view but is centred on the clicked point.
             w = MapScreen.X2 - MapScreen.X1
             h = MapScreen.Y2 - MapScreen.Y1
-            WorldConverter.MathConvert(MapScreen.CrdSysId, 100, lat1 - (w / 2), lon1 - (h / 2), lat2, lon2)
-            WorldConverter.MathConvert(MapScreen.CrdSysId, 100, lat1 + (w / 2), lon1 + (h / 2), lat3, lon3)
+            WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, lat1 - (w / 2), lon1 - (h / 2), lat2, lon2)
+            WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, lat1 + (w / 2), lon1 + (h / 2), lat3, lon3)
             Dim s As New ArrayList
             s.Add("ZoomToArea(" & lon2.ToString & ", " & lat2.ToString & ", " & lon3.ToString & ", " & lat3.ToString & ")")
             ' Visibility is checked before ShowInGoogleEarth may open the pane, so a marker is
@@ -112,7 +112,7 @@ Partial Public Class cPublic
                ' ZoomCorrectionY=1 gives 980.
                yy = Quo.MapScreen.Y2 - m2.Y * (Quo.MapScreen.ZoomFactor / Quo.MapScreen.ZoomCorrectionY)
                lat = 0 : lon = 0
-               Quo.WorldConverter.MathConvert(Quo.MapScreen.CrdSysId, 100, xx, yy, lon, lat)
+               Quo.WorldConverter.MathConvert(Quo.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, xx, yy, lon, lat)
                s.Add("SetMarker(" & lat.ToString & ", " & lon.ToString & ")")
             End If
             ' Awaiting keeps the wait cursor and info text until the scripts are handed over.

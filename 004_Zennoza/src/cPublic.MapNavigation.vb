@@ -151,7 +151,7 @@ Partial Public Class cPublic
     ''' one screen pixel covers the same distance in both directions.
     ''' </summary>
     Public Sub CalculateZoomCorrectionY(ByVal CrdSysId As Integer, ByVal ZoomFactor As Double, ByVal Xc As Double, ByVal Yc As Double, ByVal Xpix As Double, ByVal Ypix As Double)
-        If CrdSysId <> 100 Then
+        If CrdSysId <> KoordinatniIndexi.WGS84 Then
             MapScreen.ZoomCorrectionY = 1.0#
             Exit Sub
         End If

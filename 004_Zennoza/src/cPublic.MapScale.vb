@@ -25,13 +25,13 @@ Partial Public Class cPublic
             Try
                 xMean = (X1 + X2) / 2
                 yMean = (Y1 + Y2) / 2
-                WorldConverter.MathConvert(CrdSysId, 100, X1, yMean, Xwgs1, Ywgs1)
-                WorldConverter.MathConvert(CrdSysId, 100, X2, yMean, Xwgs2, Ywgs2)
+                WorldConverter.MathConvert(CrdSysId, KoordinatniIndexi.WGS84, X1, yMean, Xwgs1, Ywgs1)
+                WorldConverter.MathConvert(CrdSysId, KoordinatniIndexi.WGS84, X2, yMean, Xwgs2, Ywgs2)
                 ' CalculateDistanceWgs treats the converted values as longitude and latitude in
                 ' degrees.
                 MetersPerPixelX = CalculateDistanceWgs(Xwgs1, Ywgs1, Xwgs2, Ywgs2) / Xpix
-                WorldConverter.MathConvert(CrdSysId, 100, xMean, Y1, Xwgs1, Ywgs1)
-                WorldConverter.MathConvert(CrdSysId, 100, xMean, Y2, Xwgs2, Ywgs2)
+                WorldConverter.MathConvert(CrdSysId, KoordinatniIndexi.WGS84, xMean, Y1, Xwgs1, Ywgs1)
+                WorldConverter.MathConvert(CrdSysId, KoordinatniIndexi.WGS84, xMean, Y2, Xwgs2, Ywgs2)
                 MetersPerPixelY = CalculateDistanceWgs(Xwgs1, Ywgs1, Xwgs2, Ywgs2) / Ypix
                 MpP = (MetersPerPixelX + MetersPerPixelY) / 2
             Catch ex As Exception

@@ -516,8 +516,8 @@ Partial Public Class cPublic
     For Each Dmt As cQuoDmt In LoadedDmts
       If Dmt.Activated Or Dmt.Subscription.IsValid Then
         Dim Lon1, Lat1, Lon2, Lat2 As Double
-        WorldConverter.MathConvert(Dmt.CrdSysId, 100, Dmt.X1, Dmt.Y1, Lon1, Lat1)
-        WorldConverter.MathConvert(Dmt.CrdSysId, 100, Dmt.X1 + Dmt.Resolution, Dmt.Y1, Lon2, Lat2)
+        WorldConverter.MathConvert(Dmt.CrdSysId, KoordinatniIndexi.WGS84, Dmt.X1, Dmt.Y1, Lon1, Lat1)
+        WorldConverter.MathConvert(Dmt.CrdSysId, KoordinatniIndexi.WGS84, Dmt.X1 + Dmt.Resolution, Dmt.Y1, Lon2, Lat2)
         Dim Meters As Double = CalculateDistanceWgs(Lon1, Lat1, Lon2, Lat2)
         If Meters > 0 And (Best = 0 Or Meters < Best) Then Best = Meters
       End If

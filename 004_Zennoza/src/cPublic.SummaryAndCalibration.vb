@@ -349,9 +349,9 @@ Partial Public Class cPublic
 
             Case 101, 102
 
-                WorldConverter.MathConvert(CalibrationPointsCrdSysId, 100, Pts1Xcrd, Pts1Ycrd, CrdSysXPt1, CrdSysYPt1)
-                WorldConverter.MathConvert(CalibrationPointsCrdSysId, 100, Pts2Xcrd, Pts2Ycrd, CrdSysXPt2, CrdSysYPt2)
-                CalibrationPointsCrdSysId = 100
+                WorldConverter.MathConvert(CalibrationPointsCrdSysId, KoordinatniIndexi.WGS84, Pts1Xcrd, Pts1Ycrd, CrdSysXPt1, CrdSysYPt1)
+                WorldConverter.MathConvert(CalibrationPointsCrdSysId, KoordinatniIndexi.WGS84, Pts2Xcrd, Pts2Ycrd, CrdSysXPt2, CrdSysYPt2)
+                CalibrationPointsCrdSysId = KoordinatniIndexi.WGS84
 
             Case Else
 

@@ -195,7 +195,7 @@ Partial Public Class cPublic
 
         Dim Latitude, Longitude As Double
         If Position And Not Me.SuppressGoogleMapsSyncPosition And Me.Settings.GoogleMapsSyncPosition Then
-            Me.WorldConverter.MathConvert(Me.MapScreen.CrdSysId, 100, Me.MapScreen.Xc, Me.MapScreen.Yc, Longitude, Latitude)
+            Me.WorldConverter.MathConvert(Me.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, Me.MapScreen.Xc, Me.MapScreen.Yc, Longitude, Latitude)
             ' Invariant culture keeps "." as the decimal separator. Under a comma locale, 52.5
             ' would print as "52,5" and split the JavaScript argument list. MathConvert fills
             ' longitude before latitude, but LatLng takes latitude first.
@@ -208,8 +208,8 @@ Partial Public Class cPublic
 
         Dim Latitude1, Longitude1, Latitude2, Longitude2 As Double
         If Zoom And Not Me.SuppressGoogleMapsSyncZoom And Me.Settings.GoogleMapsSyncZoom Then
-            Me.WorldConverter.MathConvert(Me.MapScreen.CrdSysId, 100, Me.MapScreen.X1, Me.MapScreen.Y1, Longitude1, Latitude1)
-            Me.WorldConverter.MathConvert(Me.MapScreen.CrdSysId, 100, Me.MapScreen.X2, Me.MapScreen.Y2, Longitude2, Latitude2)
+            Me.WorldConverter.MathConvert(Me.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, Me.MapScreen.X1, Me.MapScreen.Y1, Longitude1, Latitude1)
+            Me.WorldConverter.MathConvert(Me.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, Me.MapScreen.X2, Me.MapScreen.Y2, Longitude2, Latitude2)
             aScripts.Add("maps.mapsCenter=maps.getCenter();MapsContainer.fitBounds(new google.maps.LatLngBounds(new google.maps.LatLng(" & Latitude1.ToString(Globalization.CultureInfo.InvariantCulture) & "," & Longitude1.ToString(Globalization.CultureInfo.InvariantCulture) & "),new google.maps.LatLng(" & Latitude2.ToString(Globalization.CultureInfo.InvariantCulture) & "," & Longitude2.ToString(Globalization.CultureInfo.InvariantCulture) & ")));")
         End If
 
