@@ -114,7 +114,7 @@ End Class
 
 Partial Public Class frmMain
 
-    ''' <summary>Decoder stand-in (frmMain.15.vb): decodes nothing, returns an empty string.</summary>
+    ''' <summary>Decoder stand-in (frmMain.MapMouseDownMove.vb): decodes nothing, returns an empty string.</summary>
     Private Shared Function Blr22uuI9tLrIzzZG(ByVal code As String) As String
         Return ""
     End Function

@@ -525,7 +525,7 @@ Partial Public Class cPublic
     Return Best
   End Function
 
-  ''' <summary>The Tag of the profile window, the Description of the options command that opens it (frmMain.4).</summary>
+  ''' <summary>The Tag of the profile window, the Description of the options command that opens it (frmMain.InitMenus).</summary>
   Private NotInheritable Class cLS
     Public Const s_frmProfile As String = "QuoSaves options"
   End Class

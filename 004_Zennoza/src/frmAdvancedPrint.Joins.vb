@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Drawing.Printing
 
 ' The advanced print window's files call the same steps under several names. Each name here hands on to the
-' method that does the job (frmAdvancedPrint.5, .6, .11), or is the plain member that the callers need.
+' method that does the job (frmAdvancedPrint.PageSetupAndAreas, .PageAreasAndPrint, .LoadAndToolbar), or is the plain member that the callers need.
 ' The window's pages stand in one layer, ExportPagesLayer of the application group that CreateAppGroup makes;
 ' the files reach it as myPageLayer, GQHBrDeiS9, _printingLayer, m_lrMainGrid, sketchDoc and MapPrint.
 Partial Public Class frmAdvancedPrint
@@ -12,8 +12,8 @@ Partial Public Class frmAdvancedPrint
 #Region "Settings file (LoadSettings reads what SaveSettings writes)"
 
     ''' <summary>
-    ''' The XPath of each value in PrintSettings.xml, as SaveSettings (frmAdvancedPrint.4) writes it, for
-    ''' LoadSettings (frmAdvancedPrint.3).
+    ''' The XPath of each value in PrintSettings.xml, as SaveSettings (frmAdvancedPrint.SaveSettings) writes it, for
+    ''' LoadSettings (frmAdvancedPrint.LoadSettings).
     ''' </summary>
     Private Class GlobalVariables
         Public Const PrinterSettingsFileName As String = "PrintSettings.xml"
@@ -91,7 +91,7 @@ Partial Public Class frmAdvancedPrint
         SaveSettings()
     End Sub
 
-    ''' <summary>The class name that the LogError calls of frmAdvancedPrint.4 pass.</summary>
+    ''' <summary>The class name that the LogError calls of frmAdvancedPrint.SaveSettings pass.</summary>
     Private NotInheritable Class MsgSeverity
         Public Const ERRORR As String = "frmAdvancedPrint"
     End Class
@@ -175,8 +175,8 @@ Partial Public Class frmAdvancedPrint
 #Region "Pages"
 
     ''' <summary>
-    ''' The page geometry that SetNewCfg computes (frmAdvancedPrint.5), handed to the names under which the page
-    ''' grid (frmAdvancedPrint.6) and the page drawing (frmAdvancedPrint.7) read it.
+    ''' The page geometry that SetNewCfg computes (frmAdvancedPrint.PageSetupAndAreas), handed to the names under which the page
+    ''' grid (frmAdvancedPrint.PageAreasAndPrint) and the page drawing (frmAdvancedPrint.PrintDrawing) read it.
     ''' </summary>
     Private Sub ApplyPageGeometry()
         GQHBrDeiS9 = ExportPagesLayer
@@ -201,7 +201,7 @@ Partial Public Class frmAdvancedPrint
         If m_ImageQualityScale < 1 Then m_ImageQualityScale = 1
     End Sub
 
-    ''' <summary>The zoom correction of a page centred here, kept for printing (frmAdvancedPrint.6).</summary>
+    ''' <summary>The zoom correction of a page centred here, kept for printing (frmAdvancedPrint.PageAreasAndPrint).</summary>
     Private Sub CreateOneAreaCenter(ByVal CenterX As Double, ByVal CenterY As Double)
         ApplyPageGeometry()
         V5DX5sbdTa(CenterX, CenterY)

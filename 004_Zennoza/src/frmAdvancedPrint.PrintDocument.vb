@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Drawing.Printing
 
-' The form has one print document, printDoc (frmAdvancedPrint.4.Designer.vb), whose PrintPage event prints the
+' The form has one print document, printDoc (frmAdvancedPrint.PagesControls.Designer.vb), whose PrintPage event prints the
 ' pages. The form's files reach it as PrintDocument (created in FormLoad_Print, disposed on close),
 ' PrintDocument1, NewCfg and ActivePrinter (printer and page settings), and through GetPrintDocument /
 ' SetPrintDocument (print preview, print and page-setup dialogs): each name is that one document.
@@ -45,7 +45,7 @@ Partial Public Class frmAdvancedPrint
         printDoc = Document
     End Sub
 
-    ''' <summary>CDouble(x) in frmAdvancedPrint.6.vb: the value as a Double (CDbl).</summary>
+    ''' <summary>CDouble(x) in frmAdvancedPrint.PageAreasAndPrint.vb: the value as a Double (CDbl).</summary>
     Private Shared Function CDouble(ByVal Value As Object) As Double
         Return CDbl(Value)
     End Function

@@ -1,4 +1,4 @@
-' 004's SavePrintScript (frmAdvancedPrint.10) writes the script's SavePointsToStream as the first
+' 004's SavePrintScript (frmAdvancedPrint.SavePrintScript) writes the script's SavePointsToStream as the first
 ' string of a print script file, its ID; LoadPrintScript reads it back and goes on to the version.
 ' 004's cPrintDocument prints the script's PrintText at the top corners of each page, and its
 ' PrintViewArea the script's DateNow, the date and time of printing, at the top right. A route card
