@@ -6,28 +6,28 @@ Imports System.Web.Script.Serialization
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private KgA0oLVU3s As Boolean
-    Private wMt00uiYvO As String
+    Private bWasMinimized As Boolean
+    Private m_StartupScriptFile As String
 
-    Private FyM04JSynE As Cursor
+    Private CursorCustomZoom As Cursor
     Private klU0M4T6oE As Cursor
-    Private mCs0wAp66a As Cursor
-    Private Q8S0DCtS0F As Cursor
-    Private irk0njfiCQ As Cursor
-    Private Fb80GfDPWl As Cursor
-    Private hd90gJu3Ra As Cursor
-    Private SGF0XnoxQX As Cursor
-    Private Ar60JIEyqp As Cursor
-    Private LVw0Et8vil As Bitmap
-    Private vXi0BV18Tf As Bitmap
-    Private Elp0s0AcMr As Single
-    Private yOS08TRb75 As Single
-    Private F3E06f2wmU As Single
-    Private ovZ0tixPT1 As Single
-    Private S46096p0Dl As Integer
-    Private jAD0rLRIqE As Integer
-    Private OqZ021eSbS As Integer
-    Private fVL0YCxQOh As Boolean
+    Private CursorMoveMapObjects As Cursor
+    Private CursorSyncMouseToColor As Cursor
+    Private CursorPickColor As Cursor
+    Private CursorMapEdgeLeft As Cursor
+    Private CursorMapEdgeRight As Cursor
+    Private CursorMapEdgeTop As Cursor
+    Private CursorMapEdgeBottom As Cursor
+    Private m_MagnifierBitmap As Bitmap
+    Private m_InPictureBitmap As Bitmap
+    Private DragStartX As Single
+    Private DragStartY As Single
+    Private DragCurrentX As Single
+    Private DragCurrentY As Single
+    Private DragStartTolerancePix As Integer
+    Private MapEdgeMarginPix As Integer
+    Private MapEdgeDirection As Integer
+    Private m_CancelMouseUp As Boolean
 
     Private Sub frmMain_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
@@ -111,14 +111,14 @@ Partial Public Class frmMain
     Private Sub frmMain_Resize(sender As Object, e As EventArgs) Handles Me.Resize
 
         If WindowState = FormWindowState.Minimized Then
-            KgA0oLVU3s = True
+            bWasMinimized = True
             Exit Sub
         End If
 
         ' The first resize after leaving the minimized state is skipped; the flag is set on the
         ' minimizing resize and cleared here.
-        If KgA0oLVU3s = True Then
-            KgA0oLVU3s = False
+        If bWasMinimized = True Then
+            bWasMinimized = False
             Exit Sub
         End If
 
@@ -174,7 +174,7 @@ Partial Public Class frmMain
         Pub.SetInfoText("", True)
         Cursor = Cursors.Default
         ' An empty path skips running the script.
-        If wMt00uiYvO <> "" Then Pub.RunScriptFile(wMt00uiYvO)
+        If m_StartupScriptFile <> "" Then Pub.RunScriptFile(m_StartupScriptFile)
 
     End Sub
 
@@ -232,13 +232,13 @@ Partial Public Class frmMain
         If Pub.DragMapActive = True Then
             picMap.Cursor = CursorDragMap
         ElseIf Pub.CustomZoom = True Then
-            picMap.Cursor = FyM04JSynE
+            picMap.Cursor = CursorCustomZoom
         ElseIf Pub.PickColorFromMap = True Then
-            picMap.Cursor = irk0njfiCQ
+            picMap.Cursor = CursorPickColor
         ElseIf Pub.MovingMapObjects = True Then
-            picMap.Cursor = mCs0wAp66a
+            picMap.Cursor = CursorMoveMapObjects
         ElseIf Pub.SyncMouseToColorActive = True Then
-            picMap.Cursor = Q8S0DCtS0F
+            picMap.Cursor = CursorSyncMouseToColor
         Else
             ' The setting is matched against language strings, so a value matching none of them
             ' gives the default cursor.
@@ -261,7 +261,7 @@ Partial Public Class frmMain
         Pub.CustomZoom = False
         btnCustomZoom.Checked = False
         SetMapScreenMouseCursor()
-        fVL0YCxQOh = bCancelMouseUp
+        m_CancelMouseUp = bCancelMouseUp
 
         ' Sent after CustomZoom is cleared, so the message carries False.
         SendSystemMessage("CUSTOMZOOM", "", Pub.CustomZoom)
@@ -271,35 +271,35 @@ Partial Public Class frmMain
     Private Function CheckMapEdgeCursor(ByVal e As MouseEventArgs) As Boolean
 
         If Pub.DragMapActive = True OrElse Pub.CustomZoom = True Then
-            OqZ021eSbS = 0
+            MapEdgeDirection = 0
             SetMapScreenMouseCursor()
             Return False
         End If
 
         ' Tests run left, right, top, bottom, so in a corner the left or right band wins. Example:
         ' width 800 and margin 20 give left for X<20 and right for X>780.
-        If e.X < jAD0rLRIqE Then
-            OqZ021eSbS = 1
-            picMap.Cursor = Fb80GfDPWl
+        If e.X < MapEdgeMarginPix Then
+            MapEdgeDirection = 1
+            picMap.Cursor = CursorMapEdgeLeft
             Return True
         End If
-        If e.X > picMap.ClientSize.Width - jAD0rLRIqE Then
-            OqZ021eSbS = 2
-            picMap.Cursor = hd90gJu3Ra
+        If e.X > picMap.ClientSize.Width - MapEdgeMarginPix Then
+            MapEdgeDirection = 2
+            picMap.Cursor = CursorMapEdgeRight
             Return True
         End If
-        If e.Y < jAD0rLRIqE Then
-            OqZ021eSbS = 3
-            picMap.Cursor = SGF0XnoxQX
+        If e.Y < MapEdgeMarginPix Then
+            MapEdgeDirection = 3
+            picMap.Cursor = CursorMapEdgeTop
             Return True
         End If
-        If e.Y > picMap.ClientSize.Height - jAD0rLRIqE Then
-            OqZ021eSbS = 4
-            picMap.Cursor = Ar60JIEyqp
+        If e.Y > picMap.ClientSize.Height - MapEdgeMarginPix Then
+            MapEdgeDirection = 4
+            picMap.Cursor = CursorMapEdgeBottom
             Return True
         End If
 
-        OqZ021eSbS = 0
+        MapEdgeDirection = 0
         SetMapScreenMouseCursor()
 
         Return False
@@ -310,9 +310,9 @@ Partial Public Class frmMain
 
         ' Direction codes 1 to 4 come from CheckMapEdgeCursor; 0 means the cursor is outside the
         ' edge bands and the map does not move.
-        Select Case OqZ021eSbS
+        Select Case MapEdgeDirection
             Case 1, 2, 3, 4
-                Pub.MoveMap(OqZ021eSbS)
+                Pub.MoveMap(MapEdgeDirection)
                 Return True
         End Select
 
@@ -336,7 +336,7 @@ Partial Public Class frmMain
             ' the cursor. Example: size 100x100 and cursor (400,300) give source (350,250,100,100)
             ' and destination (-100,-100,300,300); source point (400,300) lands at bitmap (50,50).
             Rct = New System.Drawing.Rectangle(0 - picMagnifier.ClientSize.Width, 0 - picMagnifier.ClientSize.Height, picMagnifier.ClientSize.Width * 3, picMagnifier.ClientSize.Height * 3)
-            gr2 = System.Drawing.Graphics.FromImage(LVw0Et8vil)
+            gr2 = System.Drawing.Graphics.FromImage(m_MagnifierBitmap)
             gr2.Clear(Pub.MapScreen.MapBackgroundColor)
 
             gr2.InterpolationMode = CType(Pub.Settings.MapInterpolation, System.Drawing.Drawing2D.InterpolationMode)
@@ -401,7 +401,7 @@ Partial Public Class frmMain
             ' With no such map the preview shows language text 86 instead.
             If MapIndex < 0 Then
 
-                gr2 = System.Drawing.Graphics.FromImage(vXi0BV18Tf)
+                gr2 = System.Drawing.Graphics.FromImage(m_InPictureBitmap)
                 gr2.Clear(System.Drawing.Color.White)
 
                 Dim fnt As New System.Drawing.Font("", 8, System.Drawing.FontStyle.Regular)
@@ -427,7 +427,7 @@ Partial Public Class frmMain
                 MinY = MapY - LoopY / 2 * (m.ZoomFactor / Pub.MapScreen.ZoomCorrectionY)
                 MaxY = MapY + LoopY / 2 * (m.ZoomFactor / Pub.MapScreen.ZoomCorrectionY)
 
-                gr2 = System.Drawing.Graphics.FromImage(vXi0BV18Tf)
+                gr2 = System.Drawing.Graphics.FromImage(m_InPictureBitmap)
                 gr2.Clear(Pub.MapScreen.MapBackgroundColor)
                 m.DrawMap("", m.ZoomFactor, MinX, MinY, MaxX, MaxY, LoopX, LoopY, gr2, False, True, False, 0)
 
@@ -463,10 +463,10 @@ Partial Public Class frmMain
 
         ' Start and current points both begin at the press point; DragMapRequest only arms a drag
         ' that DoDragMap starts.
-        Elp0s0AcMr = e.X
-        yOS08TRb75 = e.Y
-        F3E06f2wmU = e.X
-        ovZ0tixPT1 = e.Y
+        DragStartX = e.X
+        DragStartY = e.Y
+        DragCurrentX = e.X
+        DragCurrentY = e.Y
 
         DragMapRequest = True
 
@@ -475,13 +475,13 @@ Partial Public Class frmMain
     Private Sub DoDragMap(e As MouseEventArgs)
 
         If DragMapRequest = True Then
-            ' Dragging begins only after the mouse leaves a square of S46096p0Dl pixels around the
+            ' Dragging begins only after the mouse leaves a square of DragStartTolerancePix pixels around the
             ' press point. Example: with 3 and a press at X=100, X=104 starts a drag and X=103
             ' does not.
-            If e.X < Pub.MouseInfo.DownXpix - S46096p0Dl Then Pub.DragMapActive = True
-            If e.X > Pub.MouseInfo.DownXpix + S46096p0Dl Then Pub.DragMapActive = True
-            If e.Y < Pub.MouseInfo.DownYpix - S46096p0Dl Then Pub.DragMapActive = True
-            If e.Y > Pub.MouseInfo.DownYpix + S46096p0Dl Then Pub.DragMapActive = True
+            If e.X < Pub.MouseInfo.DownXpix - DragStartTolerancePix Then Pub.DragMapActive = True
+            If e.X > Pub.MouseInfo.DownXpix + DragStartTolerancePix Then Pub.DragMapActive = True
+            If e.Y < Pub.MouseInfo.DownYpix - DragStartTolerancePix Then Pub.DragMapActive = True
+            If e.Y > Pub.MouseInfo.DownYpix + DragStartTolerancePix Then Pub.DragMapActive = True
             If Pub.DragMapActive = True Then
                 SetMapScreenMouseCursor()
                 DragMapRequest = False
@@ -492,9 +492,9 @@ Partial Public Class frmMain
             End If
         End If
         If Pub.DragMapActive = True Then
-            F3E06f2wmU = e.X
-            ovZ0tixPT1 = e.Y
-            Pub.DragMap(2, Elp0s0AcMr, yOS08TRb75, CInt(F3E06f2wmU), CInt(ovZ0tixPT1))
+            DragCurrentX = e.X
+            DragCurrentY = e.Y
+            Pub.DragMap(2, DragStartX, DragStartY, CInt(DragCurrentX), CInt(DragCurrentY))
         End If
 
     End Sub

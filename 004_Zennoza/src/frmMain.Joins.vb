@@ -243,10 +243,10 @@ Partial Public Class frmMain
     ''' <summary>The script that tmrExecuteScriptFile runs (the startup script or the DVD's installer).</summary>
     Private Property StartupScriptFile() As String
         Get
-            Return wMt00uiYvO
+            Return m_StartupScriptFile
         End Get
         Set(ByVal value As String)
-            wMt00uiYvO = value
+            m_StartupScriptFile = value
         End Set
     End Property
 
@@ -257,20 +257,20 @@ Partial Public Class frmMain
     ' The magnifier's and the in-picture's images: drawn under one name, painted under another.
     Private Property picMagnifierBitmap() As Bitmap
         Get
-            Return LVw0Et8vil
+            Return m_MagnifierBitmap
         End Get
         Set(ByVal value As Bitmap)
-            LVw0Et8vil = value
+            m_MagnifierBitmap = value
             bmIn = value
         End Set
     End Property
 
     Private Property picInPictureBitmap() As Bitmap
         Get
-            Return vXi0BV18Tf
+            Return m_InPictureBitmap
         End Get
         Set(ByVal value As Bitmap)
-            vXi0BV18Tf = value
+            m_InPictureBitmap = value
             bmOut = value
         End Set
     End Property
