@@ -6,7 +6,7 @@ Imports System.Drawing.Printing
 ' The advanced print window's files call the same steps under several names. Each name here hands on to the
 ' method that does the job (frmAdvancedPrint.PageSetupAndAreas, .PageAreasAndPrint, .LoadAndToolbar), or is the plain member that the callers need.
 ' The window's pages stand in one layer, ExportPagesLayer of the application group that CreateAppGroup makes;
-' the files reach it as myPageLayer, GQHBrDeiS9, _printingLayer, m_lrMainGrid, sketchDoc and MapPrint.
+' the files reach it as myPageLayer, m_PagesLayer, _printingLayer, m_lrMainGrid, sketchDoc and MapPrint.
 Partial Public Class frmAdvancedPrint
 
 #Region "Settings file (LoadSettings reads what SaveSettings writes)"
@@ -179,16 +179,16 @@ Partial Public Class frmAdvancedPrint
     ''' grid (frmAdvancedPrint.PageAreasAndPrint) and the page drawing (frmAdvancedPrint.PrintDrawing) read it.
     ''' </summary>
     Private Sub ApplyPageGeometry()
-        GQHBrDeiS9 = ExportPagesLayer
-        M4JBRWhn4X = MetersPerPixel
-        uFbB5DWiin = WidthOverlapPix
-        Ok4Buqvvsa = HeightOverlapPix
+        m_PagesLayer = ExportPagesLayer
+        m_MetersPerPixel = MetersPerPixel
+        m_WidthOverlapPix = WidthOverlapPix
+        m_HeightOverlapPix = HeightOverlapPix
         ywSBmRcCDe = WidthPix
         LteBWEEPYG = HeightPix
-        KxBBHgjWXV = OverlapLeftPix
-        DeYBlCiYrW = OverlapRightPix
-        SQGBaBMuwI = OverlapTopPix
-        ECYByEtnP8 = OverlapBottomPix
+        m_OverlapLeftPix = OverlapLeftPix
+        m_OverlapRightPix = OverlapRightPix
+        m_OverlapTopPix = OverlapTopPix
+        m_OverlapBottomPix = OverlapBottomPix
         rW5BqhCkW8 = WidthCm
         midBpGn5Fh = HeightCm
         PrintMapScale = MetersPerPixel
@@ -204,27 +204,27 @@ Partial Public Class frmAdvancedPrint
     ''' <summary>The zoom correction of a page centred here, kept for printing (frmAdvancedPrint.PageAreasAndPrint).</summary>
     Private Sub CreateOneAreaCenter(ByVal CenterX As Double, ByVal CenterY As Double)
         ApplyPageGeometry()
-        V5DX5sbdTa(CenterX, CenterY)
-        _originalMapResolution = tcgBCPeSqR
+        StorePagesZoomCorrection(CenterX, CenterY)
+        _originalMapResolution = m_PagesZoomCorrectionY
     End Sub
 
     ''' <summary>One page of the print size centred on the given point.</summary>
     Private Function GetAreaObject(ByVal CenterX As Double, ByVal CenterY As Double, ByVal PageNumber As Integer) As cArea
-        Return l7fX7tcckv(CenterX, CenterY, PageNumber)
+        Return CreatePageArea(CenterX, CenterY, PageNumber)
     End Function
 
     ''' <summary>A new page centred on the given point (inserted into the pages list).</summary>
     Private Function MapScreenBoundsToMapArea(ByVal CenterX As Double, ByVal CenterY As Double, ByVal PageNumber As Integer) As cArea
-        Return l7fX7tcckv(CenterX, CenterY, PageNumber)
+        Return CreatePageArea(CenterX, CenterY, PageNumber)
     End Function
 
     ''' <summary>The pages that cover the given map objects, numbered from 1.</summary>
     Private Sub CreateTotalArea(ByVal RestrictionPolygon As ArrayList)
         ApplyPageGeometry()
-        X05BYUblyI = 0
-        wv1XNFy0ca(RestrictionPolygon)
-        _originalMapResolution = tcgBCPeSqR
-        ahVXWUPx0F()
+        m_PageCounter = 0
+        AddPagesForMapObjects(RestrictionPolygon)
+        _originalMapResolution = m_PagesZoomCorrectionY
+        RenumberPages()
     End Sub
 
     ''' <summary>The pages of the selection, or one page at the screen centre (CreateAreas).</summary>
@@ -249,7 +249,7 @@ Partial Public Class frmAdvancedPrint
 
     ''' <summary>After pages were inserted, removed or moved: the pages are numbered again in list order.</summary>
     Private Sub RefreshLvPages()
-        ahVXWUPx0F()
+        RenumberPages()
     End Sub
 
     Private Sub RemoveAllPages(ByVal ShowProgress As Boolean, ByVal Redraw As Boolean)
@@ -276,7 +276,7 @@ Partial Public Class frmAdvancedPrint
     End Sub
 
     Private Sub PrintPreview()
-        vQvXuqI3wH()
+        ShowPrintPreview()
     End Sub
 
 #End Region
@@ -309,7 +309,7 @@ Partial Public Class frmAdvancedPrint
         CreateAppGroup()
         myMap = ExportLayer
         myPageLayer = ExportPagesLayer
-        GQHBrDeiS9 = ExportPagesLayer
+        m_PagesLayer = ExportPagesLayer
         _printingLayer = ExportPagesLayer
         m_lrMainGrid = ExportPagesLayer
         sketchDoc = ExportPagesLayer

@@ -7,57 +7,57 @@ Partial Public Class frmAdvancedPrint
 
 #Region "Members"
 
-    Private GQHBrDeiS9 As cLayer
-    Private X05BYUblyI As Int32
-    Private fWKB3dWxuB As ArrayList
-    Private IDSBPhxIYB As Int32
-    Private mLmBdVK9Qy As Int32
-    Private w4UB715vZm As Int32
-    Private PJIBNBo1dc As Boolean
+    Private m_PagesLayer As cLayer
+    Private m_PageCounter As Int32
+    Private m_PrintedPages As ArrayList
+    Private m_PrintPageIndex As Int32
+    Private m_PrintSheetNumber As Int32
+    Private m_PrintSheetsCount As Int32
+    Private m_PrintHardMarginsEnabled As Boolean
     Private rW5BqhCkW8 As Single
     Private midBpGn5Fh As Single
     Private ywSBmRcCDe As Single
     Private LteBWEEPYG As Single
-    Private uFbB5DWiin As Single
-    Private Ok4Buqvvsa As Single
-    Private KxBBHgjWXV As Single
-    Private DeYBlCiYrW As Single
-    Private SQGBaBMuwI As Single
-    Private ECYByEtnP8 As Single
-    Private M4JBRWhn4X As Double
-    Private tcgBCPeSqR As Double
-    Private abSBTNaqWF As ArrayList
+    Private m_WidthOverlapPix As Single
+    Private m_HeightOverlapPix As Single
+    Private m_OverlapLeftPix As Single
+    Private m_OverlapRightPix As Single
+    Private m_OverlapTopPix As Single
+    Private m_OverlapBottomPix As Single
+    Private m_MetersPerPixel As Double
+    Private m_PagesZoomCorrectionY As Double
+    Private m_CheckedMaps As ArrayList
 
 #End Region
 
 #Region "Private - Add Map Objects"
 
     ''' <summary>
-    ''' Builds one page area of print size uFbB5DWiin by Ok4Buqvvsa, scaled into map units and
+    ''' Builds one page area of print size m_WidthOverlapPix by m_HeightOverlapPix, scaled into map units and
     ''' centred on the given point.
     ''' </summary>
-    Private Function l7fX7tcckv(centerX As Double, centerY As Double, pageNumber As Int32) As cArea
+    Private Function CreatePageArea(centerX As Double, centerY As Double, pageNumber As Int32) As cArea
         Dim page = New cArea(Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-310237071 Xor -310238211) & pageNumber.ToString(), wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1953994855 << 4 Xor 1199101394), True, True, True, True, False, Ktm3vrgoc9.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
         Dim corner As cPoint = Nothing
         ' Corners are added starting on the centerY + half-height side. Vertical offsets are
         ' divided by ZoomCorrectionY, as in the page grid.
-        Dim posX As Double = centerX - CDouble(uFbB5DWiin) / 2.0 * M4JBRWhn4X
-        Dim posY As Double = centerY + CDouble(Ok4Buqvvsa) / 2.0 * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        Dim posX As Double = centerX - CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
+        Dim posY As Double = centerY + CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1221313950 Xor 1221254122)
         page.Points.Add(corner)
-        posX = centerX + CDouble(uFbB5DWiin) / 2.0 * M4JBRWhn4X
-        posY = centerY + CDouble(Ok4Buqvvsa) / 2.0 * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        posX = centerX + CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
+        posY = centerY + CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-2134653761 Xor -2134713793)
         page.Points.Add(corner)
-        posX = centerX + CDouble(uFbB5DWiin) / 2.0 * M4JBRWhn4X
-        posY = centerY - CDouble(Ok4Buqvvsa) / 2.0 * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        posX = centerX + CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
+        posY = centerY - CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(137536735 Xor 137607763)
         page.Points.Add(corner)
-        posX = centerX - CDouble(uFbB5DWiin) / 2.0 * M4JBRWhn4X
-        posY = centerY - CDouble(Ok4Buqvvsa) / 2.0 * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        posX = centerX - CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
+        posY = centerY - CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-926690754 Xor -926757722)
         page.Points.Add(corner)
@@ -69,7 +69,7 @@ Partial Public Class frmAdvancedPrint
     ''' Creates candidate page grids for the given objects and keeps the pages that the selected
     ''' mode needs.
     ''' </summary>
-    Private Sub wv1XNFy0ca(myMapObjects As ArrayList)
+    Private Sub AddPagesForMapObjects(myMapObjects As ArrayList)
         If myMapObjects Is Nothing Then
             Return
         End If
@@ -83,8 +83,8 @@ Partial Public Class frmAdvancedPrint
                 Dim pointBounds = New cMapObject.sBounds()
                 Call Ktm3vrgoc9.MapObjectTools.ResetBounds(pointBounds)
                 Call Ktm3vrgoc9.MapObjectTools.PrepareBounds(pointBounds, myMapObjects)
-                Dim pointPages = O7WXqV7P0U(pointBounds.LocalX_Min, pointBounds.LocalX_Max, pointBounds.LocalY_Min, pointBounds.LocalY_Max)
-                Call cJlXpfvYw3(pointPages, myMapObjects, False, False)
+                Dim pointPages = CreatePagesGrid(pointBounds.LocalX_Min, pointBounds.LocalX_Max, pointBounds.LocalY_Min, pointBounds.LocalY_Max)
+                Call AddCoveringPages(pointPages, myMapObjects, False, False)
                 Return
         End Select
         ' With pages from bounds, one grid covers the points of every object and segment, and
@@ -103,29 +103,29 @@ Partial Public Class frmAdvancedPrint
             Dim bounds = New cMapObject.sBounds()
             Call Ktm3vrgoc9.MapObjectTools.ResetBounds(bounds)
             Call Ktm3vrgoc9.MapObjectTools.PrepareBounds(bounds, allPoints)
-            Dim pages = O7WXqV7P0U(bounds.LocalX_Min, bounds.LocalX_Max, bounds.LocalY_Min, bounds.LocalY_Max)
-            Call cJlXpfvYw3(pages, allPoints, False, False)
+            Dim pages = CreatePagesGrid(bounds.LocalX_Min, bounds.LocalX_Max, bounds.LocalY_Min, bounds.LocalY_Max)
+            Call AddCoveringPages(pages, allPoints, False, False)
             Return
         End If
         For Each mapObject As cMapObject In myMapObjects
             Select Case mapObject.[GetType]().Name
                 Case wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-1836118568 Xor -1836101674)
-                    Dim pages = O7WXqV7P0U(mapObject.Bounds.LocalX_Min, mapObject.Bounds.LocalX_Max, mapObject.Bounds.LocalY_Min, mapObject.Bounds.LocalY_Max)
-                    Call cJlXpfvYw3(pages, mapObject.Points, False, False)
+                    Dim pages = CreatePagesGrid(mapObject.Bounds.LocalX_Min, mapObject.Bounds.LocalX_Max, mapObject.Bounds.LocalY_Min, mapObject.Bounds.LocalY_Max)
+                    Call AddCoveringPages(pages, mapObject.Points, False, False)
                 Case wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(Not 1728977477 Xor -1728982552)
-                    Dim pages = O7WXqV7P0U(mapObject.Bounds.LocalX_Min, mapObject.Bounds.LocalX_Max, mapObject.Bounds.LocalY_Min, mapObject.Bounds.LocalY_Max)
+                    Dim pages = CreatePagesGrid(mapObject.Bounds.LocalX_Min, mapObject.Bounds.LocalX_Max, mapObject.Bounds.LocalY_Min, mapObject.Bounds.LocalY_Max)
                     ' For this type every page of the object's grid is kept.
-                    Call cJlXpfvYw3(pages, mapObject.Points, False, True)
+                    Call AddCoveringPages(pages, mapObject.Points, False, True)
                 ' Objects of other types follow their line, and each segment gets its own grid, so
                 ' pages from different segments may overlap.
                 Case Else
                     If Not mapObject.HasSegments Then
-                        Dim pages = O7WXqV7P0U(mapObject.Bounds.LocalX_Min, mapObject.Bounds.LocalX_Max, mapObject.Bounds.LocalY_Min, mapObject.Bounds.LocalY_Max)
-                        Call cJlXpfvYw3(pages, mapObject.Points, True, False)
+                        Dim pages = CreatePagesGrid(mapObject.Bounds.LocalX_Min, mapObject.Bounds.LocalX_Max, mapObject.Bounds.LocalY_Min, mapObject.Bounds.LocalY_Max)
+                        Call AddCoveringPages(pages, mapObject.Points, True, False)
                     Else
                         For Each segment As cMapObject In mapObject.Segments
-                            Dim pages = O7WXqV7P0U(segment.Bounds.LocalX_Min, segment.Bounds.LocalX_Max, segment.Bounds.LocalY_Min, segment.Bounds.LocalY_Max)
-                            Call cJlXpfvYw3(pages, segment.Points, True, False)
+                            Dim pages = CreatePagesGrid(segment.Bounds.LocalX_Min, segment.Bounds.LocalX_Max, segment.Bounds.LocalY_Min, segment.Bounds.LocalY_Max)
+                            Call AddCoveringPages(pages, segment.Points, True, False)
                         Next
                     End If
             End Select
@@ -136,17 +136,17 @@ Partial Public Class frmAdvancedPrint
     ''' Returns a grid of pages covering the bounds plus a 100-unit print margin on each side,
     ''' converted to map units.
     ''' </summary>
-    Private Function O7WXqV7P0U(minX As Double, maxX As Double, minY As Double, maxY As Double) As ArrayList
+    Private Function CreatePagesGrid(minX As Double, maxX As Double, minY As Double, maxY As Double) As ArrayList
         ' The zoom correction has to be computed for this grid's centre before pageHeight uses
         ' Ktm3vrgoc9.MapScreen.ZoomCorrectionY below.
-        Call V5DX5sbdTa((minX + maxX) / 2.0, (minY + maxY) / 2.0)
-        Dim pageWidth As Double = CDouble(uFbB5DWiin) * M4JBRWhn4X
-        Dim pageHeight As Double = CDouble(Ok4Buqvvsa) * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        Call StorePagesZoomCorrection((minX + maxX) / 2.0, (minY + maxY) / 2.0)
+        Dim pageWidth As Double = CDouble(m_WidthOverlapPix) * m_MetersPerPixel
+        Dim pageHeight As Double = CDouble(m_HeightOverlapPix) * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
         Dim margin As Int32 = 100
-        Dim startX As Double = minX - M4JBRWhn4X * CDouble(margin)
-        Dim endX As Double = maxX + M4JBRWhn4X * CDouble(margin)
-        Dim endY As Double = minY - M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY * CDouble(margin)
-        Dim startY As Double = maxY + M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY * CDouble(margin)
+        Dim startX As Double = minX - m_MetersPerPixel * CDouble(margin)
+        Dim endX As Double = maxX + m_MetersPerPixel * CDouble(margin)
+        Dim endY As Double = minY - m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY * CDouble(margin)
+        Dim startY As Double = maxY + m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY * CDouble(margin)
         Dim pages = New ArrayList()
         ' Rows run from the top edge downward and columns from the left edge rightward. A Double
         ' For loop also runs when the counter equals the end value, so the grid can overshoot the
@@ -154,7 +154,7 @@ Partial Public Class frmAdvancedPrint
         ' which is three pages. A page width or height of zero would never advance the loop.
         For posY As Double = startY To endY Step -pageHeight
             For posX As Double = startX To endX Step pageWidth
-                pages.Add(l7fX7tcckv(posX + pageWidth / 2.0, posY - pageHeight / 2.0, 0))
+                pages.Add(CreatePageArea(posX + pageWidth / 2.0, posY - pageHeight / 2.0, 0))
             Next
         Next
         Return pages
@@ -164,25 +164,25 @@ Partial Public Class frmAdvancedPrint
     ''' Keeps every page when pages from bounds or addAll is set. Otherwise keeps only pages
     ''' containing a given point or a point sampled along the line, in the order they are found.
     ''' </summary>
-    Private Sub cJlXpfvYw3(myMapObjects As ArrayList, myPolygonPoints As ArrayList, followLine As Boolean, addAll As Boolean)
+    Private Sub AddCoveringPages(myMapObjects As ArrayList, myPolygonPoints As ArrayList, followLine As Boolean, addAll As Boolean)
         If chkPagesFromBounds.Checked Or addAll Then
             For Each page As cArea In myMapObjects
-                X05BYUblyI += 1
-                ' X05BYUblyI keeps counting across calls, so these names are provisional until
+                m_PageCounter += 1
+                ' m_PageCounter keeps counting across calls, so these names are provisional until
                 ' renumbered.
-                page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-1461876487 << 1 Xor 1371216510) & X05BYUblyI.ToString()
-                GQHBrDeiS9.MapObjects.Add(page)
+                page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-1461876487 << 1 Xor 1371216510) & m_PageCounter.ToString()
+                m_PagesLayer.MapObjects.Add(page)
             Next
         Else
             If Not followLine Then
                 For Each p As cPoint In myPolygonPoints
                     For Each page As cArea In myMapObjects
-                        If Not jNgXmFRo9N(p, page) Then
+                        If Not IsPointInPage(p, page) Then
                             Continue For
                         End If
-                        X05BYUblyI += 1
-                        page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-84399844 Xor -84401520) & X05BYUblyI.ToString()
-                        GQHBrDeiS9.MapObjects.Add(page)
+                        m_PageCounter += 1
+                        page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-84399844 Xor -84401520) & m_PageCounter.ToString()
+                        m_PagesLayer.MapObjects.Add(page)
                         ' Removing the matched page from the candidate list keeps it from being
                         ' added twice. It only works because Exit For leaves the enumeration at
                         ' once, since an ArrayList enumerator fails once the list changes.
@@ -205,12 +205,12 @@ Partial Public Class frmAdvancedPrint
                             Ktm3vrgoc9.CalculateLonLatFromDistBearing(p1.Longitude, p1.Latitude, bear, d, newLon, newLat)
                             Dim p3 = New cPoint(newLon, newLat, False)
                             For Each page As cArea In myMapObjects
-                                If Not jNgXmFRo9N(p3, page) Then
+                                If Not IsPointInPage(p3, page) Then
                                     Continue For
                                 End If
-                                X05BYUblyI += 1
-                                page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-889216573 Xor -889214385) & X05BYUblyI.ToString()
-                                GQHBrDeiS9.MapObjects.Add(page)
+                                m_PageCounter += 1
+                                page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-889216573 Xor -889214385) & m_PageCounter.ToString()
+                                m_PagesLayer.MapObjects.Add(page)
                                 myMapObjects.Remove(page)
                                 Exit For
                             Next
@@ -221,7 +221,7 @@ Partial Public Class frmAdvancedPrint
         End If
     End Sub
 
-    Private Function jNgXmFRo9N(pTest As cPoint, mapObject As cArea) As Boolean
+    Private Function IsPointInPage(pTest As cPoint, mapObject As cArea) As Boolean
         ' The comparisons are strict, so a point lying exactly on a page border belongs to no
         ' page.
         If (pTest.LocalX > mapObject.Bounds.LocalX_Min) And _
@@ -233,10 +233,10 @@ Partial Public Class frmAdvancedPrint
         Return False
     End Function
 
-    Private Sub ahVXWUPx0F()
+    Private Sub RenumberPages()
         Dim mapObject As cArea = Nothing
-        For i = 0 To GQHBrDeiS9.MapObjects.Count - 1
-            mapObject = GQHBrDeiS9.MapObjects(i)
+        For i = 0 To m_PagesLayer.MapObjects.Count - 1
+            mapObject = m_PagesLayer.MapObjects(i)
             ' Renumbers all pages from 1 in list order, replacing the provisional names.
             mapObject.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(Not 2027695494 Xor -2027693579) & (i + 1).ToString()
         Next
@@ -246,66 +246,66 @@ Partial Public Class frmAdvancedPrint
     ''' Stores the zoom correction for this centre so printing can reuse it, read back from
     ''' MapScreen after the calculation.
     ''' </summary>
-    Private Sub V5DX5sbdTa(centerX As Double, centerY As Double)
-        Ktm3vrgoc9.CalculateZoomCorrectionY(Ktm3vrgoc9.MapScreen.CrdSysId, M4JBRWhn4X, centerX, centerY, uFbB5DWiin, Ok4Buqvvsa)
-        tcgBCPeSqR = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
+    Private Sub StorePagesZoomCorrection(centerX As Double, centerY As Double)
+        Ktm3vrgoc9.CalculateZoomCorrectionY(Ktm3vrgoc9.MapScreen.CrdSysId, m_MetersPerPixel, centerX, centerY, m_WidthOverlapPix, m_HeightOverlapPix)
+        m_PagesZoomCorrectionY = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
     End Sub
 
 #End Region
 
 #Region "Private - Print"
 
-    Private Sub vQvXuqI3wH()
+    Private Sub ShowPrintPreview()
         Ktm3vrgoc9.SetMouseCursor(Cursors.WaitCursor)
         Ktm3vrgoc9.SetInfoText(Ktm3vrgoc9.GetLanguageValue(905, "", "", "", "", "", "", ""), False)
         Ktm3vrgoc9.ResetTileBuffers()
         Dim savedZoomCorrection As Double = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
-        ' Pages were laid out with the correction stored in V5DX5sbdTa, so rendering uses the same
+        ' Pages were laid out with the correction stored in StorePagesZoomCorrection, so rendering uses the same
         ' value. The screen value is restored afterwards.
-        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = tcgBCPeSqR
-        abSBTNaqWF = New ArrayList()
+        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = m_PagesZoomCorrectionY
+        m_CheckedMaps = New ArrayList()
         For Each checkedItem As cMap In lstMaps.CheckedItems
             If checkedItem Is Nothing Then
                 Continue For
             End If
-            abSBTNaqWF.Add(checkedItem)
+            m_CheckedMaps.Add(checkedItem)
         Next
-        fWKB3dWxuB = New ArrayList()
+        m_PrintedPages = New ArrayList()
         ' The print-page handler advances these counters, so they must start at zero for each
         ' document.
-        IDSBPhxIYB = 0
-        mLmBdVK9Qy = 0
-        w4UB715vZm = 0
+        m_PrintPageIndex = 0
+        m_PrintSheetNumber = 0
+        m_PrintSheetsCount = 0
         Dim page As cArea = Nothing
-        For index As Int32 = 0 To GQHBrDeiS9.MapObjects.Count - 1
-            page = CType(GQHBrDeiS9.MapObjects(index), cArea)
+        For index As Int32 = 0 To m_PagesLayer.MapObjects.Count - 1
+            page = CType(m_PagesLayer.MapObjects(index), cArea)
             ' Only visible pages are printed and counted.
             If page.Visible Then
-                fWKB3dWxuB.Add(page)
-                w4UB715vZm += 1
+                m_PrintedPages.Add(page)
+                m_PrintSheetsCount += 1
             End If
         Next
         ' The title page adds one sheet to the total used for HasMorePages.
         If chkTitlePageEnabled.Checked Then
-            w4UB715vZm += 1
+            m_PrintSheetsCount += 1
         End If
-        PJIBNBo1dc = True
+        m_PrintHardMarginsEnabled = True
         Dim preview = New frmPrintPreview()
         preview.PrintSource = Me
-        preview.PagesCount = w4UB715vZm
+        preview.PagesCount = m_PrintSheetsCount
         preview.ctrlPreview.Document = GetPrintDocument()
         Ktm3vrgoc9.SetInfoText("", True)
         Ktm3vrgoc9.SetMouseCursor(Cursors.Default)
         preview.ShowDialog(Owner)
         preview.Dispose()
         preview = Nothing
-        If abSBTNaqWF IsNot Nothing Then
-            abSBTNaqWF.Clear()
-            abSBTNaqWF = Nothing
+        If m_CheckedMaps IsNot Nothing Then
+            m_CheckedMaps.Clear()
+            m_CheckedMaps = Nothing
         End If
-        If fWKB3dWxuB IsNot Nothing Then
-            fWKB3dWxuB.Clear()
-            fWKB3dWxuB = Nothing
+        If m_PrintedPages IsNot Nothing Then
+            m_PrintedPages.Clear()
+            m_PrintedPages = Nothing
         End If
         Ktm3vrgoc9.ClearMemory(wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1315246930 Xor 1315192980))
         Ktm3vrgoc9.MapScreen.ZoomCorrectionY = savedZoomCorrection
@@ -320,40 +320,40 @@ Partial Public Class frmAdvancedPrint
         Ktm3vrgoc9.SetInfoText(Ktm3vrgoc9.GetLanguageValue(890, "", "", "", "", "", "", ""), False)
         Ktm3vrgoc9.ResetTileBuffers()
         Dim savedZoomCorrection As Double = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
-        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = tcgBCPeSqR
-        abSBTNaqWF = New ArrayList()
+        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = m_PagesZoomCorrectionY
+        m_CheckedMaps = New ArrayList()
         For Each checkedItem As cMap In lstMaps.CheckedItems
             If checkedItem Is Nothing Then
                 Continue For
             End If
-            abSBTNaqWF.Add(checkedItem)
+            m_CheckedMaps.Add(checkedItem)
         Next
-        fWKB3dWxuB = New ArrayList()
-        IDSBPhxIYB = 0
-        mLmBdVK9Qy = 0
-        w4UB715vZm = 0
+        m_PrintedPages = New ArrayList()
+        m_PrintPageIndex = 0
+        m_PrintSheetNumber = 0
+        m_PrintSheetsCount = 0
         Dim page As cArea = Nothing
-        For index As Int32 = 0 To GQHBrDeiS9.MapObjects.Count - 1
-            page = CType(GQHBrDeiS9.MapObjects(index), cArea)
+        For index As Int32 = 0 To m_PagesLayer.MapObjects.Count - 1
+            page = CType(m_PagesLayer.MapObjects(index), cArea)
             If page.Visible Then
-                fWKB3dWxuB.Add(page)
-                w4UB715vZm += 1
+                m_PrintedPages.Add(page)
+                m_PrintSheetsCount += 1
             End If
         Next
         If chkTitlePageEnabled.Checked Then
-            w4UB715vZm += 1
+            m_PrintSheetsCount += 1
         End If
         ' False makes the page handler subtract the printer's hard margins.
-        PJIBNBo1dc = False
+        m_PrintHardMarginsEnabled = False
         Dim drawToPrint = GetPrintDocument()
         drawToPrint.Print()
-        If abSBTNaqWF IsNot Nothing Then
-            abSBTNaqWF.Clear()
-            abSBTNaqWF = Nothing
+        If m_CheckedMaps IsNot Nothing Then
+            m_CheckedMaps.Clear()
+            m_CheckedMaps = Nothing
         End If
-        If fWKB3dWxuB IsNot Nothing Then
-            fWKB3dWxuB.Clear()
-            fWKB3dWxuB = Nothing
+        If m_PrintedPages IsNot Nothing Then
+            m_PrintedPages.Clear()
+            m_PrintedPages = Nothing
         End If
         Ktm3vrgoc9.ClearMemory(wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-730638514 Xor -730725558))
         Ktm3vrgoc9.MapScreen.ZoomCorrectionY = savedZoomCorrection
@@ -361,41 +361,41 @@ Partial Public Class frmAdvancedPrint
         Ktm3vrgoc9.SetMouseCursor(Cursors.Default)
     End Sub
 
-    Private Sub pxuXHMhf3R(sender As Object, e As PrintPageEventArgs) Handles printDoc.PrintPage
-        mLmBdVK9Qy += 1
-        If chkTitlePageEnabled.Checked And mLmBdVK9Qy = 1 Then
-            Call Qv1XlMRWc0(e)
+    Private Sub printDoc_PrintPage(sender As Object, e As PrintPageEventArgs) Handles printDoc.PrintPage
+        m_PrintSheetNumber += 1
+        If chkTitlePageEnabled.Checked And m_PrintSheetNumber = 1 Then
+            Call PrintTitlePage(e)
         Else
-            ' IDSBPhxIYB indexes only map pages, while mLmBdVK9Qy counts sheets. The title page
+            ' m_PrintPageIndex indexes only map pages, while m_PrintSheetNumber counts sheets. The title page
             ' uses sheet 1 without advancing the page index.
-            Dim page As cArea = CType(fWKB3dWxuB(IDSBPhxIYB), cArea)
-            IDSBPhxIYB += 1
+            Dim page As cArea = CType(m_PrintedPages(m_PrintPageIndex), cArea)
+            m_PrintPageIndex += 1
             Dim posLeft As Single = ywSBmRcCDe
             Dim posTop As Single = LteBWEEPYG
             ' A real printer draws from its hard margin, so that margin is subtracted to keep
             ' positions measured from the paper edge. The preview draws from the paper edge and
             ' needs no shift.
-            If Not PJIBNBo1dc Then
+            If Not m_PrintHardMarginsEnabled Then
                 posLeft -= e.PageSettings.HardMarginX
                 posTop -= e.PageSettings.HardMarginY
             End If
-            Dim printWidth As Single = uFbB5DWiin
-            Dim printHeight As Single = Ok4Buqvvsa
+            Dim printWidth As Single = m_WidthOverlapPix
+            Dim printHeight As Single = m_HeightOverlapPix
             Dim minX As Double = page.Bounds.LocalX_Min
             Dim minY As Double = page.Bounds.LocalY_Min
             Dim maxX As Double = page.Bounds.LocalX_Max
             Dim maxY As Double = page.Bounds.LocalY_Max
             If chkMapOverlapEnabled.Checked Then
-                posLeft -= KxBBHgjWXV
-                posTop -= SQGBaBMuwI
-                printWidth = printWidth + KxBBHgjWXV + DeYBlCiYrW
-                printHeight = printHeight + SQGBaBMuwI + ECYByEtnP8
-                minX -= KxBBHgjWXV * M4JBRWhn4X
+                posLeft -= m_OverlapLeftPix
+                posTop -= m_OverlapTopPix
+                printWidth = printWidth + m_OverlapLeftPix + m_OverlapRightPix
+                printHeight = printHeight + m_OverlapTopPix + m_OverlapBottomPix
+                minX -= m_OverlapLeftPix * m_MetersPerPixel
                 ' Map Y grows upward while print Y grows downward, so the bottom overlap extends
                 ' the minimum Y and the top overlap extends the maximum Y.
-                minY -= ECYByEtnP8 * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
-                maxX += DeYBlCiYrW * M4JBRWhn4X
-                maxY += SQGBaBMuwI * (M4JBRWhn4X / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+                minY -= m_OverlapBottomPix * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+                maxX += m_OverlapRightPix * m_MetersPerPixel
+                maxY += m_OverlapTopPix * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
             End If
             Dim pageImage = PrintCreateMapImage(minX, minY, maxX, maxY, printWidth, printHeight, False, False)
             If chkMapSharpenLevel.Checked And numMapSharpenLevel.Value > 0 Then
@@ -438,17 +438,17 @@ Partial Public Class frmAdvancedPrint
             pageImage = Nothing
         End If
         ' Printing stops once the sheet counter reaches the total, which includes the title page.
-        If mLmBdVK9Qy < w4UB715vZm Then
+        If m_PrintSheetNumber < m_PrintSheetsCount Then
             e.HasMorePages = True
         Else
             e.HasMorePages = False
         End If
     End Sub
 
-    Private Sub Qv1XlMRWc0(e As PrintPageEventArgs)
+    Private Sub PrintTitlePage(e As PrintPageEventArgs)
         Dim titleLeft As Single = 100.0!
         Dim titleTop As Single = 100.0!
-        If Not PJIBNBo1dc Then
+        If Not m_PrintHardMarginsEnabled Then
             titleLeft -= e.PageSettings.HardMarginX
             titleTop -= e.PageSettings.HardMarginY
         End If

@@ -11,7 +11,7 @@ Partial Public Class frmAdvancedPrint
     ''' <summary>True for the print preview, whose pages are drawn from the paper edge (set by the print and preview steps).</summary>
     Private ReadOnly Property PrintHardMarginsEnabled() As Boolean
         Get
-            Return PJIBNBo1dc
+            Return m_PrintHardMarginsEnabled
         End Get
     End Property
     Private PrintPagesWidthPixel As Single
@@ -28,7 +28,7 @@ Partial Public Class frmAdvancedPrint
     ''' <summary>The checked maps that the print and preview steps collect before the pages are drawn.</summary>
     Private ReadOnly Property m_Maps() As ArrayList
         Get
-            Return abSBTNaqWF
+            Return m_CheckedMaps
         End Get
     End Property
 
