@@ -107,7 +107,7 @@ Partial Public Class frmAdvancedPrint
         pageSetupDialog.ShowNetwork = False
         ' Read the orientation before ShowDialog, because the dialog writes the user's choice into
         ' these same PageSettings. SwitchLandscape needs both the old and the new orientation.
-        Dim prevLandscape As Object = pageSetupDialog.PageSettings.Landscape
+        Dim prevLandscape As Boolean = pageSetupDialog.PageSettings.Landscape
         If pageSetupDialog.ShowDialog(Me) = DialogResult.OK Then
             Script.RefreshWindows()
             ' The chosen paper and orientation become the document's default page settings, which
@@ -116,7 +116,7 @@ Partial Public Class frmAdvancedPrint
             SaveAdvancedPrintOptions()
             ' Runs only after the new page settings are stored, so the bounds are recalculated
             ' against the page the user just chose.
-            SwitchLandscape(CBool(prevLandscape), pageSetupDialog.PageSettings.Landscape)
+            SwitchLandscape(prevLandscape, pageSetupDialog.PageSettings.Landscape)
             RefreshPagesPreview()
         End If
         pageSetupDialog.Dispose()
