@@ -68,8 +68,6 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function ProcessKeyborad(ByVal SenderForm As Form, ByRef msg As Message, ByVal KeyData As Keys) As Boolean
 
-        Dim ABL As Boolean = False
-
         If CommonFunctionsEnabled Then
             Dim aMenu As MenuCommand
 
@@ -253,8 +251,7 @@ Partial Public Class frmMain
 
             End Select
         End If
-        ' Always False, since nothing in this function sets ABL.
-        Return ABL
+        Return False
     End Function
 #End Region
 
