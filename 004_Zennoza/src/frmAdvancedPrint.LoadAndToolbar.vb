@@ -169,23 +169,23 @@ Partial Public Class frmAdvancedPrint
             lPageHeight = Math.Round(PrintDocument.DefaultPageSettings.PaperSize.Width * 0.254, 0)
         End If
 
-        Dim lA As Double = CDbl(numPositionLeft.Value)
-        Dim lB As Double = CDbl(numPositionTop.Value)
-        ' lC and lD are the right and bottom edges of the map, including overlap when it is
+        Dim lMapLeft As Double = CDbl(numPositionLeft.Value)
+        Dim lMapTop As Double = CDbl(numPositionTop.Value)
+        ' lMapRight and lMapBottom are the right and bottom edges of the map, including overlap when it is
         ' enabled.
-        Dim lC As Double = (lA + CDbl(numMapWidth.Value))
-        Dim lD As Double = (lB + CDbl(numMapHeight.Value))
+        Dim lMapRight As Double = (lMapLeft + CDbl(numMapWidth.Value))
+        Dim lMapBottom As Double = (lMapTop + CDbl(numMapHeight.Value))
 
         If chkMapOverlapEnabled.Checked Then
-            lC = lC + CDbl(numMapOverlapLeft.Value) + CDbl(numMapOverlapRight.Value)
-            lD = lD + CDbl(numMapOverlapTop.Value) + CDbl(numMapOverlapBottom.Value)
+            lMapRight = lMapRight + CDbl(numMapOverlapLeft.Value) + CDbl(numMapOverlapRight.Value)
+            lMapBottom = lMapBottom + CDbl(numMapOverlapTop.Value) + CDbl(numMapOverlapBottom.Value)
         End If
 
         Dim bOutOfRange As Boolean = False
-        If lA < 0 Then bOutOfRange = True
-        If lB < 0 Then bOutOfRange = True
-        If lC > lPageWidth Then bOutOfRange = True
-        If lD > lPageHeight Then bOutOfRange = True
+        If lMapLeft < 0 Then bOutOfRange = True
+        If lMapTop < 0 Then bOutOfRange = True
+        If lMapRight > lPageWidth Then bOutOfRange = True
+        If lMapBottom > lPageHeight Then bOutOfRange = True
 
         ' Yellow marks a map that starts before the page's top-left corner or extends past its
         ' right or bottom edge. IIf returns Object, so the colour needs a cast.
