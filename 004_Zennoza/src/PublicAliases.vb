@@ -1049,7 +1049,7 @@ Public Module modPublicAliases
 End Module
 
 ' Qualified names of goPublic: QuoGlobals.App, Zennoza.Globals.App, THEMES.PublicAPI, modGlobal.Pub,
-' Zennoza.MainModule.Quo, Freqity.Modules.Map, QuoCore.Globals.Script, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.
+' Zennoza.MainModule.Quo, Freqity.Modules.Map, QuoCore.Globals.Script.
 Public NotInheritable Class QuoGlobals
     Public Shared ReadOnly Property App() As cPublic
         Get
@@ -1109,16 +1109,6 @@ Namespace QuoCore
             End Get
         End Property
     End Class
-End Namespace
-
-Namespace Global.Hk1IWL3jQT3IJnGgUst
-    Public Module Of7n1LYzn7RZ33cmPQL
-        Public ReadOnly Property Ktm3vrgoc9() As Global.Zennoza.cPublic
-            Get
-                Return Global.Zennoza.goPublic
-            End Get
-        End Property
-    End Module
 End Namespace
 
 ' Names of goPublic used in one class each, too short to stand for it in the whole program.

@@ -1,5 +1,4 @@
 Imports System.Drawing.Printing
-Imports Hk1IWL3jQT3IJnGgUst.Of7n1LYzn7RZ33cmPQL
 Imports X8AfXyTGPNokLBlrSGo
 
 Partial Public Class frmAdvancedPrint
@@ -37,27 +36,27 @@ Partial Public Class frmAdvancedPrint
     ''' centred on the given point.
     ''' </summary>
     Private Function CreatePageArea(centerX As Double, centerY As Double, pageNumber As Int32) As cArea
-        Dim page = New cArea(Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-310237071 Xor -310238211) & pageNumber.ToString(), wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1953994855 << 4 Xor 1199101394), True, True, True, True, False, Ktm3vrgoc9.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
+        Dim page = New cArea(goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-310237071 Xor -310238211) & pageNumber.ToString(), wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1953994855 << 4 Xor 1199101394), True, True, True, True, False, goPublic.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
         Dim corner As cPoint = Nothing
         ' Corners are added starting on the centerY + half-height side. Vertical offsets are
         ' divided by ZoomCorrectionY, as in the page grid.
         Dim posX As Double = centerX - CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
-        Dim posY As Double = centerY + CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        Dim posY As Double = centerY + CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1221313950 Xor 1221254122)
         page.Points.Add(corner)
         posX = centerX + CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
-        posY = centerY + CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        posY = centerY + CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-2134653761 Xor -2134713793)
         page.Points.Add(corner)
         posX = centerX + CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
-        posY = centerY - CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        posY = centerY - CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(137536735 Xor 137607763)
         page.Points.Add(corner)
         posX = centerX - CDouble(m_WidthOverlapPix) / 2.0 * m_MetersPerPixel
-        posY = centerY - CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        posY = centerY - CDouble(m_HeightOverlapPix) / 2.0 * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
         corner = New cPoint(posX, posY, 0.0, True)
         corner.Name = wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-926690754 Xor -926757722)
         page.Points.Add(corner)
@@ -81,8 +80,8 @@ Partial Public Class frmAdvancedPrint
         Select Case myMapObjects(0).[GetType]().Name
             Case wgIx34TnjtEvNLqQiUe.XUpTpGVnrT((-665764126 - -1059512663) Xor 393765755)
                 Dim pointBounds = New cMapObject.sBounds()
-                Call Ktm3vrgoc9.MapObjectTools.ResetBounds(pointBounds)
-                Call Ktm3vrgoc9.MapObjectTools.PrepareBounds(pointBounds, myMapObjects)
+                Call goPublic.MapObjectTools.ResetBounds(pointBounds)
+                Call goPublic.MapObjectTools.PrepareBounds(pointBounds, myMapObjects)
                 Dim pointPages = CreatePagesGrid(pointBounds.LocalX_Min, pointBounds.LocalX_Max, pointBounds.LocalY_Min, pointBounds.LocalY_Max)
                 Call AddCoveringPages(pointPages, myMapObjects, False, False)
                 Return
@@ -101,8 +100,8 @@ Partial Public Class frmAdvancedPrint
                 End If
             Next
             Dim bounds = New cMapObject.sBounds()
-            Call Ktm3vrgoc9.MapObjectTools.ResetBounds(bounds)
-            Call Ktm3vrgoc9.MapObjectTools.PrepareBounds(bounds, allPoints)
+            Call goPublic.MapObjectTools.ResetBounds(bounds)
+            Call goPublic.MapObjectTools.PrepareBounds(bounds, allPoints)
             Dim pages = CreatePagesGrid(bounds.LocalX_Min, bounds.LocalX_Max, bounds.LocalY_Min, bounds.LocalY_Max)
             Call AddCoveringPages(pages, allPoints, False, False)
             Return
@@ -138,15 +137,15 @@ Partial Public Class frmAdvancedPrint
     ''' </summary>
     Private Function CreatePagesGrid(minX As Double, maxX As Double, minY As Double, maxY As Double) As ArrayList
         ' The zoom correction has to be computed for this grid's centre before pageHeight uses
-        ' Ktm3vrgoc9.MapScreen.ZoomCorrectionY below.
+        ' goPublic.MapScreen.ZoomCorrectionY below.
         Call StorePagesZoomCorrection((minX + maxX) / 2.0, (minY + maxY) / 2.0)
         Dim pageWidth As Double = CDouble(m_WidthOverlapPix) * m_MetersPerPixel
-        Dim pageHeight As Double = CDouble(m_HeightOverlapPix) * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+        Dim pageHeight As Double = CDouble(m_HeightOverlapPix) * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
         Dim margin As Int32 = 100
         Dim startX As Double = minX - m_MetersPerPixel * CDouble(margin)
         Dim endX As Double = maxX + m_MetersPerPixel * CDouble(margin)
-        Dim endY As Double = minY - m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY * CDouble(margin)
-        Dim startY As Double = maxY + m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY * CDouble(margin)
+        Dim endY As Double = minY - m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY * CDouble(margin)
+        Dim startY As Double = maxY + m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY * CDouble(margin)
         Dim pages = New ArrayList()
         ' Rows run from the top edge downward and columns from the left edge rightward. A Double
         ' For loop also runs when the counter equals the end value, so the grid can overshoot the
@@ -170,7 +169,7 @@ Partial Public Class frmAdvancedPrint
                 m_PageCounter += 1
                 ' m_PageCounter keeps counting across calls, so these names are provisional until
                 ' renumbered.
-                page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-1461876487 << 1 Xor 1371216510) & m_PageCounter.ToString()
+                page.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-1461876487 << 1 Xor 1371216510) & m_PageCounter.ToString()
                 m_PagesLayer.MapObjects.Add(page)
             Next
         Else
@@ -181,7 +180,7 @@ Partial Public Class frmAdvancedPrint
                             Continue For
                         End If
                         m_PageCounter += 1
-                        page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-84399844 Xor -84401520) & m_PageCounter.ToString()
+                        page.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-84399844 Xor -84401520) & m_PageCounter.ToString()
                         m_PagesLayer.MapObjects.Add(page)
                         ' Removing the matched page from the candidate list keeps it from being
                         ' added twice. It only works because Exit For leaves the enumeration at
@@ -195,21 +194,21 @@ Partial Public Class frmAdvancedPrint
                     For i = 0 To myPolygonPoints.Count - 2
                         Dim p1 As cPoint = CType(myPolygonPoints(i), cPoint)
                         Dim p2 As cPoint = CType(myPolygonPoints(i + 1), cPoint)
-                        Dim dist As Double = Ktm3vrgoc9.CalculateDistanceWgs(p1.Longitude, p1.Latitude, p2.Longitude, p2.Latitude)
-                        Dim bear As Double = Ktm3vrgoc9.CalculateBearingWgs(p1.Longitude, p1.Latitude, p2.Longitude, p2.Latitude, False)
+                        Dim dist As Double = goPublic.CalculateDistanceWgs(p1.Longitude, p1.Latitude, p2.Longitude, p2.Latitude)
+                        Dim bear As Double = goPublic.CalculateBearingWgs(p1.Longitude, p1.Latitude, p2.Longitude, p2.Latitude, False)
                         ' Sample every 10 distance units from 1 along the segment so that pages
                         ' crossed between two vertices are also kept. A segment shorter than 1
                         ' adds no sample.
                         For d As Double = 1 To dist Step 10
                             Dim newLon, newLat As Double
-                            Ktm3vrgoc9.CalculateLonLatFromDistBearing(p1.Longitude, p1.Latitude, bear, d, newLon, newLat)
+                            goPublic.CalculateLonLatFromDistBearing(p1.Longitude, p1.Latitude, bear, d, newLon, newLat)
                             Dim p3 = New cPoint(newLon, newLat, False)
                             For Each page As cArea In myMapObjects
                                 If Not IsPointInPage(p3, page) Then
                                     Continue For
                                 End If
                                 m_PageCounter += 1
-                                page.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-889216573 Xor -889214385) & m_PageCounter.ToString()
+                                page.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-889216573 Xor -889214385) & m_PageCounter.ToString()
                                 m_PagesLayer.MapObjects.Add(page)
                                 myMapObjects.Remove(page)
                                 Exit For
@@ -238,7 +237,7 @@ Partial Public Class frmAdvancedPrint
         For i = 0 To m_PagesLayer.MapObjects.Count - 1
             mapObject = m_PagesLayer.MapObjects(i)
             ' Renumbers all pages from 1 in list order, replacing the provisional names.
-            mapObject.Name = Ktm3vrgoc9.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(Not 2027695494 Xor -2027693579) & (i + 1).ToString()
+            mapObject.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(Not 2027695494 Xor -2027693579) & (i + 1).ToString()
         Next
     End Sub
 
@@ -247,8 +246,8 @@ Partial Public Class frmAdvancedPrint
     ''' MapScreen after the calculation.
     ''' </summary>
     Private Sub StorePagesZoomCorrection(centerX As Double, centerY As Double)
-        Ktm3vrgoc9.CalculateZoomCorrectionY(Ktm3vrgoc9.MapScreen.CrdSysId, m_MetersPerPixel, centerX, centerY, m_WidthOverlapPix, m_HeightOverlapPix)
-        m_PagesZoomCorrectionY = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
+        goPublic.CalculateZoomCorrectionY(goPublic.MapScreen.CrdSysId, m_MetersPerPixel, centerX, centerY, m_WidthOverlapPix, m_HeightOverlapPix)
+        m_PagesZoomCorrectionY = goPublic.MapScreen.ZoomCorrectionY
     End Sub
 
 #End Region
@@ -256,13 +255,13 @@ Partial Public Class frmAdvancedPrint
 #Region "Private - Print"
 
     Private Sub ShowPrintPreview()
-        Ktm3vrgoc9.SetMouseCursor(Cursors.WaitCursor)
-        Ktm3vrgoc9.SetInfoText(Ktm3vrgoc9.GetLanguageValue(905, "", "", "", "", "", "", ""), False)
-        Ktm3vrgoc9.ResetTileBuffers()
-        Dim savedZoomCorrection As Double = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(905, "", "", "", "", "", "", ""), False)
+        goPublic.ResetTileBuffers()
+        Dim savedZoomCorrection As Double = goPublic.MapScreen.ZoomCorrectionY
         ' Pages were laid out with the correction stored in StorePagesZoomCorrection, so rendering uses the same
         ' value. The screen value is restored afterwards.
-        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = m_PagesZoomCorrectionY
+        goPublic.MapScreen.ZoomCorrectionY = m_PagesZoomCorrectionY
         m_CheckedMaps = New ArrayList()
         For Each checkedItem As cMap In lstMaps.CheckedItems
             If checkedItem Is Nothing Then
@@ -294,8 +293,8 @@ Partial Public Class frmAdvancedPrint
         preview.PrintSource = Me
         preview.PagesCount = m_PrintSheetsCount
         preview.ctrlPreview.Document = GetPrintDocument()
-        Ktm3vrgoc9.SetInfoText("", True)
-        Ktm3vrgoc9.SetMouseCursor(Cursors.Default)
+        goPublic.SetInfoText("", True)
+        goPublic.SetMouseCursor(Cursors.Default)
         preview.ShowDialog(Owner)
         preview.Dispose()
         preview = Nothing
@@ -307,8 +306,8 @@ Partial Public Class frmAdvancedPrint
             m_PrintedPages.Clear()
             m_PrintedPages = Nothing
         End If
-        Ktm3vrgoc9.ClearMemory(wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1315246930 Xor 1315192980))
-        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = savedZoomCorrection
+        goPublic.ClearMemory(wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1315246930 Xor 1315192980))
+        goPublic.MapScreen.ZoomCorrectionY = savedZoomCorrection
     End Sub
 
     Public Sub Print()
@@ -316,11 +315,11 @@ Partial Public Class frmAdvancedPrint
         If Not PrintingTestOK() Then
             Return
         End If
-        Ktm3vrgoc9.SetMouseCursor(Cursors.WaitCursor)
-        Ktm3vrgoc9.SetInfoText(Ktm3vrgoc9.GetLanguageValue(890, "", "", "", "", "", "", ""), False)
-        Ktm3vrgoc9.ResetTileBuffers()
-        Dim savedZoomCorrection As Double = Ktm3vrgoc9.MapScreen.ZoomCorrectionY
-        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = m_PagesZoomCorrectionY
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(890, "", "", "", "", "", "", ""), False)
+        goPublic.ResetTileBuffers()
+        Dim savedZoomCorrection As Double = goPublic.MapScreen.ZoomCorrectionY
+        goPublic.MapScreen.ZoomCorrectionY = m_PagesZoomCorrectionY
         m_CheckedMaps = New ArrayList()
         For Each checkedItem As cMap In lstMaps.CheckedItems
             If checkedItem Is Nothing Then
@@ -355,10 +354,10 @@ Partial Public Class frmAdvancedPrint
             m_PrintedPages.Clear()
             m_PrintedPages = Nothing
         End If
-        Ktm3vrgoc9.ClearMemory(wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-730638514 Xor -730725558))
-        Ktm3vrgoc9.MapScreen.ZoomCorrectionY = savedZoomCorrection
-        Ktm3vrgoc9.SetInfoText("", True)
-        Ktm3vrgoc9.SetMouseCursor(Cursors.Default)
+        goPublic.ClearMemory(wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-730638514 Xor -730725558))
+        goPublic.MapScreen.ZoomCorrectionY = savedZoomCorrection
+        goPublic.SetInfoText("", True)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 
     Private Sub printDoc_PrintPage(sender As Object, e As PrintPageEventArgs) Handles printDoc.PrintPage
@@ -393,22 +392,22 @@ Partial Public Class frmAdvancedPrint
                 minX -= m_OverlapLeftPix * m_MetersPerPixel
                 ' Map Y grows upward while print Y grows downward, so the bottom overlap extends
                 ' the minimum Y and the top overlap extends the maximum Y.
-                minY -= m_OverlapBottomPix * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+                minY -= m_OverlapBottomPix * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
                 maxX += m_OverlapRightPix * m_MetersPerPixel
-                maxY += m_OverlapTopPix * (m_MetersPerPixel / Ktm3vrgoc9.MapScreen.ZoomCorrectionY)
+                maxY += m_OverlapTopPix * (m_MetersPerPixel / goPublic.MapScreen.ZoomCorrectionY)
             End If
             Dim pageImage = PrintCreateMapImage(minX, minY, maxX, maxY, printWidth, printHeight, False, False)
             If chkMapSharpenLevel.Checked And numMapSharpenLevel.Value > 0 Then
                 ' The image is handed to PTwix and the original is disposed. A new bitmap is taken
                 ' after sharpening, and that bitmap is disposed at the end of the page.
-                Ktm3vrgoc9.PTwix.SetImage(pageImage)
+                goPublic.PTwix.SetImage(pageImage)
                 pageImage.Dispose()
                 pageImage = Nothing
                 Dim sharpenCount = Convert.ToInt32(numMapSharpenLevel.Value)
                 For index As Int32 = 1 To sharpenCount
-                    Ktm3vrgoc9.PTwix.Sharpen(False)
+                    goPublic.PTwix.Sharpen(False)
                 Next
-                pageImage = Ktm3vrgoc9.PTwix.GetBitmap()
+                pageImage = goPublic.PTwix.GetBitmap()
             End If
             e.Graphics.DrawImage(pageImage, posLeft, posTop, printWidth, printHeight)
             Call PrintDrawCopyright(e.Graphics, posLeft, posTop, printWidth, printHeight)

@@ -1,4 +1,3 @@
-Imports Hk1IWL3jQT3IJnGgUst
 
 Partial Public Class frmExplorer
     Inherits System.Windows.Forms.Form
@@ -25,7 +24,7 @@ Partial Public Class frmExplorer
 
     Private Sub btnUserMapsImport_Click(sender As Object, e As EventArgs) Handles btnUserMapsImport.Click
 
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.ImportMapImage()
+        goPublic.ImportMapImage()
 
     End Sub
 
@@ -34,7 +33,7 @@ Partial Public Class frmExplorer
         If (lstUserMaps.SelectedItems.Count < 1) Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
         Dim TheMap As cUserMap = CType(lstUserMaps.SelectedItems(0), cUserMap)
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CenterMap(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.CrdSysId, TheMap.LocalXc, TheMap.LocalYc, True)
+        goPublic.CenterMap(goPublic.MapScreen.CrdSysId, TheMap.LocalXc, TheMap.LocalYc, True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -43,7 +42,7 @@ Partial Public Class frmExplorer
 
         If (lstUserMaps.SelectedItems.Count < 1) Then Exit Sub
         ' The default button is No, so pressing Enter does not unload anything.
-        Dim Answer As DialogResult = MessageBox.Show(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(1125, "", "", "", "", "", "", ""), Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Script.Title + Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(1126, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+        Dim Answer As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(1125, "", "", "", "", "", "", ""), goPublic.Script.Title + goPublic.GetLanguageValue(1126, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
         If Not (Answer = System.Windows.Forms.DialogResult.Yes) Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
 
@@ -51,13 +50,13 @@ Partial Public Class frmExplorer
         ' this loop runs. Each map is disposed only after it leaves the collection.
         For Counter As Integer = 0 To lstUserMaps.SelectedItems.Count - 1
             Dim TheMap As cUserMap = CType(lstUserMaps.SelectedItems(Counter), cUserMap)
-            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.Remove(TheMap)
+            goPublic.UserMaps.Remove(TheMap)
             TheMap.Dispose()
         Next
 
         ' The list still shows the disposed maps until it is rebuilt here.
         PopulateUserMaps(-1)
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, False, False, False, True)
+        goPublic.RedrawScreen(True, False, False, False, True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -73,7 +72,7 @@ Partial Public Class frmExplorer
         If (lstUserMaps.SelectedItems.Count < 1) Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
         Dim TheMap As cUserMap = CType(lstUserMaps.SelectedItems(0), cUserMap)
-        Dim CurrPos As Integer = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.IndexOf(TheMap)
+        Dim CurrPos As Integer = goPublic.UserMaps.IndexOf(TheMap)
         Dim CurrPosNum As Integer = -1
         Dim CurrPosAdjNum As Integer = -1
         Dim CurrMap As cUserMap = Nothing
@@ -86,26 +85,26 @@ Partial Public Class frmExplorer
                 ' Manage Up
                 CurrPosNum = CurrPos
                 CurrPosAdjNum = CurrPos - 1
-                CurrMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum), cUserMap)
-                CurrAdjMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum), cUserMap)
+                CurrMap = CType(goPublic.UserMaps(CurrPosNum), cUserMap)
+                CurrAdjMap = CType(goPublic.UserMaps(CurrPosAdjNum), cUserMap)
                 ' Swaps the map with its neighbour in UserMaps. For example, with the map at index
                 ' 2, moving up swaps indexes 2 and 1 and passes 1 on to PopulateUserMaps.
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum) = CurrAdjMap
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum) = CurrMap
+                goPublic.UserMaps(CurrPosNum) = CurrAdjMap
+                goPublic.UserMaps(CurrPosAdjNum) = CurrMap
                 CurrPos = CurrPos - 1
             Case "MoveDown"
                 ' Manage Down
                 CurrPosNum = CurrPos
                 CurrPosAdjNum = CurrPos + 1
-                CurrMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum), cUserMap)
-                CurrAdjMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum), cUserMap)
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosNum) = CurrAdjMap
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps(CurrPosAdjNum) = CurrMap
+                CurrMap = CType(goPublic.UserMaps(CurrPosNum), cUserMap)
+                CurrAdjMap = CType(goPublic.UserMaps(CurrPosAdjNum), cUserMap)
+                goPublic.UserMaps(CurrPosNum) = CurrAdjMap
+                goPublic.UserMaps(CurrPosAdjNum) = CurrMap
                 CurrPos = CurrPos + 1
         End Select
 
         PopulateUserMaps(CurrPos)
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, False, False, False, True)
+        goPublic.RedrawScreen(True, False, False, False, True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -113,21 +112,21 @@ Partial Public Class frmExplorer
     Private Sub btnCalibrationTool_Click(sender As Object, e As EventArgs) Handles btnCalibrationTool.Click
 
         Me.Cursor = Cursors.WaitCursor
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(1274, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1274, "", "", "", "", "", "", ""), False)
 
         ' Only one calibration tool form is kept. If it is already active, it is made visible and
         ' focused instead of created again.
-        If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolActive) Then
-            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm = New frmCalibrationTool
-            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Tag = "CalibrationTool"
-            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Show(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetMainForm())
+        If Not (goPublic.CalibrationToolActive) Then
+            goPublic.CalibrationToolForm = New frmCalibrationTool
+            goPublic.CalibrationToolForm.Tag = "CalibrationTool"
+            goPublic.CalibrationToolForm.Show(goPublic.GetMainForm())
         Else
-            If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Visible) Then Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Visible = True
+            If Not (goPublic.CalibrationToolForm.Visible) Then goPublic.CalibrationToolForm.Visible = True
             My.Forms.frmMain.PrepareLoadedFormsMenu()
-            Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalibrationToolForm.Focus()
+            goPublic.CalibrationToolForm.Focus()
         End If
 
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -149,17 +148,17 @@ Partial Public Class frmExplorer
         btnUserMapsMoveUp.Enabled = False
         btnUserMapsMoveDown.Enabled = False
 
-        If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.Count > 1 And lstUserMaps.SelectedItems.Count = 1) Then
+        If (goPublic.UserMaps.Count > 1 And lstUserMaps.SelectedItems.Count = 1) Then
 
             Dim CurrentMap As cUserMap = CType(lstUserMaps.SelectedItems(0), cUserMap)
-            Dim iPos As Integer = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.IndexOf(CurrentMap)
+            Dim iPos As Integer = goPublic.UserMaps.IndexOf(CurrentMap)
 
             ' Example with three maps: index 0 enables only Down, index 2 only Up, and index 1
             ' both. The Count > 1 check keeps cases 0 and Count - 1 from being the same index.
             Select Case (iPos)
                 Case (0)
                     btnUserMapsMoveDown.Enabled = True
-                Case (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.UserMaps.Count - 1)
+                Case (goPublic.UserMaps.Count - 1)
                     btnUserMapsMoveUp.Enabled = True
                 Case Else
                     btnUserMapsMoveUp.Enabled = True
@@ -174,17 +173,17 @@ Partial Public Class frmExplorer
     Public Sub PopulateMiniMapsMenu()
 
         Me.Cursor = Cursors.WaitCursor
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(163, "", "", "", "", "", "", ""), False)
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetProgressBar(0, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count - 1, 0, False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(163, "", "", "", "", "", "", ""), False)
+        goPublic.SetProgressBar(0, goPublic.LoadedMaps.Count - 1, 0, False)
         Dim cmnd As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
         ' The menu is cleared first so that repeated calls do not add duplicate items.
         cmdMiniMaps1.MenuCommands.Clear()
 
-        If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count > 0) Then
+        If (goPublic.LoadedMaps.Count > 0) Then
             Dim CurrentMap As cMap = Nothing
             ' first populate values for all Loaded Maps
-            For Counter As Integer = (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps.Count - 1) To 0 Step -1
-                CurrentMap = CType(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.LoadedMaps(Counter), cMap)
+            For Counter As Integer = (goPublic.LoadedMaps.Count - 1) To 0 Step -1
+                CurrentMap = CType(goPublic.LoadedMaps(Counter), cMap)
                 If (CurrentMap.HasMiniMap) Then
                     cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(CurrentMap.Name, AddressOf Me.MiniMapsMenu_Click)
                     ' Description holds the map key. CheckMiniMapMenu and MiniMapsMenu_Click match
@@ -193,24 +192,24 @@ Partial Public Class frmExplorer
                     cmnd.Checked = False
                     cmdMiniMaps1.MenuCommands.Add(cmnd)
                 End If
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Progress.Value = Counter
+                goPublic.Progress.Value = Counter
             Next
         End If
 
         ' The menu was just rebuilt with every item unchecked. If the saved key matches no item,
         ' the key becomes "None", which makes the overview ignore the mouse.
-        If Not Me.CheckMiniMapMenu(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey) Then Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = "None"
+        If Not Me.CheckMiniMapMenu(goPublic.Settings.MiniMapKey) Then goPublic.Settings.MiniMapKey = "None"
 
         If (cmdMiniMaps1.MenuCommands.Count > 0) Then
             ' The map menu stays disabled while Dynamic display is on; MiniMapOptionsMenu_Click
             ' keeps the same rule.
-            cmdMiniMaps1.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+            cmdMiniMaps1.Enabled = Not goPublic.Settings.MiniMapDynamic
         Else
             cmdMiniMaps1.Enabled = False
         End If
 
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -252,12 +251,12 @@ Partial Public Class frmExplorer
     ''' </summary>
     Public Sub LoadMiniMap(ByVal Key As String)
 
-        Dim cMiniMap As cMap = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.FindLoadedMap(Key)
+        Dim cMiniMap As cMap = goPublic.FindLoadedMap(Key)
         If (cMiniMap Is Nothing) Then Exit Sub
 
         Me.Cursor = Cursors.WaitCursor
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(164, "", "", "", "", "", "", ""), False)
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = Key
+        goPublic.SetInfoText(goPublic.GetLanguageValue(164, "", "", "", "", "", "", ""), False)
+        goPublic.Settings.MiniMapKey = Key
         ' This id is the source system that picMiniMap_MouseMove passes to DisplayConvert.
         mMiniMap.CrdSysId = cMiniMap.CrdSysId
 
@@ -277,7 +276,7 @@ Partial Public Class frmExplorer
 
         picMiniMap.Refresh()
 
-        Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -290,11 +289,11 @@ Partial Public Class frmExplorer
         ' In MiniMapOptionsMenu_Click the first two MenuCommands are addressed by index
 
         ' First Mode
-        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(83, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
+        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(83, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
         cmnd.Description = "Normal"
         cmnd.Checked = False
         cmdMiniMaps2.MenuCommands.Add(cmnd)
-        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(84, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
+        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(84, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
         cmnd.Description = "Stretched"
         cmnd.Checked = False
         cmdMiniMaps2.MenuCommands.Add(cmnd)
@@ -303,12 +302,12 @@ Partial Public Class frmExplorer
         cmdMiniMaps2.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand("-"))
 
         ' Dynamic Display
-        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.GetLanguageValue(85, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
+        cmnd = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(85, "", "", "", "", "", "", ""), AddressOf Me.MiniMapOptionsMenu_Click)
         cmnd.Description = "Dynamic"
-        cmnd.Checked = Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
+        cmnd.Checked = goPublic.Settings.MiniMapDynamic
         cmdMiniMaps2.MenuCommands.Add(cmnd)
 
-        If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch) Then
+        If Not (goPublic.Settings.MiniMapStretch) Then
             cmdMiniMaps2.MenuCommands(0).Checked = True
             cmdMiniMaps2.MenuCommands(1).Checked = False
         Else
@@ -323,10 +322,10 @@ Partial Public Class frmExplorer
             Case "Normal"
                 ' Clicking the mode that is already checked exits with no change and no repaint.
                 If (sender.Checked = True) Then Exit Sub
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch = False
+                goPublic.Settings.MiniMapStretch = False
             Case "Stretched"
                 If (sender.Checked = True) Then Exit Sub
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch = True
+                goPublic.Settings.MiniMapStretch = True
             Case "Dynamic"
                 ' Dynamic toggles on every click, redraws all layers, and exits before the
                 ' Normal/Stretched check update below.
@@ -335,13 +334,13 @@ Partial Public Class frmExplorer
                 Else
                     sender.Checked = True
                 End If
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic = sender.Checked
-                cmdMiniMaps1.Enabled = Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapDynamic
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, True, True, True, True)
+                goPublic.Settings.MiniMapDynamic = sender.Checked
+                cmdMiniMaps1.Enabled = Not goPublic.Settings.MiniMapDynamic
+                goPublic.RedrawScreen(True, True, True, True, True)
                 Exit Sub
         End Select
 
-        If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapStretch) Then
+        If Not (goPublic.Settings.MiniMapStretch) Then
             cmdMiniMaps2.MenuCommands(0).Checked = True
             cmdMiniMaps2.MenuCommands(1).Checked = False
         Else
@@ -362,7 +361,7 @@ Partial Public Class frmExplorer
         ' or while no mini-map is chosen.
         If Not (Me.Visible) Then Exit Sub
         If Not (tabMiniMaps.Selected) Then Exit Sub
-        If (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.Settings.MiniMapKey = "None") Then Exit Sub
+        If (goPublic.Settings.MiniMapKey = "None") Then Exit Sub
 
         Dim WorldX As Double
         Dim WorldY As Double
@@ -372,10 +371,10 @@ Partial Public Class frmExplorer
         Select Case e.Button
             Case System.Windows.Forms.MouseButtons.None
                 ' Coordinates go to the status bar only while no drag is in progress.
-                If Not Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.DragMapActive Then
+                If Not goPublic.DragMapActive Then
                     Dim xStr As String = ""
                     Dim yStr As String = ""
-                    Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.WorldConverter.DisplayConvert(mMiniMap.CrdSysId, Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.DisplayCrdSysId, WorldX, WorldY, xStr, yStr)
+                    goPublic.WorldConverter.DisplayConvert(mMiniMap.CrdSysId, goPublic.MapScreen.DisplayCrdSysId, WorldX, WorldY, xStr, yStr)
                     My.Forms.frmMain.sbarX.Text = " " + xStr + " "
                     My.Forms.frmMain.sbarY.Text = " " + yStr + " "
                     My.Forms.frmMain.sbarX.Refresh()
@@ -384,16 +383,16 @@ Partial Public Class frmExplorer
             Case System.Windows.Forms.MouseButtons.Left, System.Windows.Forms.MouseButtons.Right
                 ' Either button drags. The main map centre follows the pointer in the mini-map's
                 ' world coordinates.
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.DragMapActive = True
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.Xc = WorldX
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.Yc = WorldY
-                Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.CalculateMapScreenCoordinates()
+                goPublic.DragMapActive = True
+                goPublic.MapScreen.Xc = WorldX
+                goPublic.MapScreen.Yc = WorldY
+                goPublic.CalculateMapScreenCoordinates()
                 ' Without smooth panning, only the overview repaints during the drag. With it, the
                 ' main screen redraws on every move.
-                If Not (Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.MapScreen.SmoothPan) Then
+                If Not (goPublic.MapScreen.SmoothPan) Then
                     picMiniMap.Refresh()
                 Else
-                    Of7n1LYzn7RZ33cmPQL.Ktm3vrgoc9.RedrawScreen(True, False, False, False, False)
+                    goPublic.RedrawScreen(True, False, False, False, False)
                 End If
         End Select
 

@@ -7,7 +7,6 @@ Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.Text
 Imports System.Xml
-Imports Hk1IWL3jQT3IJnGgUst.Of7n1LYzn7RZ33cmPQL
 
 Namespace Global.MapTypes
 
@@ -487,7 +486,7 @@ Namespace Global.MapTypes
 
                                     Dim tms As New MemoryStream
 
-                                    Ktm3vrgoc9.Security.DecryptStreamFromMemory(ms, EncPass, tms)
+                                    goPublic.Security.DecryptStreamFromMemory(ms, EncPass, tms)
 
 
                                     Dim tbr As New BinaryReader(tms)
@@ -1071,8 +1070,8 @@ Namespace Global.MapTypes
             Dim eb As New MemoryStream
             Dim db As New MemoryStream
 
-            Ktm3vrgoc9.Security.DecryptStreamFromFile(FolderPath & "\" & HeaderFileName, Password, eb)
-            Ktm3vrgoc9.Zip.SevenZip.UnZip(eb, db)
+            goPublic.Security.DecryptStreamFromFile(FolderPath & "\" & HeaderFileName, Password, eb)
+            goPublic.Zip.SevenZip.UnZip(eb, db)
 
             Dim br As New BinaryReader(db)
 
@@ -1136,7 +1135,7 @@ Namespace Global.MapTypes
             Dim ms As New MemoryStream(fileBuff)
             Dim tms As New MemoryStream
             Try
-                Ktm3vrgoc9.Security.DecryptStreamFromMemory(ms, Password, tms)
+                goPublic.Security.DecryptStreamFromMemory(ms, Password, tms)
             Catch ex As Exception
                 LastError = ex
                 Return False
@@ -1185,7 +1184,7 @@ Namespace Global.MapTypes
                 Dim ms As New MemoryStream(System.IO.File.ReadAllBytes(FolderPath & "\" & StylesFileName))
                 Dim got As New MemoryStream
 
-                Ktm3vrgoc9.Security.DecryptStreamFromMemory(ms, Password, got)
+                goPublic.Security.DecryptStreamFromMemory(ms, Password, got)
 
                 Dim sl() As String = Encoding.UTF8.GetString(got.ToArray).Split(New String() {Environment.NewLine}, StringSplitOptions.None)
 
