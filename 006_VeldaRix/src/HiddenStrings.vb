@@ -1,10 +1,11 @@
-' Stand-ins for the hidden-string decoders that cScript.3, .7 and .17 call. They decode nothing:
-' every call returns an empty string, whatever its arguments. No hidden text is recovered here.
-' What rests on them (and so does not run as written): the host member names passed to CallByName
-' in cScript.3 (Activate) and cScript.7 (GetSearchForRoutesPages, HasWelcomeScreen,
-' ShowWelcomeScreen, HasSpecialOffersScreen, ShowSpecialOffersScreen, CreateWebService,
-' CreateWebServiceVaucher), the texts compared and logged there and in cScript.17, the file names
-' built in cScript.3 and .17, and the separator in modGlobals.GetResourceStream.
+' Stand-ins for the hidden-string decoders that cScript.Activate, .ScreensAndWebServices and
+' .MobileSubscription call. They decode nothing: every call returns an empty string, whatever its
+' arguments. No hidden text is recovered here. What rests on them (and so does not run as written):
+' the host member names passed to CallByName in cScript.Activate (Activate) and
+' cScript.ScreensAndWebServices (GetSearchForRoutesPages, HasWelcomeScreen, ShowWelcomeScreen,
+' HasSpecialOffersScreen, ShowSpecialOffersScreen, CreateWebService, CreateWebServiceVaucher), the
+' texts compared and logged there and in cScript.MobileSubscription, the file names built in
+' cScript.Activate and .MobileSubscription, and the separator in modGlobals.GetResourceStream.
 
 Friend NotInheritable Class kshuQKiEuh0UGgl9XSX
 
