@@ -14,76 +14,76 @@ Partial Public Class cWrapper
     Public Function CCGGetProfileData(RouteData As String, ProfileImagePath As String, ByRef SummaryInfo As String, ByRef ErrEx As Exception) As Boolean
         ' When the plugin's check is False the plugin is never asked, and SummaryInfo and ErrEx
         ' keep whatever the caller passed in.
-        If _pluginInstance.CheckClientNetFxReporting = False Then Return False
-        Return _pluginInstance.CCGGetProfileData(RouteData, ProfileImagePath, SummaryInfo, ErrEx)
+        If _host.CheckClientNetFxReporting = False Then Return False
+        Return _host.CCGGetProfileData(RouteData, ProfileImagePath, SummaryInfo, ErrEx)
     End Function
 
     Public Sub CenterMap(CrdSysId As Integer, Xc As Double, Yc As Double, DrawSelectionCross As Boolean)
-        _pluginInstance.CenterMap(CrdSysId, Xc, Yc, DrawSelectionCross)
+        _host.CenterMap(CrdSysId, Xc, Yc, DrawSelectionCross)
     End Sub
 
     Public Sub ClearGlobalVariables()
-        _pluginInstance.ClearGlobalVariables()
+        _host.ClearGlobalVariables()
     End Sub
 
     Public Sub ClearMemory(Source As String)
-        _pluginInstance.ClearMemory(Source)
+        _host.ClearMemory(Source)
     End Sub
 
     Public Sub ClearProfile()
-        _pluginInstance.ClearProfile()
+        _host.ClearProfile()
     End Sub
 
     Public Sub ClearRealTimeGraphics()
-        _pluginInstance.ClearRealTimeGraphics()
+        _host.ClearRealTimeGraphics()
 
     End Sub
 
     Public Function ConvertAreaValue(iSquareMeters As Double, mOutputId As Integer) As Double
-        Return _pluginInstance.ConvertAreaValue(iSquareMeters, mOutputId)
+        Return _host.ConvertAreaValue(iSquareMeters, mOutputId)
     End Function
 
     Public Function ConvertAreaValueToString(iSquareMeters As Double, mOutputId As Integer) As String
-        Return _pluginInstance.ConvertAreaValueToString(iSquareMeters, mOutputId)
+        Return _host.ConvertAreaValueToString(iSquareMeters, mOutputId)
     End Function
 
     Public Function ConvertBearingToString(iVal As Double) As String
-        Return _pluginInstance.ConvertBearingToString(iVal)
+        Return _host.ConvertBearingToString(iVal)
     End Function
 
     ''' <summary>
     ''' No return type is declared, so this returns Object holding whatever the plugin returns.
     ''' </summary>
     Public Function ConvertCoordinate(InType As Integer, OutType As Integer, InX As Object, InY As Object, ByRef OutX As Double, ByRef OutY As Double)
-        Return _pluginInstance.WorldConverter.MathConvert(InType, OutType, InX, InY, OutX, OutY)
+        Return _host.WorldConverter.MathConvert(InType, OutType, InX, InY, OutX, OutY)
     End Function
 
     Public Function ConvertCoordinateToString(InType As Integer, OutType As Integer, InX As Object, InY As Object, ByRef OutX As String, ByRef OutY As String)
-        Return _pluginInstance.WorldConverter.DisplayConvert(InType, OutType, InX, InY, OutX, OutY)
+        Return _host.WorldConverter.DisplayConvert(InType, OutType, InX, InY, OutX, OutY)
     End Function
 
     Public Function ConvertDistance(iMeters As Double, mOutputId As Integer) As Double
-        Return _pluginInstance.ConvertDistance(iMeters, mOutputId)
+        Return _host.ConvertDistance(iMeters, mOutputId)
     End Function
 
     Public Function ConvertDistanceToString(iMeters As Double, mOutputId As Integer) As String
-        Return _pluginInstance.ConvertDistanceToString(iMeters, mOutputId)
+        Return _host.ConvertDistanceToString(iMeters, mOutputId)
     End Function
 
     Public Function ConvertFileSizeToString(Size As Long) As String
-        Return _pluginInstance.ConvertFileSizeToString(Size)
+        Return _host.ConvertFileSizeToString(Size)
     End Function
 
     Public Function ConvertSpeed(iMetersPerSecond As Double, sOutputId As Integer) As Double
-        Return _pluginInstance.ConvertSpeed(iMetersPerSecond, sOutputId)
+        Return _host.ConvertSpeed(iMetersPerSecond, sOutputId)
     End Function
 
     Public Function ConvertSpeedToString(iMetersPerSecond As Double, sOutputId As Integer) As String
-        Return _pluginInstance.ConvertSpeedToString(iMetersPerSecond, sOutputId)
+        Return _host.ConvertSpeedToString(iMetersPerSecond, sOutputId)
     End Function
 
     Public Function ConvertTimeToDisplay(iSeconds As Double) As String
-        Return _pluginInstance.ConvertTimeToDisplay(iSeconds)
+        Return _host.ConvertTimeToDisplay(iSeconds)
     End Function
 
     ''' <summary>
@@ -104,11 +104,11 @@ Partial Public Class cWrapper
     End Function
 
     Public Function CopyMouseDownCoordinateToClipboard() As Boolean
-        Return _pluginInstance.CopyMouseDownCoordinateToClipboard()
+        Return _host.CopyMouseDownCoordinateToClipboard()
     End Function
 
     Public Sub DisableEdit()
-        _pluginInstance.Edit.EnableEdit(False, False, False, False)
+        _host.Edit.EnableEdit(False, False, False, False)
     End Sub
 
     Public Sub Dispose()
@@ -118,15 +118,15 @@ Partial Public Class cWrapper
     Public Function DocumentsFolder() As String
 
 
-        Return _pluginInstance.DocumentsFolder
+        Return _host.DocumentsFolder
     End Function
 
     Public Sub DrawCross(CrdSysId As Integer, Xc As Double, Yc As Double)
-        _pluginInstance.DrawCross(CrdSysId, Xc, Yc)
+        _host.DrawCross(CrdSysId, Xc, Yc)
     End Sub
 
     Public Sub ExitApplication()
-        _pluginInstance.ExitApplication()
+        _host.ExitApplication()
     End Sub
 #End Region
 

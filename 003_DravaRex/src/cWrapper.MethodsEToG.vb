@@ -8,22 +8,22 @@ Partial Public Class cWrapper
 
     Public Function ExportToFileEx(ByVal Gpx As DravaRex.gpx11.gpxType) As Integer
         'new in Version 2.5.6
-        Return _pluginInstance.ExportToFileEx(Gpx)
+        Return _host.ExportToFileEx(Gpx)
     End Function
 
     Public Function ExportToGpsEx(ByVal Gpx As DravaRex.gpx11.gpxType) As Integer
-        Return _pluginInstance.ExportToGpsEx(Gpx)
+        Return _host.ExportToGpsEx(Gpx)
     End Function
 
     ''' <summary>
     ''' DmtInfo is ByRef, so the host can write back into it.
     ''' </summary>
     Public Function GetAltitude(ByVal CrdSysId As Integer, ByVal X As Double, ByVal Y As Double, ByVal bOnlySameCrdSysId As Boolean, Optional ByRef DmtInfo As String = "") As Double
-        Return _pluginInstance.GetAltitude(CrdSysId, X, Y, bOnlySameCrdSysId, DmtInfo)
+        Return _host.GetAltitude(CrdSysId, X, Y, bOnlySameCrdSysId, DmtInfo)
     End Function
 
     Public Function GetAvailableCoordinateSystems() As System.Collections.ArrayList
-        Return _pluginInstance.GetAvailableCoordinateSystems()
+        Return _host.GetAvailableCoordinateSystems()
     End Function
 
     ''' <summary>
@@ -32,43 +32,43 @@ Partial Public Class cWrapper
     ''' callers must cast.
     ''' </summary>
     Public Function GetDrawingGraphics() As Object
-        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(_pluginInstance.Img.Drawing)
-        gr.SmoothingMode = _pluginInstance.Settings.DrawingSmoothing
+        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(_host.Img.Drawing)
+        gr.SmoothingMode = _host.Settings.DrawingSmoothing
         gr.TextRenderingHint = TextRenderingHint.AntiAliasGridFit
         Return gr
     End Function
 
     Public Function GetEngineVersion() As String
-        Return _pluginInstance.GetEngineVersion()
+        Return _host.GetEngineVersion()
     End Function
 
     Public Function GetGlobalVariable(ByVal Key As String) As Object
         'new in Version 2.5.6
-        Return _pluginInstance.GetGlobalVariable(Key)
+        Return _host.GetGlobalVariable(Key)
     End Function
 
     Public Function GetGoogleEarthForm() As System.Windows.Forms.Form
-        Return _pluginInstance.GetGoogleEarthForm()
+        Return _host.GetGoogleEarthForm()
     End Function
 
     Public Function GetLanguageValue(ByVal ID As Integer, Optional ByVal Text1 As String = "", Optional ByVal Text2 As String = "", Optional ByVal Text3 As String = "", Optional ByVal Text4 As String = "", Optional ByVal Text5 As String = "", Optional ByVal FindText As String = "", Optional ByVal ReplaceText As String = "") As String
-        Return _pluginInstance.GetLanguageValue(ID, Text1, Text2, Text3, Text4, Text5, FindText, ReplaceText)
+        Return _host.GetLanguageValue(ID, Text1, Text2, Text3, Text4, Text5, FindText, ReplaceText)
     End Function
 
     Public Function GetLoadedMaps() As System.Collections.ArrayList
-        Return _pluginInstance.GetLoadedMaps()
+        Return _host.GetLoadedMaps()
     End Function
 
     Public Function GetLoadedMaps(ByVal MapType As String) As System.Collections.ArrayList
-        Return _pluginInstance.GetLoadedMaps(MapType)
+        Return _host.GetLoadedMaps(MapType)
     End Function
 
     Public Function GetMainForm() As System.Windows.Forms.Form
-        Return _pluginInstance.GetMainForm()
+        Return _host.GetMainForm()
     End Function
 
     Public Function GetMapPicBox() As System.Windows.Forms.PictureBox
-        Return _pluginInstance.GetMapPicBox()
+        Return _host.GetMapPicBox()
     End Function
 
     ''' <summary>
@@ -76,10 +76,10 @@ Partial Public Class cWrapper
     ''' </summary>
     Public Sub GetMapScreenBounds(ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double)
         'new in Version 2.5.6
-        X1 = _pluginInstance.MapScreen.X1
-        Y1 = _pluginInstance.MapScreen.Y1
-        X2 = _pluginInstance.MapScreen.X2
-        Y2 = _pluginInstance.MapScreen.Y2
+        X1 = _host.MapScreen.X1
+        Y1 = _host.MapScreen.Y1
+        X2 = _host.MapScreen.X2
+        Y2 = _host.MapScreen.Y2
     End Sub
 
     ''' <summary>
@@ -90,10 +90,10 @@ Partial Public Class cWrapper
     ''' </summary>
     Public Sub GetMapScreenBounds(ByVal OutCrdSysId As Integer, ByRef X1 As Double, ByRef Y1 As Double, ByRef X2 As Double, ByRef Y2 As Double)
         Dim xx1, xx2, xx3, xx4, yy1, yy2, yy3, yy4, xLeftUp, yLeftUp, xRightBottom, yRightBottom As Double
-        xLeftUp = _pluginInstance.MapScreen.X1
-        yLeftUp = _pluginInstance.MapScreen.Y1
-        xRightBottom = _pluginInstance.MapScreen.X2
-        yRightBottom = _pluginInstance.MapScreen.Y2
+        xLeftUp = _host.MapScreen.X1
+        yLeftUp = _host.MapScreen.Y1
+        xRightBottom = _host.MapScreen.X2
+        yRightBottom = _host.MapScreen.Y2
         ' Source system is CoordinateSystemId; corners go top-left, top-right, bottom-right,
         ' bottom-left, matching the xx/yy indices compared below.
         ConvertCoordinate(CoordinateSystemId, OutCrdSysId, xLeftUp, yLeftUp, xx1, yy1)
@@ -126,26 +126,26 @@ Partial Public Class cWrapper
     Public Function GetOSMTiles(ByVal MapKey As String, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal ZoomId As Integer) As System.Collections.ArrayList
         ' Held As Object; the conversion to ArrayList happens only on return and throws there if
         ' the host returns another type.
-        Dim tList As Object = _pluginInstance.GetOSMTiles(MapKey, X1, Y1, X2, Y2, ZoomId)
+        Dim tList As Object = _host.GetOSMTiles(MapKey, X1, Y1, X2, Y2, ZoomId)
 
         Return tList
     End Function
 
     Public Sub GetPreviousMapView()
-        _pluginInstance.MapScreen.GetPreviousMapView()
+        _host.MapScreen.GetPreviousMapView()
     End Sub
 
     Public Function GetProxy() As System.Net.WebProxy
-        Return _pluginInstance.GetProxy()
+        Return _host.GetProxy()
     End Function
 
     Public Function GetQuoMobileXTPath() As String
         ' Attention QuoAX: the executing QuoAXWrapper.dll is in the QuoMobile specific InstallPath\QuoAX directory.
-        Return _pluginInstance.GetQuoMobileXTPath
+        Return _host.GetQuoMobileXTPath
     End Function
 
     Public Function GetQuoMobileXTRootPath() As String
-        Return _pluginInstance.GetQuoMobileXTRootPath
+        Return _host.GetQuoMobileXTRootPath
     End Function
 
 End Class

@@ -4,10 +4,10 @@ Imports DravaRex.gpx11
 Partial Public Class cWrapper
 
     Public Function GetScreenImage() As Image
-        If (_pluginInstance.Img.All Is Nothing) = False Then
+        If (_host.Img.All Is Nothing) = False Then
             ' Hands out a copy, so the caller may change or dispose it without touching the
             ' canvas.
-            Return _pluginInstance.Img.All.Clone()
+            Return _host.Img.All.Clone()
         Else
             Return Nothing
         End If
@@ -15,7 +15,7 @@ Partial Public Class cWrapper
 
     Public Function GetSelectedRoute() As String
 
-        Return _pluginInstance.GetSelectedRoute()
+        Return _host.GetSelectedRoute()
 
     End Function
 
@@ -26,17 +26,17 @@ Partial Public Class cWrapper
 
         ' Buffered symbols come first; the resource lookup runs when the set has no buffer or the
         ' buffer does not decode to an image.
-        b = _pluginInstance.QResources.GetCustomIconBytesFromSymbolName(Sym)
+        b = _host.QResources.GetCustomIconBytesFromSymbolName(Sym)
 
         If b Is Nothing = False Then
 
-            res = _pluginInstance.ByteArrayToImageEx(b)
+            res = _host.ByteArrayToImageEx(b)
 
         End If
 
         If res Is Nothing Then
 
-            res = _pluginInstance.QResources.GetInternalIconFromSymbolName(_pluginInstance.Settings.DefaultGpsIconSize, Sym)
+            res = _host.QResources.GetInternalIconFromSymbolName(_host.Settings.DefaultGpsIconSize, Sym)
 
         End If
 
@@ -61,25 +61,25 @@ Partial Public Class cWrapper
 
     Public Sub GetZoomButtonsStatus(ByRef bZoomInEnabled As Boolean, ByRef bZoomOutEnabled As Boolean)
 
-        _pluginInstance.GetZoomButtonsStatus(bZoomInEnabled, bZoomOutEnabled)
+        _host.GetZoomButtonsStatus(bZoomInEnabled, bZoomOutEnabled)
 
     End Sub
 
     Public Function GetZoomCorrectionY() As Double
 
-        Return _pluginInstance.MapScreen.ZoomCorrectionY
+        Return _host.MapScreen.ZoomCorrectionY
 
     End Function
 
     Public Function GetZoomFactor() As Double
 
-        Return _pluginInstance.MapScreen.ZoomFactor
+        Return _host.MapScreen.ZoomFactor
 
     End Function
 
     Public Sub HideGoogleEarthForm()
 
-        _pluginInstance.HideGoogleEarthForm()
+        _host.HideGoogleEarthForm()
 
     End Sub
 
@@ -88,50 +88,50 @@ Partial Public Class cWrapper
     ''' </summary>
     Public Function ImportFromGpsEx(ByRef Gpx As gpxType) As Integer
 
-        Return _pluginInstance.ImportFromGpsEx(Gpx)
+        Return _host.ImportFromGpsEx(Gpx)
 
     End Function
 
     Public Function ImportQT2ToProject(Path As String) As Boolean
 
-        Return _pluginInstance.ImportQT2ToProject(Path)
+        Return _host.ImportQT2ToProject(Path)
 
     End Function
 
     Public Function IsPluginLoaded(Key As String) As Integer
 
-        Return _pluginInstance.IsPluginLoaded(Key)
+        Return _host.IsPluginLoaded(Key)
 
     End Function
 
     Public Function LFTOGenerateFiles(OutputPath As String, WalkId As Integer, WalkName As String, WalkSource As String, RouteData As String, WaypointsData As String, ByRef ErrEx As Exception) As Boolean
 
-        Return _pluginInstance.LFTOGenerateFiles(OutputPath, WalkId, WalkName, WalkSource, RouteData, WaypointsData, ErrEx)
+        Return _host.LFTOGenerateFiles(OutputPath, WalkId, WalkName, WalkSource, RouteData, WaypointsData, ErrEx)
 
     End Function
 
     Public Function LFTOGetMap(MapKey As String, RouteData As String, WaypointsData As String, MapImagePath As String, ProfileImagePath As String, ByRef ErrEx As Exception) As Boolean
 
-        Return _pluginInstance.LFTOGetMap(MapKey, RouteData, WaypointsData, MapImagePath, ProfileImagePath, ErrEx)
+        Return _host.LFTOGetMap(MapKey, RouteData, WaypointsData, MapImagePath, ProfileImagePath, ErrEx)
 
 
     End Function
 
     Public Function LoadFormSettings(f As Form, ByRef Left As Integer, ByRef Top As Integer, ByRef Width As Integer, ByRef Height As Integer) As Boolean
 
-        Return _pluginInstance.Settings.LoadFormSettings(f, Left, Top, Width, Height)
+        Return _host.Settings.LoadFormSettings(f, Left, Top, Width, Height)
 
     End Function
 
     Public Function LoadPlugin(Key As String) As Boolean
 
-        Return _pluginInstance.LoadPlugin(Key)
+        Return _host.LoadPlugin(Key)
 
     End Function
 
     Public Function LoadPluginWithFocus(Key As String) As Boolean
 
-        Return _pluginInstance.LoadPluginWithFocus(Key)
+        Return _host.LoadPluginWithFocus(Key)
 
     End Function
 

@@ -9,22 +9,22 @@ Imports System.IO
 Partial Public Class cWrapper
 
     Public Sub LogError(ByVal ApplicationName As String, ByVal ApplicationBuild As String, ByVal ClassName As String, ByVal ProcedureName As String, ByVal ErrorNumber As String, ByVal ErrorMessage As String, ByVal ExtraDescription As String, ByVal Verbose As Boolean)
-        _pluginInstance.LogError(ApplicationName, ApplicationBuild, ClassName, ProcedureName, ErrorNumber, ErrorMessage, ExtraDescription, Verbose)
+        _host.LogError(ApplicationName, ApplicationBuild, ClassName, ProcedureName, ErrorNumber, ErrorMessage, ExtraDescription, Verbose)
     End Sub
 
     ''' <summary>
     ''' The late-bound call writes the host's results back into lX and lY.
     ''' </summary>
     Public Sub MapScreenPixToXY(ByVal pX As Single, ByVal pY As Single, ByRef lX As Double, ByRef lY As Double)
-        _pluginInstance.MapScreenPixToXY(pX, pY, lX, lY)
+        _host.MapScreenPixToXY(pX, pY, lX, lY)
     End Sub
 
     Public Sub MapScreenXYToPix(ByVal lX As Double, ByVal lY As Double, ByRef pX As Single, ByRef pY As Single)
-        _pluginInstance.MapScreenXYToPix(lX, lY, pX, pY)
+        _host.MapScreenXYToPix(lX, lY, pX, pY)
     End Sub
 
     Public Sub MoveMap(ByVal Direction As Integer)
-        _pluginInstance.MoveMap(Direction)
+        _host.MoveMap(Direction)
     End Sub
 
 
@@ -58,14 +58,14 @@ Partial Public Class cWrapper
 
 
     Public Sub OpenInstallerFile()
-        _pluginInstance.OpenInstallerFile()
+        _host.OpenInstallerFile()
     End Sub
 
     Public Sub OpenInstallerFile(ByVal Path As String)
-        _pluginInstance.OpenInstallerFile(Path)
+        _host.OpenInstallerFile(Path)
     End Sub
     Public Sub OpenUrl(ByVal Url As String)
-        _pluginInstance.OpenUrl(Url)
+        _host.OpenUrl(Url)
     End Sub
 
     ''' <summary>
@@ -83,24 +83,24 @@ Partial Public Class cWrapper
 
 
     Public Sub PrepareFixedSizeFormAutoScroll(ByVal f As System.Windows.Forms.Form)
-        _pluginInstance.PrepareFixedSizeFormAutoScroll(f)
+        _host.PrepareFixedSizeFormAutoScroll(f)
     End Sub
 
     Public Sub PreparePrintEx(ByVal Name As String, ByVal SimplePoints As ArrayList)
-        _pluginInstance.PreparePrintEx(Name, SimplePoints)
+        _host.PreparePrintEx(Name, SimplePoints)
     End Sub
 
     Public Sub PrepareUserInterface(ByVal bMenuEnabled As Boolean, ByVal bToolbarEnabled As Boolean, ByVal bStatusBarEnabled As Boolean, ByVal bCommonKeyboardShortcutsEnabled As Boolean)
-        _pluginInstance.PrepareUserInterface(bMenuEnabled, bToolbarEnabled, bStatusBarEnabled, bCommonKeyboardShortcutsEnabled)
+        _host.PrepareUserInterface(bMenuEnabled, bToolbarEnabled, bStatusBarEnabled, bCommonKeyboardShortcutsEnabled)
     End Sub
 
     Public Function PreviousMapViewEnabled() As Boolean
-        Return _pluginInstance.MapScreen.PreviousMapView
+        Return _host.MapScreen.PreviousMapView
     End Function
 
 
     Public Sub PrintViewArea()
-        _pluginInstance.PrintViewArea()
+        _host.PrintViewArea()
     End Sub
 
     Public Sub ProcessKeyboard(ByVal f As System.Windows.Forms.Form, ByRef msg As System.Windows.Forms.Message, ByVal KeyData As System.Windows.Forms.Keys)
@@ -118,40 +118,40 @@ Partial Public Class cWrapper
         ' Layer set 1 is forced to redraw while the host's cache cleaning runs, even if the caller
         ' did not ask for it.
         If (bDrawLayers1 = False) Then
-            bDrawLayers1 = _pluginInstance.IsCleanCacheRunning
+            bDrawLayers1 = _host.IsCleanCacheRunning
         End If
-        Return _pluginInstance.RedrawScreen(bDrawMaps, bDrawLayers1, bDrawLayers2, bDrawPlugins, bShowGUI)
+        Return _host.RedrawScreen(bDrawMaps, bDrawLayers1, bDrawLayers2, bDrawPlugins, bShowGUI)
     End Function
 
     Public Sub RefreshWindows()
-        _pluginInstance.RefreshWindows()
+        _host.RefreshWindows()
     End Sub
 
 
     Public Function RemoveFromLoadedForms(ByVal FormTag As String) As Boolean
-        Return _pluginInstance.RemoveFromLoadedForms(FormTag)
+        Return _host.RemoveFromLoadedForms(FormTag)
     End Function
 
     Public Sub RemoveFromProfile(ByVal MapObject As Object, ByVal Verbose As Boolean)
-        _pluginInstance.RemoveFromProfile(MapObject, Verbose)
+        _host.RemoveFromProfile(MapObject, Verbose)
     End Sub
 
     Public Sub RemoveGlobalVariable(ByVal Key As String)
-        _pluginInstance.RemoveGlobalVariable(Key)
+        _host.RemoveGlobalVariable(Key)
     End Sub
 
 
     Public Function Run3DViewTool() As Boolean
-        Return _pluginInstance.Run3DViewTool
+        Return _host.Run3DViewTool
     End Function
 
 
     Public Function RunQuickDistanceTool() As Boolean
-        Return _pluginInstance.RunQuickDistanceTool
+        Return _host.RunQuickDistanceTool
     End Function
 
     Public Sub RunActivation()
-        _pluginInstance.Script.RunActivation()
+        _host.Script.RunActivation()
     End Sub
 
 End Class

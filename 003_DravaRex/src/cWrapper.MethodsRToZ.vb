@@ -9,13 +9,13 @@ Partial Public Class cWrapper
 #Region "HostFunctions"
     Public Function RunFile(ByVal Path As String, Optional ByVal Args As String = "") As Boolean
 
-        Return _pluginInstance.RunFile(Path, Args)
+        Return _host.RunFile(Path, Args)
 
     End Function
 
     Public Function SaveFormSettings(ByVal f As Form) As Boolean
 
-        Return _pluginInstance.Settings.SaveFormSettings(f)
+        Return _host.Settings.SaveFormSettings(f)
 
     End Function
 
@@ -55,103 +55,103 @@ Partial Public Class cWrapper
                                               Optional ByVal ValueObject As Object = Nothing
         ) As Boolean
 
-        Return _pluginInstance.SendSystemMessageToPlugin(Key, MsgType, ValueString, ValueObject)
+        Return _host.SendSystemMessageToPlugin(Key, MsgType, ValueString, ValueObject)
 
     End Function
 
     Public Sub SetGlobalVariable(ByVal Key As String, ByVal Value As Object)
 
-        _pluginInstance.SetGlobalVariable(Key, Value)
+        _host.SetGlobalVariable(Key, Value)
 
     End Sub
 
     Public Sub SetInfoText(ByVal Text As String, Optional ByVal Reset As Boolean = False)
 
-        _pluginInstance.SetInfoText(Text, Reset)
+        _host.SetInfoText(Text, Reset)
 
     End Sub
 
     Public Sub SetMouseCursor(ByVal MouseCursor As Cursor)
 
-        _pluginInstance.SetMouseCursor(MouseCursor)
+        _host.SetMouseCursor(MouseCursor)
 
     End Sub
 
     Public Sub SetPluginMenuCheckedState(ByVal Key As String, Value As Boolean)
 
-        _pluginInstance.SetPluginMenuCheckedState(Key, Value)
+        _host.SetPluginMenuCheckedState(Key, Value)
 
     End Sub
 
     Public Sub SetProgressBar(ByVal Minimum As Integer, ByVal Maximum As Integer, ByVal Value As Integer, Optional Reset As Boolean = False)
 
-        _pluginInstance.SetProgressBar(Minimum, Maximum, Value, Reset)
+        _host.SetProgressBar(Minimum, Maximum, Value, Reset)
 
     End Sub
 
     Public Sub SetProgressBar(ByVal Value As Integer)
 
-        _pluginInstance.SetProgressBar(Value)
+        _host.SetProgressBar(Value)
 
     End Sub
 
     Public Sub ShowExplorerForm()
 
-        _pluginInstance.ShowExplorerForm()
+        _host.ShowExplorerForm()
 
     End Sub
 
     Public Sub ShowJumpToCoordinateForm()
 
-        _pluginInstance.ShowJumpToCoordinateForm()
+        _host.ShowJumpToCoordinateForm()
 
     End Sub
 
     Public Sub ShowMapsPopupMenu(ByVal p As Point)
 
-        _pluginInstance.ShowMapsPopupMenu(p)
+        _host.ShowMapsPopupMenu(p)
 
     End Sub
 
     Public Sub ShowGoogleEarthForm()
 
-        _pluginInstance.ShowGoogleEarthForm()
+        _host.ShowGoogleEarthForm()
 
     End Sub
 
     Public Sub ShowInGoogleEarth(Script As ArrayList)
 
-        _pluginInstance.ShowInGoogleEarth(Script)
+        _host.ShowInGoogleEarth(Script)
 
     End Sub
 
     Public Sub ShowSearchForm()
 
-        _pluginInstance.ShowSearchForm()
+        _host.ShowSearchForm()
 
     End Sub
 
     Public Function SimplifyPath(ByVal SimplePoints As ArrayList, ByVal ToleranceMeters As Double) As ArrayList
 
-        Return _pluginInstance.SimplifyPath(SimplePoints, ToleranceMeters)
+        Return _host.SimplifyPath(SimplePoints, ToleranceMeters)
 
     End Function
 
     Public Function TemporaryFolder() As String
 
-        Return _pluginInstance.TemporaryFolder()
+        Return _host.TemporaryFolder()
 
     End Function
 
     Public Function UncompressToFolderEx(ByVal ZipPath As String, ByVal UnzipPath As String, ByRef ErrEx As Exception) As Boolean
 
-        Return _pluginInstance.UncompressToFolderEx(ZipPath, UnzipPath, ErrEx)
+        Return _host.UncompressToFolderEx(ZipPath, UnzipPath, ErrEx)
 
     End Function
 
     Public Function UnloadPlugin(ByVal Key As String) As Boolean
 
-        Return _pluginInstance.UnloadPlugin(Key)
+        Return _host.UnloadPlugin(Key)
 
     End Function
 
@@ -166,44 +166,44 @@ Partial Public Class cWrapper
                                         ByRef ErrMsg As String
                                         ) As Boolean
 
-        Return _pluginInstance.ValidateCoordinates(CrdSysId, iX, iY, LonText, LatText, ErrMsg)
+        Return _host.ValidateCoordinates(CrdSysId, iX, iY, LonText, LatText, ErrMsg)
 
     End Function
 
     Public Sub ViewLogFile()
 
-        _pluginInstance.ViewLogFile()
+        _host.ViewLogFile()
 
     End Sub
 
     Public Sub WriteDebugLog(ByVal Value As String)
 
-        _pluginInstance.WriteDebugLog(Value)
+        _host.WriteDebugLog(Value)
 
     End Sub
 
     Public Function ZoomIn() As Boolean
 
-        Dim result As Boolean = _pluginInstance.ZoomIn(-1, -1)
+        Dim result As Boolean = _host.ZoomIn(-1, -1)
         ' The zoom-in result sets the first flag and the second is always True; ZoomOut does the
         ' reverse.
-        _pluginInstance.SetZoomButtonsStatus(result, True)
+        _host.SetZoomButtonsStatus(result, True)
         Return result
 
     End Function
 
     Public Function ZoomOut() As Boolean
 
-        Dim result As Boolean = _pluginInstance.ZoomOut(-1, -1)
+        Dim result As Boolean = _host.ZoomOut(-1, -1)
         ' The zoom-out result sets the second flag and the first is always True.
-        _pluginInstance.SetZoomButtonsStatus(True, result)
+        _host.SetZoomButtonsStatus(True, result)
         Return result
 
     End Function
 
     Public Function ZoomToLoadedMap(ByVal Key As String) As Boolean
 
-        Return _pluginInstance.ZoomToLoadedMap(Key)
+        Return _host.ZoomToLoadedMap(Key)
 
     End Function
 

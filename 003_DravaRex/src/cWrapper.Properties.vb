@@ -12,7 +12,7 @@ Partial Public Class cWrapper
     ''' </summary>
     Public ReadOnly Property CountryCode() As String
         Get
-            CountryCode = _pluginInstance.Settings.CountryCode
+            CountryCode = _host.Settings.CountryCode
         End Get
     End Property
 
@@ -21,95 +21,95 @@ Partial Public Class cWrapper
     ''' </summary>
     Public ReadOnly Property CoordinateSystemId() As Integer
         Get
-            CoordinateSystemId = _pluginInstance.MapScreen.CrdSysId
+            CoordinateSystemId = _host.MapScreen.CrdSysId
         End Get
     End Property
 
     Public Property CustomZoomEnabled() As Boolean
         Get
-            CustomZoomEnabled = _pluginInstance.CustomZoom
+            CustomZoomEnabled = _host.CustomZoom
         End Get
         Set(ByVal Value As Boolean)
-            _pluginInstance.CustomZoom = Value
+            _host.CustomZoom = Value
             ' Runs after the assignment so the zoom button and the map cursor show the new value.
-            _pluginInstance.PrepareCustomZoom()
+            _host.PrepareCustomZoom()
         End Set
     End Property
 
     Public ReadOnly Property DecimalSeparator() As String
         Get
-            DecimalSeparator = _pluginInstance.DecimalSeparator
+            DecimalSeparator = _host.DecimalSeparator
         End Get
     End Property
 
     Public ReadOnly Property DefaultEmptyValue() As Double
         Get
-            DefaultEmptyValue = _pluginInstance.DefaultEmptyValue
+            DefaultEmptyValue = _host.DefaultEmptyValue
         End Get
     End Property
 
     Public ReadOnly Property DisplayAltitudeId() As Integer
         Get
-            DisplayAltitudeId = _pluginInstance.Settings.DisplayAltitudeId
+            DisplayAltitudeId = _host.Settings.DisplayAltitudeId
         End Get
     End Property
 
     Public ReadOnly Property DisplayAreaValueId() As Integer
         Get
-            DisplayAreaValueId = _pluginInstance.Settings.DisplayAreaValueId
+            DisplayAreaValueId = _host.Settings.DisplayAreaValueId
         End Get
     End Property
 
     Public ReadOnly Property DisplayCrdSysId() As Integer
         Get
-            DisplayCrdSysId = _pluginInstance.MapScreen.DisplayCrdSysId
+            DisplayCrdSysId = _host.MapScreen.DisplayCrdSysId
         End Get
     End Property
 
     Public ReadOnly Property DisplayDistanceId() As Integer
         Get
-            DisplayDistanceId = _pluginInstance.Settings.DisplayDistanceId
+            DisplayDistanceId = _host.Settings.DisplayDistanceId
         End Get
     End Property
 
     Public ReadOnly Property DisplaySpeedId() As Integer
         Get
-            DisplaySpeedId = _pluginInstance.Settings.DisplaySpeedId
+            DisplaySpeedId = _host.Settings.DisplaySpeedId
         End Get
     End Property
 
     Public ReadOnly Property Language() As String
         Get
-            Language = _pluginInstance.Settings.Language
+            Language = _host.Settings.Language
         End Get
     End Property
 
     Public ReadOnly Property LoadingApplication() As Boolean
         Get
-            LoadingApplication = _pluginInstance.LoadingApplication
+            LoadingApplication = _host.LoadingApplication
         End Get
     End Property
 
     Public Property MapTooltipText() As String
         Get
-            MapTooltipText = _pluginInstance.MapTooltipText
+            MapTooltipText = _host.MapTooltipText
         End Get
         Set(ByVal Value As String)
             ' No follow-up call here, unlike CustomZoomEnabled: the host shows the text on the next
             ' mouse move.
-            _pluginInstance.MapTooltipText = Value
+            _host.MapTooltipText = Value
         End Set
     End Property
 
     Public ReadOnly Property PrintActive() As Boolean
         Get
-            PrintActive = _pluginInstance.PrintActive
+            PrintActive = _host.PrintActive
         End Get
     End Property
 
     Public ReadOnly Property UnloadingApplication() As Boolean
         Get
-            UnloadingApplication = _pluginInstance.UnloadingApplication
+            UnloadingApplication = _host.UnloadingApplication
         End Get
     End Property
 
