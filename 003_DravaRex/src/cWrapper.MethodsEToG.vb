@@ -124,11 +124,9 @@ Partial Public Class cWrapper
     End Sub
 
     Public Function GetOSMTiles(ByVal MapKey As String, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal ZoomId As Integer) As System.Collections.ArrayList
-        ' Held As Object; the conversion to ArrayList happens only on return and throws there if
-        ' the host returns another type.
-        Dim tList As Object = _host.GetOSMTiles(MapKey, X1, Y1, X2, Y2, ZoomId)
-
-        Return tList
+        ' The late-bound result is converted to ArrayList only on return and throws there if the
+        ' host returns another type.
+        Return _host.GetOSMTiles(MapKey, X1, Y1, X2, Y2, ZoomId)
     End Function
 
     Public Sub GetPreviousMapView()
