@@ -282,20 +282,20 @@ Partial Public Class cScript
             If IO.File.Exists(IniDefaultMapsFile) Then
 
                 Dim IniTextStream As New IO.StreamReader(IniDefaultMapsFile)
-                Dim tDqnLine As String
+                Dim tMapsLine As String
 
-                tDqnLine = IniTextStream.ReadLine().Trim
+                tMapsLine = IniTextStream.ReadLine().Trim
                 ' A file with only one line makes this ReadLine return Nothing and throw, which
                 ' drops to the scriptid list below.
-                tDqnLine = IniTextStream.ReadLine().Trim
+                tMapsLine = IniTextStream.ReadLine().Trim
                 IniTextStream.Close()
                 IniTextStream.Dispose()
                 IniTextStream = Nothing
 
-                If tDqnLine <> "" Then
+                If tMapsLine <> "" Then
 
                     ' Entries are not trimmed, so names must follow each comma without spaces.
-                    Dim tMaps() As String = Split(tDqnLine, ",")
+                    Dim tMaps() As String = Split(tMapsLine, ",")
 
                     If tMaps IsNot Nothing Then Return (New ArrayList(tMaps))
 
