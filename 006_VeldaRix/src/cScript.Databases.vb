@@ -1,4 +1,4 @@
-' Members of cScript that 004 reads by other names in its databases and search (issue 18).
+' Members of cScript that 004 reads by other names in its databases and search.
 Partial Public Class cScript
 
     ''' <summary>
