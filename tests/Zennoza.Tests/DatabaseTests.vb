@@ -3,7 +3,7 @@ Imports System.Text
 Imports Zennoza
 
 ''' <summary>
-''' Issue 18: databases and search. Each test makes its databases in a temporary data folder: the
+''' Databases and search. Each test makes its databases in a temporary data folder: the
 ''' definition files (XML, encrypted and zipped as the program reads them) and the database files.
 ''' </summary>
 Public Class DatabaseTests

@@ -3,7 +3,7 @@ Imports Crownwood.DotNetMagic2005.Controls
 Imports Zennoza
 
 ''' <summary>
-''' Issue 14: the explorer's project tree (drag and drop, rename with F2, copy, paste and delete
+''' The explorer's project tree (drag and drop, rename with F2, copy, paste and delete
 ''' with the edit keys), the new waypoint window and the names of drawn objects, driven through
 ''' the program's own handlers behind the gate.
 ''' </summary>

@@ -8,7 +8,7 @@ Imports QuareRo.cLayers
 Imports Zennoza
 
 ''' <summary>
-''' Issue 15: files written here are imported as File > Import imports them (cPublic.ImportFromFile
+''' Files written here are imported as File > Import imports them (cPublic.ImportFromFile
 ''' with the import type that the chosen filter gives), exported as File > Export writes them, and
 ''' imported again. The types list itself comes from a file whose name is a hidden string, so its
 ''' filters stay empty: the types are handed over by code, as the list would give them.

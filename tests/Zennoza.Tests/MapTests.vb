@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Xml.XPath
 
 ''' <summary>
-''' Maps and the map view (issue 16): a calibrated image map, pan and zoom, coordinate systems, the
+''' Maps and the map view: a calibrated image map, pan and zoom, coordinate systems, the
 ''' elevation grid of the relief and the 3D view, a missing or damaged map file. The data is made
 ''' here in a temporary folder. The map view is 200 x 100 pixels in the British National Grid (800).
 ''' </summary>

@@ -2,8 +2,8 @@ Imports System.Drawing.Printing
 Imports Zennoza
 
 ''' <summary>
-''' Issue 17: printing. Print (cPublic.PreparePrint: frmPreparePrint, frmPrintToolbar, cPrintDocument,
-''' frmPrintPreview), the view area (PrintViewArea), the advanced print and the route card (also issue 14). The pages go to
+''' Printing. Print (cPublic.PreparePrint: frmPreparePrint, frmPrintToolbar, cPrintDocument,
+''' frmPrintPreview), the view area (PrintViewArea), the advanced print and the route card. The pages go to
 ''' Mono's print system (a CUPS printer must exist); here they are rendered to images with a
 ''' PreviewPrintController.
 ''' The map view is in the British National Grid (800), where the grid is drawn; the paper is A4.

@@ -3,7 +3,7 @@ Imports Crownwood.DotNetMagic.Menus
 Imports Zennoza
 
 ''' <summary>
-''' Issue 14: projects, the explorer and map objects, driven through the program's own handlers
+''' Projects, the explorer and map objects, driven through the program's own handlers
 ''' (File menu, drawing tools, map context menu, edit history) behind the gate.
 ''' </summary>
 Public Class ProjectTests

@@ -5,7 +5,7 @@ Imports System.Xml.XPath
 Imports Zennoza
 
 ''' <summary>
-''' Issue 20: the object properties in the explorer's grids, their drop-down editors and lists, and
+''' The object properties in the explorer's grids, their drop-down editors and lists, and
 ''' the snap-to-colour tool.
 ''' </summary>
 Public Class PropertyGridTests

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Xml.XPath
 
 ''' <summary>
-''' Tiled maps of the program's own format (issue 16), cQuoMap and cQuoMultiMap, opened from the Maps
+''' Tiled maps of the program's own format, cQuoMap and cQuoMultiMap, opened from the Maps
 ''' menu on files made here: the header (cQuoMap's own WriteMapFile zips and encrypts it with the
 ''' passwords of the map's description), the tiles info file and the tiles. A map neither activated
 ''' nor subscribed draws no tile; the outlines of its tiles (Settings.DrawMapsTilesAreas) show where

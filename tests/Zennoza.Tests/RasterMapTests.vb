@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Xml.XPath
 
 ''' <summary>
-''' Raster maps of the Mx format (issue 16), cMxRasterMap, opened from the Maps menu on files made
+''' Raster maps of the Mx format, cMxRasterMap, opened from the Maps menu on files made
 ''' here in the layout its own readers read: the header (.mxm) and the tiles file (.mxt), each LZMA
 ''' packed and then encrypted by the program's own cSecurity with the map's EncPass, and a tile's
 ''' data file of encrypted images. The view is 200 x 100 pixels.

@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Xml.XPath
 
 ''' <summary>
-''' The tiled maps of the British National Grid (issue 16): cMapOSAPI and cMapOSOS, opened from the Maps menu on
+''' The tiled maps of the British National Grid: cMapOSAPI and cMapOSOS, opened from the Maps menu on
 ''' a definition made here. Their tile host is the map definition's DataFolder: it points at a stand-in on this
 ''' machine. The map view is 200 x 100 pixels.
 ''' </summary>

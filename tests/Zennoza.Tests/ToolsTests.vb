@@ -3,7 +3,7 @@ Imports Crownwood.DotNetMagic.Menus
 Imports Zennoza
 
 ''' <summary>
-''' Issue 19: preferences, live GPS, mobile export, plug-ins, help and account, and the web exchange of GPX files; the tile shop.
+''' Preferences, live GPS, mobile export, plug-ins, help and account, and the web exchange of GPX files; the tile shop.
 ''' </summary>
 Public Class ToolsTests
 
@@ -343,7 +343,7 @@ Public Class ToolsTests
         Assert.Equal(1500.0, ps.EndY)
     End Sub
 
-    ''' <summary>Issue 11: the SRTM import zips the terrain model's description with a password.</summary>
+    ''' <summary>The SRTM import zips the terrain model's description with a password.</summary>
     <Fact>
     Public Sub SrtmImportZipsTheTerrainDescriptionWithAPassword()
         Dim folder As String = Path.Combine(Path.GetTempPath, "h11srtm" & Guid.NewGuid.ToString("N"))
