@@ -91,7 +91,7 @@ Public Class cEdit
       ' not raised.
       f.Action(a)
     Catch ex As Exception
-      MainClass.LogError(MainClass.Script.ToString, MainClass.Script.Name, "cEdit", "Action", "Edit", ex.Message, a + " " + f.ToString, True)
+      goPublic.LogError(goPublic.Script.ToString, goPublic.Script.Name, "cEdit", "Action", "Edit", ex.Message, a + " " + f.ToString, True)
     End Try
   End Sub
   Public Sub ClearHistory()

@@ -61,32 +61,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property p_Public() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property QuoApp() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property MainClass() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property rQuo() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property MainApp() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property oApp() As cPublic
         Get
             Return goPublic
         End Get

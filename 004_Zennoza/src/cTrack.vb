@@ -19,9 +19,9 @@ Public Class cTrack
         mo_ParentChildType = "cSegment"
 
         ' The icon bytes must be loaded before the image is built from them.
-        mo_TreeImageBytes = rQuo.GetEmbeddedResourceBytes("Big.Track.ico")
-        mo_Name = rQuo.GetLanguageValue(370)
-        mo_TreeImage = rQuo.ByteArrayToImage(mo_TreeImageBytes)
+        mo_TreeImageBytes = goPublic.GetEmbeddedResourceBytes("Big.Track.ico")
+        mo_Name = goPublic.GetLanguageValue(370)
+        mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
 
         'Default Values
         LoadDefaultProperties("Track")
@@ -34,9 +34,9 @@ Public Class cTrack
     ''' </summary>
     Public Overrides Function Clone() As Object
         Dim CloneObject As New cTrack
-        CloneObject.Points = rQuo.ClonePoints(Points)
-        CloneObject.Segments = rQuo.CloneMapObjects(Segments)
-        CloneObject.Content = rQuo.CloneContent(Content)
+        CloneObject.Points = goPublic.ClonePoints(Points)
+        CloneObject.Segments = goPublic.CloneMapObjects(Segments)
+        CloneObject.Content = goPublic.CloneContent(Content)
         CloneObject.mo_Expanded = mo_Expanded
         CloneObject.mo_Tag = mo_Tag
         CloneObject.mo_IsGhost = mo_IsGhost
@@ -103,7 +103,7 @@ Public Class cTrack
             Next
             Dim MarkOnMap_Result As String = mo_Name & "/" & TotalAirDistance & ""
             ' The note is added only when the setting allows it and the note is not empty.
-            If rQuo.Settings.ShowNoteInTooltipOnMap = True And mo_Note <> "" Then
+            If goPublic.Settings.ShowNoteInTooltipOnMap = True And mo_Note <> "" Then
                 MarkOnMap_Result = MarkOnMap_Result & ": " & mo_Note
             End If
             Return MarkOnMap_Result
@@ -160,7 +160,7 @@ Public Class cTrack
         Dim SubNewMenuCommand As MenuCommand = Nothing
         ' When the menu covers more than one project object, this track's entries go into a
         ' submenu named after it. Otherwise they are added straight to the popup.
-        If rQuo.MenuProjectObjects.Count > 1 Then
+        If goPublic.MenuProjectObjects.Count > 1 Then
             ProjectMenu = New MenuCommand(mo_Name)
             PopupMenu.MenuCommands.Add(ProjectMenu)
         Else
@@ -169,7 +169,7 @@ Public Class cTrack
 
         '--------------------------
 
-        NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(370) & ": " & mo_Name & "...", AddressOf OnRightClickMenuClick)
+        NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(370) & ": " & mo_Name & "...", AddressOf OnRightClickMenuClick)
         ' This disabled first entry serves as a header that shows the object type and name.
         NewMenuCommand.Enabled = False
         ProjectMenu.MenuCommands.Add(NewMenuCommand)
@@ -177,7 +177,7 @@ Public Class cTrack
         NewMenuCommand = New MenuCommand("-")
         ProjectMenu.MenuCommands.Add(NewMenuCommand)
 
-        NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(548), AddressOf OnRightClickMenuClick)
+        NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(548), AddressOf OnRightClickMenuClick)
         ' Each Description is the key that OnRightClickMenuClick switches on, so the two must stay
         ' identical.
         NewMenuCommand.Description = "A"
@@ -186,28 +186,28 @@ Public Class cTrack
 
         ' Joining is offered only when there are at least two segments to merge.
         If Segments.Count > 1 Then
-            NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(1581), AddressOf OnRightClickMenuClick)
+            NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(1581), AddressOf OnRightClickMenuClick)
             NewMenuCommand.Description = "exp"
             ProjectMenu.MenuCommands.Add(NewMenuCommand)
         End If
 
-        NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(551), AddressOf OnRightClickMenuClick)
+        NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(551), AddressOf OnRightClickMenuClick)
         NewMenuCommand.Description = "EA"
         ProjectMenu.MenuCommands.Add(NewMenuCommand)
 
         If FromMap = True Then
-            NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(550), AddressOf OnRightClickMenuClick)
+            NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(550), AddressOf OnRightClickMenuClick)
             NewMenuCommand.Description = "reverse"
             ProjectMenu.MenuCommands.Add(NewMenuCommand)
 
-            NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(549), AddressOf OnRightClickMenuClick)
+            NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(549), AddressOf OnRightClickMenuClick)
             NewMenuCommand.Description = "show"
             ProjectMenu.MenuCommands.Add(NewMenuCommand)
         ElseIf Segments.Count > 0 Then
             For i = 0 To Segments.Count - 1
                 Dim Segment As cSegment = DirectCast(Segments(i), cSegment)
                 If Segment.Points.Count > 0 Then
-                    NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(388), AddressOf OnRightClickMenuClick)
+                    NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(388), AddressOf OnRightClickMenuClick)
                     NewMenuCommand.Description = "Shifting"
                     ProjectMenu.MenuCommands.Add(NewMenuCommand)
                     Exit For
@@ -215,34 +215,34 @@ Public Class cTrack
             Next
         End If
 
-        NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(659), AddressOf OnRightClickMenuClick)
+        NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(659), AddressOf OnRightClickMenuClick)
         NewMenuCommand.Description = "ReCalculate"
         ProjectMenu.MenuCommands.Add(NewMenuCommand)
 
         '--------------------------
         SubNewMenuCommand = Nothing
         '--------------------------
-        SubNewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(54), AddressOf OnRightClickMenuClick)
+        SubNewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(54), AddressOf OnRightClickMenuClick)
         SubNewMenuCommand.Description = "CNPI"
         ' NewMenuCommand still refers to the item created just above, so these entries become its
         ' submenu. They must stay after that item is created, or they would attach to a different
         ' entry.
         NewMenuCommand.MenuCommands.Add(SubNewMenuCommand)
         '--------------------------
-        SubNewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(55), AddressOf OnRightClickMenuClick)
+        SubNewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(55), AddressOf OnRightClickMenuClick)
         SubNewMenuCommand.Description = "EdN"
-        If rQuo.MapObjectProperties Is Nothing Then SubNewMenuCommand.Enabled = False
+        If goPublic.MapObjectProperties Is Nothing Then SubNewMenuCommand.Enabled = False
         NewMenuCommand.MenuCommands.Add(SubNewMenuCommand)
 
-        SubNewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(1453), AddressOf OnRightClickMenuClick)
+        SubNewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(1453), AddressOf OnRightClickMenuClick)
         SubNewMenuCommand.Description = "EdNC"
-        If rQuo.MapObjectProperties Is Nothing Then SubNewMenuCommand.Enabled = False
+        If goPublic.MapObjectProperties Is Nothing Then SubNewMenuCommand.Enabled = False
         NewMenuCommand.MenuCommands.Add(SubNewMenuCommand)
 
         SubNewMenuCommand = New MenuCommand("-")
         NewMenuCommand.MenuCommands.Add(SubNewMenuCommand)
 
-        SubNewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(672), AddressOf OnRightClickMenuClick)
+        SubNewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(672), AddressOf OnRightClickMenuClick)
         SubNewMenuCommand.Description = "DFP"
         NewMenuCommand.MenuCommands.Add(SubNewMenuCommand)
 
@@ -254,7 +254,7 @@ Public Class cTrack
             For i = 0 To Segments.Count - 1
                 Segment = DirectCast(Segments(i), cSegment)
                 If Segment.Points.Count > 0 Then
-                    NewMenuCommand = rQuo.MapObjectTools.PrepareConvertToMenu(Me)
+                    NewMenuCommand = goPublic.MapObjectTools.PrepareConvertToMenu(Me)
                     ProjectMenu.MenuCommands.Add(NewMenuCommand)
                     Exit For
                 End If
@@ -265,18 +265,18 @@ Public Class cTrack
         For i = 0 To Segments.Count - 1
             Dim Segment As cSegment = DirectCast(Segments(i), cSegment)
             If Segment.Points.Count > 0 Then
-                NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(1730), AddressOf OnRightClickMenuClick)
+                NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(1730), AddressOf OnRightClickMenuClick)
                 NewMenuCommand.Description = "ChangePointDateTime"
                 ProjectMenu.MenuCommands.Add(NewMenuCommand)
                 Exit For
             End If
         Next
 
-        If rQuo.Script.Enabled = True And Segments.Count > 0 Then
+        If goPublic.Script.Enabled = True And Segments.Count > 0 Then
             For i = 0 To Segments.Count - 1
                 Dim Segment As cSegment = DirectCast(Segments(i), cSegment)
                 If Segment.Points.Count > 0 Then
-                    NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
+                    NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
                     NewMenuCommand.Description = "ChangePointAltitudeBaro"
                     ProjectMenu.MenuCommands.Add(NewMenuCommand)
                     Exit For
@@ -285,8 +285,8 @@ Public Class cTrack
         End If
 
         '--------------------------
-        If rQuo.IsUrlValid(mo_Note, False) = True Then
-            NewMenuCommand = New MenuCommand(rQuo.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
+        If goPublic.IsUrlValid(mo_Note, False) = True Then
+            NewMenuCommand = New MenuCommand(goPublic.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
             NewMenuCommand.Description = "OUN"
             ProjectMenu.MenuCommands.Add(NewMenuCommand)
         End If
@@ -313,7 +313,7 @@ Public Class cTrack
 
             Case "EA"
                 frmMain.Cursor = Cursors.WaitCursor
-                rQuo.SetInfoText(rQuo.GetLanguageValue(552), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(552), False)
 
                 Dim Segment As cSegment = Nothing
                 For i = 0 To Segments.Count - 1
@@ -326,22 +326,22 @@ Public Class cTrack
 
                 ' The explorer content is refreshed only when this track is the first selected
                 ' object.
-                If rQuo.SelectionProject.Count > 0 Then
-                    If rQuo.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 End If
-                rQuo.RedrawScreen(False, True, True, False, True)
-                rQuo.Edit.RecordHistory(rQuo.GetLanguageValue(553))
-                rQuo.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(553))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "exp"
                 frmMain.Cursor = Cursors.WaitCursor
-                rQuo.SetInfoText(rQuo.GetLanguageValue(1582), False)
-                rQuo.MapObjectTools.DeactiveActiveMapObject(False, False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1582), False)
+                goPublic.MapObjectTools.DeactiveActiveMapObject(False, False)
 
                 Dim AllPoints As New ArrayList
                 For Each Segment As cMapObject In Segments
-                    AllPoints.AddRange(rQuo.ClonePoints(Segment.Points))
+                    AllPoints.AddRange(goPublic.ClonePoints(Segment.Points))
                 Next
                 Dim OldSegment As cSegment
                 For Each OldSegment In Segments
@@ -352,7 +352,7 @@ Public Class cTrack
 
                 Dim NewSegment As New cSegment
                 ' Segments was cleared just above, so Count + 1 is always 1 here.
-                NewSegment.Name = rQuo.GetLanguageValue(1329, NewSegment.Name & " " & CStr(Segments.Count + 1))
+                NewSegment.Name = goPublic.GetLanguageValue(1329, NewSegment.Name & " " & CStr(Segments.Count + 1))
                 NewSegment.Points = AllPoints
                 NewSegment.AfterEdit(False)
                 Segments.Add(NewSegment)
@@ -365,43 +365,43 @@ Public Class cTrack
                 Dim NodeKey As String = "" & ObjectInfo.GroupIndex.ToString & "-LayerIndex_" & ObjectInfo.LayerIndex.ToString & "-MapObjectIndex_" & ObjectInfo.MapObjectIndex.ToString & ""
                 frmMain.fExplorer.PopulateProject(NodeKey, True)
 
-                rQuo.RedrawScreen(False, True, True, False, True)
-                rQuo.ProjectSaved = False
-                rQuo.ProjectDefault = False
-                rQuo.Edit.RecordHistory(rQuo.GetLanguageValue(1583))
-                rQuo.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1583))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "reverse"
-                Dim Result As DialogResult = MessageBox.Show(rQuo.GetLanguageValue(754, Name), CStr(rQuo.Script.ProgramName + rQuo.GetLanguageValue(755)), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                Dim Result As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(754, Name), CStr(goPublic.Script.ProgramName + goPublic.GetLanguageValue(755)), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 If Result <> DialogResult.Yes Then Exit Sub
 
                 frmMain.Cursor = Cursors.WaitCursor
-                rQuo.SetInfoText(rQuo.GetLanguageValue(554), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(554), False)
 
                 ' Removes this whole track from its layer, but only after the user answers Yes.
                 ' The group, layer and object indexes come from the explorer node key, so they
                 ' must be read before the removal and the tree rebuilt afterwards.
                 Dim ObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
-                Dim Group As cGroup = DirectCast(rQuo.Groups(ObjectInfo.GroupIndex), cGroup)
+                Dim Group As cGroup = DirectCast(goPublic.Groups(ObjectInfo.GroupIndex), cGroup)
                 Dim Layer As cLayer = DirectCast(Group.Layers(ObjectInfo.LayerIndex), cLayer)
                 Layer.MapObjects.RemoveAt(ObjectInfo.MapObjectIndex)
                 frmMain.fExplorer.PopulateProject("", True)
 
-                rQuo.RedrawScreen(False, True, True, False, True)
-                rQuo.ProjectSaved = False
-                rQuo.ProjectDefault = False
-                rQuo.Edit.RecordHistory(rQuo.GetLanguageValue(555))
-                rQuo.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(555))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "show"
                 frmMain.Cursor = Cursors.WaitCursor
                 If frmMain.fExplorer.Visible = False Then
-                    Dim ExplorerMenuCommand As MenuCommand = rQuo.FindMenuCommand(frmMain.MainMenuCommands(), "")
+                    Dim ExplorerMenuCommand As MenuCommand = goPublic.FindMenuCommand(frmMain.MainMenuCommands(), "")
                     If ExplorerMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(ExplorerMenuCommand, frmMain.fExplorer, False)
-                        rQuo.Settings.FormExplorerVisible = ExplorerMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = ExplorerMenuCommand.Checked
                     End If
                 End If
                 ' SelectSameLevel is turned off only while the node is selected, then turned back
@@ -423,8 +423,8 @@ Public Class cTrack
                 LoadPropertiesFromMemory("Track", False)
 
             Case "EdNC"
-                rQuo.SetMouseCursor(Cursors.WaitCursor)
-                rQuo.SetInfoText(rQuo.GetLanguageValue(1446), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1446), False)
 
                 ' Each segment loads the stored child properties separately. The failures are
                 ' counted so that only one message is shown, however many segments fail.
@@ -432,16 +432,16 @@ Public Class cTrack
                 For Each Segment As cSegment In Segments
                     If Segment.LoadPropertiesFromMemory("CHILD", True) < 0 Then ErrorCount += 1
                 Next
-                If ErrorCount > 0 Then MessageBox.Show(rQuo.GetLanguageValue(1450), CStr(rQuo.Script.ProgramName + rQuo.GetLanguageValue(1448)), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                If ErrorCount > 0 Then MessageBox.Show(goPublic.GetLanguageValue(1450), CStr(goPublic.Script.ProgramName + goPublic.GetLanguageValue(1448)), MessageBoxButtons.OK, MessageBoxIcon.Hand)
 
                 DirectCast(frmMain.fExplorer.treeProject, Control).Refresh()
                 frmMain.fExplorer.propProject.Refresh()
-                rQuo.RedrawScreen(False, True, True, False, True)
-                rQuo.ProjectSaved = False
-                rQuo.ProjectDefault = False
-                rQuo.Edit.RecordHistory(rQuo.GetLanguageValue(1454, mo_Name))
-                rQuo.SetInfoText("", True)
-                rQuo.SetMouseCursor(Cursors.Default)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1454, mo_Name))
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case "DFP"
                 SaveDefaultProperties("Track")
@@ -453,27 +453,27 @@ Public Class cTrack
                 For Each Segment As cMapObject In Segments
                     AllPoints.AddRange(Segment.Points)
                 Next
-                rQuo.EditPointsDateTime(Name, AllPoints)
+                goPublic.EditPointsDateTime(Name, AllPoints)
 
             Case "ChangePointAltitudeBaro"
-                rQuo.SetMouseCursor(Cursors.WaitCursor)
-                rQuo.SetInfoText(rQuo.GetLanguageValue(1411), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411), False)
                 ShowInGoogleMaps()
-                rQuo.SetInfoText("", True)
-                rQuo.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case "OUN"
-                rQuo.OpenUrl(mo_Note)
+                goPublic.OpenUrl(mo_Note)
         End Select
     End Sub
 
     Public Overrides Function CreateSegment() As cMapObject
         ' The active object is deactivated first because the new segment becomes the active one
         ' below.
-        rQuo.MapObjectTools.DeactiveActiveMapObject(True, False)
+        goPublic.MapObjectTools.DeactiveActiveMapObject(True, False)
 
         frmMain.Cursor = Cursors.WaitCursor
-        rQuo.SetInfoText(rQuo.GetLanguageValue(556), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(556), False)
 
         Dim NewSegment As New cSegment
         NewSegment.Name = NewSegment.Name & " " & CStr(Segments.Count + 1)
@@ -496,20 +496,20 @@ Public Class cTrack
         frmMain.fExplorer.treeProject.EnsureDisplayed(NewSegment.ProjectNode)
         frmMain.fExplorer.treeProject.SelectSameLevel = True
 
-        rQuo.ProjectSaved = False
-        rQuo.ProjectDefault = False
-        rQuo.Edit.RecordHistory(rQuo.GetLanguageValue(557))
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(557))
 
         ' Drawing mode follows the new segment's HasActiveDrawing flag.
-        rQuo.ActiveMapObject = NewSegment
-        If rQuo.ActiveMapObject IsNot Nothing Then
-            rQuo.ActiveMapObject.Activate()
-            rQuo.DrawingActive = rQuo.ActiveMapObject.HasActiveDrawing
+        goPublic.ActiveMapObject = NewSegment
+        If goPublic.ActiveMapObject IsNot Nothing Then
+            goPublic.ActiveMapObject.Activate()
+            goPublic.DrawingActive = goPublic.ActiveMapObject.HasActiveDrawing
         Else
-            rQuo.DrawingActive = False
+            goPublic.DrawingActive = False
         End If
 
-        rQuo.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
 
         frmMain.Cursor = Cursors.Default
 
@@ -525,9 +525,9 @@ Public Class cTrack
         mo_Name = BinReader.ReadString()
         mo_Note = BinReader.ReadString()
 
-        rQuo.ReadBytes(BinReader, mo_TreeImageBytes)
-        mo_TreeImage = rQuo.ByteArrayToImage(mo_TreeImageBytes)
-        rQuo.ReadImageName(BinReader, Build, mo_TreeImage)
+        goPublic.ReadBytes(BinReader, mo_TreeImageBytes)
+        mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
+        goPublic.ReadImageName(BinReader, Build, mo_TreeImage)
 
         mo_Visible = BinReader.ReadBoolean()
         mo_Detectable = BinReader.ReadBoolean()
@@ -541,18 +541,18 @@ Public Class cTrack
         Select Case Build
             Case Is < 202
                 mo_ShowLine = BinReader.ReadBoolean()
-                mo_ShowDirection = rQuo.LangIdToPropertyString(BinReader.ReadString())
+                mo_ShowDirection = goPublic.LangIdToPropertyString(BinReader.ReadString())
 
                 mo_ShowPoints = BinReader.ReadBoolean()
-                Dim ShowLabels As String = rQuo.GetLanguageValue(1209)
+                Dim ShowLabels As String = goPublic.GetLanguageValue(1209)
                 ' Build 200 stores a Boolean for point names, and build 201 stores a label string.
                 ' Earlier builds store neither, so the labels keep the default text.
                 Select Case Build
                     Case 200
                         Dim ShowPointName As Boolean = BinReader.ReadBoolean()
-                        If ShowPointName = True Then ShowLabels = rQuo.GetLanguageValue(1210)
+                        If ShowPointName = True Then ShowLabels = goPublic.GetLanguageValue(1210)
                     Case Is > 200
-                        ShowLabels = rQuo.LangIdToPropertyString(BinReader.ReadString())
+                        ShowLabels = goPublic.LangIdToPropertyString(BinReader.ReadString())
                 End Select
                 mo_ShowLabels = ShowLabels
 
@@ -562,7 +562,7 @@ Public Class cTrack
                 ArgbValue = BinReader.ReadInt32()
                 mo_LineColor = Color.FromArgb(ArgbValue)
                 mo_LineTransparency = BinReader.ReadInt32()
-                mo_LineStyle = rQuo.LangIdToPropertyString(BinReader.ReadString())
+                mo_LineStyle = goPublic.LangIdToPropertyString(BinReader.ReadString())
 
                 mo_PointWidth = BinReader.ReadInt32()
                 ArgbValue = BinReader.ReadInt32()
@@ -572,7 +572,7 @@ Public Class cTrack
                 Dim LabelFontName As String = BinReader.ReadString()
                 Dim LabelFontSize As Single = BinReader.ReadSingle()
                 Dim LabelFontStyle As Integer = BinReader.ReadInt32()
-                mo_LabelFont = New Font(LabelFontName, LabelFontSize, rQuo.IntegerToFontStyle(LabelFontStyle))
+                mo_LabelFont = New Font(LabelFontName, LabelFontSize, goPublic.IntegerToFontStyle(LabelFontStyle))
 
                 ArgbValue = BinReader.ReadInt32()
                 mo_LabelForeColor = Color.FromArgb(ArgbValue)
@@ -606,8 +606,8 @@ Public Class cTrack
         BinWriter.Write(mo_Name)
         BinWriter.Write(mo_Note)
 
-        rQuo.WriteBytes(BinWriter, mo_TreeImageBytes)
-        rQuo.WriteImageName(BinWriter, mo_TreeImage)
+        goPublic.WriteBytes(BinWriter, mo_TreeImageBytes)
+        goPublic.WriteImageName(BinWriter, mo_TreeImage)
 
         BinWriter.Write(mo_Visible)
         BinWriter.Write(mo_Detectable)
@@ -627,16 +627,16 @@ Public Class cTrack
 
     Public Function ConvertFromGpx(Trk As DravaRex.gpx11.trkType) As Boolean
         Try
-            mo_Name = rQuo.CheckString(Trk.name)
-            If mo_Name = "" Then mo_Name = rQuo.GetLanguageValue(370)
-            mo_Note = rQuo.CheckString(Trk.desc)
+            mo_Name = goPublic.CheckString(Trk.name)
+            If mo_Name = "" Then mo_Name = goPublic.GetLanguageValue(370)
+            mo_Note = goPublic.CheckString(Trk.desc)
             ' The comment is added after the description on a new line, or used alone when there
             ' is no description.
-            If rQuo.CheckString(Trk.cmt) <> "" Then
+            If goPublic.CheckString(Trk.cmt) <> "" Then
                 If mo_Note = "" Then
-                    mo_Note = rQuo.CheckString(Trk.cmt)
+                    mo_Note = goPublic.CheckString(Trk.cmt)
                 Else
-                    mo_Note = mo_Note & vbCrLf & rQuo.CheckString(Trk.cmt)
+                    mo_Note = mo_Note & vbCrLf & goPublic.CheckString(Trk.cmt)
                 End If
             End If
 
@@ -657,7 +657,7 @@ Public Class cTrack
 
             Return True
         Catch ex As Exception
-            rQuo.LogError(rQuo.Script.ProgramName, rQuo.Script.ProgramVersion, "cTrack.vb", "ConvertFromGpx", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ProgramName, goPublic.Script.ProgramVersion, "cTrack.vb", "ConvertFromGpx", "", ex.Message, "", False)
             Return False
         End Try
     End Function
@@ -685,7 +685,7 @@ Public Class cTrack
             Next
             Return Trk
         Catch ex As Exception
-            rQuo.LogError(rQuo.Script.ProgramName, rQuo.Script.ProgramVersion, "cTrack.vb", "ConvertToGpx", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ProgramName, goPublic.Script.ProgramVersion, "cTrack.vb", "ConvertToGpx", "", ex.Message, "", False)
             Return Nothing
         End Try
     End Function
@@ -790,7 +790,7 @@ Public Class cTrack
 
     Public Overrides Function ShowInGoogleMaps() As Boolean
         Dim GoogleMapsScripts As ArrayList = GetGoogleMapsScripts()
-        Return rQuo.ExecuteGoogleMapsScripts(GoogleMapsScripts)
+        Return goPublic.ExecuteGoogleMapsScripts(GoogleMapsScripts)
     End Function
 
     ''' <summary>
@@ -830,7 +830,7 @@ Public Class cTrack
             ' A profile is on display only when mo_ProfileIndex is not -1, so only then is it
             ' refreshed to show the new name.
             If mo_ProfileIndex <> -1 Then
-                rQuo.DisplayActiveProfile()
+                goPublic.DisplayActiveProfile()
             End If
         End Set
     End Property
@@ -871,10 +871,10 @@ Public Class cTrack
         Set(value As Image)
             If mo_Copyright > 0 Then Exit Property
             mo_TreeImage = value
-            If mo_TreeImage IsNot Nothing Then mo_TreeImage.Tag = rQuo.ImagePropertyTag
-            ' The stored bytes come from rQuo.ImageBytes, not from value, and Save writes these
+            If mo_TreeImage IsNot Nothing Then mo_TreeImage.Tag = goPublic.ImagePropertyTag
+            ' The stored bytes come from goPublic.ImageBytes, not from value, and Save writes these
             ' bytes.
-            mo_TreeImageBytes = rQuo.ImageBytes
+            mo_TreeImageBytes = goPublic.ImageBytes
             If ProjectNode IsNot Nothing Then ProjectNode.Image = value
         End Set
     End Property
@@ -897,9 +897,9 @@ Public Class cTrack
             If ProjectNode IsNot Nothing Then
                 ' The tree's check event is suppressed while the box is set, so that setting it
                 ' from code does not come back as a user check.
-                rQuo.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 ProjectNode.Checked = value
-                rQuo.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property
@@ -992,7 +992,7 @@ Public Class cTrack
                     End If
                 End If
             Next
-            Return rQuo.ConvertDistanceToString(ConvertedDistance, rQuo.Settings.DisplayDistanceId)
+            Return goPublic.ConvertDistanceToString(ConvertedDistance, goPublic.Settings.DisplayDistanceId)
         End Get
     End Property
 

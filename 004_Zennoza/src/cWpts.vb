@@ -19,11 +19,11 @@ Public Class cWpts
     Public Sub New()
         MyBase.New()
         Me.mo_HasActiveDrawing = True
-        Me.mo_SplitActionText = p_Public.GetLanguageValue(1261, "", "", "", "", "", "", "")
+        Me.mo_SplitActionText = goPublic.GetLanguageValue(1261, "", "", "", "", "", "", "")
         ' The bytes are loaded before the image is built from them. Clone and Save use the bytes.
-        Me.mo_TreeImageBytes = p_Public.GetEmbeddedResourceBytes(My.Resources.WptsIcon_Filename)
-        Me.mo_Name = p_Public.GetLanguageValue(450, "", "", "", "", "", "", "")
-        Me.mo_TreeImage = p_Public.ByteArrayToImage(Me.mo_TreeImageBytes)
+        Me.mo_TreeImageBytes = goPublic.GetEmbeddedResourceBytes(My.Resources.WptsIcon_Filename)
+        Me.mo_Name = goPublic.GetLanguageValue(450, "", "", "", "", "", "", "")
+        Me.mo_TreeImage = goPublic.ByteArrayToImage(Me.mo_TreeImageBytes)
         Me.mo_PointWidth = 8
         Me.mo_PointColor = Color.Red
         ' Stored defaults, loaded last, take precedence over the width and colour set just above.
@@ -66,9 +66,9 @@ Public Class cWpts
         ' recomputing them.
         Dim tWpts As New cWpts
         'Collections
-        tWpts.Points = p_Public.ClonePoints(Me.Points)
-        tWpts.Segments = p_Public.CloneMapObjects(Me.Segments)
-        tWpts.Content = p_Public.CloneContent(Me.Content)
+        tWpts.Points = goPublic.ClonePoints(Me.Points)
+        tWpts.Segments = goPublic.CloneMapObjects(Me.Segments)
+        tWpts.Content = goPublic.CloneContent(Me.Content)
         'Public 
         tWpts.mo_Expanded = Me.mo_Expanded
         tWpts.mo_Tag = Me.mo_Tag
@@ -183,7 +183,7 @@ Public Class cWpts
             Pt = CType(Pts.Item(i), cPoint)
             'Point coordinates
             mPts(i).X = CType((Pt.LocalX - X1) / ZoomFactor, Single)
-            mPts(i).Y = CType((Y2 - Pt.LocalY) / (ZoomFactor / p_Public.MapScreen.ZoomCorrectionY), Single)
+            mPts(i).Y = CType((Y2 - Pt.LocalY) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY), Single)
             'Point bounds
             If Pt.PointImage IsNot Nothing Then
                 PtImage.Add(Pt)
@@ -200,9 +200,9 @@ Public Class cWpts
                 PtsBoundsF(i).Height = CType(Me.mo_PointWidth, Single)
             End If
             'Point label bounds
-            If Me.mo_ShowLabels <> p_Public.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+            If Me.mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
                 Select Case Me.mo_ShowLabels
-                    Case p_Public.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
                         'Only if point has a name to display
                         If Pt.Name <> "" Then
                             SizeF = g.MeasureString(Pt.Name, Me.mo_LabelFont)
@@ -215,7 +215,7 @@ Public Class cWpts
                             LabelBoundsF(i).Width = SizeF.Width + 2 'Add margin of 1 to every border
                             LabelBoundsF(i).Height = SizeF.Height + 2
                         End If
-                    Case p_Public.GetLanguageValue(1211, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
                         'Only if point has a note to display
                         If Pt.Note <> "" Then
                             SizeF = g.MeasureString(Pt.Note, Me.mo_LabelFont)
@@ -224,7 +224,7 @@ Public Class cWpts
                             LabelBoundsF(i).Width = SizeF.Width + 2 'Add margin of 1 to every border
                             LabelBoundsF(i).Height = SizeF.Height + 2
                         End If
-                    Case p_Public.GetLanguageValue(1276, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
                         'Only if point has a XY to display
                         If Pt.DisplayXY <> "" Then
                             SizeF = g.MeasureString(Pt.DisplayXY, Me.mo_LabelFont)
@@ -253,7 +253,7 @@ Public Class cWpts
         Next
         PtImage.Clear()
         'Draw point labels
-        If Me.mo_ShowLabels <> p_Public.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+        If Me.mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
             ' Label backgrounds use the same inverted transparency as the points. Example:
             ' LabelBackColorTransparency 55 gives alpha 200.
             Dim LabelBackColorP As Color = Color.FromArgb(CType(255 - Me.mo_LabelBackColorTransparency, Integer), CType(Me.mo_LabelBackColor.R, Integer), CType(Me.mo_LabelBackColor.G, Integer), CType(Me.mo_LabelBackColor.B, Integer))
@@ -270,17 +270,17 @@ Public Class cWpts
             For i As Integer = 0 To Pts.Count - 1
                 Pt = CType(Pts.Item(i), cPoint)
                 Select Case Me.mo_ShowLabels
-                    Case p_Public.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
                         'Only if point has a name to display
                         If Pt.Name <> "" Then
                             g.DrawString(Pt.Name, Me.mo_LabelFont, LabelForeColorBrushP, LabelBoundsF(i).X + 1, LabelBoundsF(i).Y + 1)
                         End If
-                    Case p_Public.GetLanguageValue(1211, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
                         'Only if point has a note to display
                         If Pt.Note <> "" Then
                             g.DrawString(Pt.Note, Me.mo_LabelFont, LabelForeColorBrushP, LabelBoundsF(i).X + 1, LabelBoundsF(i).Y + 1)
                         End If
-                    Case p_Public.GetLanguageValue(1276, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
                         'Only if point has a XY to display
                         If Pt.DisplayXY <> "" Then
                             g.DrawString(Pt.DisplayXY, Me.mo_LabelFont, LabelForeColorBrushP, LabelBoundsF(i).X + 1, LabelBoundsF(i).Y + 1)
@@ -305,7 +305,7 @@ Public Class cWpts
         ' 1-based position, formatted with PointNameFormat. Example: with 4 existing points the
         ' new point gets 5. With no default name the point stays unnamed.
         If Me.mo_PointDefaultName <> "" Then
-            Point.Name = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, (Me.Points.Count + 1).ToString(p_Public.Settings.PointNameFormat))
+            Point.Name = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, (Me.Points.Count + 1).ToString(goPublic.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If
@@ -322,41 +322,41 @@ Public Class cWpts
         ' 1200 plus a Distance of 300 gives 1500.
         If Me.Points.Count > 0 Then
             PrevPoint = CType(Me.Points.Item(Me.Points.Count - 1), cPoint)
-            Point.Distance = p_Public.CalculateDistanceWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude)
+            Point.Distance = goPublic.CalculateDistanceWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude)
             Point.TotalDistance = PrevPoint.TotalDistance + Point.Distance
-            PrevPoint.Bearing = p_Public.CalculateBearingWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude, True)
+            PrevPoint.Bearing = goPublic.CalculateBearingWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude, True)
         End If
 
         ' The new point is drawn straight onto the drawing image so the user can see where it goes
         ' before the dialog asks about it.
-        Dim g As Graphics = Graphics.FromImage(p_Public.Img.Drawing)
-        g.SmoothingMode = CType(p_Public.Settings.DrawingSmoothing, System.Drawing.Drawing2D.SmoothingMode)
+        Dim g As Graphics = Graphics.FromImage(goPublic.Img.Drawing)
+        g.SmoothingMode = CType(goPublic.Settings.DrawingSmoothing, System.Drawing.Drawing2D.SmoothingMode)
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit 'Applies to all label drawings
-        Point.Draw(p_Public.MapScreen.ZoomFactor, p_Public.MapScreen.X1, p_Public.MapScreen.Y1, _
-                   p_Public.MapScreen.X2, p_Public.MapScreen.Y2, CInt(p_Public.MapScreen.Xpix), _
-                   CInt(p_Public.MapScreen.Ypix), g, Me.mo_PointWidth, Me.mo_PointColor, Me.mo_PointTransparency)
+        Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, _
+                   goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), _
+                   CInt(goPublic.MapScreen.Ypix), g, Me.mo_PointWidth, Me.mo_PointColor, Me.mo_PointTransparency)
 
         'Ask user about the new waypoint
-        If p_Public.Settings.ShowNewWaypointWindow = True And FromDialog = False Then
+        If goPublic.Settings.ShowNewWaypointWindow = True And FromDialog = False Then
             Dim doWnd As New frmNewWaypoint
             doWnd.Wpts = Me
             doWnd.Point = Point
             ' On cancel the screen is redrawn to remove the preview, and -1 is returned before the
             ' bounds, the flags or the list are touched. A cancelled point leaves no trace.
             If doWnd.ShowDialog <> System.Windows.Forms.DialogResult.OK Then
-                p_Public.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
                 Return -1
             End If
         End If
 
         'Prepare Bounds for objects, groups, layers and project
         Me.PrepareBounds(Point)
-        p_Public.ProjectSaved = False : p_Public.ProjectDefault = False
+        goPublic.ProjectSaved = False : goPublic.ProjectDefault = False
         Dim count As Integer 'Index of the newly added point
         'Add point            
         count = Me.Points.Add(Point)
         'Save to history
-        p_Public.Edit.RecordHistory(p_Public.GetLanguageValue(336, "", "", "", "", "", "", ""))
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(336, "", "", "", "", "", "", ""))
         'Return the index of the new point
         Return count
     End Function
@@ -390,7 +390,7 @@ Public Class cWpts
             ' With more than one project object under the mouse, this object's commands go into a
             ' submenu named after it. Otherwise they go straight into the popup. Menu is
             ' late-bound because it can be either type, and both expose MenuCommands.
-            If p_Public.MenuProjectObjects.Count > 1 Then
+            If goPublic.MenuProjectObjects.Count > 1 Then
                 Menu = New Crownwood.DotNetMagic.Menus.MenuCommand(c_Public.MENU_ITEM_PREFIX & Me.mo_Name)
                 PopupMenu.MenuCommands.Add(CType(Menu, Crownwood.DotNetMagic.Menus.MenuCommand))
             Else
@@ -401,14 +401,14 @@ Public Class cWpts
         Dim MenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
         'Deactivate
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(451, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(646, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(451, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(646, "", "", "", "", "", "", "")
         Menu.MenuCommands.Add(MenuCommand)
 
         'Create point
         If Point IsNot Nothing Then
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(529, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(1079, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(529, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(1079, "", "", "", "", "", "", "")
             ' The clicked point travels in Tag and is passed to ActiveMouseDown when the command
             ' is chosen.
             MenuCommand.Tag = Point
@@ -420,13 +420,13 @@ Public Class cWpts
         Menu.MenuCommands.Add(MenuCommand)
 
         'Add wpt
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(228, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(418, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(228, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(418, "", "", "", "", "", "", "")
         Menu.MenuCommands.Add(MenuCommand)
 
         'Add wpt by distance and bearing
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(229, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(460, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(229, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(460, "", "", "", "", "", "", "")
         ' This command is disabled for an empty list because its handler reads the last point.
         If Me.Points.Count < 1 Then MenuCommand.Enabled = False
         Menu.MenuCommands.Add(MenuCommand)
@@ -436,8 +436,8 @@ Public Class cWpts
         Menu.MenuCommands.Add(MenuCommand)
 
         'Delete last wpt
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1275, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(459, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1275, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(459, "", "", "", "", "", "", "")
         ' This command is disabled for an empty list because its handler removes the last point.
         If Me.Points.Count < 1 Then MenuCommand.Enabled = False
         Menu.MenuCommands.Add(MenuCommand)
@@ -447,8 +447,8 @@ Public Class cWpts
             MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(Nothing)
             Menu.MenuCommands.Add(MenuCommand)
 
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(215, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(370, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(215, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnPopupMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(370, "", "", "", "", "", "", "")
             Menu.MenuCommands.Add(MenuCommand)
         End If
     End Sub
@@ -464,46 +464,46 @@ Public Class cWpts
         ' language.
         Dim SenderDescription As Object = sender.Description
         Select Case SenderDescription
-            Case p_Public.GetLanguageValue(646, "", "", "", "", "", "", "") 'Deactivate
-                Me.Deactivate() : p_Public.DrawingActive = False : p_Public.ActiveMapObject = Nothing
-                p_Public.RedrawScreen(False, True, True, False, True)
-            Case p_Public.GetLanguageValue(1079, "", "", "", "", "", "", "") 'Create point
+            Case goPublic.GetLanguageValue(646, "", "", "", "", "", "", "") 'Deactivate
+                Me.Deactivate() : goPublic.DrawingActive = False : goPublic.ActiveMapObject = Nothing
+                goPublic.RedrawScreen(False, True, True, False, True)
+            Case goPublic.GetLanguageValue(1079, "", "", "", "", "", "", "") 'Create point
                 Dim Index As Integer = Me.ActiveMouseDown(CType(sender.Tag, cPoint), False, False)
                 ' -1 means the user cancelled the new waypoint dialog. In that case the object
                 ' stays active and nothing is redrawn here.
                 If Index <> -1 Then
-                    p_Public.UpdateActiveContent(Index)
-                    Me.Deactivate() : p_Public.DrawingActive = False : p_Public.ActiveMapObject = Nothing
-                    p_Public.RedrawScreen(False, True, True, False, True)
+                    goPublic.UpdateActiveContent(Index)
+                    Me.Deactivate() : goPublic.DrawingActive = False : goPublic.ActiveMapObject = Nothing
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
-            Case p_Public.GetLanguageValue(418, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(418, "", "", "", "", "", "", "")
                 'Add waypoint
-                p_Public.UserCreatePointXY()
-            Case p_Public.GetLanguageValue(460, "", "", "", "", "", "", "")
+                goPublic.UserCreatePointXY()
+            Case goPublic.GetLanguageValue(460, "", "", "", "", "", "", "")
                 'Add waypoint by distance and bearing
                 Dim LastPt As cPoint = CType(Me.Points.Item(Me.Points.Count - 1), cPoint)
-                p_Public.UserCreatePointDistBearing(LastPt)
-            Case p_Public.GetLanguageValue(459, "", "", "", "", "", "", "")
+                goPublic.UserCreatePointDistBearing(LastPt)
+            Case goPublic.GetLanguageValue(459, "", "", "", "", "", "", "")
                 'Delete last waypoint
                 frmMain.Cursor = Cursors.WaitCursor
-                p_Public.SetInfoText(p_Public.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
                 ' Reached only when the list is not empty, because the menu disables this command
                 ' for an empty list.
                 Me.Points.RemoveAt(Me.Points.Count - 1)
                 Me.AfterEdit(False)
-                If p_Public.SelectionProject.Count > 0 Then If p_Public.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 ' After deleting, the map centres on the new last point. When no point remains it
                 ' simply redraws.
                 If Me.Points.Count > 0 Then
                     Dim Pt As cPoint = CType(Me.Points(Me.Points.Count - 1), cPoint)
-                    p_Public.CenterMap(100, Pt.Longitude, Pt.Latitude, False)
+                    goPublic.CenterMap(100, Pt.Longitude, Pt.Latitude, False)
                 Else
-                    p_Public.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
-                p_Public.Edit.RecordHistory(p_Public.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                p_Public.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
-            Case p_Public.GetLanguageValue(370, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(370, "", "", "", "", "", "", "")
         End Select
     End Sub
 
@@ -521,10 +521,10 @@ Public Class cWpts
         ' index at -1. CanMove, MoveMouseDown and the right-click menu read these fields.
         Me.mo_PointOnPosition = Nothing : Me.mo_PointOnPositionIndex = -1
         'Check whether position is in the object bounds
-        If LocalX < Me.Bounds.LocalX_Min - SensitivePixels * p_Public.MapScreen.ZoomFactor Then Return False
-        If LocalX > Me.Bounds.LocalX_Max + SensitivePixels * p_Public.MapScreen.ZoomFactor Then Return False
-        If LocalY < Me.Bounds.LocalY_Min - SensitivePixels * (p_Public.MapScreen.ZoomFactor / p_Public.MapScreen.ZoomCorrectionY) Then Return False
-        If LocalY > Me.Bounds.LocalY_Max + SensitivePixels * (p_Public.MapScreen.ZoomFactor / p_Public.MapScreen.ZoomCorrectionY) Then Return False
+        If LocalX < Me.Bounds.LocalX_Min - SensitivePixels * goPublic.MapScreen.ZoomFactor Then Return False
+        If LocalX > Me.Bounds.LocalX_Max + SensitivePixels * goPublic.MapScreen.ZoomFactor Then Return False
+        If LocalY < Me.Bounds.LocalY_Min - SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY) Then Return False
+        If LocalY > Me.Bounds.LocalY_Max + SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY) Then Return False
         'Walk through waypoints
         Dim BtP As cPoint = Nothing
         ' Points are tested in list order and the first hit wins, so with overlapping points the
@@ -551,9 +551,9 @@ Public Class cWpts
         ' is appended only when the setting allows it and the note is not empty.
         If Me.mo_PointOnPosition IsNot Nothing Then
             Me.mo_PointOnPosition.MarkOnMap(g, Me.mo_PointWidth)
-            Dim info As String = Me.mo_Name & p_Public.GetLanguageValue(372, "", "", "", "", "", "", "") & Me.mo_PointOnPosition.Name
-            If p_Public.Settings.ShowNoteInTooltipOnMap = True And Me.mo_PointOnPosition.Note <> "" Then
-                info &= p_Public.GetLanguageValue(694, "", "", "", "", "", "", "") & Me.mo_PointOnPosition.Note
+            Dim info As String = Me.mo_Name & goPublic.GetLanguageValue(372, "", "", "", "", "", "", "") & Me.mo_PointOnPosition.Name
+            If goPublic.Settings.ShowNoteInTooltipOnMap = True And Me.mo_PointOnPosition.Note <> "" Then
+                info &= goPublic.GetLanguageValue(694, "", "", "", "", "", "", "") & Me.mo_PointOnPosition.Note
             End If
             Return info
         Else
@@ -561,8 +561,8 @@ Public Class cWpts
                 Pt.MarkOnMap(g, Me.mo_PointWidth)
             Next
             Dim info As String = Me.mo_Name
-            If p_Public.Settings.ShowNoteInTooltipOnMap = True And Me.mo_Note <> "" Then
-                info &= p_Public.GetLanguageValue(1184, "", "", "", "", "", "", "") & Me.mo_Note
+            If goPublic.Settings.ShowNoteInTooltipOnMap = True And Me.mo_Note <> "" Then
+                info &= goPublic.GetLanguageValue(1184, "", "", "", "", "", "", "") & Me.mo_Note
             End If
             Return info
         End If
@@ -577,7 +577,7 @@ Public Class cWpts
         ' A ghost skips the move-lock setting; only Moveable decides.
         If Me.mo_IsGhost = True Then Return True 'Ghosts can move if moveable
         'Give user the settings he has selected (he might not want to move anything but points)
-        If p_Public.Settings.LockMoveToPointsOnly = False Then Return True
+        If goPublic.Settings.LockMoveToPointsOnly = False Then Return True
         'User wants to move only points but only those that belong to this MapObject
         If Me.mo_PointOnPositionIndex <> -1 Then
             Return True '(because mo_PointOnPosition is a cPoint already checked to belong to the active MapObject)
@@ -613,7 +613,7 @@ Public Class cWpts
         'Draw a small square on the mouse position
         Dim X As Single = 0
         Dim Y As Single = 0
-        p_Public.MapScreenXYToPix(MouseLocalX, MouseLocalY, X, Y)
+        goPublic.MapScreenXYToPix(MouseLocalX, MouseLocalY, X, Y)
         ' Only a 2 by 2 pixel marker is drawn at the cursor; the point itself is not redrawn
         ' during the drag.
         Dim SourceRect As New Rectangle(CInt(X - 1), CInt(Y - 1), 2, 2)
@@ -647,7 +647,7 @@ Public Class cWpts
         Dim ParentMenu As Object = Nothing
         ' Same nesting rule as the popup menu: a submenu named after this object when several
         ' project objects share the click.
-        If p_Public.MenuProjectObjects.Count > 1 Then
+        If goPublic.MenuProjectObjects.Count > 1 Then
             ParentMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(Me.mo_Name)
             PopupMenu.MenuCommands.Add(ParentMenu)
         Else
@@ -655,7 +655,7 @@ Public Class cWpts
         End If
 
         'Header (used only as a label)
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(450, "", "", "", "", "", "", "") & c_Public.MENU_ITEM_PREFIX & Me.mo_Name & c_Public.MENU_ITEM_SUFFIX, New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(450, "", "", "", "", "", "", "") & c_Public.MENU_ITEM_PREFIX & Me.mo_Name & c_Public.MENU_ITEM_SUFFIX, New EventHandler(AddressOf Me.OnRightClickMenuClick))
         ' The header has no description, so even if it fired it would match no branch in
         ' OnRightClickMenuClick.
         MenuCommand.Enabled = False 'Disable menu (Used only as Header/Label!)
@@ -666,31 +666,31 @@ Public Class cWpts
         ParentMenu.MenuCommands.Add(MenuCommand)
 
         'Activate
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(452, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(419, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(452, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(419, "", "", "", "", "", "", "")
         ParentMenu.MenuCommands.Add(MenuCommand)
 
         If FromMap Then
             'Delete
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(453, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(1172, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(453, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(1172, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Show in explorer
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(454, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(962, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(454, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(962, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
         Else 'From ProjectExplorer
             If Me.Points.Count > 0 Then
                 'Find on map
-                MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(388, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-                MenuCommand.Description = p_Public.GetLanguageValue(1174, "", "", "", "", "", "", "")
+                MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(388, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+                MenuCommand.Description = goPublic.GetLanguageValue(1174, "", "", "", "", "", "", "")
                 ParentMenu.MenuCommands.Add(MenuCommand)
             End If
         End If
 
         'Properties
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(659, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(1405, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(659, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(1405, "", "", "", "", "", "", "")
         ParentMenu.MenuCommands.Add(MenuCommand)
 
         ' The sub-items below attach to MenuCommand, which still refers to the Properties command
@@ -698,51 +698,51 @@ Public Class cWpts
         ' item.
         Dim MiSettings As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
         'Copy properties
-        MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(54, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-        MiSettings.Description = p_Public.GetLanguageValue(57, "", "", "", "", "", "", "")
+        MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(54, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MiSettings.Description = goPublic.GetLanguageValue(57, "", "", "", "", "", "", "")
         MenuCommand.MenuCommands.Add(MiSettings)
         'Paste properties
-        MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(55, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-        MiSettings.Description = p_Public.GetLanguageValue(58, "", "", "", "", "", "", "")
-        If p_Public.MapObjectProperties Is Nothing Then MiSettings.Enabled = False
+        MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(55, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MiSettings.Description = goPublic.GetLanguageValue(58, "", "", "", "", "", "", "")
+        If goPublic.MapObjectProperties Is Nothing Then MiSettings.Enabled = False
         MenuCommand.MenuCommands.Add(MiSettings)
         'Separator
         MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(Nothing)
         MenuCommand.MenuCommands.Add(MiSettings)
         'Save default properties
-        MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(672, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-        MiSettings.Description = p_Public.GetLanguageValue(394, "", "", "", "", "", "", "")
+        MiSettings = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(672, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MiSettings.Description = goPublic.GetLanguageValue(394, "", "", "", "", "", "", "")
         MenuCommand.MenuCommands.Add(MiSettings)
         'End Properties
 
         If Me.Points.Count > 0 Then
             'Convert to
-            MenuCommand = p_Public.MapObjectTools.PrepareConvertToMenu(Me)
+            MenuCommand = goPublic.MapObjectTools.PrepareConvertToMenu(Me)
             ParentMenu.MenuCommands.Add(MenuCommand)
         End If
 
         'Content
-        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(861, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-        MenuCommand.Description = p_Public.GetLanguageValue(1254, "", "", "", "", "", "", "")
+        MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(861, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+        MenuCommand.Description = goPublic.GetLanguageValue(1254, "", "", "", "", "", "", "")
         ParentMenu.MenuCommands.Add(MenuCommand)
 
         If Me.Points.Count > 0 Then
             'Edit date and time of the points
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1730, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(1113, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1730, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(1113, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
         End If
 
         'Show in Google Maps
-        If p_Public.Script.Enabled = True And Me.Points.Count > 0 Then
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1410, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(426, "", "", "", "", "", "", "")
+        If goPublic.Script.Enabled = True And Me.Points.Count > 0 Then
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1410, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(426, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
         End If
         'Open Url in browser
-        If p_Public.IsUrlValid(Me.mo_Note, False) Then
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1462, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(1255, "", "", "", "", "", "", "")
+        If goPublic.IsUrlValid(Me.mo_Note, False) Then
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1462, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(1255, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
         End If
 
@@ -755,7 +755,7 @@ Public Class cWpts
             MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(Nothing)
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Point header
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(139, "", "", "", "", "", "", "") & c_Public.MENU_ITEM_PREFIX & PtOnPos.Name & c_Public.MENU_ITEM_SUFFIX, New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(139, "", "", "", "", "", "", "") & c_Public.MENU_ITEM_PREFIX & PtOnPos.Name & c_Public.MENU_ITEM_SUFFIX, New EventHandler(AddressOf Me.OnRightClickMenuClick))
             MenuCommand.Enabled = False 'Disable menu (Used only as Header/Label!)
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Separator
@@ -763,36 +763,36 @@ Public Class cWpts
             ParentMenu.MenuCommands.Add(MenuCommand)
 
             'Delete point
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(291, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(321, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(291, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(321, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
 
             'Show point in explorer
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(531, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(971, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(531, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(971, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Copy coordinate to clipboard
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1273, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(1302, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1273, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(1302, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Change coordinate
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(383, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(477, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(383, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(477, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Point content
-            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(874, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-            MenuCommand.Description = p_Public.GetLanguageValue(862, "", "", "", "", "", "", "")
+            MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(874, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+            MenuCommand.Description = goPublic.GetLanguageValue(862, "", "", "", "", "", "", "")
             ParentMenu.MenuCommands.Add(MenuCommand)
             'Show point in Google Maps
-            If p_Public.Script.Enabled = True Then
-                MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1410, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-                MenuCommand.Description = p_Public.GetLanguageValue(478, "", "", "", "", "", "", "")
+            If goPublic.Script.Enabled = True Then
+                MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1410, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+                MenuCommand.Description = goPublic.GetLanguageValue(478, "", "", "", "", "", "", "")
                 ParentMenu.MenuCommands.Add(MenuCommand)
             End If
             'Open point Url in browser
-            If p_Public.IsUrlValid(PtOnPos.Url, False) Then
-                MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(p_Public.GetLanguageValue(1462, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
-                MenuCommand.Description = p_Public.GetLanguageValue(1504, "", "", "", "", "", "", "")
+            If goPublic.IsUrlValid(PtOnPos.Url, False) Then
+                MenuCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1462, "", "", "", "", "", "", ""), New EventHandler(AddressOf Me.OnRightClickMenuClick))
+                MenuCommand.Description = goPublic.GetLanguageValue(1504, "", "", "", "", "", "", "")
                 ParentMenu.MenuCommands.Add(MenuCommand)
             End If
         End If
@@ -809,39 +809,39 @@ Public Class cWpts
         ' last hit test.
         Dim SenderDescription As Object = sender.Description
         Select Case SenderDescription
-            Case p_Public.GetLanguageValue(419, "", "", "", "", "", "", "") 'Activate
-                p_Public.MapObjectTools.DeactiveActiveMapObject(True, False)
-                p_Public.ActiveMapObject = Me
-                p_Public.DrawingActive = Me.HasActiveDrawing
+            Case goPublic.GetLanguageValue(419, "", "", "", "", "", "", "") 'Activate
+                goPublic.MapObjectTools.DeactiveActiveMapObject(True, False)
+                goPublic.ActiveMapObject = Me
+                goPublic.DrawingActive = Me.HasActiveDrawing
                 Me.Activate()
-            Case p_Public.GetLanguageValue(1172, "", "", "", "", "", "", "") 'Delete
-                Dim doRes As DialogResult = MessageBox.Show(p_Public.GetLanguageValue(754, Me.Name, "", "", "", "", "", ""), CStr(p_Public.Script.Title + p_Public.GetLanguageValue(755, "", "", "", "", "", "", "")), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+            Case goPublic.GetLanguageValue(1172, "", "", "", "", "", "", "") 'Delete
+                Dim doRes As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(754, Me.Name, "", "", "", "", "", ""), CStr(goPublic.Script.Title + goPublic.GetLanguageValue(755, "", "", "", "", "", "", "")), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 If doRes = System.Windows.Forms.DialogResult.Yes Then
                     frmMain.Cursor = Cursors.WaitCursor
-                    p_Public.SetInfoText(p_Public.GetLanguageValue(455, "", "", "", "", "", "", ""), False)
+                    goPublic.SetInfoText(goPublic.GetLanguageValue(455, "", "", "", "", "", "", ""), False)
                     'Delete MapObject
                     Dim ObjInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(Me.ProjectNode.Key)
-                    Dim gO As cGroup = CType(p_Public.Groups.Item(ObjInfo.GroupIndex), cGroup)
+                    Dim gO As cGroup = CType(goPublic.Groups.Item(ObjInfo.GroupIndex), cGroup)
                     Dim lO As cLayer = CType(gO.Layers.Item(ObjInfo.LayerIndex), cLayer)
                     lO.MapObjects.RemoveAt(ObjInfo.MapObjectIndex)
                     'Repopulate Project
                     frmMain.fExplorer.PopulateProject("", True)
-                    p_Public.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                     'Prepare project flags for saving
-                    p_Public.ProjectSaved = False : p_Public.ProjectDefault = False
-                    p_Public.Edit.RecordHistory(p_Public.GetLanguageValue(456, "", "", "", "", "", "", ""))
-                    p_Public.SetInfoText("", True)
+                    goPublic.ProjectSaved = False : goPublic.ProjectDefault = False
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(456, "", "", "", "", "", "", ""))
+                    goPublic.SetInfoText("", True)
                     frmMain.Cursor = Cursors.Default
                 End If
-            Case p_Public.GetLanguageValue(962, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(962, "", "", "", "", "", "", "")
                 'Explorer: Show the object
                 frmMain.Cursor = Cursors.WaitCursor
                 'Show the explorer if it is not visible
                 If frmMain.fExplorer.Visible = False Then
-                    Dim ExplorerMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = p_Public.FindMenuCommand(frmMain.GetDockWindowsMenu(), MENU_DOCKWINDOWS_PROJECTEXPLORER)
+                    Dim ExplorerMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetDockWindowsMenu(), MENU_DOCKWINDOWS_PROJECTEXPLORER)
                     If ExplorerMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(ExplorerMenuCommand, frmMain.fExplorer, False)
-                        p_Public.Settings.FormExplorerVisible = ExplorerMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = ExplorerMenuCommand.Checked
                     End If
                 End If
                 'Explorer: Activate Tab
@@ -851,28 +851,28 @@ Public Class cWpts
                 frmMain.fExplorer.treeProject.SelectSameLevel = True
                 If frmMain.fExplorer.tabProject.Selected = False Then frmMain.fExplorer.tabProject.Selected = True
                 frmMain.Cursor = Cursors.Default
-            Case p_Public.GetLanguageValue(1174, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(1174, "", "", "", "", "", "", "")
                 'Find on map
                 Me.FindOnMap()
-            Case p_Public.GetLanguageValue(57, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(57, "", "", "", "", "", "", "")
                 'Copy properties
                 Me.SavePropertiesToMemory(Enums.MapObjectType.Wpts)
-            Case p_Public.GetLanguageValue(58, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(58, "", "", "", "", "", "", "")
                 'Paste properties
                 Me.LoadPropertiesFromMemory(Enums.MapObjectType.Wpts, False)
-            Case p_Public.GetLanguageValue(394, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(394, "", "", "", "", "", "", "")
                 'Save default properties
                 Me.SaveDefaultProperties(Enums.MapObjectType.Wpts)
-            Case p_Public.GetLanguageValue(1254, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(1254, "", "", "", "", "", "", "")
                 'Content
-                p_Public.ManageContent(Me, Me.Name, Me.Content)
-            Case p_Public.GetLanguageValue(1113, "", "", "", "", "", "", "")
+                goPublic.ManageContent(Me, Me.Name, Me.Content)
+            Case goPublic.GetLanguageValue(1113, "", "", "", "", "", "", "")
                 'Edit date and time of the points
-                p_Public.EditPointsDateTime(Me.Name, Me.Points)
-            Case p_Public.GetLanguageValue(426, "", "", "", "", "", "", "")
+                goPublic.EditPointsDateTime(Me.Name, Me.Points)
+            Case goPublic.GetLanguageValue(426, "", "", "", "", "", "", "")
                 'Show in Google Maps
-                p_Public.SetMouseCursor(Cursors.WaitCursor)
-                p_Public.SetInfoText(p_Public.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 Dim PtScripts As ArrayList
                 Dim PtLatLng As String
                 ' One marker script is sent per point. Name and note are JavaScript-encoded
@@ -882,34 +882,34 @@ Public Class cWpts
                     PtScripts = New ArrayList
                     PtLatLng = "new google.maps.LatLng(" & Pt.Latitude.ToString & ", " & Pt.Longitude.ToString & ")"
                     PtScripts.Add("new google.maps.Marker({position: " & PtLatLng & ", map: map, title: '" & System.Web.HttpUtility.JavaScriptStringEncode(Pt.DisplayName) & " - " & System.Web.HttpUtility.JavaScriptStringEncode(Pt.DisplayNote) & "'});")
-                    p_Public.ExecuteGoogleMapsScripts(PtScripts)
+                    goPublic.ExecuteGoogleMapsScripts(PtScripts)
                 Next
                 Me.ShowInGoogleMaps()
-                p_Public.SetInfoText("", True)
-                p_Public.SetMouseCursor(Cursors.Default)
-            Case p_Public.GetLanguageValue(1255, "", "", "", "", "", "", "")
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
+            Case goPublic.GetLanguageValue(1255, "", "", "", "", "", "", "")
                 'Open Url in browser
-                p_Public.OpenUrl(Me.mo_Note)
-            Case p_Public.GetLanguageValue(321, "", "", "", "", "", "", "")
+                goPublic.OpenUrl(Me.mo_Note)
+            Case goPublic.GetLanguageValue(321, "", "", "", "", "", "", "")
                 'Delete point
                 frmMain.Cursor = Cursors.WaitCursor
-                p_Public.SetInfoText(p_Public.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
                 Me.Points.RemoveAt(Me.mo_PointOnPositionIndex)
                 Me.AfterEdit(False)
-                If p_Public.SelectionProject.Count > 0 Then If p_Public.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
-                p_Public.RedrawScreen(False, True, True, False, True)
-                p_Public.Edit.RecordHistory(p_Public.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                p_Public.SetInfoText("", True)
+                If goPublic.SelectionProject.Count > 0 Then If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
-            Case p_Public.GetLanguageValue(971, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(971, "", "", "", "", "", "", "")
                 'Explorer: Show the point
                 frmMain.Cursor = Cursors.WaitCursor
                 'Show the explorer if it is not visible
                 If frmMain.fExplorer.Visible = False Then
-                    Dim ExplorerMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = p_Public.FindMenuCommand(frmMain.GetDockWindowsMenu(), MENU_DOCKWINDOWS_PROJECTEXPLORER)
+                    Dim ExplorerMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetDockWindowsMenu(), MENU_DOCKWINDOWS_PROJECTEXPLORER)
                     If ExplorerMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(ExplorerMenuCommand, frmMain.fExplorer, False)
-                        p_Public.Settings.FormExplorerVisible = ExplorerMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = ExplorerMenuCommand.Checked
                     End If
                 End If
 
@@ -931,11 +931,11 @@ Public Class cWpts
                     frmMain.fExplorer.DataGridPoints.Refresh()
                 End If
                 frmMain.Cursor = Cursors.Default
-            Case p_Public.GetLanguageValue(1302, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(1302, "", "", "", "", "", "", "")
                 'Copy coordinate to clipboard
                 Dim Pt As cPoint = CType(Me.Points(Me.mo_PointOnPositionIndex), cPoint)
-                p_Public.CopyCoordinateToClipboard(Pt.DisplayX, Pt.DisplayY)
-            Case p_Public.GetLanguageValue(477, "", "", "", "", "", "", "")
+                goPublic.CopyCoordinateToClipboard(Pt.DisplayX, Pt.DisplayY)
+            Case goPublic.GetLanguageValue(477, "", "", "", "", "", "", "")
                 'Change coordinate
                 Dim Pt As cPoint = CType(Me.Points(Me.mo_PointOnPositionIndex), cPoint)
                 Dim dbCh As New frmChangeCoordinate
@@ -943,34 +943,34 @@ Public Class cWpts
                 dbCh.Latitude = Pt.Latitude
                 ' The point is updated only when the dialog returns OK. The dialog is disposed
                 ' either way.
-                If dbCh.ShowDialog(p_Public.GetMainForm()) = System.Windows.Forms.DialogResult.OK Then
+                If dbCh.ShowDialog(goPublic.GetMainForm()) = System.Windows.Forms.DialogResult.OK Then
                     frmMain.Cursor = Cursors.WaitCursor
-                    p_Public.SetInfoText(p_Public.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
+                    goPublic.SetInfoText(goPublic.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
                     'Update coordinate
                     Pt.Update(dbCh.Longitude, dbCh.Latitude, False, False) : Me.AfterEdit(False)
-                    If p_Public.SelectionProject.Count > 0 Then If p_Public.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(Me.mo_PointOnPositionIndex, True)
-                    p_Public.RedrawScreen(False, True, True, False, True)
-                    p_Public.Edit.RecordHistory(p_Public.GetLanguageValue(385, "", "", "", "", "", "", ""))
-                    p_Public.SetInfoText("", True)
+                    If goPublic.SelectionProject.Count > 0 Then If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(Me.mo_PointOnPositionIndex, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(385, "", "", "", "", "", "", ""))
+                    goPublic.SetInfoText("", True)
                     frmMain.Cursor = Cursors.Default
                 End If
                 dbCh.Dispose()
-            Case p_Public.GetLanguageValue(862, "", "", "", "", "", "", "")
+            Case goPublic.GetLanguageValue(862, "", "", "", "", "", "", "")
                 'Point content
                 Dim Pt As cPoint = CType(Me.Points(Me.mo_PointOnPositionIndex), cPoint)
-                p_Public.ManageContent(Pt, Pt.Name, Pt.Content)
-            Case p_Public.GetLanguageValue(478, "", "", "", "", "", "", "")
+                goPublic.ManageContent(Pt, Pt.Name, Pt.Content)
+            Case goPublic.GetLanguageValue(478, "", "", "", "", "", "", "")
                 'Show point in Google Maps
                 Dim Pt As cPoint = CType(Me.Points(Me.mo_PointOnPositionIndex), cPoint)
-                p_Public.SetMouseCursor(Cursors.WaitCursor)
-                p_Public.SetInfoText(p_Public.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 Pt.ShowInGoogleMaps()
-                p_Public.SetInfoText("", True)
-                p_Public.SetMouseCursor(Cursors.Default)
-            Case p_Public.GetLanguageValue(1504, "", "", "", "", "", "", "")
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
+            Case goPublic.GetLanguageValue(1504, "", "", "", "", "", "", "")
                 'Open point Url in browser
                 Dim Pt As cPoint = CType(Me.Points(Me.mo_PointOnPositionIndex), cPoint)
-                p_Public.OpenUrl(Pt.Url)
+                goPublic.OpenUrl(Pt.Url)
         End Select
     End Sub
 
@@ -1029,9 +1029,9 @@ Public Class cWpts
 
         Me.mo_Name = BinReader.ReadString
         Me.mo_Note = BinReader.ReadString
-        p_Public.ReadBytes(BinReader, Me.mo_TreeImageBytes)
-        Me.mo_TreeImage = p_Public.ByteArrayToImage(Me.mo_TreeImageBytes)
-        p_Public.ReadImageName(BinReader, Build, Me.mo_TreeImage)
+        goPublic.ReadBytes(BinReader, Me.mo_TreeImageBytes)
+        Me.mo_TreeImage = goPublic.ByteArrayToImage(Me.mo_TreeImageBytes)
+        goPublic.ReadImageName(BinReader, Build, Me.mo_TreeImage)
 
         Me.mo_PointDefaultName = BinReader.ReadString
         Me.mo_Visible = BinReader.ReadBoolean
@@ -1039,7 +1039,7 @@ Public Class cWpts
         Me.mo_Moveable = BinReader.ReadBoolean
 
         'Build 200 stores the labels as a boolean, later builds as a language id
-        Dim ShowLabels As String = p_Public.GetLanguageValue(1209, "", "", "", "", "", "", "")
+        Dim ShowLabels As String = goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "")
         Dim tBool As Boolean = Nothing
         ' Files from builds before 200 hold no labels field at all and keep the default read
         ' above. Build 200 holds a Boolean, where True means show names. Builds after 200 hold a
@@ -1048,9 +1048,9 @@ Public Class cWpts
         Select Case Build
             Case 200
                 tBool = BinReader.ReadBoolean
-                If tBool = True Then ShowLabels = p_Public.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                If tBool = True Then ShowLabels = goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
         End Select
-        If Build > 200 Then ShowLabels = p_Public.LangIdToPropertyString(BinReader.ReadString)
+        If Build > 200 Then ShowLabels = goPublic.LangIdToPropertyString(BinReader.ReadString)
         Me.mo_ShowLabels = ShowLabels
 
         Dim tInt As Integer = 0
@@ -1069,7 +1069,7 @@ Public Class cWpts
         tStr = BinReader.ReadString
         tSng = BinReader.ReadSingle
         tFSt = BinReader.ReadInt32
-        Me.mo_LabelFont = New Font(tStr, tSng, p_Public.IntegerToFontStyle(tFSt))
+        Me.mo_LabelFont = New Font(tStr, tSng, goPublic.IntegerToFontStyle(tFSt))
         tInt = BinReader.ReadInt32 'Convert from Integer to Color
         Me.mo_LabelForeColor = Color.FromArgb(tInt)
         tInt = BinReader.ReadInt32 'Convert from Integer to Color
@@ -1109,13 +1109,13 @@ Public Class cWpts
         If Me.Points.Count > 0 Then
 
             'Convert the corners to the LocalX/Y system
-            p_Public.WorldConverter.MathConvert(100, p_Public.MapScreen.CrdSysId, _
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, _
                                                 Me.Bounds.Longitude_Min, Me.Bounds.Latitude_Max, TopLeftX, TopLeftY)
-            p_Public.WorldConverter.MathConvert(100, p_Public.MapScreen.CrdSysId, _
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, _
                                                 Me.Bounds.Longitude_Max, Me.Bounds.Latitude_Max, TopRightX, TopRightY)
-            p_Public.WorldConverter.MathConvert(100, p_Public.MapScreen.CrdSysId, _
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, _
                                                 Me.Bounds.Longitude_Max, Me.Bounds.Latitude_Min, BottomRightX, BottomRightY)
-            p_Public.WorldConverter.MathConvert(100, p_Public.MapScreen.CrdSysId, _
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, _
                                                 Me.Bounds.Longitude_Min, Me.Bounds.Latitude_Min, BottomLeftX, BottomLeftY)
 
             'Determine XMin & XMax Local from the corners
@@ -1146,8 +1146,8 @@ Public Class cWpts
 
         BinWriter.Write(Me.mo_Name)
         BinWriter.Write(Me.mo_Note)
-        p_Public.WriteBytes(BinWriter, Me.mo_TreeImageBytes)
-        p_Public.WriteImageName(BinWriter, Me.mo_TreeImage)
+        goPublic.WriteBytes(BinWriter, Me.mo_TreeImageBytes)
+        goPublic.WriteImageName(BinWriter, Me.mo_TreeImage)
 
         BinWriter.Write(Me.mo_PointDefaultName)
         BinWriter.Write(Me.mo_Visible)
@@ -1155,7 +1155,7 @@ Public Class cWpts
         BinWriter.Write(Me.mo_Moveable)
 
         'Labels are written as a language id
-        BinWriter.Write(p_Public.PropertyStringToLangId(Me.mo_ShowLabels))
+        BinWriter.Write(goPublic.PropertyStringToLangId(Me.mo_ShowLabels))
 
         'Convert all color objects to Int32
         BinWriter.Write(Me.mo_PointWidth)
@@ -1163,7 +1163,7 @@ Public Class cWpts
         BinWriter.Write(Me.mo_PointTransparency)
         BinWriter.Write(Me.mo_LabelFont.Name) 'GDI font from family name
         BinWriter.Write(Me.mo_LabelFont.Size) 'emSize
-        BinWriter.Write(p_Public.FontStyleToInteger(Me.mo_LabelFont.Style)) 'Save as integer
+        BinWriter.Write(goPublic.FontStyleToInteger(Me.mo_LabelFont.Style)) 'Save as integer
         BinWriter.Write(Me.mo_LabelForeColor.ToArgb)
         BinWriter.Write(Me.mo_LabelBackColor.ToArgb)
         BinWriter.Write(Me.mo_LabelBorderColor.ToArgb)
@@ -1204,12 +1204,12 @@ Public Class cWpts
                 Me.Points.Add(doPoint)
                 ' Progress advances once per point, so a caller that shows progress must include
                 ' these points in its maximum.
-                If ShowProgress = True Then p_Public.Progress.Value += 1
+                If ShowProgress = True Then goPublic.Progress.Value += 1
             Next
 
             Me.AfterEdit(True) : Return True
         Catch ex As Exception
-            p_Public.LogError(CStr(p_Public.Script.Title), CStr(p_Public.Script.Version), Enums.MapObjectType.Wpts, p_Public.GetLanguageValue(202, "", "", "", "", "", "", ""), p_Public.GetLanguageValue(457, "", "", "", "", "", "", ""), ex.Message, "", False) : Return False
+            goPublic.LogError(CStr(goPublic.Script.Title), CStr(goPublic.Script.Version), Enums.MapObjectType.Wpts, goPublic.GetLanguageValue(202, "", "", "", "", "", "", ""), goPublic.GetLanguageValue(457, "", "", "", "", "", "", ""), ex.Message, "", False) : Return False
         End Try
     End Function
 
@@ -1266,11 +1266,11 @@ Public Class cWpts
                 ' 100.
                 CrdX = shp.X + Xoffset
                 CrdY = shp.Y + Yoffset
-                p_Public.WorldConverter.MathConvert(CrdSysId, 100, CrdX, CrdY, MapX, MapY)
+                goPublic.WorldConverter.MathConvert(CrdSysId, 100, CrdX, CrdY, MapX, MapY)
                 ' A Z below 0.1 is treated as missing, and the altitude is looked up at the
                 ' converted position instead.
                 If shp.Z < 0.1 Then
-                    MapZ = p_Public.GetAltitude(100, MapX, MapY, False, "")
+                    MapZ = goPublic.GetAltitude(100, MapX, MapY, False, "")
                 Else
                     MapZ = shp.Z
                 End If
@@ -1282,7 +1282,7 @@ Public Class cWpts
                 If NameIndex > 0 Then
                     PName = frmImportShape.AttributeToString(shp, NameIndex)
                 Else
-                    PName = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, (i + 1).ToString(p_Public.Settings.PointNameFormat))
+                    PName = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, (i + 1).ToString(goPublic.Settings.PointNameFormat))
                 End If
                 doPt.Name = PName
                 Dim PNote As String = ""
@@ -1291,12 +1291,12 @@ Public Class cWpts
                 End If
                 doPt.Note = PNote
                 Me.Points.Add(doPt)
-                If ShowProgress = True Then p_Public.Progress.Value += 1
+                If ShowProgress = True Then goPublic.Progress.Value += 1
             Next
 
             Me.AfterEdit(False) : Return True
         Catch ex As Exception
-            p_Public.LogError(CStr(p_Public.Script.Title), CStr(p_Public.Script.Version), Enums.MapObjectType.Wpts, p_Public.GetLanguageValue(202, "", "", "", "", "", "", ""), p_Public.GetLanguageValue(457, "", "", "", "", "", "", ""), ex.Message, "", False) : Return False
+            goPublic.LogError(CStr(goPublic.Script.Title), CStr(goPublic.Script.Version), Enums.MapObjectType.Wpts, goPublic.GetLanguageValue(202, "", "", "", "", "", "", ""), goPublic.GetLanguageValue(457, "", "", "", "", "", "", ""), ex.Message, "", False) : Return False
         End Try
     End Function
 
@@ -1311,13 +1311,13 @@ Public Class cWpts
             Dim CrdX As Double = 0.0, CrdY As Double = 0.0
             For i As Integer = 0 To Me.Points.Count - 1
                 Pt = CType(Me.Points(i), cPoint)
-                p_Public.WorldConverter.MathConvert(100, CrdSysId, Pt.Longitude, Pt.Latitude, CrdX, CrdY)
+                goPublic.WorldConverter.MathConvert(100, CrdSysId, Pt.Longitude, Pt.Latitude, CrdX, CrdY)
                 shp.AddNode(CrdX, CrdY, Pt.Altitude, 0)
             Next
 
             SF.Write(shp) : Return True
         Catch ex As Exception
-            p_Public.LogError(CStr(p_Public.Script.Title), CStr(p_Public.Script.Version), Enums.MapObjectType.Wpts, p_Public.GetLanguageValue(202, "", "", "", "", "", "", ""), p_Public.GetLanguageValue(457, "", "", "", "", "", "", ""), ex.Message, "", False) : Return False
+            goPublic.LogError(CStr(goPublic.Script.Title), CStr(goPublic.Script.Version), Enums.MapObjectType.Wpts, goPublic.GetLanguageValue(202, "", "", "", "", "", "", ""), goPublic.GetLanguageValue(457, "", "", "", "", "", "", ""), ex.Message, "", False) : Return False
         End Try
     End Function
 
@@ -1368,7 +1368,7 @@ Public Class cWpts
 
     Public Overrides Function ShowInGoogleMaps() As Boolean
         Dim sList As ArrayList = Me.GetGoogleMapsScripts
-        Return p_Public.ExecuteGoogleMapsScripts(sList)
+        Return goPublic.ExecuteGoogleMapsScripts(sList)
     End Function
 
 #End Region
@@ -1402,7 +1402,7 @@ Public Class cWpts
             If Me.ProjectNode IsNot Nothing Then
                 Me.ProjectNode.Text = Value
             End If
-            If Me.mo_ProfileIndex <> -1 Then p_Public.DisplayActiveProfile()
+            If Me.mo_ProfileIndex <> -1 Then goPublic.DisplayActiveProfile()
         End Set
     End Property
 
@@ -1444,11 +1444,11 @@ Public Class cWpts
         Set(ByVal Value As System.Drawing.Image)
             If Me.mo_Copyright > 0 Then Return
             Me.mo_TreeImage = Value
-            If Me.mo_TreeImage IsNot Nothing Then Me.mo_TreeImage.Tag = p_Public.ImagePropertyTag
-            ' The stored bytes come from p_Public.ImageBytes rather than from Value, so that must
+            If Me.mo_TreeImage IsNot Nothing Then Me.mo_TreeImage.Tag = goPublic.ImagePropertyTag
+            ' The stored bytes come from goPublic.ImageBytes rather than from Value, so that must
             ' hold the bytes of the same image when this runs. Save writes these bytes, not the
             ' image.
-            Me.mo_TreeImageBytes = p_Public.ImageBytes
+            Me.mo_TreeImageBytes = goPublic.ImageBytes
             If Me.ProjectNode IsNot Nothing Then
                 Me.ProjectNode.Image = Value
             End If
@@ -1476,7 +1476,7 @@ Public Class cWpts
             ' names already set.
             For Each Pt As cPoint In Me.Points
                 cnt += 1
-                Pt.Name = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, cnt.ToString(p_Public.Settings.PointNameFormat))
+                Pt.Name = Replace(Me.mo_PointDefaultName, cPublic.mcParamPointsCount, cnt.ToString(goPublic.Settings.PointNameFormat))
             Next
             frmMain.fExplorer.RefreshContent()
         End Set
@@ -1501,9 +1501,9 @@ Public Class cWpts
             If Me.ProjectNode IsNot Nothing Then
                 ' The after-check event is suppressed while the tree checkbox is synced, so
                 ' setting the check does not trigger that event's handling.
-                p_Public.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 Me.ProjectNode.Checked = Value
-                p_Public.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property

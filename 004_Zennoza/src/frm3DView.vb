@@ -23,7 +23,7 @@ Public Class frm3DView
     Private cmousey As Integer
     Private startx As Integer 'Startposition van waaruit mouse is ingedrukt
     Private starty As Integer
-    Private Cursor3D As New System.Windows.Forms.Cursor(MainClass.GetEmbeddedResource("3dview.cur"))
+    Private Cursor3D As New System.Windows.Forms.Cursor(goPublic.GetEmbeddedResource("3dview.cur"))
     Private MButton As MouseButtons = MouseButtons.None
     Private Group As cGroup = Nothing 'Group that has to be removed
     Private Layer As cLayer = Nothing
@@ -139,32 +139,32 @@ Public Class frm3DView
     End Sub
 
     Public Sub PrepareEdit()
-        MainClass.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
     Private Sub SetLanguageStrings()
 
-        Me.Text = MainClass.GetLanguageValue(203)
-        btnCreate3DView.Text = MainClass.GetLanguageValue(266)
-        btnCreate3DView.Tooltip = MainClass.GetLanguageValue(266)
-        btnResetView.Tooltip = MainClass.GetLanguageValue(1212)
-        btnMoveLeft.Tooltip = MainClass.GetLanguageValue(267)
-        btnMoveRight.Tooltip = MainClass.GetLanguageValue(268)
-        btnMoveForward.Tooltip = MainClass.GetLanguageValue(270)
-        btnMoveBackward.Tooltip = MainClass.GetLanguageValue(271)
-        btnRotateLeft.Tooltip = MainClass.GetLanguageValue(380)
-        btnRotateRight.Tooltip = MainClass.GetLanguageValue(381)
-        btnRotateUp.Tooltip = MainClass.GetLanguageValue(1127)
-        btnRotateDown.Tooltip = MainClass.GetLanguageValue(1128)
-        btnCameraUp.Tooltip = MainClass.GetLanguageValue(1129)
-        btnCameraDown.Tooltip = MainClass.GetLanguageValue(1130)
-        btnZoomIn.Tooltip = MainClass.GetLanguageValue(68)
-        btnZoomOut.Tooltip = MainClass.GetLanguageValue(69)
-        btnSave.Tooltip = MainClass.GetLanguageValue(1177)
-        btnPrint.Tooltip = MainClass.GetLanguageValue(1208)
-        btnSettings.Tooltip = MainClass.GetLanguageValue(656)
+        Me.Text = goPublic.GetLanguageValue(203)
+        btnCreate3DView.Text = goPublic.GetLanguageValue(266)
+        btnCreate3DView.Tooltip = goPublic.GetLanguageValue(266)
+        btnResetView.Tooltip = goPublic.GetLanguageValue(1212)
+        btnMoveLeft.Tooltip = goPublic.GetLanguageValue(267)
+        btnMoveRight.Tooltip = goPublic.GetLanguageValue(268)
+        btnMoveForward.Tooltip = goPublic.GetLanguageValue(270)
+        btnMoveBackward.Tooltip = goPublic.GetLanguageValue(271)
+        btnRotateLeft.Tooltip = goPublic.GetLanguageValue(380)
+        btnRotateRight.Tooltip = goPublic.GetLanguageValue(381)
+        btnRotateUp.Tooltip = goPublic.GetLanguageValue(1127)
+        btnRotateDown.Tooltip = goPublic.GetLanguageValue(1128)
+        btnCameraUp.Tooltip = goPublic.GetLanguageValue(1129)
+        btnCameraDown.Tooltip = goPublic.GetLanguageValue(1130)
+        btnZoomIn.Tooltip = goPublic.GetLanguageValue(68)
+        btnZoomOut.Tooltip = goPublic.GetLanguageValue(69)
+        btnSave.Tooltip = goPublic.GetLanguageValue(1177)
+        btnPrint.Tooltip = goPublic.GetLanguageValue(1208)
+        btnSettings.Tooltip = goPublic.GetLanguageValue(656)
 
-        Me.ttMain.SetToolTip(sbarZ, MainClass.GetLanguageValue(282))
-        Me.ttMain.SetToolTip(sbarBearing, MainClass.GetLanguageValue(321))
+        Me.ttMain.SetToolTip(sbarZ, goPublic.GetLanguageValue(282))
+        Me.ttMain.SetToolTip(sbarBearing, goPublic.GetLanguageValue(321))
 
 
     End Sub
@@ -175,7 +175,7 @@ Public Class frm3DView
         Dim Width As Integer
         Dim Height As Integer
 
-        If MainClass.Settings.LoadFormSettings(Me, Left, Top, Width, Height) Then
+        If goPublic.Settings.LoadFormSettings(Me, Left, Top, Width, Height) Then
             Me.Left = Left
             Me.Top = Top
             Me.Width = Width
@@ -185,7 +185,7 @@ Public Class frm3DView
             Me.Top = 100
         End If
 
-        Dim Fname As String = MainClass.ApplicationDataFolder() & "\3d.dat"
+        Dim Fname As String = goPublic.ApplicationDataFolder() & "\3d.dat"
 
         ' If reading fails, the error is logged and the code jumps to the defaults. VS is only
         ' replaced after a complete deserialize.
@@ -198,7 +198,7 @@ Public Class frm3DView
                 Dim x As New System.Xml.Serialization.XmlSerializer(GetType(s3DViewSettings))
                 VS = CType(x.Deserialize(fs), s3DViewSettings)
             Catch ex As Exception
-                MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "LoadSettings", "Settings for 3d-view could not be loaded", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "LoadSettings", "Settings for 3d-view could not be loaded", ex.Message, "", False)
                 GoTo SetDefaults
             End Try
 
@@ -233,10 +233,10 @@ SetDefaults:
         Dim fs As System.IO.FileStream
 
         'Save position,size and visible
-        MainClass.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
 
         'Save extensive settings
-        Fname = MainClass.ApplicationDataFolder() & "\" & "3d.dat"
+        Fname = goPublic.ApplicationDataFolder() & "\" & "3d.dat"
         ' The old file is deleted first and then recreated. The close below has its own Try, which
         ' also covers fs being Nothing when the stream could not be created.
         Try
@@ -251,7 +251,7 @@ SetDefaults:
             Dim x As New System.Xml.Serialization.XmlSerializer(GetType(s3DViewSettings))
             x.Serialize(fs, VS)
         Catch ex As Exception
-            MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "SaveSettings", "Settings for 3d-view could not be saved", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "SaveSettings", "Settings for 3d-view could not be saved", ex.Message, "", False)
         End Try
 
         Try
@@ -263,8 +263,8 @@ SetDefaults:
     Private Sub CreateViewObject()
         Layer.MapObjects.Clear()
 
-        m_Area = New cArea(MainClass.GetLanguageValue(203), "3DView", _
-                            True, False, False, True, False, MainClass.GetLanguageValue(1209), 1, Color.Black, _
+        m_Area = New cArea(goPublic.GetLanguageValue(203), "3DView", _
+                            True, False, False, True, False, goPublic.GetLanguageValue(1209), 1, Color.Black, _
                              0, "", 1, System.Drawing.Color.White, 0, Color.Black, 220, "", Color.Black, True, False)
 
         ' The four corners outline the viewed area on the map: top-left, top-right, bottom-right,
@@ -288,15 +288,15 @@ SetDefaults:
         If Me.VS.DrawOnMap = False Then Exit Sub
 
         m_Route = New cRoute
-        m_Route.Name = MainClass.GetLanguageValue(203)
+        m_Route.Name = goPublic.GetLanguageValue(203)
         m_Route.Visible = True
         m_Route.Detectable = False
         m_Route.Moveable = False
         m_Route.ShowLine = True
         m_Route.ShowPoints = False
-        m_Route.ShowLabels = MainClass.GetLanguageValue(1209)
+        m_Route.ShowLabels = goPublic.GetLanguageValue(1209)
         m_Route.ShowCurve = False
-        m_Route.ShowDirection = MainClass.GetLanguageValue(189)
+        m_Route.ShowDirection = goPublic.GetLanguageValue(189)
         m_Route.LineWidth = 14
         m_Route.LineColor = System.Drawing.Color.Red
         m_Route.LineTransparency = 170
@@ -310,12 +310,12 @@ SetDefaults:
         Dim _X As Double, _Y As Double 'local screen crdSys
         ' The camera position is converted into coordinate system 100 before it is used as the
         ' start of the route.
-        MainClass.WorldConverter.MathConvert(MainClass.MapScreen.CrdSysId, 100, x, y, _X, _Y)
+        goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, x, y, _X, _Y)
 
         Dim X2 As Double, Y2 As Double 'world crdSys
         ' The direction line runs from the camera along its bearing for a quarter of ViewArea.
         ' Example: 5000 gives 1250.
-        MainClass.CalculateLonLatFromDistBearing(_X, _Y, bearing, VS.ViewArea / 4, X2, Y2)
+        goPublic.CalculateLonLatFromDistBearing(_X, _Y, bearing, VS.ViewArea / 4, X2, Y2)
 
         Dim p As New cPoint(_X, _Y, False) : m_Route.Points.Add(p)
         p = New cPoint(X2, Y2, False) : m_Route.Points.Add(p)
@@ -325,7 +325,7 @@ SetDefaults:
         Layer.MapObjects.Add(m_Route)
 
         'Redraw the screen
-        MainClass.RedrawScreen(False, False, True, False, False)
+        goPublic.RedrawScreen(False, False, True, False, False)
 
     End Sub
     Public Function Init3D() As Boolean
@@ -341,8 +341,8 @@ SetDefaults:
         ' Binds the 3D output to the picture box handle. TheDisplay3D is assigned even when Init
         ' fails, and FormClosed disposes it whenever it is not Nothing.
         If TheDisplay3D.Init(Me.pic3DView.Handle, ErrorString) = False Then
-            MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Init3D", "Call to mainclass's .Init failed.", ErrorString, "", False)
-            MessageBox.Show(MainClass.GetLanguageValue(204), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Init3D", "Call to mainclass's .Init failed.", ErrorString, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(204), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Else
             Return True
@@ -353,7 +353,7 @@ SetDefaults:
         'Creates a 3D view, rendering is done when "RenderView" is true
         frmMain.Cursor = Cursors.WaitCursor 'Creating a 3d view could take a while, given the parameters
 
-        Zennoza.MainClass.SetInfoText(Zennoza.MainClass.GetLanguageValue(263), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(263), False)
 
         Dim ErrStr As String = ""
         ' Clearing SettingsLoaded and setting SettingView makes every key, mouse, button, timer
@@ -364,30 +364,30 @@ SetDefaults:
         ' Restores a minimized form so pic3DView has its normal size for the render at the end.
         If Me.WindowState = FormWindowState.Minimized Then Me.WindowState = FormWindowState.Normal
 
-        fDMT = Zennoza.MainClass.GetDmt(MainClass.MapScreen.CrdSysId, Xc, Yc, True)
+        fDMT = goPublic.GetDmt(goPublic.MapScreen.CrdSysId, Xc, Yc, True)
 
         If fDMT Is Nothing Then
             'Initial cQuoDMT object creation failed.
-            Zennoza.MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create3DView", "No DMT is available for this area.", "Try to download World DTM.", "", False)
-            MessageBox.Show(MainClass.GetLanguageValue(206), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create3DView", "No DMT is available for this area.", "Try to download World DTM.", "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(206), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             'Close a previous dmt
             ErrStr = ""
             ' TheDisplay3D is only created in Init3D, which must have been called before this. A
             ' failed close is only logged; loading the new DMT still goes ahead.
-            If TheDisplay3D.CloseDmt(ErrStr) = False Then Zennoza.MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create3DView", "Call to Mainclass's .CloseDMT failed.", ErrStr, "", False)
+            If TheDisplay3D.CloseDmt(ErrStr) = False Then goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create3DView", "Call to Mainclass's .CloseDMT failed.", ErrStr, "", False)
             'Open map-area of the DMT using the new class. (self updating between DMT-Class and 3DLib)
 
             ErrStr = ""
             If TheDisplay3D.LoadDmt(fDMT.X1, fDMT.Y1, fDMT.X2, fDMT.Y2, fDMT.Cols, fDMT.Rows, fDMT.Resolution, fDMT.AltType, fDMT.Path, ErrStr) = False Then
-                Zennoza.MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create3DView", "Call to Mainclass's .OpenDMT failed.", ErrStr, "", False)
-                MessageBox.Show(MainClass.GetLanguageValue(255), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create3DView", "Call to Mainclass's .OpenDMT failed.", ErrStr, "", False)
+                MessageBox.Show(goPublic.GetLanguageValue(255), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
                 'Create the new view, resize it for best perspective
                 Dim ScreenMetX As Double = -1 : Dim ScreenMetY As Double = -1
-                Dim mpp As Double = Zennoza.MainClass.CalculateMetersPerPixel(Zennoza.MainClass.MapScreen.ZoomFactor, _
-                                MainClass.MapScreen.CrdSysId, MainClass.MapScreen.X1, MainClass.MapScreen.Y1, _
-                                Zennoza.MainClass.MapScreen.X2, Zennoza.MainClass.MapScreen.Y2, CInt(MainClass.MapScreen.Xpix), CInt(MainClass.MapScreen.Ypix), ScreenMetX, ScreenMetY)
+                Dim mpp As Double = goPublic.CalculateMetersPerPixel(goPublic.MapScreen.ZoomFactor, _
+                                goPublic.MapScreen.CrdSysId, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, _
+                                goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), ScreenMetX, ScreenMetY)
 
                 'Get origin of current view
                 View3D.rvw_x = CInt(Int(Xc / Me.fDMT.Resolution)) * Me.fDMT.Resolution 'view starts at ...
@@ -397,17 +397,17 @@ SetDefaults:
                 ' the texture is 1000x1000. Create2DMapImage refuses sides over 10000, so ViewArea
                 ' / mpp must stay at or below 10000. An mpp of 0 makes CInt throw.
                 Dim W As Integer = CInt(VS.ViewArea / 2 / mpp) 'Size of view in pixels
-                Dim KeepZoomCorrectionY As Double = MainClass.MapScreen.ZoomCorrectionY
-                MainClass.MapScreen.ZoomCorrectionY = 1
+                Dim KeepZoomCorrectionY As Double = goPublic.MapScreen.ZoomCorrectionY
+                goPublic.MapScreen.ZoomCorrectionY = 1
                 ' Example: W 500 and ZoomFactor 2 give corners 1000 units either side of rvw_x. Y
                 ' uses the same width because the correction was set to 1 above.
-                View3D.VW_X1 = View3D.rvw_x - W * MainClass.MapScreen.ZoomFactor
-                View3D.VW_Y1 = View3D.rvw_y - W * (MainClass.MapScreen.ZoomFactor / MainClass.MapScreen.ZoomCorrectionY)
-                View3D.VW_X2 = View3D.rvw_x + W * MainClass.MapScreen.ZoomFactor
-                View3D.VW_Y2 = View3D.rvw_y + W * (MainClass.MapScreen.ZoomFactor / MainClass.MapScreen.ZoomCorrectionY)
+                View3D.VW_X1 = View3D.rvw_x - W * goPublic.MapScreen.ZoomFactor
+                View3D.VW_Y1 = View3D.rvw_y - W * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
+                View3D.VW_X2 = View3D.rvw_x + W * goPublic.MapScreen.ZoomFactor
+                View3D.VW_Y2 = View3D.rvw_y + W * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
                 CreateViewObject() 'draw a symbol on the map
                 Dim a As Bitmap = Me.Create2DMapImage(W * 2, W * 2)
-                MainClass.MapScreen.ZoomCorrectionY = KeepZoomCorrectionY
+                goPublic.MapScreen.ZoomCorrectionY = KeepZoomCorrectionY
                 If a Is Nothing = False Then 'Succes 2d maps
 
                     Dim MS As New System.IO.MemoryStream
@@ -444,18 +444,18 @@ SetDefaults:
                                 End If
                             Else
                                 SettingsLoaded = False
-                                MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create3DView", "Call to MainClass's .Reset failed.", ErrStr, "", False)
-                                MessageBox.Show(MainClass.GetLanguageValue(264), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create3DView", "Call to MainClass's .Reset failed.", ErrStr, "", False)
+                                MessageBox.Show(goPublic.GetLanguageValue(264), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
                             End If
                         Else
                             SettingsLoaded = False
-                            MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create3DView", "Call to MainClass's .LoadTerrain failed.", ErrStr, "", False)
-                            MessageBox.Show(MainClass.GetLanguageValue(264), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create3DView", "Call to MainClass's .LoadTerrain failed.", ErrStr, "", False)
+                            MessageBox.Show(goPublic.GetLanguageValue(264), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
                     Else
                         SettingsLoaded = False
-                        MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create3DView", "Call to MainClass's .SetViewProperties failed.", ErrStr, "", False)
-                        MessageBox.Show(MainClass.GetLanguageValue(264), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create3DView", "Call to MainClass's .SetViewProperties failed.", ErrStr, "", False)
+                        MessageBox.Show(goPublic.GetLanguageValue(264), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                     MS.Close() : MS.Dispose() : MS = Nothing
 
@@ -467,7 +467,7 @@ SetDefaults:
         ' unblocked again.
         Me.SettingView = False
         Me.RefreshMenus()
-        Zennoza.MainClass.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -495,7 +495,7 @@ SetDefaults:
             Dim gx As Double, gy As Double 'Mappoint crdsys
             TheDisplay3D.Get2dCameraPosition(gx, gy)
 
-            Dim h As Double = MainClass.GetAltitude(MainClass.MapScreen.CrdSysId, gx, gy, False) '3d-crdsys is world
+            Dim h As Double = goPublic.GetAltitude(goPublic.MapScreen.CrdSysId, gx, gy, False) '3d-crdsys is world
             ' -9999 means no altitude is known at that point, and the camera altitude is then left
             ' as it is. Example: ground 312 plus LockAltitudeMeters 500 puts the camera at 812.
             If h <> -9999 Then
@@ -507,7 +507,7 @@ SetDefaults:
         Dim ErrStr As String = ""
 
         ' A render failure is only logged; the status bar and the map marker are still updated.
-        If TheDisplay3D.Render(ActualRatio, ErrStr) = False Then MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "RenderView", "mainclass's render failed.", ErrStr, "", False)
+        If TheDisplay3D.Render(ActualRatio, ErrStr) = False Then goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "RenderView", "mainclass's render failed.", ErrStr, "", False)
 
         RefreshStatusBar()
         ' Runs after every render, so the map marker and a redraw of the map follow each camera
@@ -518,7 +518,7 @@ SetDefaults:
     Private Function Create2DMapImage(ByVal Width As Integer, ByVal Height As Integer) As Bitmap 'Used for REAL-TIME map update
 
         If Width > 10000 Or Height > 10000 Then
-            MessageBox.Show(MainClass.GetLanguageValue(1131), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1131), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return Nothing
         End If
 
@@ -527,60 +527,60 @@ SetDefaults:
         Try
             Canvas = New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppPArgb)
         Catch ex As Exception
-            MessageBox.Show(MainClass.GetLanguageValue(1132), MainClass.Script.ProductName + MainClass.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "Create2DMapImage", "", ex.Message, Width.ToString & "x" & Height.ToString, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1132), goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "Create2DMapImage", "", ex.Message, Width.ToString & "x" & Height.ToString, False)
             Return Nothing
         End Try
 
         Dim g As Graphics = Graphics.FromImage(Canvas)
-        g.Clear(MainClass.MapScreen.MapBackgroundColor)
-        g.InterpolationMode = MainClass.Settings.MapInterpolation 'Use global setting
+        g.Clear(goPublic.MapScreen.MapBackgroundColor)
+        g.InterpolationMode = goPublic.Settings.MapInterpolation 'Use global setting
 
         Dim Map As cMap = Nothing
 
         ' Draw order sets the stacking: maps, then brightness, then static groups, then animated
         ' groups, then plugin drawing on top. Each later stage can cover an earlier one.
-        For k As Integer = 0 To MainClass.LoadedMaps.Count - 1
-            Map = CType(MainClass.LoadedMaps.Item(k), cMap)
+        For k As Integer = 0 To goPublic.LoadedMaps.Count - 1
+            Map = CType(goPublic.LoadedMaps.Item(k), cMap)
 
             If (Map.Activated Or Map.Subscription.IsValid) And Map.Visible Then
-                Map.DrawMap("", MainClass.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
+                Map.DrawMap("", goPublic.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
                            Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g, False, True, False, 0)
             End If
         Next
-        MainClass.DrawBrightness(g, MainClass.MapScreen.MapBrightness, Width, Height)
+        goPublic.DrawBrightness(g, goPublic.MapScreen.MapBrightness, Width, Height)
 
-        g.SmoothingMode = MainClass.Settings.Layers1Smoothing
+        g.SmoothingMode = goPublic.Settings.Layers1Smoothing
         Dim Group As cGroup = Nothing
 
-        For i As Integer = 0 To MainClass.Groups.Count - 1 Step 1
-            Group = CType(MainClass.Groups.Item(i), cGroup)
-            If Group.Animated = False Then Group.Draw(MainClass.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
+        For i As Integer = 0 To goPublic.Groups.Count - 1 Step 1
+            Group = CType(goPublic.Groups.Item(i), cGroup)
+            If Group.Animated = False Then Group.Draw(goPublic.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
                 Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g)
         Next
-        For i As Integer = 0 To MainClass.AppGroups.Count - 1 Step 1
-            Group = CType(MainClass.AppGroups.Item(i), cGroup)
-            If Group.AppGroupPrint And Group.Animated = False Then Group.Draw(MainClass.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
-                Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g)
-        Next
-
-
-        g.SmoothingMode = MainClass.Settings.Layers2Smoothing
-        For i As Integer = 0 To MainClass.Groups.Count - 1 Step 1
-            Group = CType(MainClass.Groups.Item(i), cGroup)
-            If Group.Animated Then Group.Draw(MainClass.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
-                Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g)
-        Next
-        For i As Integer = 0 To MainClass.AppGroups.Count - 1 Step 1
-            Group = CType(MainClass.AppGroups.Item(i), cGroup)
-            If Group.AppGroupPrint And Group.Animated Then Group.Draw(MainClass.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
+        For i As Integer = 0 To goPublic.AppGroups.Count - 1 Step 1
+            Group = CType(goPublic.AppGroups.Item(i), cGroup)
+            If Group.AppGroupPrint And Group.Animated = False Then Group.Draw(goPublic.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
                 Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g)
         Next
 
-        g.SmoothingMode = MainClass.Settings.PluginsSmoothing
 
-        frmMain.SendDrawMessage(MainClass.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
-            Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g, MainClass.MapScreen.ZoomCorrectionY, "frm3DView") 'Don't draw on screen
+        g.SmoothingMode = goPublic.Settings.Layers2Smoothing
+        For i As Integer = 0 To goPublic.Groups.Count - 1 Step 1
+            Group = CType(goPublic.Groups.Item(i), cGroup)
+            If Group.Animated Then Group.Draw(goPublic.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
+                Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g)
+        Next
+        For i As Integer = 0 To goPublic.AppGroups.Count - 1 Step 1
+            Group = CType(goPublic.AppGroups.Item(i), cGroup)
+            If Group.AppGroupPrint And Group.Animated Then Group.Draw(goPublic.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
+                Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g)
+        Next
+
+        g.SmoothingMode = goPublic.Settings.PluginsSmoothing
+
+        frmMain.SendDrawMessage(goPublic.MapScreen.ZoomFactor, Me.View3D.VW_X1, Me.View3D.VW_Y1, _
+            Me.View3D.VW_X2, Me.View3D.VW_Y2, Width, Height, g, goPublic.MapScreen.ZoomCorrectionY, "frm3DView") 'Don't draw on screen
 
         g.Dispose() : g = Nothing
 
@@ -610,19 +610,19 @@ SetDefaults:
             TheDisplay3D.Get2dCameraPosition(x, y)
 
             Dim x_string As String = "", y_string As String = ""
-            MainClass.WorldConverter.DisplayConvert(MainClass.MapScreen.CrdSysId, MainClass.MapScreen.DisplayCrdSysId, x, y, x_string, y_string)
+            goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, goPublic.MapScreen.DisplayCrdSysId, x, y, x_string, y_string)
 
             Dim XIdent As String = "", YIdent As String = ""
             XIdent = "" : YIdent = ""
-            MainClass.GetCoordSysName(MainClass.CoordSysNameKey(MainClass.MapScreen.DisplayCrdSysId), XIdent, YIdent)
+            goPublic.GetCoordSysName(goPublic.CoordSysNameKey(goPublic.MapScreen.DisplayCrdSysId), XIdent, YIdent)
             Me.ttMain.SetToolTip(Me.sbarX, XIdent)
             Me.ttMain.SetToolTip(Me.sbarY, YIdent)
 
             Me.sbarX.Text = x_string
             Me.sbarY.Text = y_string
             Dim h As Double = TheDisplay3D.Get2dCameraAltitude()
-            Me.sbarZ.Text = MainClass.ConvertDistanceToString(h, MainClass.Settings.DisplayAltitudeId)
-            Me.sbarBearing.Text = MainClass.ConvertBearingToString(TheDisplay3D.Get2dCameraDirection(True), 0)
+            Me.sbarZ.Text = goPublic.ConvertDistanceToString(h, goPublic.Settings.DisplayAltitudeId)
+            Me.sbarBearing.Text = goPublic.ConvertBearingToString(TheDisplay3D.Get2dCameraDirection(True), 0)
 
             If Me.fDMT Is Nothing = False Then
                 Me.sbarDMT.Text = fDMT.Name
@@ -652,7 +652,7 @@ SetDefaults:
         'Prints the current view
 
         Me.PrintViewAreaDoc = New System.Drawing.Printing.PrintDocument
-        PrintViewAreaDoc.DocumentName = MainClass.Script.ProductName + " - " + MainClass.GetLanguageValue(203)
+        PrintViewAreaDoc.DocumentName = goPublic.Script.ProductName + " - " + goPublic.GetLanguageValue(203)
 
         Dim DlgSettings As New System.Windows.Forms.PrintDialog()
         DlgSettings.Document = PrintViewAreaDoc
@@ -665,11 +665,11 @@ SetDefaults:
         DlgSettings.UseEXDialog = True 'This ACTUALLY works, but doesn't remember settings
 
         'Open the dialog, if user presses OK then start printing
-        If DlgSettings.ShowDialog(MainClass.GetMainForm) = Windows.Forms.DialogResult.OK Then '(Probably) blocks here until the Job is complete
+        If DlgSettings.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then '(Probably) blocks here until the Job is complete
 
             'Show waitcursor
             frmMain.Cursor = Cursors.WaitCursor
-            MainClass.RefreshWindows()
+            goPublic.RefreshWindows()
 
             'Save the view into a temporary file
             Me.SaveViewToTmpFile()
@@ -684,7 +684,7 @@ SetDefaults:
         DlgSettings.Dispose() : DlgSettings = Nothing
         PrintViewAreaDoc.Dispose()
 
-        MainClass.RefreshWindows()
+        goPublic.RefreshWindows()
 
     End Sub
 
@@ -723,8 +723,8 @@ SetDefaults:
         e.Graphics.DrawString(PrintViewAreaDoc.DocumentName, TitleFont, Brushes.Black, Left_, Top_ - 40)
 
         'Date to the top-right
-        Dim DateWidth As SizeF = e.Graphics.MeasureString(MainClass.Script.Date, TitleFont)
-        e.Graphics.DrawString(MainClass.Script.Date, TitleFont, Brushes.Black, Left_ + e.MarginBounds.Width - DateWidth.Width, Top_ - 40)
+        Dim DateWidth As SizeF = e.Graphics.MeasureString(goPublic.Script.Date, TitleFont)
+        e.Graphics.DrawString(goPublic.Script.Date, TitleFont, Brushes.Black, Left_ + e.MarginBounds.Width - DateWidth.Width, Top_ - 40)
 
         'Cleanup
         TitleFont.Dispose()
@@ -782,7 +782,7 @@ SetDefaults:
         frmMain.AddToLoadedForms(Me)
 
         'Check menu as part of file
-        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = Zennoza.MainClass.FindMenuCommand(frmMain.View3DMenuCommandName, "Map tile options")
+        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.View3DMenuCommandName, "Map tile options")
         ' The View menu item is checked while this form is open and unchecked again in FormClosed.
         If mc Is Nothing = False Then mc.Checked = True
 
@@ -813,16 +813,16 @@ SetDefaults:
 
         'Create groups and layer
         Group = New cGroup
-        Group.Name = MainClass.GetLanguageValue(203)
+        Group.Name = goPublic.GetLanguageValue(203)
         Group.Tag = "3DView"
         Group.Animated = True 'Must be set before adding to collection
         ' Create2DMapImage draws app groups only when AppGroupPrint is set. Keeping it False
         ' leaves the outline and route of this form out of the texture draped on the terrain.
         Group.AppGroupPrint = False
-        MainClass.AppGroups.Add(Group)
+        goPublic.AppGroups.Add(Group)
 
         Layer = New cLayer
-        Layer.Name = MainClass.GetLanguageValue(203)
+        Layer.Name = goPublic.GetLanguageValue(203)
         Layer.Tag = "3DView" : Group.Layers.Add(Layer)
 
     End Sub
@@ -831,20 +831,20 @@ SetDefaults:
         Dim ErrorString As String = ""
 
         If Not IsNothing(TheDisplay3D) Then 'Display3d was loaded
-            If TheDisplay3D.CloseDmt(ErrorString) = False Then MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "frm3DView_FormClosed", "Call to mainclass's .CloseDMT failed.", ErrorString, "", False)
+            If TheDisplay3D.CloseDmt(ErrorString) = False Then goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "frm3DView_FormClosed", "Call to mainclass's .CloseDMT failed.", ErrorString, "", False)
             TheDisplay3D.Dispose()
         End If
 
         ' Removing the group takes the marker off the map. The map is redrawn only when the marker
         ' was drawn and the application keeps running.
-        MainClass.AppGroups.Remove(Group)
-        If VS.DrawOnMap = True And MainClass.UnloadingApplication = False Then MainClass.RedrawScreen(False, False, True, False, True)
+        goPublic.AppGroups.Remove(Group)
+        If VS.DrawOnMap = True And goPublic.UnloadingApplication = False Then goPublic.RedrawScreen(False, False, True, False, True)
         Me.SaveSettings() 'Save currsettings for next showing of form
 
         frmMain.RemoveFromLoadedForms(CStr(Me.Tag))
 
         'check menu as part of file
-        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = Zennoza.MainClass.FindMenuCommand(frmMain.View3DMenuCommandName, "Map tile options")
+        Dim mc As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.View3DMenuCommandName, "Map tile options")
         If mc Is Nothing = False Then mc.Checked = False
     End Sub
 
@@ -861,7 +861,7 @@ SetDefaults:
 
         Dim ErrorString As String = ""
 
-        If TheDisplay3D.Reset(ActualRatio, ErrorString) = False Then MainClass.LogError(MainClass.Script.ProductName, MainClass.Script.CurrentModule, "frm3DView", "frm3DView_Resize", "Call to mainclass's .Reset failed.", ErrorString, "", False)
+        If TheDisplay3D.Reset(ActualRatio, ErrorString) = False Then goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "frm3DView_Resize", "Call to mainclass's .Reset failed.", ErrorString, "", False)
         ' The render is deferred to the timer. ResizeBegin and ResizeEnd come only from dragging
         ' the border, so a maximize or restore is rendered by the timer alone.
         tmrRender.Enabled = True 'Forces update after a certain timespans
@@ -890,7 +890,7 @@ SetDefaults:
 
     Private Sub btnCreate3DView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCreate3DView.Click
         'Create a 3d-view
-        Create3DView(MainClass.MapScreen.Xc, MainClass.MapScreen.Yc, True)
+        Create3DView(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, True)
     End Sub
 
     Private Sub btnResetView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetView.Click
@@ -961,14 +961,14 @@ SetDefaults:
         If AdjustWindowSize = True Then Exit Sub
         If SettingsLoaded = False Then Exit Sub
         Dim dlg As New System.Windows.Forms.SaveFileDialog
-        dlg.Title = MainClass.GetLanguageValue(1177)
-        dlg.Filter = MainClass.GetLanguageValue(1178)
+        dlg.Title = goPublic.GetLanguageValue(1177)
+        dlg.Filter = goPublic.GetLanguageValue(1178)
         dlg.FilterIndex = 1
         dlg.RestoreDirectory = True 'allows to change current directory
         If dlg.ShowDialog() = DialogResult.OK Then
 
             Me.Cursor = Cursors.WaitCursor
-            MainClass.SetInfoText(MainClass.GetLanguageValue(1179), False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1179), False)
 
             Dim ImgFormat As System.Drawing.Imaging.ImageFormat = Nothing
             ' FilterIndex is 1-based and must follow the order of the filter string: 1 bmp, 2 jpg,
@@ -1005,7 +1005,7 @@ SetDefaults:
             ' Schedules one render through the timer after the dialog and the save.
             tmrRender.Enabled = True
 
-            MainClass.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
             Me.Cursor = Cursors.Default
 
         End If
@@ -1024,7 +1024,7 @@ SetDefaults:
 
         Dim frm As New frm3DViewSettings
         frm.VS = Me.VS
-        If frm.ShowDialog(MainClass.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If frm.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             Me.VS = frm.VS
             If Me.SettingsLoaded = True Then 'recreate the view
                 ' The camera is read before the rebuild and written back after it, so a change of
@@ -1046,7 +1046,7 @@ SetDefaults:
                     Me.RenderView() 'show the 3d-view to the user
                     ' With DrawOnMap off, CreateRouteObject clears the layer but exits before
                     ' redrawing, so the map is redrawn here to remove the marker.
-                    If Me.VS.DrawOnMap = False Then MainClass.RedrawScreen(False, False, True, False, False)
+                    If Me.VS.DrawOnMap = False Then goPublic.RedrawScreen(False, False, True, False, False)
                 End If
             End If
         End If
@@ -1063,7 +1063,7 @@ SetDefaults:
         If SettingsLoaded = False Then Exit Sub
         Dim mx As Double, my As Double
         TheDisplay3D.Get2dCameraPosition(mx, my)
-        MainClass.CenterMap(MainClass.MapScreen.CrdSysId, mx, my, False)
+        goPublic.CenterMap(goPublic.MapScreen.CrdSysId, mx, my, False)
     End Sub
 
     Private Sub pic3dview_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles pic3DView.GotFocus
@@ -1113,7 +1113,7 @@ SetDefaults:
     Private Sub pic3DView_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pic3DView.Paint
         'Draw something on the control if no dmt is loaded yet
         If SettingsLoaded = False Then
-            Dim Msg As String = MainClass.GetLanguageValue(265)
+            Dim Msg As String = goPublic.GetLanguageValue(265)
             Dim MyFont As New Font("Arial", 8, FontStyle.Regular)
             Dim MyBrush As New SolidBrush(Color.Red)
             e.Graphics.DrawString(Msg, MyFont, MyBrush, 10, 10)

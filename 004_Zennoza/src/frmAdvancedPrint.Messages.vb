@@ -92,7 +92,7 @@ Partial Public Class frmAdvancedPrint
             For i As Integer = 0 To myPageLayer.MapObjects.Count - 1
                 lLine = myPageLayer.MapObjects(i)
                 If lLine.Visible = True And lLine.Detectable = True Then
-                    If lLine.IsOnPosition(MouseInfo.LocalX, MouseInfo.LocalY, MainApp.Settings.MouseMoveSensitivityPix, True) = True Then
+                    If lLine.IsOnPosition(MouseInfo.LocalX, MouseInfo.LocalY, goPublic.Settings.MouseMoveSensitivityPix, True) = True Then
 
                         ' The flag is raised only while the list selection is changed from code
                         ' and is lowered right after. List event handlers can test it to tell this
@@ -142,7 +142,7 @@ Partial Public Class frmAdvancedPrint
                 ' comes before the frames are redrawn.
                 If myPageLayer IsNot Nothing Then
                     If myPageLayer.MapObjects.Count > 0 Then
-                        MessageBox.Show(MainApp.GetLanguageValue(1695), MainApp.Script + MainApp.GetLanguageValue(1639), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        MessageBox.Show(goPublic.GetLanguageValue(1695), goPublic.Script + goPublic.GetLanguageValue(1639), MessageBoxButtons.OK, MessageBoxIcon.Warning)
 
                         DrawPageAsRectangle(True, True)
                     End If
@@ -155,7 +155,7 @@ Partial Public Class frmAdvancedPrint
     Public Sub PrepareEdit()
 
         'Disable edit
-        MainApp.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
 
     End Sub
 
@@ -169,90 +169,90 @@ Partial Public Class frmAdvancedPrint
 
         ' A doubled ampersand is removed entirely, not reduced to a single one, and the result is
         ' trimmed.
-        Text = MainApp.GetLanguageValue(1638, , , , , , "").Replace("&&", "").Trim
+        Text = goPublic.GetLanguageValue(1638, , , , , , "").Replace("&&", "").Trim
 
-        btnOpenPrintScript.Text = MainApp.GetLanguageValue(44)
-        btnOpenPrintScript.Tooltip = MainApp.GetLanguageValue(1648)
+        btnOpenPrintScript.Text = goPublic.GetLanguageValue(44)
+        btnOpenPrintScript.Tooltip = goPublic.GetLanguageValue(1648)
 
-        btnSavePrintScript.Text = MainApp.GetLanguageValue(797)
-        btnSavePrintScript.Tooltip = MainApp.GetLanguageValue(1649)
+        btnSavePrintScript.Text = goPublic.GetLanguageValue(797)
+        btnSavePrintScript.Tooltip = goPublic.GetLanguageValue(1649)
 
-        btnAddToProjectContent.Text = MainApp.GetLanguageValue(1696)
+        btnAddToProjectContent.Text = goPublic.GetLanguageValue(1696)
 
-        btnGeneratePages.Text = MainApp.GetLanguageValue(1650)
-        btnGeneratePages.Tooltip = MainApp.GetLanguageValue(1651)
+        btnGeneratePages.Text = goPublic.GetLanguageValue(1650)
+        btnGeneratePages.Tooltip = goPublic.GetLanguageValue(1651)
 
-        btnClearPages.Text = MainApp.GetLanguageValue(1652)
-        btnClearPages.Tooltip = MainApp.GetLanguageValue(1653)
+        btnClearPages.Text = goPublic.GetLanguageValue(1652)
+        btnClearPages.Tooltip = goPublic.GetLanguageValue(1653)
 
-        btnPrintPreview.Text = MainApp.GetLanguageValue(1654)
-        btnPrintPreview.Tooltip = MainApp.GetLanguageValue(1655)
+        btnPrintPreview.Text = goPublic.GetLanguageValue(1654)
+        btnPrintPreview.Tooltip = goPublic.GetLanguageValue(1655)
 
-        btnPrint.Text = MainApp.GetLanguageValue(904)
-        btnPrint.Tooltip = MainApp.GetLanguageValue(1656)
+        btnPrint.Text = goPublic.GetLanguageValue(904)
+        btnPrint.Tooltip = goPublic.GetLanguageValue(1656)
 
-        tabGeneral.Text = MainApp.GetLanguageValue(753)
-        tabTitlePage.Text = MainApp.GetLanguageValue(1323)
-        tabHeaderFooter.Text = MainApp.GetLanguageValue(1315)
-        tabPages.Text = MainApp.GetLanguageValue(1659)
+        tabGeneral.Text = goPublic.GetLanguageValue(753)
+        tabTitlePage.Text = goPublic.GetLanguageValue(1323)
+        tabHeaderFooter.Text = goPublic.GetLanguageValue(1315)
+        tabPages.Text = goPublic.GetLanguageValue(1659)
 
-        gbPrinterSetup.Text = MainApp.GetLanguageValue(1660)
-        btnPrinterSetup.Text = MainApp.GetLanguageValue(884)
-        gbPageSetup.Text = MainApp.GetLanguageValue(1661)
-        btnPageSetup.Text = MainApp.GetLanguageValue(884)
+        gbPrinterSetup.Text = goPublic.GetLanguageValue(1660)
+        btnPrinterSetup.Text = goPublic.GetLanguageValue(884)
+        gbPageSetup.Text = goPublic.GetLanguageValue(1661)
+        btnPageSetup.Text = goPublic.GetLanguageValue(884)
 
-        gbPosition.Text = MainApp.GetLanguageValue(1739)
-        lbPositionLeft.Text = MainApp.GetLanguageValue(1664)
-        lbPositionTop.Text = MainApp.GetLanguageValue(1665)
-        gbMapSetup.Text = MainApp.GetLanguageValue(1662)
-        lbMapScale.Text = MainApp.GetLanguageValue(1663)
-        lbMapWidth.Text = MainApp.GetLanguageValue(1666)
-        lbMapHeight.Text = MainApp.GetLanguageValue(1667)
-        chkMapSharpenLevel.Text = MainApp.GetLanguageValue(1668)
-        chkReliefShadingIntensity.Text = MainApp.GetLanguageValue(1669)
-        chkMapBrightness.Text = MainApp.GetLanguageValue(121)
-        chkMapRuler.Text = MainApp.GetLanguageValue(1670)
-        chkMapGrid.Text = MainApp.GetLanguageValue(1537)
-        lbInfo1.Text = MainApp.GetLanguageValue(1671)
-        gbMapOverlapSetup.Text = MainApp.GetLanguageValue(1672)
-        chkMapOverlapEnabled.Text = MainApp.GetLanguageValue(1673)
-        lbMapOverlapLeft.Text = MainApp.GetLanguageValue(1664)
-        lbMapOverlapRight.Text = MainApp.GetLanguageValue(1674)
-        lbMapOverlapTop.Text = MainApp.GetLanguageValue(1665)
-        lbMapOverlapBottom.Text = MainApp.GetLanguageValue(1675)
-        lbMapOverlapColor.Text = MainApp.GetLanguageValue(1676)
-        chkMapOverlapBW.Text = MainApp.GetLanguageValue(1715)
-        lbMapOverlapOpacity.Text = MainApp.GetLanguageValue(1677)
-        gbMiscPrintOptions.Text = MainApp.GetLanguageValue(1678)
-        chkPrintMapCornerCoordinates.Text = MainApp.GetLanguageValue(894)
-        chkPrintPunchMarks.Text = MainApp.GetLanguageValue(893)
-        chkPrintPageNumber.Text = MainApp.GetLanguageValue(1679)
-        chkPrintMapScale.Text = MainApp.GetLanguageValue(1740)
+        gbPosition.Text = goPublic.GetLanguageValue(1739)
+        lbPositionLeft.Text = goPublic.GetLanguageValue(1664)
+        lbPositionTop.Text = goPublic.GetLanguageValue(1665)
+        gbMapSetup.Text = goPublic.GetLanguageValue(1662)
+        lbMapScale.Text = goPublic.GetLanguageValue(1663)
+        lbMapWidth.Text = goPublic.GetLanguageValue(1666)
+        lbMapHeight.Text = goPublic.GetLanguageValue(1667)
+        chkMapSharpenLevel.Text = goPublic.GetLanguageValue(1668)
+        chkReliefShadingIntensity.Text = goPublic.GetLanguageValue(1669)
+        chkMapBrightness.Text = goPublic.GetLanguageValue(121)
+        chkMapRuler.Text = goPublic.GetLanguageValue(1670)
+        chkMapGrid.Text = goPublic.GetLanguageValue(1537)
+        lbInfo1.Text = goPublic.GetLanguageValue(1671)
+        gbMapOverlapSetup.Text = goPublic.GetLanguageValue(1672)
+        chkMapOverlapEnabled.Text = goPublic.GetLanguageValue(1673)
+        lbMapOverlapLeft.Text = goPublic.GetLanguageValue(1664)
+        lbMapOverlapRight.Text = goPublic.GetLanguageValue(1674)
+        lbMapOverlapTop.Text = goPublic.GetLanguageValue(1665)
+        lbMapOverlapBottom.Text = goPublic.GetLanguageValue(1675)
+        lbMapOverlapColor.Text = goPublic.GetLanguageValue(1676)
+        chkMapOverlapBW.Text = goPublic.GetLanguageValue(1715)
+        lbMapOverlapOpacity.Text = goPublic.GetLanguageValue(1677)
+        gbMiscPrintOptions.Text = goPublic.GetLanguageValue(1678)
+        chkPrintMapCornerCoordinates.Text = goPublic.GetLanguageValue(894)
+        chkPrintPunchMarks.Text = goPublic.GetLanguageValue(893)
+        chkPrintPageNumber.Text = goPublic.GetLanguageValue(1679)
+        chkPrintMapScale.Text = goPublic.GetLanguageValue(1740)
 
-        gbMap.Text = MainApp.GetLanguageValue(888)
-        gbTitlePage.Text = MainApp.GetLanguageValue(1323)
-        chkTitlePageEnabled.Text = MainApp.GetLanguageValue(1673)
-        btnTitlePageSelectFont.Text = MainApp.GetLanguageValue(1318)
-        gbHeader.Text = MainApp.GetLanguageValue(1316)
-        chkHeaderEnabled.Text = MainApp.GetLanguageValue(1673)
-        lbHeaderLeft.Text = MainApp.GetLanguageValue(1664)
-        lbHeaderTop.Text = MainApp.GetLanguageValue(1665)
-        gbFooter.Text = MainApp.GetLanguageValue(1317)
-        chkFooterEnabled.Text = MainApp.GetLanguageValue(1673)
-        lbFooterLeft.Text = MainApp.GetLanguageValue(1664)
-        lbFooterTop.Text = MainApp.GetLanguageValue(1665)
-        gbSource.Text = MainApp.GetLanguageValue(1680)
-        rbSourceEmpty.Text = MainApp.GetLanguageValue(1681)
-        rbSourceSelection.Text = MainApp.GetLanguageValue(1682)
-        chkPagesFromBounds.Text = MainApp.GetLanguageValue(1683)
-        gbPages.Text = MainApp.GetLanguageValue(1659)
-        chkMoveAllPages.Text = MainApp.GetLanguageValue(1319)
-        chkLockMovePages.Text = MainApp.GetLanguageValue(1747)
+        gbMap.Text = goPublic.GetLanguageValue(888)
+        gbTitlePage.Text = goPublic.GetLanguageValue(1323)
+        chkTitlePageEnabled.Text = goPublic.GetLanguageValue(1673)
+        btnTitlePageSelectFont.Text = goPublic.GetLanguageValue(1318)
+        gbHeader.Text = goPublic.GetLanguageValue(1316)
+        chkHeaderEnabled.Text = goPublic.GetLanguageValue(1673)
+        lbHeaderLeft.Text = goPublic.GetLanguageValue(1664)
+        lbHeaderTop.Text = goPublic.GetLanguageValue(1665)
+        gbFooter.Text = goPublic.GetLanguageValue(1317)
+        chkFooterEnabled.Text = goPublic.GetLanguageValue(1673)
+        lbFooterLeft.Text = goPublic.GetLanguageValue(1664)
+        lbFooterTop.Text = goPublic.GetLanguageValue(1665)
+        gbSource.Text = goPublic.GetLanguageValue(1680)
+        rbSourceEmpty.Text = goPublic.GetLanguageValue(1681)
+        rbSourceSelection.Text = goPublic.GetLanguageValue(1682)
+        chkPagesFromBounds.Text = goPublic.GetLanguageValue(1683)
+        gbPages.Text = goPublic.GetLanguageValue(1659)
+        chkMoveAllPages.Text = goPublic.GetLanguageValue(1319)
+        chkLockMovePages.Text = goPublic.GetLanguageValue(1747)
 
-        btnPagesInsert.Text = MainApp.GetLanguageValue(1684)
-        btnPagesRemove.Text = MainApp.GetLanguageValue(1685)
-        btnPagesMoveUp.Text = MainApp.GetLanguageValue(1686)
-        btnPagesMoveDown.Text = MainApp.GetLanguageValue(1687)
+        btnPagesInsert.Text = goPublic.GetLanguageValue(1684)
+        btnPagesRemove.Text = goPublic.GetLanguageValue(1685)
+        btnPagesMoveUp.Text = goPublic.GetLanguageValue(1686)
+        btnPagesMoveDown.Text = goPublic.GetLanguageValue(1687)
 
     End Sub
 

@@ -18,17 +18,17 @@ Public Class frmBatchConverter
 
         'form localization 
         '.........................................................
-        Me.Text = oApp.GetLanguageValue(1420, "", "", "", "", "", "", "")
-        Me.gbInput.Text = oApp.GetLanguageValue(1421, "", "", "", "", "", "", "")
-        Me.lbInputFolder.Text = oApp.GetLanguageValue(1422, "", "", "", "", "", "", "")
-        Me.lbInputFileType.Text = oApp.GetLanguageValue(1423, "", "", "", "", "", "", "")
-        Me.btnInputFolderBrowse.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")
-        Me.gbOutput.Text = oApp.GetLanguageValue(1424, "", "", "", "", "", "", "")
-        Me.lbOutputFolder.Text = oApp.GetLanguageValue(1422, "", "", "", "", "", "", "")
-        Me.btnOutputFolderBrowse.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")
-        Me.lbInfo.Text = oApp.GetLanguageValue(1433, "", "", "", "", "", "", "")
-        Me.btnConvert.Text = oApp.GetLanguageValue(1425, "", "", "", "", "", "", "")
-        Me.btnClose.Text = oApp.GetLanguageValue(215, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(1420, "", "", "", "", "", "", "")
+        Me.gbInput.Text = goPublic.GetLanguageValue(1421, "", "", "", "", "", "", "")
+        Me.lbInputFolder.Text = goPublic.GetLanguageValue(1422, "", "", "", "", "", "", "")
+        Me.lbInputFileType.Text = goPublic.GetLanguageValue(1423, "", "", "", "", "", "", "")
+        Me.btnInputFolderBrowse.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")
+        Me.gbOutput.Text = goPublic.GetLanguageValue(1424, "", "", "", "", "", "", "")
+        Me.lbOutputFolder.Text = goPublic.GetLanguageValue(1422, "", "", "", "", "", "", "")
+        Me.btnOutputFolderBrowse.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")
+        Me.lbInfo.Text = goPublic.GetLanguageValue(1433, "", "", "", "", "", "", "")
+        Me.btnConvert.Text = goPublic.GetLanguageValue(1425, "", "", "", "", "", "", "")
+        Me.btnClose.Text = goPublic.GetLanguageValue(215, "", "", "", "", "", "", "")
 
 
         'load settings
@@ -43,7 +43,7 @@ Public Class frmBatchConverter
 
         'prepare form for fixed size
         '.........................................................
-        Call oApp.PrepareFixedSizeFormAutoScroll(Me)
+        Call goPublic.PrepareFixedSizeFormAutoScroll(Me)
 
     End Sub
     ''' <summary>
@@ -65,7 +65,7 @@ Public Class frmBatchConverter
         '.....................................................................................................................................
         Dim fd As New FolderBrowserDialog
         With fd
-            .Description = oApp.GetLanguageValue(1426, "", "", "", "", "", "", "")
+            .Description = goPublic.GetLanguageValue(1426, "", "", "", "", "", "", "")
             .RootFolder = Environment.SpecialFolder.Desktop
             .ShowNewFolderButton = False
             ' On cancel the folder already in the box is kept.
@@ -78,7 +78,7 @@ Public Class frmBatchConverter
         '.....................................................................................................................................
         Dim fd As New FolderBrowserDialog
         With fd
-            .Description = oApp.GetLanguageValue(1427, "", "", "", "", "", "", "")
+            .Description = goPublic.GetLanguageValue(1427, "", "", "", "", "", "", "")
             .RootFolder = Environment.SpecialFolder.Desktop
             .ShowNewFolderButton = False
             If .ShowDialog() = DialogResult.OK Then txtOutputFolder.Text = .SelectedPath
@@ -98,7 +98,7 @@ Public Class frmBatchConverter
         '...............................................................
         If sIDir = "" Or Not IO.Directory.Exists(sIDir) Then
 
-            MessageBox.Show(oApp.GetLanguageValue(1428, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1428, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
 
@@ -107,7 +107,7 @@ Public Class frmBatchConverter
         '...............................................................
         If sODir = "" Or Not IO.Directory.Exists(sODir) Then
 
-            MessageBox.Show(oApp.GetLanguageValue(1429, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1429, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
 
@@ -116,7 +116,7 @@ Public Class frmBatchConverter
         ' .....................................................................................
         If iItem Is Nothing Then
 
-            MessageBox.Show(oApp.GetLanguageValue(1430, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1430, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
 
@@ -126,7 +126,7 @@ Public Class frmBatchConverter
         ' Repeats the empty-type exclusion made when the list is filled.
         If ie.FileType = "" Then
 
-            MessageBox.Show(oApp.GetLanguageValue(1430, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1430, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
 
@@ -136,7 +136,7 @@ Public Class frmBatchConverter
         Cursor.Current = Cursors.WaitCursor
         ' Conversion runs on the UI thread, so the label is updated through DisplayInfo, which
         ' repaints it immediately.
-        Call Me.DisplayInfo(oApp.GetLanguageValue(1434, "", "", "", "", "", "", ""))   'inicializace a získání informace o počtu souborů
+        Call Me.DisplayInfo(goPublic.GetLanguageValue(1434, "", "", "", "", "", "", ""))   'inicializace a získání informace o počtu souborů
         ' The format is remembered even when no file matches or every conversion fails.
         Me.LastUsedImportExportCode = ie.Code
 
@@ -146,13 +146,13 @@ Public Class frmBatchConverter
 
         If sa.Length < 1 Then
 
-            MessageBox.Show(oApp.GetLanguageValue(1435, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1435, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
             Dim iError As Integer = 0
 
             For i As Integer = 0 To sa.Length - 1
                 ' The counter is 1-based, e.g. file 3 of 10 for i = 2.
-                Call Me.DisplayInfo(oApp.GetLanguageValue(1437, (i + 1).ToString, sa.Length.ToString, "", "", "", "", ""))
+                Call Me.DisplayInfo(goPublic.GetLanguageValue(1437, (i + 1).ToString, sa.Length.ToString, "", "", "", "", ""))
 
                 ' A failed file is only counted and the loop moves on to the next one.
                 If Not Me.Convert(sa(i), ie, sODir) Then iError += 1
@@ -161,13 +161,13 @@ Public Class frmBatchConverter
 
             ' A single failure is enough for the warning, which does not say which files failed.
             If iError > 0 Then
-                MessageBox.Show(oApp.GetLanguageValue(1438, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(goPublic.GetLanguageValue(1438, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else
-                MessageBox.Show(oApp.GetLanguageValue(1432, "", "", "", "", "", "", ""), oApp.Script.AddOn + oApp.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(goPublic.GetLanguageValue(1432, "", "", "", "", "", "", ""), goPublic.Script.AddOn + goPublic.GetLanguageValue(1431, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
         End If
-        Call Me.DisplayInfo(oApp.GetLanguageValue(1436, "", "", "", "", "", "", ""))   'Převod dokončen
+        Call Me.DisplayInfo(goPublic.GetLanguageValue(1436, "", "", "", "", "", "", ""))   'Převod dokončen
         Cursor.Current = Cursors.Default
 
     End Sub
@@ -188,8 +188,8 @@ Public Class frmBatchConverter
 
             Dim ie As New cPublic.sImportExport
 
-            For i As Integer = 0 To oApp.ImportFileTypes.Count - 1
-                ie = CType(oApp.ImportFileTypes.Item(i), cPublic.sImportExport)
+            For i As Integer = 0 To goPublic.ImportFileTypes.Count - 1
+                ie = CType(goPublic.ImportFileTypes.Item(i), cPublic.sImportExport)
 
 
                 'check file type
@@ -244,13 +244,13 @@ Public Class frmBatchConverter
     Private Function Convert(ByVal InFile As String, ByVal IE As cPublic.sImportExport,
                              ByVal OutputFolder As String) As Boolean
         '..........................................................................
-        Dim gpx As DravaRex.gpx11.gpxType = oApp.GpsBabelConvertToGpx(InFile, IE, False)
+        Dim gpx As DravaRex.gpx11.gpxType = goPublic.GpsBabelConvertToGpx(InFile, IE, False)
         ' Each stage returns False on Nothing, and the caller counts that as a failed file.
         If gpx Is Nothing Then Return False
 
 
         '..........................................................................
-        Dim g As cGroup = oApp.ConvertGpxToProjectObjects(gpx, IO.Path.GetFileName(InFile), False)
+        Dim g As cGroup = goPublic.ConvertGpxToProjectObjects(gpx, IO.Path.GetFileName(InFile), False)
         If g Is Nothing Then Return False
 
 
@@ -264,7 +264,7 @@ Public Class frmBatchConverter
 
         ' The output name is the input name without extension plus the project extension. For
         ' example, C:\Out\ and track.gpx give C:\Out\track with that extension.
-        Return oApp.SaveProjectEx(OutFile, Projects)
+        Return goPublic.SaveProjectEx(OutFile, Projects)
 
 
     End Function
@@ -274,7 +274,7 @@ Public Class frmBatchConverter
         Dim settings As ArrayList = Nothing
         ' If no settings are stored, the folders stay empty and the format code keeps its GPX
         ' default.
-        If Not oApp.Settings.LoadFormSettingsEx(Me.Name, settings) Then Exit Sub
+        If Not goPublic.Settings.LoadFormSettingsEx(Me.Name, settings) Then Exit Sub
 
 
         ' Shorter lists are accepted; each missing position simply leaves its value unchanged.
@@ -299,7 +299,7 @@ Public Class frmBatchConverter
 
         Catch ex As System.Exception
             ' A failed read is only logged, and the fields read before the failure are kept.
-            oApp.LogError(oApp.Script.AddOn, oApp.Script.CurrentSourceFile, "frmBatchConverter",
+            goPublic.LogError(goPublic.Script.AddOn, goPublic.Script.CurrentSourceFile, "frmBatchConverter",
                                cSettings.ErrorLogSectionMinor, cSettings.ErrorLogSectionFormLoad, ex.Message, "", False)
         End Try
 
@@ -326,7 +326,7 @@ Public Class frmBatchConverter
 
         'save
         '.......................................................
-        oApp.Settings.SaveFormSettingsEx(Me.Name, settings)
+        goPublic.Settings.SaveFormSettingsEx(Me.Name, settings)
 
     End Sub
 

@@ -20,83 +20,83 @@ Partial Public Class frmPreferences
     ''' placeholders in the text and are empty where the text has none.
     ''' </summary>
     Private Sub LanguageUpdate_ControlsText()
-        Me.Text = oApp.GetLanguageValue(714, "", "", "", "", "", "", "")                                    'Preferences
-        btnOK.Text = oApp.GetLanguageValue(384, "", "", "", "", "", "", "")                                 'OK
-        btnCancel.Text = oApp.GetLanguageValue(374, "", "", "", "", "", "", "")                             'Cancel
+        Me.Text = goPublic.GetLanguageValue(714, "", "", "", "", "", "", "")                                    'Preferences
+        btnOK.Text = goPublic.GetLanguageValue(384, "", "", "", "", "", "", "")                                 'OK
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")                             'Cancel
 
-        Me.tabGeneral.Title = oApp.GetLanguageValue(990, "", "", "", "", "", "", "")                        'General 
-        Me.tabGraphics.Title = oApp.GetLanguageValue(991, "", "", "", "", "", "", "")                       'Graphics
-        Me.tabFolders.Title = oApp.GetLanguageValue(992, "", "", "", "", "", "", "")                        'Folders
-        Me.tabInternet.Title = oApp.GetLanguageValue(1342, "", "", "", "", "", "", "")                      'Internet
-        Me.tabStartup.Title = oApp.GetLanguageValue(1574, "", "", "", "", "", "", "")                       'Startup
+        Me.tabGeneral.Title = goPublic.GetLanguageValue(990, "", "", "", "", "", "", "")                        'General 
+        Me.tabGraphics.Title = goPublic.GetLanguageValue(991, "", "", "", "", "", "", "")                       'Graphics
+        Me.tabFolders.Title = goPublic.GetLanguageValue(992, "", "", "", "", "", "", "")                        'Folders
+        Me.tabInternet.Title = goPublic.GetLanguageValue(1342, "", "", "", "", "", "", "")                      'Internet
+        Me.tabStartup.Title = goPublic.GetLanguageValue(1574, "", "", "", "", "", "", "")                       'Startup
 
         'startup tab
-        Me.lbApplicationProfile.Text = oApp.GetLanguageValue(1576, "", "", "", "", "", "", "")              'Profile
-        Me.lbApplicationLanguage.Text = oApp.GetLanguageValue(685, "", "", "", "", "", "", "")              'Language
-        Me.lbLangInfo.Text = oApp.GetLanguageValue(690, "", "", "", "", "", "", "")                         'See options section for language updates. 
-        Me.lbWindowTransparencyValue.Text = oApp.GetLanguageValue(687, "", "", "", "", "", "", "")          'Transparency (5-100%)
-        Me.lbMonitorWidth.Text = oApp.GetLanguageValue(688, "", "", "", "", "", "", "")                     'Monitor width 
-        Me.lbGradeConsideredAsLevelCap.Text = oApp.GetLanguageValue(826, "", "", "", "", "", "", "")        'Grades below this will be considered as level (5-15%)
-        Me.lbSimplifyToleranceCap.Text = oApp.GetLanguageValue(1304, "", "", "", "", "", "", "")            'Point simplify tolerance (0-5m)
-        Me.chkShowTooltipOnMap.Text = oApp.GetLanguageValue(686, "", "", "", "", "", "", "")                'Show tooltips on map
-        Me.chkAutoSortLoadedMaps.Text = oApp.GetLanguageValue(1227, "", "", "", "", "", "", "")             'Sort loaded maps in project tree
-        Me.chkAutoSetZoomLevelOnMapLoad.Text = oApp.GetLanguageValue(1291, "", "", "", "", "", "", "")      'Set zoom level based on loaded maps after project load
-        Me.chkLockMoveToPointsOnly.Text = oApp.GetLanguageValue(937, "", "", "", "", "", "", "")            'Snap to nearby points when editing
-        Me.chkOpenLastProjectAtStartup.Text = oApp.GetLanguageValue(1305, "", "", "", "", "", "", "")       'Open last project on startup
-        Me.chkDisplayNegativeBearing.Text = oApp.GetLanguageValue(1325, "", "", "", "", "", "", "")         'Display negative bearings
-        Me.chkProjectTreeCheckboxes.Text = oApp.GetLanguageValue(1381, "", "", "", "", "", "", "")          'Show Project Tree Checkboxes
+        Me.lbApplicationProfile.Text = goPublic.GetLanguageValue(1576, "", "", "", "", "", "", "")              'Profile
+        Me.lbApplicationLanguage.Text = goPublic.GetLanguageValue(685, "", "", "", "", "", "", "")              'Language
+        Me.lbLangInfo.Text = goPublic.GetLanguageValue(690, "", "", "", "", "", "", "")                         'See options section for language updates. 
+        Me.lbWindowTransparencyValue.Text = goPublic.GetLanguageValue(687, "", "", "", "", "", "", "")          'Transparency (5-100%)
+        Me.lbMonitorWidth.Text = goPublic.GetLanguageValue(688, "", "", "", "", "", "", "")                     'Monitor width 
+        Me.lbGradeConsideredAsLevelCap.Text = goPublic.GetLanguageValue(826, "", "", "", "", "", "", "")        'Grades below this will be considered as level (5-15%)
+        Me.lbSimplifyToleranceCap.Text = goPublic.GetLanguageValue(1304, "", "", "", "", "", "", "")            'Point simplify tolerance (0-5m)
+        Me.chkShowTooltipOnMap.Text = goPublic.GetLanguageValue(686, "", "", "", "", "", "", "")                'Show tooltips on map
+        Me.chkAutoSortLoadedMaps.Text = goPublic.GetLanguageValue(1227, "", "", "", "", "", "", "")             'Sort loaded maps in project tree
+        Me.chkAutoSetZoomLevelOnMapLoad.Text = goPublic.GetLanguageValue(1291, "", "", "", "", "", "", "")      'Set zoom level based on loaded maps after project load
+        Me.chkLockMoveToPointsOnly.Text = goPublic.GetLanguageValue(937, "", "", "", "", "", "", "")            'Snap to nearby points when editing
+        Me.chkOpenLastProjectAtStartup.Text = goPublic.GetLanguageValue(1305, "", "", "", "", "", "", "")       'Open last project on startup
+        Me.chkDisplayNegativeBearing.Text = goPublic.GetLanguageValue(1325, "", "", "", "", "", "", "")         'Display negative bearings
+        Me.chkProjectTreeCheckboxes.Text = goPublic.GetLanguageValue(1381, "", "", "", "", "", "", "")          'Show Project Tree Checkboxes
         ' The application name goes into the first placeholder of text 1459.
-        Me.chkCheckForQuoDVD.Text = oApp.GetLanguageValue(1459, CStr(oApp.Script.AppName), "", "", "", "", "", "")  'Check for Quo map installer when starting <AppName>... 
-        Me.chkShowNoteInTooltipOnMap.Text = oApp.GetLanguageValue(1492, "", "", "", "", "", "", "")         'Show notes in point tooltips
-        Me.chkAutoRenamePointsAfterEdit.Text = oApp.GetLanguageValue(1557, "", "", "", "", "", "", "")      'Automatically rename points after edit
-        Me.chkShowNewWaypointWindow.Text = oApp.GetLanguageValue(1560, "", "", "", "", "", "", "")          'Show dialog for new points 
-        Me.chkCreateProjectBakFile.Text = oApp.GetLanguageValue(1636, "", "", "", "", "", "", "")           'Make a backup copy of projects
-        Me.chkDeleteProjectsBakFiles.Text = oApp.GetLanguageValue(1637, "", "", "", "", "", "", "")         'Delete backup copy of projects when deleting project
+        Me.chkCheckForQuoDVD.Text = goPublic.GetLanguageValue(1459, CStr(goPublic.Script.AppName), "", "", "", "", "", "")  'Check for Quo map installer when starting <AppName>... 
+        Me.chkShowNoteInTooltipOnMap.Text = goPublic.GetLanguageValue(1492, "", "", "", "", "", "", "")         'Show notes in point tooltips
+        Me.chkAutoRenamePointsAfterEdit.Text = goPublic.GetLanguageValue(1557, "", "", "", "", "", "", "")      'Automatically rename points after edit
+        Me.chkShowNewWaypointWindow.Text = goPublic.GetLanguageValue(1560, "", "", "", "", "", "", "")          'Show dialog for new points 
+        Me.chkCreateProjectBakFile.Text = goPublic.GetLanguageValue(1636, "", "", "", "", "", "", "")           'Make a backup copy of projects
+        Me.chkDeleteProjectsBakFiles.Text = goPublic.GetLanguageValue(1637, "", "", "", "", "", "", "")         'Delete backup copy of projects when deleting project
 
-        Me.gbQuo1xMaps.Text = oApp.GetLanguageValue(1075, "", "", "", "", "", "", "")                       'Quo 1.x Maps
-        Me.chkUseQuo1xMaps.Text = oApp.GetLanguageValue(1074, "", "", "", "", "", "", "")                   'Use Quo 1.x Maps
+        Me.gbQuo1xMaps.Text = goPublic.GetLanguageValue(1075, "", "", "", "", "", "", "")                       'Quo 1.x Maps
+        Me.chkUseQuo1xMaps.Text = goPublic.GetLanguageValue(1074, "", "", "", "", "", "", "")                   'Use Quo 1.x Maps
 
         'Drawing
-        Me.gbMaps.Text = oApp.GetLanguageValue(689, "", "", "", "", "", "", "")                             'Maps
-        Me.lbMapsInterpolation.Text = oApp.GetLanguageValue(691, "", "", "", "", "", "", "")                'Interpolation quality
-        Me.lbMapBuffer.Text = oApp.GetLanguageValue(700, "", "", "", "", "", "", "")                        'Map buffer
-        Me.lbMapBufferMin.Text = oApp.GetLanguageValue(701, "", "", "", "", "", "", "")                     '(Min: 0%)
-        Me.lbMapBufferMax.Text = oApp.GetLanguageValue(702, "", "", "", "", "", "", "")                     '(Max: 200%)
-        Me.lbMapBufferInfo.Text = oApp.GetLanguageValue(703, "", "", "", "", "", "", "")                    'How much extra of the loaded map to buffer before updating.
-        Me.btnClearMapBuffer.Text = oApp.GetLanguageValue(1331, "", "", "", "", "", "", "")                 'Clear map buffer 
-        Me.gbDrawing.Text = oApp.GetLanguageValue(706, "", "", "", "", "", "", "")                          'Drawing 
-        Me.lbMapObjects.Text = oApp.GetLanguageValue(707, "", "", "", "", "", "", "")                       'Map objects
-        Me.lbRealTimeObjects.Text = oApp.GetLanguageValue(708, "", "", "", "", "", "", "")                  'Real time objects
+        Me.gbMaps.Text = goPublic.GetLanguageValue(689, "", "", "", "", "", "", "")                             'Maps
+        Me.lbMapsInterpolation.Text = goPublic.GetLanguageValue(691, "", "", "", "", "", "", "")                'Interpolation quality
+        Me.lbMapBuffer.Text = goPublic.GetLanguageValue(700, "", "", "", "", "", "", "")                        'Map buffer
+        Me.lbMapBufferMin.Text = goPublic.GetLanguageValue(701, "", "", "", "", "", "", "")                     '(Min: 0%)
+        Me.lbMapBufferMax.Text = goPublic.GetLanguageValue(702, "", "", "", "", "", "", "")                     '(Max: 200%)
+        Me.lbMapBufferInfo.Text = goPublic.GetLanguageValue(703, "", "", "", "", "", "", "")                    'How much extra of the loaded map to buffer before updating.
+        Me.btnClearMapBuffer.Text = goPublic.GetLanguageValue(1331, "", "", "", "", "", "", "")                 'Clear map buffer 
+        Me.gbDrawing.Text = goPublic.GetLanguageValue(706, "", "", "", "", "", "", "")                          'Drawing 
+        Me.lbMapObjects.Text = goPublic.GetLanguageValue(707, "", "", "", "", "", "", "")                       'Map objects
+        Me.lbRealTimeObjects.Text = goPublic.GetLanguageValue(708, "", "", "", "", "", "", "")                  'Real time objects
 
         'Plugins
-        Me.lbPlugins.Text = oApp.GetLanguageValue(40, "", "", "", "", "", "", "")                           'Plugins
+        Me.lbPlugins.Text = goPublic.GetLanguageValue(40, "", "", "", "", "", "", "")                           'Plugins
 
         'Folders
-        Me.lbFoldersInfo.Text = oApp.GetLanguageValue(993, "", "", "", "", "", "", "")                       'The chosen folder must contain at least 100 MB of free space. 
-        Me.gbMapsFolder.Text = oApp.GetLanguageValue(994, "", "", "", "", "", "", "")                        'Maps
-        Me.gbDataFolder.Text = oApp.GetLanguageValue(995, "", "", "", "", "", "", "")                        'Data
-        Me.gbPluginsFolder.Text = oApp.GetLanguageValue(1568, "", "", "", "", "", "", "")
+        Me.lbFoldersInfo.Text = goPublic.GetLanguageValue(993, "", "", "", "", "", "", "")                       'The chosen folder must contain at least 100 MB of free space. 
+        Me.gbMapsFolder.Text = goPublic.GetLanguageValue(994, "", "", "", "", "", "", "")                        'Maps
+        Me.gbDataFolder.Text = goPublic.GetLanguageValue(995, "", "", "", "", "", "", "")                        'Data
+        Me.gbPluginsFolder.Text = goPublic.GetLanguageValue(1568, "", "", "", "", "", "", "")
 
         ' Text 663 is shared by all the Browse buttons.
-        Me.btnBrowseQuo1xMapsFolder.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")                'Browse
-        Me.btnBrowseMapsFolder.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")                'Browse
-        Me.btnBrowseDataFolder.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")                'Browse
-        Me.btnBrowsePluginsFolder.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")
+        Me.btnBrowseQuo1xMapsFolder.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")                'Browse
+        Me.btnBrowseMapsFolder.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")                'Browse
+        Me.btnBrowseDataFolder.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")                'Browse
+        Me.btnBrowsePluginsFolder.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")
 
         'Proxy
-        Me.gbProxy.Text = oApp.GetLanguageValue(1343, "", "", "", "", "", "", "")                           'Proxy server
-        Me.chkUseProxyServer.Text = oApp.GetLanguageValue(1344, "", "", "", "", "", "", "")                 'Use proxy server 
-        Me.lbProxyAddress.Text = oApp.GetLanguageValue(1345, "", "", "", "", "", "", "")                    'Address
-        Me.lbProxyPort.Text = oApp.GetLanguageValue(1346, "", "", "", "", "", "", "")                       'Port
-        Me.lbProxyUsername.Text = oApp.GetLanguageValue(1347, "", "", "", "", "", "", "")                   'Username
-        Me.lbProxyPassword.Text = oApp.GetLanguageValue(1348, "", "", "", "", "", "", "")                   'Password
-        Me.lbProxyDomain.Text = oApp.GetLanguageValue(1349, "", "", "", "", "", "", "")                     'Domain
+        Me.gbProxy.Text = goPublic.GetLanguageValue(1343, "", "", "", "", "", "", "")                           'Proxy server
+        Me.chkUseProxyServer.Text = goPublic.GetLanguageValue(1344, "", "", "", "", "", "", "")                 'Use proxy server 
+        Me.lbProxyAddress.Text = goPublic.GetLanguageValue(1345, "", "", "", "", "", "", "")                    'Address
+        Me.lbProxyPort.Text = goPublic.GetLanguageValue(1346, "", "", "", "", "", "", "")                       'Port
+        Me.lbProxyUsername.Text = goPublic.GetLanguageValue(1347, "", "", "", "", "", "", "")                   'Username
+        Me.lbProxyPassword.Text = goPublic.GetLanguageValue(1348, "", "", "", "", "", "", "")                   'Password
+        Me.lbProxyDomain.Text = goPublic.GetLanguageValue(1349, "", "", "", "", "", "", "")                     'Domain
 
         'Temp download folder
-        Me.gbTempDownloadFolder.Text = oApp.GetLanguageValue(1625, "", "", "", "", "", "", "")              'Temporary download folder
-        Me.btnClearTempDownloadFolder.Text = oApp.GetLanguageValue(1331, "", "", "", "", "", "", "")
-        Me.btnBrowseTempDownloadFolder.Text = oApp.GetLanguageValue(663, "", "", "", "", "", "", "")        'Browse
-        Me.chkGoogleEarthStartAtStartup.Text = oApp.GetLanguageValue(1718, "", "", "", "", "", "", "")      'Start new Google Earth map when starting application
+        Me.gbTempDownloadFolder.Text = goPublic.GetLanguageValue(1625, "", "", "", "", "", "", "")              'Temporary download folder
+        Me.btnClearTempDownloadFolder.Text = goPublic.GetLanguageValue(1331, "", "", "", "", "", "", "")
+        Me.btnBrowseTempDownloadFolder.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")        'Browse
+        Me.chkGoogleEarthStartAtStartup.Text = goPublic.GetLanguageValue(1718, "", "", "", "", "", "", "")      'Start new Google Earth map when starting application
 
     End Sub
 
@@ -111,12 +111,12 @@ Partial Public Class frmPreferences
         cmbApplicationProfile.Items.Clear()
 
         ' ApplicationDataFolder ends without a path separator.
-        Dim profilesXmlPath As String = oApp.ApplicationDataFolder() & "\ApplicationProfiles.xml"
+        Dim profilesXmlPath As String = goPublic.ApplicationDataFolder() & "\ApplicationProfiles.xml"
         ' XPathDocument reads the whole file at once. A missing or malformed file throws here,
         ' before EndUpdate is reached.
         Dim xmlDoc As XPathDocument = New XPathDocument(profilesXmlPath)
         Dim xmlNav As XPathNavigator = xmlDoc.CreateNavigator
-        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/ApplicationProfiles/Language-" & oApp.Settings.Language)
+        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/ApplicationProfiles/Language-" & goPublic.Settings.Language)
         Dim xmlNode As XPathNodeIterator = Nothing
         Dim profileName, countryCode As String
         Dim iAdd, iToSelect As Integer
@@ -126,7 +126,7 @@ Partial Public Class frmPreferences
         For i As Integer = 1 To xmlNodes.Count
             ' XPath names are case-sensitive. ItemNo here, and itemno in Languages.xml, must match
             ' each file's own spelling.
-            xmlNode = xmlNav.Select("/ApplicationProfiles/Language-" & oApp.Settings.Language & "/ItemNo" & i.ToString)
+            xmlNode = xmlNav.Select("/ApplicationProfiles/Language-" & goPublic.Settings.Language & "/ItemNo" & i.ToString)
             ' The iterator starts before its first match, so MoveNext is needed before Current
             ' refers to the ItemNo element.
             xmlNode.MoveNext()
@@ -138,7 +138,7 @@ Partial Public Class frmPreferences
             iAdd = cmbApplicationProfile.Items.Add(New cListItem(profileName, countryCode))
 
             ' If several profiles share the country code, the last one wins.
-            If oApp.Settings.CountryCode = countryCode Then
+            If goPublic.Settings.CountryCode = countryCode Then
                 iToSelect = iAdd
             End If
         Next
@@ -157,11 +157,11 @@ Partial Public Class frmPreferences
         cmbApplicationLanguage.BeginUpdate()
         cmbApplicationLanguage.Items.Clear()
 
-        Dim languagesPath As String = oApp.ApplicationDataFolder() & "\Languages.xml"
+        Dim languagesPath As String = goPublic.ApplicationDataFolder() & "\Languages.xml"
         Dim xmlDoc As XPathDocument = New XPathDocument(languagesPath)
         Dim xmlNav As XPathNavigator = xmlDoc.CreateNavigator
 
-        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/Languages/Language-" & oApp.Settings.Language)  'get the current root languge text
+        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/Languages/Language-" & goPublic.Settings.Language)  'get the current root languge text
         Dim xmlNode As XPathNodeIterator = Nothing
         Dim text, value As String
         Dim i, i_add, i_Select As Integer
@@ -169,14 +169,14 @@ Partial Public Class frmPreferences
         i_Select = 0
         For i = 1 To xmlNodes.Count
             ' This file uses lowercase itemno, unlike ItemNo in ApplicationProfiles.xml.
-            xmlNode = xmlNav.Select("/Languages/Language-" & oApp.Settings.Language & "/itemno" & i.ToString)
+            xmlNode = xmlNav.Select("/Languages/Language-" & goPublic.Settings.Language & "/itemno" & i.ToString)
             xmlNode.MoveNext()
             text = xmlNode.Current.GetAttribute("Text", "")
             value = xmlNode.Current.GetAttribute("Value", "")
             i_add = cmbApplicationLanguage.Items.Add(New cListItem(text, value))    'add item
             ' The current language is both the section read from and the value preselected. If
             ' nothing matches, the first entry is kept.
-            If oApp.Settings.Language = value Then
+            If goPublic.Settings.Language = value Then
                 i_Select = i_add
             End If
         Next
@@ -190,13 +190,13 @@ Partial Public Class frmPreferences
         ' There are eight entries, text IDs 692 to 699, and the list index is the stored
         ' interpolation value. For example, setting 3 shows text 695.
         For i As Integer = 0 To 7
-            cmbMapsInterpolation.Items.Add(oApp.GetLanguageValue(692 + i, "", "", "", "", "", "", ""))
+            cmbMapsInterpolation.Items.Add(goPublic.GetLanguageValue(692 + i, "", "", "", "", "", "", ""))
         Next i
 
         ' MapInterpolation must be between 0 and 7, or setting the index throws.
-        cmbMapsInterpolation.SelectedIndex = oApp.Settings.MapInterpolation
+        cmbMapsInterpolation.SelectedIndex = goPublic.Settings.MapInterpolation
         ' Tag keeps the value as loaded, apart from later changes the user makes to SelectedIndex.
-        cmbMapsInterpolation.Tag = oApp.Settings.MapInterpolation
+        cmbMapsInterpolation.Tag = goPublic.Settings.MapInterpolation
     End Sub
     ''' <summary>
     ''' Fills a map type list with five entries, text IDs 709 to 713. iSelectedIndex must be between
@@ -206,7 +206,7 @@ Partial Public Class frmPreferences
         cmb.Items.Clear()
 
         For i As Integer = 0 To 4           '709 - 713  Map, Imagery, Terrain, Historical, Open Street Map
-            cmb.Items.Add(oApp.GetLanguageValue(709 + i, "", "", "", "", "", "", ""))
+            cmb.Items.Add(goPublic.GetLanguageValue(709 + i, "", "", "", "", "", "", ""))
         Next i
 
         cmb.SelectedIndex = iSelectedIndex
