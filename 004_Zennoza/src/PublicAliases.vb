@@ -61,17 +61,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property QuoApp() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property MainForm() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property g_Map() As cPublic
         Get
             Return goPublic
         End Get
@@ -81,17 +71,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property Ktm() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property G0() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property gpsMapEditor() As cPublic
         Get
             Return goPublic
         End Get
@@ -106,27 +86,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property QuoMapForm() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property HQ() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property _MyFrmMain() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property m_quo() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property lp() As cPublic
         Get
             Return goPublic
         End Get

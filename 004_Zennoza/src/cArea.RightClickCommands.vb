@@ -16,31 +16,31 @@ Partial Public Class cArea
             Case F.TXT2882
                 ' The current active object is deactivated first, so only one map object is active
                 ' when this area takes over.
-                HQ.MapObjectTools.DeactiveActiveMapObject(True, False)
-                HQ.ActiveMapObject = Me
-                HQ.DrawingActive = HasActiveDrawing
+                goPublic.MapObjectTools.DeactiveActiveMapObject(True, False)
+                goPublic.ActiveMapObject = Me
+                goPublic.DrawingActive = HasActiveDrawing
                 Activate()
-                HQ.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
             Case F.TXT733
                 ' The area is removed only on Yes, which is also the default button.
-                If MessageBox.Show(HQ.GetLanguageValue(754, Name, "", "", "", "", "", ""), HQ.Script.ProgramName + HQ.GetLanguageValue(755, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+                If MessageBox.Show(goPublic.GetLanguageValue(754, Name, "", "", "", "", "", ""), goPublic.Script.ProgramName + goPublic.GetLanguageValue(755, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                     frmMain.Cursor = Cursors.WaitCursor
-                    HQ.SetInfoText(HQ.GetLanguageValue(465, "", "", "", "", "", "", ""), False)
+                    goPublic.SetInfoText(goPublic.GetLanguageValue(465, "", "", "", "", "", "", ""), False)
                     ' The area is found through its project tree node key, which gives the group,
                     ' layer and list index that hold it.
                     Dim eObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
-                    Dim eGroup As cGroup = CType(HQ.Groups(eObjectInfo.GroupIndex), cGroup)
+                    Dim eGroup As cGroup = CType(goPublic.Groups(eObjectInfo.GroupIndex), cGroup)
                     Dim eLayer As cLayer = CType(eGroup.Layers(eObjectInfo.LayerIndex), cLayer)
                     eLayer.MapObjects.RemoveAt(eObjectInfo.MapObjectIndex)
                     ' The tree is rebuilt because the removed node is gone and later objects in
                     ' the layer have moved down one index.
                     frmMain.fExplorer.PopulateProject("", True)
-                    HQ.RedrawScreen(False, True, True, False, True)
-                    HQ.ProjectSaved = False
-                    HQ.ProjectDefault = False
+                    goPublic.RedrawScreen(False, True, True, False, True)
+                    goPublic.ProjectSaved = False
+                    goPublic.ProjectDefault = False
                     ' History is recorded only after the removal and the saved flags are done.
-                    HQ.Edit.RecordHistory(HQ.GetLanguageValue(466, "", "", "", "", "", "", ""))
-                    HQ.SetInfoText("", True)
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(466, "", "", "", "", "", "", ""))
+                    goPublic.SetInfoText("", True)
                     frmMain.Cursor = Cursors.Default
                 End If
             Case F.TXT2758
@@ -48,10 +48,10 @@ Partial Public Class cArea
                 If Not frmMain.fExplorer.Visible Then
                     ' The explorer is shown through its main menu command, so the menu check mark
                     ' and the stored FormExplorerVisible setting stay in step with the window.
-                    Dim eMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = HQ.FindMenuCommand(frmMain.mnuMain, F.MenuExplorer)
+                    Dim eMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.mnuMain, F.MenuExplorer)
                     If eMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(eMenuCommand, frmMain.fExplorer, False)
-                        HQ.Settings.FormExplorerVisible = eMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = eMenuCommand.Checked
                     End If
                 End If
                 ' SelectSameLevel is off only while this area's node is selected, and is set back
@@ -73,22 +73,22 @@ Partial Public Class cArea
             Case F.TXT1157
                 SaveDefaultProperties("")
             Case F.TXT560
-                HQ.ManageContent(Me, Name, Content)
+                goPublic.ManageContent(Me, Name, Content)
             Case F.TXT1250
-                HQ.EditPointsDateTime(Name, Points)
+                goPublic.EditPointsDateTime(Name, Points)
             Case F.MenuShowInGoogleMaps
                 ' Show in Google maps
-                HQ.SetMouseCursor(Cursors.WaitCursor)
-                HQ.SetInfoText(HQ.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 ShowInGoogleMaps()
-                HQ.SetInfoText("", True)
-                HQ.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case F.TXT565
-                HQ.OpenUrl(mo_Note)
+                goPublic.OpenUrl(mo_Note)
             Case F.TXT299, F.TXT1349
                 frmMain.Cursor = Cursors.WaitCursor
-                HQ.SetInfoText(HQ.GetLanguageValue(298, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(298, "", "", "", "", "", "", ""), False)
                 'add point between selected point and next point
                 Dim ePoint1Index As Integer = -1
                 Dim ePoint2Index As Integer = -1
@@ -137,49 +137,49 @@ Partial Public Class cArea
                 Dim eP1 As cPoint = CType(Points.Item(ePoint1Index), cPoint)
                 Dim eP2 As cPoint = CType(Points.Item(ePoint2Index), cPoint)
                 'calculate middle
-                Dim eDist As Double = HQ.CalculateDistanceWgs(eP1.Longitude, eP1.Latitude, eP2.Longitude, eP2.Latitude)
-                Dim eBear As Double = HQ.CalculateBearingWgs(eP1.Longitude, eP1.Latitude, eP2.Longitude, eP2.Latitude, True)
+                Dim eDist As Double = goPublic.CalculateDistanceWgs(eP1.Longitude, eP1.Latitude, eP2.Longitude, eP2.Latitude)
+                Dim eBear As Double = goPublic.CalculateBearingWgs(eP1.Longitude, eP1.Latitude, eP2.Longitude, eP2.Latitude, True)
                 eDist = eDist / 2
-                HQ.CalculateLonLatFromDistBearing(eP1.Longitude, eP1.Latitude, eBear, eDist, lon, lat)
+                goPublic.CalculateLonLatFromDistBearing(eP1.Longitude, eP1.Latitude, eBear, eDist, lon, lat)
                 ' The altitude is looked up at the new position, not taken from either neighbour.
-                Dim eAlt As Double = HQ.GetAltitude(100, lon, lat, False)
+                Dim eAlt As Double = goPublic.GetAltitude(100, lon, lat, False)
                 Dim eMiddlePoint As New cPoint(lon, lat, eAlt, False)
                 eMiddlePoint.Name = eP1.Name & F.TXT1350 & eP2.Name
                 Points.Insert(eInsertIndex, eMiddlePoint)
                 AfterEdit(False)
                 ' The explorer content is rebuilt only when this area is the first selected
                 ' object. The new index is passed so the inserted point's row is selected.
-                If HQ.SelectionProject.Count > 0 Then
-                    If HQ.SelectionProject(0) Is Me Then
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then
                         frmMain.fExplorer.PopulateContent(eInsertIndex, True)
                     End If
                 End If
-                HQ.RedrawScreen(False, True, True, False, True)
-                HQ.Edit.RecordHistory(HQ.GetLanguageValue(338, "", "", "", "", "", "", ""))
-                HQ.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(338, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
             Case F.TXT2608
                 frmMain.Cursor = Cursors.WaitCursor
-                HQ.SetInfoText(HQ.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
                 Points.RemoveAt(mo_PointOnPositionIndex)
                 AfterEdit(False)
-                If HQ.SelectionProject.Count > 0 Then
-                    If HQ.SelectionProject(0) Is Me Then
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then
                         ' -1 is passed because the removed point no longer has a row to select.
                         frmMain.fExplorer.PopulateContent(-1, True)
                     End If
                 End If
-                HQ.RedrawScreen(False, True, True, False, True)
-                HQ.Edit.RecordHistory(HQ.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                HQ.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
             Case F.MenuShowPointInExplorer
                 frmMain.Cursor = Cursors.WaitCursor
                 If Not frmMain.fExplorer.Visible Then
-                    Dim eMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = HQ.FindMenuCommand(frmMain.mnuMain, F.MenuExplorer)
+                    Dim eMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.mnuMain, F.MenuExplorer)
                     If eMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(eMenuCommand, frmMain.fExplorer, False)
-                        HQ.Settings.FormExplorerVisible = eMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = eMenuCommand.Checked
                     End If
                 End If
                 frmMain.fExplorer.treeProject.SelectSameLevel = False
@@ -206,25 +206,25 @@ Partial Public Class cArea
             Case F.TXT1304
                 ' The point cases need mo_PointOnPositionIndex to be a valid index into Points.
                 Dim eP As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                HQ.CopyCoordinateToClipboard(eP.DisplayX, eP.DisplayY)
+                goPublic.CopyCoordinateToClipboard(eP.DisplayX, eP.DisplayY)
             Case F.TXT1227
                 Dim eP As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
                 Dim eChangeCoordinate As frmChangeCoordinate = New frmChangeCoordinate()
                 eChangeCoordinate.Longitude = eP.Longitude
                 eChangeCoordinate.Latitude = eP.Latitude
-                If eChangeCoordinate.ShowDialog(HQ.GetMainForm()) = DialogResult.OK Then
+                If eChangeCoordinate.ShowDialog(goPublic.GetMainForm()) = DialogResult.OK Then
                     frmMain.Cursor = Cursors.WaitCursor
-                    HQ.SetInfoText(HQ.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
+                    goPublic.SetInfoText(goPublic.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
                     eP.Update(eChangeCoordinate.Longitude, eChangeCoordinate.Latitude, False, False)
                     AfterEdit(False)
-                    If HQ.SelectionProject.Count > 0 Then
-                        If HQ.SelectionProject(0) Is Me Then
+                    If goPublic.SelectionProject.Count > 0 Then
+                        If goPublic.SelectionProject(0) Is Me Then
                             frmMain.fExplorer.PopulateContent(mo_PointOnPositionIndex, True)
                         End If
                     End If
-                    HQ.RedrawScreen(False, True, True, False, True)
-                    HQ.Edit.RecordHistory(HQ.GetLanguageValue(385, "", "", "", "", "", "", ""))
-                    HQ.SetInfoText("", True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(385, "", "", "", "", "", "", ""))
+                    goPublic.SetInfoText("", True)
                     frmMain.Cursor = Cursors.Default
                 End If
                 ' Called on every path, because a form shown with ShowDialog is not disposed when
@@ -232,18 +232,18 @@ Partial Public Class cArea
                 eChangeCoordinate.Dispose()
             Case F.MenuPointContent
                 Dim ePoint As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                HQ.ManageContent(ePoint, ePoint.Name, ePoint.Content)
+                goPublic.ManageContent(ePoint, ePoint.Name, ePoint.Content)
             Case F.TXT557
                 Dim eP As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                Call HQ.SetMouseCursor(Cursors.WaitCursor)
-                Call HQ.SetInfoText(HQ.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                Call goPublic.SetMouseCursor(Cursors.WaitCursor)
+                Call goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 Call eP.ShowInGoogleMaps()
-                Call HQ.SetInfoText("", True)
-                Call HQ.SetMouseCursor(Cursors.Default)
+                Call goPublic.SetInfoText("", True)
+                Call goPublic.SetMouseCursor(Cursors.Default)
 
             Case F.TXT2876
                 Dim eP As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                HQ.OpenUrl(eP.Url)
+                goPublic.OpenUrl(eP.Url)
         End Select
     End Sub
 

@@ -19,7 +19,7 @@ Partial Public Class cRoute
         If Not Point Is Nothing Then
             ActivePointPopup = PopupMenu
         Else
-            If g_Map.MenuProjectObjects.Count > 1 Then
+            If goPublic.MenuProjectObjects.Count > 1 Then
                 ActivePointPopup = New MenuCommand(g_Language.TranslateItem(tListMenuActivePointSubMenu) & mo_Name)
                 PopupMenu.MenuCommands.Add(ActivePointPopup)
             Else
@@ -30,13 +30,13 @@ Partial Public Class cRoute
         Dim item As MenuCommand = Nothing
 
         '//--- MenuActiveFinishEdit
-        item = New MenuCommand(g_Map.GetLanguageValue(213, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        item = New MenuCommand(goPublic.GetLanguageValue(213, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         item.Description = "MenuActiveFinishEdit"
         ActivePointPopup.MenuCommands.Add(item)
 
         '//--- MenuActiveDeletePoint
         If Not Point Is Nothing Then
-            item = New MenuCommand(g_Map.GetLanguageValue(214, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+            item = New MenuCommand(goPublic.GetLanguageValue(214, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
             item.Description = "MenuActiveDeletePoint"
             ' The clicked point travels with the item, so the click handler knows which point to
             ' delete.
@@ -48,12 +48,12 @@ Partial Public Class cRoute
         ActivePointPopup.MenuCommands.Add(item)
 
         '//--- MenuActiveAddXYPoint
-        item = New MenuCommand(g_Map.GetLanguageValue(228, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        item = New MenuCommand(goPublic.GetLanguageValue(228, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         item.Description = "MenuActiveAddXYPoint"
         ActivePointPopup.MenuCommands.Add(item)
 
         '//--- MenuActiveDistBearing
-        item = New MenuCommand(g_Map.GetLanguageValue(229, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        item = New MenuCommand(goPublic.GetLanguageValue(229, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         item.Description = "MenuActiveDistBearing"
         If Points.Count < 1 Then item.Enabled = False
         ActivePointPopup.MenuCommands.Add(item)
@@ -62,7 +62,7 @@ Partial Public Class cRoute
         ActivePointPopup.MenuCommands.Add(item)
 
         '//--- MenuActiveRemoveLastPoint
-        item = New MenuCommand(g_Map.GetLanguageValue(1275, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        item = New MenuCommand(goPublic.GetLanguageValue(1275, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         item.Description = "MenuActiveRemoveLastPoint"
         If Points.Count < 1 Then item.Enabled = False
         ActivePointPopup.MenuCommands.Add(item)
@@ -72,11 +72,11 @@ Partial Public Class cRoute
 
         '//--- Profile
         If mo_ProfileIndex = -1 Then
-            item = New MenuCommand(g_Map.GetLanguageValue(819, "", "", "", "", "", "", ""), AddressOf Me.OnRightClickMenuClick)
+            item = New MenuCommand(goPublic.GetLanguageValue(819, "", "", "", "", "", "", ""), AddressOf Me.OnRightClickMenuClick)
             item.Description = "MenuAddToProfile"
             ActivePointPopup.MenuCommands.Add(item)
         Else
-            item = New MenuCommand(g_Map.GetLanguageValue(821, "", "", "", "", "", "", ""), AddressOf Me.OnRightClickMenuClick)
+            item = New MenuCommand(goPublic.GetLanguageValue(821, "", "", "", "", "", "", ""), AddressOf Me.OnRightClickMenuClick)
             item.Description = "MenuRemoveFromProfile"
             ActivePointPopup.MenuCommands.Add(item)
         End If
@@ -86,7 +86,7 @@ Partial Public Class cRoute
             ActivePointPopup.MenuCommands.Add(item)
 
             '//--- OnMapMenuActiveDeleteLosPoint
-            item = New MenuCommand(g_Map.GetLanguageValue(215, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+            item = New MenuCommand(goPublic.GetLanguageValue(215, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
             item.Description = "MenuActiveDeleteLosPoint"
             ActivePointPopup.MenuCommands.Add(item)
 
@@ -103,45 +103,45 @@ Partial Public Class cRoute
                 'Finish editing
                 Deactivate()
 
-                g_Map.DrawingActive = False
-                g_Map.ActiveMapObject = Nothing
-                g_Map.RedrawScreen(False, True, True, False, True)
+                goPublic.DrawingActive = False
+                goPublic.ActiveMapObject = Nothing
+                goPublic.RedrawScreen(False, True, True, False, True)
 
             Case "MenuActiveDeletePoint"
                 Dim Index As Integer = ActiveMouseDown(sender.Tag, False, False)
 
                 ' Editing only ends when the point was deleted; -1 leaves the route active.
                 If Index <> -1 Then
-                    g_Map.UpdateActiveContent(Index)
+                    goPublic.UpdateActiveContent(Index)
 
                     'Finish editing
                     Deactivate()
 
-                    g_Map.DrawingActive = False
-                    g_Map.ActiveMapObject = Nothing
-                    g_Map.RedrawScreen(False, True, True, False, True)
+                    goPublic.DrawingActive = False
+                    goPublic.ActiveMapObject = Nothing
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
 
             Case "MenuActiveAddXYPoint"
-                g_Map.UserCreatePointXY()
+                goPublic.UserCreatePointXY()
 
             Case "MenuActiveDistBearing"
                 Dim P As cPoint
                 ' The distance and bearing are measured from the last point. The item is disabled
                 ' when Points is empty, so Count - 1 is at least 0 here.
                 P = Points(Points.Count - 1)
-                g_Map.UserCreatePointDistBearing(P)
+                goPublic.UserCreatePointDistBearing(P)
 
             Case "MenuActiveRemoveLastPoint"
                 frmMain.Cursor = Cursors.WaitCursor
-                g_Map.SetInfoText(g_Map.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
 
                 ' This relies on the item being disabled when Points is empty. With no points,
                 ' RemoveAt(-1) would throw.
                 Points.RemoveAt(Points.Count - 1)
                 AfterEdit(False)
-                If g_Map.SelectionProject.Count > 0 Then
-                    If g_Map.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 End If
 
                 ' After the only point is removed there is nothing to centre on, so the screen is
@@ -149,23 +149,23 @@ Partial Public Class cRoute
                 If Points.Count > 0 Then
                     Dim P As cPoint
                     P = Points(Points.Count - 1)
-                    g_Map.CenterMap(100, P.Longitude, P.Latitude, False)
+                    goPublic.CenterMap(100, P.Longitude, P.Latitude, False)
                 Else
-                    g_Map.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
 
                 'Redraw profile
-                If mo_ProfileIndex <> -1 Then g_Map.RedrawProfile(mo_ProfileIndex, True)
+                If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
 
-                g_Map.Edit.RecordHistory(g_Map.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                g_Map.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "MenuAddToProfile"
-                mo_ProfileIndex = g_Map.AddToProfile(Me)
+                mo_ProfileIndex = goPublic.AddToProfile(Me)
 
             Case "MenuRemoveFromProfile"
-                g_Map.RemoveFromProfile(Me, True)
+                goPublic.RemoveFromProfile(Me, True)
 
             Case "MenuActiveDeleteLosPoint"
 

@@ -16,32 +16,32 @@ Partial Public Class cRoute
             Case RightClickCommandEnum.ActivateMapObject
 
                 ' The current active object is deactivated before this route takes its place.
-                g_Map.MapObjectTools.DeactiveActiveMapObject(True, False)
-                g_Map.ActiveMapObject = Me
-                g_Map.DrawingActive = HasActiveDrawing
+                goPublic.MapObjectTools.DeactiveActiveMapObject(True, False)
+                goPublic.ActiveMapObject = Me
+                goPublic.DrawingActive = HasActiveDrawing
                 Me.Activate()
 
             Case RightClickCommandEnum.ReversePoints
 
                 frmMain.Cursor = Cursors.WaitCursor
-                g_Map.SetInfoText(g_Map.GetLanguageValue(295, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(295, "", "", "", "", "", "", ""), False)
 
                 Me.Points.Reverse()
                 Me.AfterEdit(False)
 
                 ' The Count check guards the access to item 0. The content view is refreshed only
                 ' when this route is the first selected project item.
-                If g_Map.SelectionProject.Count > 0 Then
-                    If g_Map.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 End If
-                g_Map.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
                 ' mo_ProfileIndex is -1 when the route is not in the profile. It is set from the
                 ' return value of AddToProfile.
-                If mo_ProfileIndex <> -1 Then g_Map.RedrawProfile(mo_ProfileIndex, True)
+                If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
 
                 ' History is recorded only after the edit, refresh and redraw are complete.
-                g_Map.Edit.RecordHistory(g_Map.GetLanguageValue(341, "", "", "", "", "", "", ""))
-                g_Map.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(341, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case RightClickCommandEnum.SimplifyRoute
@@ -50,21 +50,21 @@ Partial Public Class cRoute
 
             Case RightClickCommandEnum.DeleteRoute
 
-                Dim g As DialogResult = MessageBox.Show(g_Map.GetLanguageValue(754, Me.Name, "", "", "", "", "", ""), g_Map.Script.ProgramName + g_Map.GetLanguageValue(755, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                Dim g As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(754, Me.Name, "", "", "", "", "", ""), goPublic.Script.ProgramName + goPublic.GetLanguageValue(755, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
                 ' Nothing has changed before this point, so any answer other than Yes leaves the
                 ' route untouched.
                 If g <> DialogResult.Yes Then Exit Sub
 
                 frmMain.Cursor = Cursors.WaitCursor
-                g_Map.SetInfoText(g_Map.GetLanguageValue(296, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(296, "", "", "", "", "", "", ""), False)
 
                 ' The route is located through its project node key, and the returned group, layer
                 ' and object indexes are used directly. They must still match the current
                 ' collections when RemoveAt runs.
                 Dim lObjectInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
 
-                Dim lGroup As cGroup = g_Map.Groups(lObjectInfo.GroupIndex)
+                Dim lGroup As cGroup = goPublic.Groups(lObjectInfo.GroupIndex)
                 Dim lLayer As cLayer = lGroup.Layers(lObjectInfo.LayerIndex)
 
                 lLayer.MapObjects.RemoveAt(lObjectInfo.MapObjectIndex)
@@ -72,18 +72,18 @@ Partial Public Class cRoute
                 ' The route is removed from its layer before the project tree is rebuilt, so the
                 ' tree no longer lists it.
                 frmMain.fExplorer.PopulateProject("", True)
-                g_Map.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
 
                 ' The route is taken out of the profile after it has left its layer and the
                 ' screen.
-                g_Map.RemoveFromProfile(Me, False)
+                goPublic.RemoveFromProfile(Me, False)
 
                 ' A deletion marks the project as unsaved and no longer default.
-                g_Map.ProjectSaved = False
-                g_Map.ProjectDefault = False
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
 
-                g_Map.Edit.RecordHistory(g_Map.GetLanguageValue(342, "", "", "", "", "", "", ""))
-                g_Map.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(342, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case RightClickCommandEnum.SplitRoute
@@ -96,10 +96,10 @@ Partial Public Class cRoute
                 frmMain.Cursor = Cursors.WaitCursor
 
                 If frmMain.fExplorer.Visible = False Then
-                    Dim lMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = g_Map.FindMenuCommand(frmMain.mnuView.MenuCommands, cLicenceHandler.RibControlNames.frmExplorer)
+                    Dim lMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.mnuView.MenuCommands, cLicenceHandler.RibControlNames.frmExplorer)
                     If lMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(lMenuCommand, frmMain.fExplorer, False)
-                        g_Map.Settings.FormExplorerVisible = lMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = lMenuCommand.Checked
                     End If
                 End If
 
@@ -137,45 +137,45 @@ Partial Public Class cRoute
 
             Case RightClickCommandEnum.ManageContent
 
-                g_Map.ManageContent(Me, Me.Name, Me.Content)
+                goPublic.ManageContent(Me, Me.Name, Me.Content)
 
             Case RightClickCommandEnum.CreateRouteCard
 
-                g_Map.CreateRouteCard(Me)
+                goPublic.CreateRouteCard(Me)
 
             Case RightClickCommandEnum.ShowSummary
 
-                g_Map.ShowSummary(Me)
+                goPublic.ShowSummary(Me)
 
             Case RightClickCommandEnum.AddToProfile
 
-                mo_ProfileIndex = g_Map.AddToProfile(Me)
+                mo_ProfileIndex = goPublic.AddToProfile(Me)
 
             Case RightClickCommandEnum.RemoveFromProfile
 
-                g_Map.RemoveFromProfile(Me, True)
+                goPublic.RemoveFromProfile(Me, True)
 
             Case RightClickCommandEnum.EditPointsDateTime
 
-                g_Map.EditPointsDateTime(Me.Name, Me.Points)
+                goPublic.EditPointsDateTime(Me.Name, Me.Points)
 
             Case RightClickCommandEnum.ShowInGoogleMaps
 
-                g_Map.SetMouseCursor(Cursors.WaitCursor)
-                g_Map.SetInfoText(g_Map.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 Me.ShowInGoogleMaps()
-                g_Map.SetInfoText("", True)
-                g_Map.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case RightClickCommandEnum.OpenUrl
 
                 ' The route's note is passed as the URL to open.
-                g_Map.OpenUrl(mo_Note)
+                goPublic.OpenUrl(mo_Note)
 
             Case RightClickCommandEnum.InsertPointLeft, RightClickCommandEnum.InsertPointRight
 
                 frmMain.Cursor = Cursors.WaitCursor
-                g_Map.SetInfoText(g_Map.GetLanguageValue(298, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(298, "", "", "", "", "", "", ""), False)
 
                 Dim lIndexP1 As Integer = -1
                 Dim lIndexP2 As Integer = -1
@@ -198,8 +198,8 @@ Partial Public Class cRoute
                 Dim lPoint1 As cPoint = CType(Points(lIndexP1), cPoint)
                 Dim lPoint2 As cPoint = CType(Points(lIndexP2), cPoint)
 
-                Dim lDistance As Double = g_Map.CalculateDistanceWgs(lPoint1.Longitude, lPoint1.Latitude, lPoint2.Longitude, lPoint2.Latitude)
-                Dim lBearing As Double = g_Map.CalculateBearingWgs(lPoint1.Longitude, lPoint1.Latitude, lPoint2.Longitude, lPoint2.Latitude, True)
+                Dim lDistance As Double = goPublic.CalculateDistanceWgs(lPoint1.Longitude, lPoint1.Latitude, lPoint2.Longitude, lPoint2.Latitude)
+                Dim lBearing As Double = goPublic.CalculateBearingWgs(lPoint1.Longitude, lPoint1.Latitude, lPoint2.Longitude, lPoint2.Latitude, True)
 
                 ' The new point lies halfway along the bearing from lPoint1. For example, points
                 ' 10 km apart give a point 5 km from lPoint1 in the direction of lPoint2.
@@ -207,8 +207,8 @@ Partial Public Class cRoute
 
                 Dim lLon As Double
                 Dim lLat As Double
-                g_Map.CalculateLonLatFromDistBearing(lPoint1.Longitude, lPoint1.Latitude, lBearing, lDistance, lLon, lLat)
-                Dim lNewPoint As New cPoint(lLon, lLat, g_Map.GetAltitude(100, lLon, lLat, False, ""), False)
+                goPublic.CalculateLonLatFromDistBearing(lPoint1.Longitude, lPoint1.Latitude, lBearing, lDistance, lLon, lLat)
+                Dim lNewPoint As New cPoint(lLon, lLat, goPublic.GetAltitude(100, lLon, lLat, False, ""), False)
 
                 ' Names the point after both neighbours, e.g. "A - B".
                 lNewPoint.Name = lPoint1.Name + " - " + lPoint2.Name
@@ -216,35 +216,35 @@ Partial Public Class cRoute
                 Me.Points.Insert(lIndexNew, lNewPoint)
                 Me.AfterEdit(False)
 
-                If g_Map.SelectionProject.Count > 0 Then
+                If goPublic.SelectionProject.Count > 0 Then
                     ' Passes the inserted index rather than -1, so the content view is rebuilt
                     ' around the new point.
-                    If g_Map.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(lIndexNew, True)
+                    If goPublic.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(lIndexNew, True)
                 End If
-                g_Map.RedrawScreen(False, True, True, False, True)
-                If mo_ProfileIndex <> -1 Then g_Map.RedrawProfile(mo_ProfileIndex, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
 
-                g_Map.Edit.RecordHistory(g_Map.GetLanguageValue(338, "", "", "", "", "", "", ""))
-                g_Map.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(338, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case RightClickCommandEnum.DeletePointHere
 
                 frmMain.Cursor = Cursors.WaitCursor
-                g_Map.SetInfoText(g_Map.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
 
                 'remove route point
                 Me.Points.RemoveAt(mo_PointOnPositionIndex)
                 Me.AfterEdit(False)
 
-                If g_Map.SelectionProject.Count > 0 Then
-                    If g_Map.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 End If
-                g_Map.RedrawScreen(False, True, True, False, True)
-                If mo_ProfileIndex <> -1 Then g_Map.RedrawProfile(mo_ProfileIndex, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
 
-                g_Map.Edit.RecordHistory(g_Map.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                g_Map.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case RightClickCommandEnum.GotoProjectNodePoint
@@ -252,10 +252,10 @@ Partial Public Class cRoute
                 frmMain.Cursor = Cursors.WaitCursor
 
                 If frmMain.fExplorer.Visible = False Then
-                    Dim lMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = g_Map.FindMenuCommand(frmMain.mnuView.MenuCommands, cLicenceHandler.RibControlNames.frmExplorer)
+                    Dim lMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.mnuView.MenuCommands, cLicenceHandler.RibControlNames.frmExplorer)
                     If lMenuCommand IsNot Nothing Then
                         frmMain.ChildFormShowHide(lMenuCommand, frmMain.fExplorer, False)
-                        g_Map.Settings.FormExplorerVisible = lMenuCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = lMenuCommand.Checked
                     End If
                 End If
 
@@ -286,7 +286,7 @@ Partial Public Class cRoute
                 ' The point commands from here on require mo_PointOnPositionIndex to be a valid
                 ' index into Points.
                 Dim lCurrentPoint As cPoint = Points(mo_PointOnPositionIndex)
-                g_Map.CopyCoordinateToClipboard(lCurrentPoint.DisplayX, lCurrentPoint.DisplayY)
+                goPublic.CopyCoordinateToClipboard(lCurrentPoint.DisplayX, lCurrentPoint.DisplayY)
 
             Case RightClickCommandEnum.EditPointHere
 
@@ -295,18 +295,18 @@ Partial Public Class cRoute
                 lForm.Longitude = lCurrentPoint.Longitude
                 lForm.Latitude = lCurrentPoint.Latitude
                 ' Only OK writes the new coordinates. The form is disposed on both outcomes.
-                If lForm.ShowDialog(g_Map.GetMainForm) = Windows.Forms.DialogResult.OK Then
+                If lForm.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
                     frmMain.Cursor = Cursors.WaitCursor
-                    g_Map.SetInfoText(g_Map.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
+                    goPublic.SetInfoText(goPublic.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
                     lCurrentPoint.Update(lForm.Longitude, lForm.Latitude, False, False)
                     Me.AfterEdit(False)
-                    If g_Map.SelectionProject.Count > 0 Then
-                        If g_Map.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(mo_PointOnPositionIndex, True)
+                    If goPublic.SelectionProject.Count > 0 Then
+                        If goPublic.SelectionProject(0) Is Me Then frmMain.fExplorer.PopulateContent(mo_PointOnPositionIndex, True)
                     End If
-                    g_Map.RedrawScreen(False, True, True, False, True)
-                    If mo_ProfileIndex <> -1 Then g_Map.RedrawProfile(mo_ProfileIndex, True)
-                    g_Map.Edit.RecordHistory(g_Map.GetLanguageValue(385, "", "", "", "", "", "", ""))
-                    g_Map.SetInfoText("", True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
+                    If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(385, "", "", "", "", "", "", ""))
+                    goPublic.SetInfoText("", True)
                     frmMain.Cursor = Cursors.Default
                 End If
                 lForm.Dispose()
@@ -315,23 +315,23 @@ Partial Public Class cRoute
 
                 Dim lCurrentPoint As cPoint = Points(mo_PointOnPositionIndex)
 
-                g_Map.ManageContent(lCurrentPoint, lCurrentPoint.Name, lCurrentPoint.Content)
+                goPublic.ManageContent(lCurrentPoint, lCurrentPoint.Name, lCurrentPoint.Content)
 
             Case RightClickCommandEnum.ShowPointInGoogleMaps
 
                 Dim lCurrentPoint As cPoint = Points(mo_PointOnPositionIndex)
 
-                g_Map.SetMouseCursor(Cursors.WaitCursor)
-                g_Map.SetInfoText(g_Map.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 lCurrentPoint.ShowInGoogleMaps()
-                g_Map.SetInfoText("", True)
-                g_Map.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case RightClickCommandEnum.OpenUrlPoint
 
                 Dim lCurrentPoint As cPoint = Points(mo_PointOnPositionIndex)
 
-                g_Map.OpenUrl(lCurrentPoint.Url)
+                goPublic.OpenUrl(lCurrentPoint.Url)
 
         End Select
 

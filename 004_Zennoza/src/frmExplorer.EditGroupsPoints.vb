@@ -13,44 +13,44 @@ Partial Public Class frmExplorer
     Private Sub CopyGroups()
 
         Me.Cursor = Cursors.WaitCursor
-        m_quo.SetInfoText(m_quo.GetLanguageValue(303), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(303), False)
 
         ' clear the project clipboard
-        m_quo.Edit.ProjectClipboard.Clear()
+        goPublic.Edit.ProjectClipboard.Clear()
 
         ' add clipboard type
-        m_quo.Edit.ProjectClipboard.Add(m_quo.Script.CPROJ)
+        goPublic.Edit.ProjectClipboard.Add(goPublic.Script.CPROJ)
 
         ' add super object type
-        m_quo.Edit.ProjectClipboard.Add(m_quo.SelectionProject(0).GetType.Name)
+        goPublic.Edit.ProjectClipboard.Add(goPublic.SelectionProject(0).GetType.Name)
 
         ' get super object type
-        Select Case m_quo.SelectionProject(0).GetType.Name
+        Select Case goPublic.SelectionProject(0).GetType.Name
 
             Case "cGroup"
                 ' add disposable object
-                m_quo.Edit.ProjectClipboard.Add(m_quo.CloneGroups(m_quo.SelectionProject))
+                goPublic.Edit.ProjectClipboard.Add(goPublic.CloneGroups(goPublic.SelectionProject))
 
             Case "cLayer"
                 ' add disposable object
-                m_quo.Edit.ProjectClipboard.Add(m_quo.CloneLayers(m_quo.SelectionProject))
+                goPublic.Edit.ProjectClipboard.Add(goPublic.CloneLayers(goPublic.SelectionProject))
 
             ' Anything that is neither a group nor a layer is cloned as map objects.
             Case Else
                 ' add disposable object
-                m_quo.Edit.ProjectClipboard.Add(m_quo.CloneMapObjects(m_quo.SelectionProject))
+                goPublic.Edit.ProjectClipboard.Add(goPublic.CloneMapObjects(goPublic.SelectionProject))
 
         End Select
 
         ' enable buttons
-        If m_quo.Edit.PasteEnabled = False Then
+        If goPublic.Edit.PasteEnabled = False Then
             ' PrepareEdit runs only when paste goes from disabled to enabled; later copies leave
             ' the buttons alone.
-            m_quo.Edit.PasteEnabled = True
+            goPublic.Edit.PasteEnabled = True
             PrepareEdit()
         End If
 
-        m_quo.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -79,8 +79,8 @@ Partial Public Class frmExplorer
         If p_responseAsk Then
 
             ' cofirm
-            result = MessageBox.Show(m_quo.GetLanguageValue(280), _
-                                     m_quo.Script.BANG + m_quo.GetLanguageValue(281), _
+            result = MessageBox.Show(goPublic.GetLanguageValue(280), _
+                                     goPublic.Script.BANG + goPublic.GetLanguageValue(281), _
                                      MessageBoxButtons.YesNo, _
                                      MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
@@ -95,7 +95,7 @@ Partial Public Class frmExplorer
         If p_responseSilent = False Then
 
             Me.Cursor = Cursors.WaitCursor
-            m_quo.SetInfoText(m_quo.GetLanguageValue(304), False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(304), False)
 
         End If
 
@@ -104,14 +104,14 @@ Partial Public Class frmExplorer
         gx = Nothing : lx = Nothing : ox = Nothing : sx = Nothing
 
         ' run backwards cause of indexes
-        For ii As Integer = m_quo.Groups.Count - 1 To 0 Step -1
+        For ii As Integer = goPublic.Groups.Count - 1 To 0 Step -1
 
-            gx = CType(m_quo.Groups.Item(ii), cGroup)
+            gx = CType(goPublic.Groups.Item(ii), cGroup)
 
             ' check for group selection
             If gx.Selected Then
                 ' Indexes run from the end, so RemoveAt does not shift items still to be checked.
-                m_quo.Groups.RemoveAt(ii)
+                goPublic.Groups.RemoveAt(ii)
                 gx.Dispose()
                 gx = Nothing
             End If
@@ -182,24 +182,24 @@ Partial Public Class frmExplorer
             AfterSelectProject(Nothing, Nothing)
 
             ' redraw
-            m_quo.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
 
             ' flag project
-            m_quo.ProjectSaved = False
-            m_quo.ProjectDefault = False
+            goPublic.ProjectSaved = False
+            goPublic.ProjectDefault = False
 
             ' p_responseDirty only chooses which history text is recorded, 330 or 331.
             If p_responseDirty Then
 
-                m_quo.Edit.RecordHistory(m_quo.GetLanguageValue(330))
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(330))
 
             Else
 
-                m_quo.Edit.RecordHistory(m_quo.GetLanguageValue(331))
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(331))
 
             End If
 
-            m_quo.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
 
             Me.Cursor = Cursors.Default
 
@@ -234,27 +234,27 @@ Partial Public Class frmExplorer
     Private Sub CopyPoints()
 
         Me.Cursor = Cursors.WaitCursor
-        m_quo.SetInfoText(m_quo.GetLanguageValue(305), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(305), False)
 
         ' clear the project clipboard
-        m_quo.Edit.ProjectClipboard.Clear()
+        goPublic.Edit.ProjectClipboard.Clear()
 
         ' add clipboard type
-        m_quo.Edit.ProjectClipboard.Add(m_quo.Script.CPROJ)
+        goPublic.Edit.ProjectClipboard.Add(goPublic.Script.CPROJ)
 
         ' add super object type
-        m_quo.Edit.ProjectClipboard.Add(m_quo.SelectionPoints(0).GetType.Name)
+        goPublic.Edit.ProjectClipboard.Add(goPublic.SelectionPoints(0).GetType.Name)
 
         ' add disposable object
-        m_quo.Edit.ProjectClipboard.Add(m_quo.ClonePoints(m_quo.SelectionPoints))
+        goPublic.Edit.ProjectClipboard.Add(goPublic.ClonePoints(goPublic.SelectionPoints))
 
         ' enable buttons
-        If m_quo.Edit.PasteEnabled = False Then
-            m_quo.Edit.PasteEnabled = True
+        If goPublic.Edit.PasteEnabled = False Then
+            goPublic.Edit.PasteEnabled = True
             PrepareEdit()
         End If
 
-        m_quo.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -280,8 +280,8 @@ Partial Public Class frmExplorer
         If p_responseAsk Then
 
             ' cofirm
-            result = MessageBox.Show(m_quo.GetLanguageValue(283), _
-                                     m_quo.Script.BANG + m_quo.GetLanguageValue(281), _
+            result = MessageBox.Show(goPublic.GetLanguageValue(283), _
+                                     goPublic.Script.BANG + goPublic.GetLanguageValue(281), _
                                      MessageBoxButtons.YesNo, _
                                      MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
@@ -294,10 +294,10 @@ Partial Public Class frmExplorer
 
         ' wait up
         Me.Cursor = Cursors.WaitCursor
-        m_quo.SetInfoText(m_quo.GetLanguageValue(306), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(306), False)
 
         ' get map object ref
-        mx = CType(m_quo.SelectionProject(0), cMapObject)
+        mx = CType(goPublic.SelectionProject(0), cMapObject)
 
         ' init
         px = Nothing
@@ -328,7 +328,7 @@ Partial Public Class frmExplorer
         If mx.ProfileIndex <> -1 Then
 
             ' redraw profile
-            m_quo.RedrawProfile(mx.ProfileIndex, True)
+            goPublic.RedrawProfile(mx.ProfileIndex, True)
         End If
 
         ' sync and select it
@@ -336,24 +336,24 @@ Partial Public Class frmExplorer
         AfterSelectContent(Nothing, Nothing)
 
         ' redraw screen
-        m_quo.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
         ' flag project
-        m_quo.ProjectSaved = False
-        m_quo.ProjectDefault = False
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
 
         ' p_responseDirty only chooses which history text is recorded, 332 or 333.
         If p_responseDirty Then
 
-            m_quo.Edit.RecordHistory(m_quo.GetLanguageValue(332))
+            goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(332))
 
         Else
 
-            m_quo.Edit.RecordHistory(m_quo.GetLanguageValue(333))
+            goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(333))
 
         End If
 
-        m_quo.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
     End Sub

@@ -14,7 +14,7 @@ Partial Public Class frmExplorer
             Case e.ImageLoadedMapTile
                 Me.Cursor = Cursors.WaitCursor
                 Dim nodeMap As Crownwood.DotNetMagic2005.Controls.Node = nodeCrd.Parent
-                Dim oMap As cMap = lp.FindMap(nodeMap.Key)
+                Dim oMap As cMap = goPublic.FindMap(nodeMap.Key)
                 ' A tile node's key must contain e.NODESEPARATOR, with the tile's numeric index
                 ' after it. Val turns a non-numeric index into 0.
                 Dim parts() As String = Split(nodeCrd.Key, e.NODESEPARATOR, -1, CompareMethod.Text)
@@ -29,80 +29,80 @@ Partial Public Class frmExplorer
 
     Private Sub btnLMapsOpen_Click(ByVal sender As Object, ByVal args As System.EventArgs) Handles btnLMapsOpen.Click
         Dim dlg As New OpenFileDialog
-        dlg.Title = lp.GetLanguageValue(1282, "", "", "", "", "", "", "")
-        dlg.Filter = lp.GetLanguageValue(1284, "", "", "", "", "", "", "")
-        dlg.InitialDirectory = lp.Settings.LastFolderLoadedMapsScenario
+        dlg.Title = goPublic.GetLanguageValue(1282, "", "", "", "", "", "", "")
+        dlg.Filter = goPublic.GetLanguageValue(1284, "", "", "", "", "", "", "")
+        dlg.InitialDirectory = goPublic.Settings.LastFolderLoadedMapsScenario
         ' The dialog restores the process's current directory on close only when the remembered
         ' folder no longer exists.
-        dlg.RestoreDirectory = Not IO.Directory.Exists(lp.Settings.LastFolderLoadedMapsScenario)
+        dlg.RestoreDirectory = Not IO.Directory.Exists(goPublic.Settings.LastFolderLoadedMapsScenario)
         If dlg.ShowDialog = DialogResult.OK Then
             ' The folder is remembered before loading, so it is kept even if the open fails.
-            lp.Settings.LastFolderLoadedMapsScenario = System.IO.Path.GetDirectoryName(dlg.FileName)
-            lp.RefreshWindows()
-            lp.SetMouseCursor(Cursors.WaitCursor)
-            lp.SetInfoText(lp.GetLanguageValue(1288, "", "", "", "", "", "", ""), False)
+            goPublic.Settings.LastFolderLoadedMapsScenario = System.IO.Path.GetDirectoryName(dlg.FileName)
+            goPublic.RefreshWindows()
+            goPublic.SetMouseCursor(Cursors.WaitCursor)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1288, "", "", "", "", "", "", ""), False)
 
             ' On success the crd-sys menu, loaded maps, mini-maps menu and user maps are rebuilt
             ' before the full redraw, so the redraw sees the new scenario.
-            If lp.MapScreen.OpenLoadedMapsScenario(dlg.FileName) Then
+            If goPublic.MapScreen.OpenLoadedMapsScenario(dlg.FileName) Then
                 frmMain.CreateDisplayCrdSysMenu(False)
                 PopulateLoadedMaps("", True)
                 PopulateMiniMapsMenu()
                 PopulateUserMaps(-1)
-                lp.RedrawScreen(True, True, True, True, True)
+                goPublic.RedrawScreen(True, True, True, True, True)
             Else
-                MessageBox.Show(lp.GetLanguageValue(1285, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(1287, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(goPublic.GetLanguageValue(1285, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(1287, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             ' Runs after both success and failure, so the wait cursor and info text are always
             ' cleared.
-            lp.SetInfoText("", True)
-            lp.SetMouseCursor(Cursors.Default)
+            goPublic.SetInfoText("", True)
+            goPublic.SetMouseCursor(Cursors.Default)
         End If
         dlg.Dispose()
     End Sub
 
     Private Sub btnLMapsSave_Click(ByVal sender As Object, ByVal args As System.EventArgs) Handles btnLMapsSave.Click
         Dim dlg As New SaveFileDialog
-        dlg.Title = lp.GetLanguageValue(1283, "", "", "", "", "", "", "")
-        dlg.Filter = lp.GetLanguageValue(1284, "", "", "", "", "", "", "")
+        dlg.Title = goPublic.GetLanguageValue(1283, "", "", "", "", "", "", "")
+        dlg.Filter = goPublic.GetLanguageValue(1284, "", "", "", "", "", "", "")
         dlg.OverwritePrompt = True
-        dlg.InitialDirectory = lp.Settings.LastFolderLoadedMapsScenario
-        dlg.RestoreDirectory = Not IO.Directory.Exists(lp.Settings.LastFolderLoadedMapsScenario)
+        dlg.InitialDirectory = goPublic.Settings.LastFolderLoadedMapsScenario
+        dlg.RestoreDirectory = Not IO.Directory.Exists(goPublic.Settings.LastFolderLoadedMapsScenario)
         If dlg.ShowDialog = DialogResult.OK Then
-            lp.Settings.LastFolderLoadedMapsScenario = System.IO.Path.GetDirectoryName(dlg.FileName)
-            lp.RefreshWindows()
-            lp.SetMouseCursor(Cursors.WaitCursor)
-            lp.SetInfoText(lp.GetLanguageValue(1289, "", "", "", "", "", "", ""), False)
+            goPublic.Settings.LastFolderLoadedMapsScenario = System.IO.Path.GetDirectoryName(dlg.FileName)
+            goPublic.RefreshWindows()
+            goPublic.SetMouseCursor(Cursors.WaitCursor)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1289, "", "", "", "", "", "", ""), False)
 
             ' A failed save only shows a message. The remembered folder keeps the new location.
-            If lp.MapScreen.SaveLoadedMapsScenario(dlg.FileName) = False Then
-                MessageBox.Show(lp.GetLanguageValue(1286, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(1287, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If goPublic.MapScreen.SaveLoadedMapsScenario(dlg.FileName) = False Then
+                MessageBox.Show(goPublic.GetLanguageValue(1286, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(1287, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
 
-            lp.SetInfoText("", True)
-            lp.SetMouseCursor(Cursors.Default)
+            goPublic.SetInfoText("", True)
+            goPublic.SetMouseCursor(Cursors.Default)
         End If
         dlg.Dispose()
     End Sub
 
 
     Private Sub btnLMapsTransferMaps_Click(sender As Object, args As EventArgs) Handles btnLMapsTransferMaps.Click
-        Dim QmxtPath As String = lp.GetQuoMobileXTPath
+        Dim QmxtPath As String = goPublic.GetQuoMobileXTPath
         ' An empty path means no mobile device path was found. This is both shown and logged.
         If QmxtPath = "" Then
-            MessageBox.Show(lp.GetLanguageValue(596, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
-            lp.LogError(lp.Script.LabelQuo, lp.Script.LogFilename, "frmExplorer", "btnLMapsTransferMaps_Click", "GetQuoMobileXTPath", "QuoMobile XT path not found", "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(596, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.LabelQuo, goPublic.Script.LogFilename, "frmExplorer", "btnLMapsTransferMaps_Click", "GetQuoMobileXTPath", "QuoMobile XT path not found", "", False)
         Else
             If Me.treeMaps.SelectedNodes.Count < 1 Then
-                MessageBox.Show(lp.GetLanguageValue(1605, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(1605, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Else
                 Me.Cursor = Cursors.WaitCursor
-                lp.SetInfoText(lp.GetLanguageValue(1607, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1607, "", "", "", "", "", "", ""), False)
                 Dim alFiles As New ArrayList
                 For Each nodeMap As Crownwood.DotNetMagic2005.Controls.Node In Me.treeMaps.SelectedNodes
                     Select Case nodeMap.Tag
                         Case e.ImageLoadedQmsMap
-                            Dim oMap As cMap = lp.FindMap(nodeMap.Key)
+                            Dim oMap As cMap = goPublic.FindMap(nodeMap.Key)
                             ' Maps lacking either a map set id or a map set folder are skipped
                             ' without a message.
                             If oMap.QmxtMapSetId <> "" And oMap.QmxtMapSetFolder <> "" Then
@@ -113,7 +113,7 @@ Partial Public Class frmExplorer
                             End If
                         Case e.ImageLoadedMapTile
                             Dim nodeQmsMap As Crownwood.DotNetMagic2005.Controls.Node = nodeMap.Parent
-                            Dim oMap As cMap = lp.FindMap(nodeQmsMap.Key)
+                            Dim oMap As cMap = goPublic.FindMap(nodeQmsMap.Key)
                             If oMap.QmxtMapSetId <> "" And oMap.QmxtMapSetFolder <> "" Then
                                 Dim parts() As String = Split(nodeMap.Key, e.NODESEPARATOR, -1, CompareMethod.Text)
                                 Dim strFullPath As String = oMap.GetMapTileQmsPath(CInt(Val(parts(1))))
@@ -136,11 +136,11 @@ Partial Public Class frmExplorer
                     Next
                 End If
                 ' The cursor and info text are reset before any message box is shown.
-                lp.SetInfoText("", False)
+                goPublic.SetInfoText("", False)
                 Me.Cursor = Cursors.Default
                 ' Selected nodes can still yield no files, e.g. when every map lacks mapset data.
                 If alFiles.Count < 1 Then
-                    MessageBox.Show(lp.GetLanguageValue(1606, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(goPublic.GetLanguageValue(1606, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
                     'Check if there is enough space on the disk
                     Dim Root As String = System.IO.Path.GetPathRoot(QmxtPath)
@@ -149,14 +149,14 @@ Partial Public Class frmExplorer
                     ' MB files (120 MB) against 100 MB free are refused. A total exactly equal to
                     ' free space is allowed.
                     If lTotalSize > di.AvailableFreeSpace Then
-                        MessageBox.Show(lp.GetLanguageValue(1609, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        MessageBox.Show(goPublic.GetLanguageValue(1609, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(1604, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Else
                         ' The progress dialog is modal and owned by the main form. It receives the
                         ' device path and the collected file list.
                         Dim dlg As New frmTransferMapsProgress
                         dlg.QmxtPath = QmxtPath
                         dlg.TransferFiles = alFiles
-                        dlg.ShowDialog(lp.GetMainForm)
+                        dlg.ShowDialog(goPublic.GetMainForm)
                         dlg.Dispose()
                         dlg = Nothing
                     End If
@@ -168,7 +168,7 @@ Partial Public Class frmExplorer
 
     Private Sub btnLMapsCenterMap_Click(ByVal sender As Object, ByVal args As System.EventArgs) Handles btnLMapsCenterMap.Click
         If Me.treeMaps.SelectedNodes.Count < 1 Then
-            MessageBox.Show(lp.GetLanguageValue(91, "", "", "", "", "", "", ""), lp.Script.LabelQuo + lp.GetLanguageValue(96, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.LabelQuo + goPublic.GetLanguageValue(96, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
         ' Only the first selected node is centered.
@@ -176,17 +176,17 @@ Partial Public Class frmExplorer
         Select Case nodeCrd.Tag
             Case e.ImageLoadedQmsMap
                 Me.Cursor = Cursors.WaitCursor
-                Dim oMap As cMap = lp.FindMap(nodeCrd.Key)
+                Dim oMap As cMap = goPublic.FindMap(nodeCrd.Key)
                 ' Centering happens only when both centre coordinates differ from
-                ' lp.DefaultEmptyValue. Otherwise the click does nothing.
-                If Not (oMap.Xc = lp.DefaultEmptyValue) And Not (oMap.Yc = lp.DefaultEmptyValue) Then
-                    lp.CenterMap(oMap.CrdSysId, oMap.Xc, oMap.Yc, True)
+                ' goPublic.DefaultEmptyValue. Otherwise the click does nothing.
+                If Not (oMap.Xc = goPublic.DefaultEmptyValue) And Not (oMap.Yc = goPublic.DefaultEmptyValue) Then
+                    goPublic.CenterMap(oMap.CrdSysId, oMap.Xc, oMap.Yc, True)
                 End If
                 Me.Cursor = Cursors.Default
             Case e.ImageLoadedMapTile
                 Me.Cursor = Cursors.WaitCursor
                 Dim nodeMap As Crownwood.DotNetMagic2005.Controls.Node = nodeCrd.Parent
-                Dim oMap As cMap = lp.FindMap(nodeMap.Key)
+                Dim oMap As cMap = goPublic.FindMap(nodeMap.Key)
                 Dim parts() As String = Split(nodeCrd.Key, e.NODESEPARATOR, -1, CompareMethod.Text)
                 oMap.CenterMapTile(parts(0), CInt(Val(parts(1))))
                 Me.Cursor = Cursors.Default

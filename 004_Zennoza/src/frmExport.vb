@@ -13,20 +13,20 @@ Public Class frmExport
 
 #Region "form"
     Private Sub setLanguage()
-        Me.Text = QuoApp.GetLanguageValue(375, "", "", "", "", "", "", "")
-        Me.btnNext.Text = QuoApp.GetLanguageValue(373, "", "", "", "", "", "", "")
-        Me.btnCancel.Text = QuoApp.GetLanguageValue(374, "", "", "", "", "", "", "")
-        Me.rbFile.Text = QuoApp.GetLanguageValue(376, "", "", "", "", "", "", "")
-        Me.rbGps.Text = QuoApp.GetLanguageValue(377, "", "", "", "", "", "", "")
-        Me.rbMobile.Text = QuoApp.GetLanguageValue(379, "", "", "", "", "", "", "")
-        Me.lbFileInfo.Text = QuoApp.GetLanguageValue(440, "", "", "", "", "", "", "")
-        Me.lbGpsInfo.Text = QuoApp.GetLanguageValue(441, "", "", "", "", "", "", "")
-        Me.lbMobileInfo.Text = QuoApp.GetLanguageValue(442, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(375, "", "", "", "", "", "", "")
+        Me.btnNext.Text = goPublic.GetLanguageValue(373, "", "", "", "", "", "", "")
+        Me.btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Me.rbFile.Text = goPublic.GetLanguageValue(376, "", "", "", "", "", "", "")
+        Me.rbGps.Text = goPublic.GetLanguageValue(377, "", "", "", "", "", "", "")
+        Me.rbMobile.Text = goPublic.GetLanguageValue(379, "", "", "", "", "", "", "")
+        Me.lbFileInfo.Text = goPublic.GetLanguageValue(440, "", "", "", "", "", "", "")
+        Me.lbGpsInfo.Text = goPublic.GetLanguageValue(441, "", "", "", "", "", "", "")
+        Me.lbMobileInfo.Text = goPublic.GetLanguageValue(442, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub frmExport_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         Me.setLanguage()
-        Dim lastType As String = QuoApp.Settings.LastExportType
+        Dim lastType As String = goPublic.Settings.LastExportType
         ' Any other stored value, including an empty one, preselects File.
         Select Case lastType
             Case frmImport.EXPORTTYPEGPX
@@ -40,7 +40,7 @@ Public Class frmExport
         ' This is reset on every load, so closing without Next reports Cancel.
         Me.diaRes = DialogResult.Cancel
 
-        QuoApp.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     Private Sub frmExport_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -73,7 +73,7 @@ Public Class frmExport
         End If
 
         ' This is saved so the next Load preselects the same type.
-        QuoApp.Settings.LastExportType = CStr(Me.Tag)
+        goPublic.Settings.LastExportType = CStr(Me.Tag)
 
         Me.diaRes = DialogResult.OK
         Me.Close()
@@ -88,6 +88,6 @@ Public Class frmExport
 
     ' The window takes the program's regular font (cPublic.FontRegular) where one is set.
     Private Sub ApplyFont_Quo()
-        If QuoApp.FontRegular IsNot Nothing Then Me.Font = QuoApp.FontRegular
+        If goPublic.FontRegular IsNot Nothing Then Me.Font = goPublic.FontRegular
     End Sub
 End Class

@@ -64,28 +64,28 @@ Public Class frmGoogleMaps
     End Function
 
     Public Sub PrepareEdit()
-        Call gpsMapEditor.Edit.EnableEdit(False, False, False, False)
+        Call goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
 
     Private Sub ReinitializeResources()
-        Me.Text = gpsMapEditor.GetLanguageValue(1716, "", "", "", "", "", "", "")
-        btnStartRestart.Tooltip = gpsMapEditor.GetLanguageValue(1719, "", "", "", "", "", "", "")
-        btnClearMapObjects.Tooltip = gpsMapEditor.GetLanguageValue(1725, "", "", "", "", "", "", "")
-        chkSyncPosition.Text = gpsMapEditor.GetLanguageValue(1720, "", "", "", "", "", "", "")
-        chkSyncZoom.Text = gpsMapEditor.GetLanguageValue(1721, "", "", "", "", "", "", "")
-        chkCrossLines.Text = gpsMapEditor.GetLanguageValue(1722, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(1716, "", "", "", "", "", "", "")
+        btnStartRestart.Tooltip = goPublic.GetLanguageValue(1719, "", "", "", "", "", "", "")
+        btnClearMapObjects.Tooltip = goPublic.GetLanguageValue(1725, "", "", "", "", "", "", "")
+        chkSyncPosition.Text = goPublic.GetLanguageValue(1720, "", "", "", "", "", "", "")
+        chkSyncZoom.Text = goPublic.GetLanguageValue(1721, "", "", "", "", "", "", "")
+        chkCrossLines.Text = goPublic.GetLanguageValue(1722, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub Init()
-        gpsMapEditor.GoogleMapsActive = False
+        goPublic.GoogleMapsActive = False
 
         GoogleMapsBrowserInitialized = False
 
         tmrGoogleMapsEvents.Enabled = False
 
-        dCenterLatitude = gpsMapEditor.DefaultEmptyValue
-        dCenterLongitude = gpsMapEditor.DefaultEmptyValue
-        dCenterAltitude = gpsMapEditor.DefaultEmptyValue
+        dCenterLatitude = goPublic.DefaultEmptyValue
+        dCenterLongitude = goPublic.DefaultEmptyValue
+        dCenterAltitude = goPublic.DefaultEmptyValue
 
         nCursorPosition = enGoogleMapsCursorPosition.Invalid
     End Sub
@@ -118,22 +118,22 @@ Public Class frmGoogleMaps
     End Sub
 
     Private Sub frmGoogleEarth_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
-        If Not gpsMapEditor.GoogleMapsActive Then Exit Sub
+        If Not goPublic.GoogleMapsActive Then Exit Sub
         If Not Visible Then Exit Sub
         If bInit Then Exit Sub
 
-        If gpsMapEditor.Settings.GoogleMapsSyncPosition Or gpsMapEditor.Settings.GoogleMapsSyncZoom Then gpsMapEditor.SetGoogleMapsView(True, False, False)
+        If goPublic.Settings.GoogleMapsSyncPosition Or goPublic.Settings.GoogleMapsSyncZoom Then goPublic.SetGoogleMapsView(True, False, False)
 
         previousWindowState = WindowState
     End Sub
 
     Private Sub frmGoogleEarth_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
-        If Not gpsMapEditor.GoogleMapsActive Then Exit Sub
+        If Not goPublic.GoogleMapsActive Then Exit Sub
         If Not Visible Then Exit Sub
         If WindowState = FormWindowState.Minimized Then Exit Sub
         If bInit Then Exit Sub
 
-        If gpsMapEditor.Settings.GoogleMapsSyncPosition Or gpsMapEditor.Settings.GoogleMapsSyncZoom Then gpsMapEditor.SetGoogleMapsView(True, True, False)
+        If goPublic.Settings.GoogleMapsSyncPosition Or goPublic.Settings.GoogleMapsSyncZoom Then goPublic.SetGoogleMapsView(True, True, False)
     End Sub
 
     Private Sub frmGoogleMaps_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -141,41 +141,41 @@ Public Class frmGoogleMaps
     End Sub
 
     Private Sub frmGoogleMaps_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
-        gpsMapEditor.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
     End Sub
 
     Private Sub btnClearMapObjects_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearMapObjects.Click
      Dim dr As DialogResult
-     dr = MessageBox.Show(gpsMapEditor.GetLanguageValue(1724, "", "", "", "", "", "", ""), gpsMapEditor.Script.GetType.FullName + gpsMapEditor.GetLanguageValue(1723, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+     dr = MessageBox.Show(goPublic.GetLanguageValue(1724, "", "", "", "", "", "", ""), goPublic.Script.GetType.FullName + goPublic.GetLanguageValue(1723, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
      If dr <> DialogResult.Yes Then Exit Sub
-     gpsMapEditor.SetMouseCursor(WaitCursor)
+     goPublic.SetMouseCursor(WaitCursor)
      Dim al As New ArrayList
      al.Add("cleargroup()")
-     gpsMapEditor.ExecuteGoogleMapsScripts(al)
-     gpsMapEditor.SetMouseCursor(Windows.Forms.Cursors.Default)
+     goPublic.ExecuteGoogleMapsScripts(al)
+     goPublic.SetMouseCursor(Windows.Forms.Cursors.Default)
     End Sub
 
     Private Sub chkSyncPosition_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSyncPosition.CheckedChanged
         If bInit Then Exit Sub
 
-        gpsMapEditor.Settings.GoogleMapsSyncPosition = chkSyncPosition.Checked
-        If gpsMapEditor.Settings.GoogleMapsSyncPosition Then Call gpsMapEditor.SetGoogleMapsView(True, False, False)
+        goPublic.Settings.GoogleMapsSyncPosition = chkSyncPosition.Checked
+        If goPublic.Settings.GoogleMapsSyncPosition Then Call goPublic.SetGoogleMapsView(True, False, False)
     End Sub
 
     Private Sub chkSyncZoom_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSyncZoom.CheckedChanged
         If bInit Then Exit Sub
 
-        gpsMapEditor.Settings.GoogleMapsSyncZoom = chkSyncZoom.Checked
-        If gpsMapEditor.Settings.GoogleMapsSyncZoom Then Call gpsMapEditor.SetGoogleMapsView(False, True, False)
+        goPublic.Settings.GoogleMapsSyncZoom = chkSyncZoom.Checked
+        If goPublic.Settings.GoogleMapsSyncZoom Then Call goPublic.SetGoogleMapsView(False, True, False)
     End Sub
 
     Private Sub chkCrossLines_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCrossLines.CheckedChanged
         If bInit Then Exit Sub
 
-        gpsMapEditor.Settings.GoogleMapsCrossLines = chkCrossLines.Checked
+        goPublic.Settings.GoogleMapsCrossLines = chkCrossLines.Checked
         ' The timer only runs while position sync or the crosshair is on. Zoom sync arrives
         ' through zoomChangedEvent instead.
-        If gpsMapEditor.GoogleMapsActive Then tmrGoogleMapsEvents.Enabled = gpsMapEditor.Settings.GoogleMapsSyncPosition Or gpsMapEditor.Settings.GoogleMapsCrossLines
+        If goPublic.GoogleMapsActive Then tmrGoogleMapsEvents.Enabled = goPublic.Settings.GoogleMapsSyncPosition Or goPublic.Settings.GoogleMapsCrossLines
 
         Dim al As New ArrayList
         If chkCrossLines.Checked Then
@@ -183,7 +183,7 @@ Public Class frmGoogleMaps
         Else
             al.Add("setCrossVisible(false)")
         End If
-        gpsMapEditor.ExecuteGoogleMapsScripts(al)
+        goPublic.ExecuteGoogleMapsScripts(al)
     End Sub
 
   Private Sub WebBrowser1_DocumentCompleted _
@@ -196,7 +196,7 @@ Public Class frmGoogleMaps
     Try
       url = CType(sender, Microsoft.Web.WebView2.WinForms.WebView2).Source.AbsoluteUri
     Catch ex As Exception
-      gpsMapEditor.LogError(gpsMapEditor.Script.GetType.FullName, gpsMapEditor.Script.ToString, "frmGoogleMaps", _
+      goPublic.LogError(goPublic.Script.GetType.FullName, goPublic.Script.ToString, "frmGoogleMaps", _
                 "WebBrowser1_DocumentCompleted", "ExecuteGoogleMapsScripts()", ex.Message, "", False)
       Exit Sub
     End Try
@@ -210,8 +210,8 @@ Public Class frmGoogleMaps
 
    If GoogleMapsBrowserInitialized Then
     GoogleMapsBrowserInitialized = False
-    gpsMapEditor.GoogleMapsActive = True
-    tmrGoogleMapsEvents.Enabled = gpsMapEditor.Settings.GoogleMapsSyncPosition Or gpsMapEditor.Settings.GoogleMapsCrossLines
+    goPublic.GoogleMapsActive = True
+    tmrGoogleMapsEvents.Enabled = goPublic.Settings.GoogleMapsSyncPosition Or goPublic.Settings.GoogleMapsCrossLines
 
     ' Runs on every completed non-file navigation, so each such page load gets the "scriptObject"
     ' host object and can call the methods of ScriptInterface.
@@ -233,15 +233,15 @@ Public Class frmGoogleMaps
 
   Public Sub dragEvent(ByVal center As String)
    Try
-    If (gpsMapEditor.Settings.GoogleMapsSyncPosition) Then
+    If (goPublic.Settings.GoogleMapsSyncPosition) Then
      ' Raised before CenterMap runs, so it is already set while the main map recenters.
-     gpsMapEditor.SuppressGoogleMapsSyncPosition = True
+     goPublic.SuppressGoogleMapsSyncPosition = True
      ' Expected text is "(lon,lat)": the first value is longitude and the second latitude. Bad
      ' input falls into the empty Catch and is ignored.
      Dim s As String() = center.Trim(New Char() {"("c, ")"c}).Split(New Char() {","c})
      Dim centerLongitude As Double = Convert.ToDouble(s(0))
      Dim centerLatitude As Double = Convert.ToDouble(s(1))
-     gpsMapEditor.CenterMap(100, centerLatitude, centerLongitude, False)
+     goPublic.CenterMap(100, centerLatitude, centerLongitude, False)
     End If
    Catch ex As Exception
    End Try
@@ -254,8 +254,8 @@ Public Class frmGoogleMaps
    Dim dMapMaxX As Double
    Dim dMapMaxY As Double
    Try
-    If (gpsMapEditor.Settings.GoogleMapsSyncZoom) Then
-     gpsMapEditor.SuppressGoogleMapsSyncZoom = True
+    If (goPublic.Settings.GoogleMapsSyncZoom) Then
+     goPublic.SuppressGoogleMapsSyncZoom = True
      ' All parentheses are removed, so nested bounds such as "((minY,minX),(maxY,maxX))" split
      ' into four values, Y before X.
      s = bounds.Replace("(", "").Replace(")", "").Split(New Char() {","c})
@@ -265,22 +265,22 @@ Public Class frmGoogleMaps
      dMapMaxX = Convert.ToDouble(s(3))
 
      Dim x1 As Double, y1 As Double
-     Call gpsMapEditor.WorldConverter.MathConvert(100, gpsMapEditor.MapScreen.CrdSysId, dMapMinX, dMapMinY, x1, y1)
+     Call goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, dMapMinX, dMapMinY, x1, y1)
      Dim x2 As Double, y2 As Double
-     Call gpsMapEditor.WorldConverter.MathConvert(100, gpsMapEditor.MapScreen.CrdSysId, dMapMaxX, dMapMaxY, x2, y2)
+     Call goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, dMapMaxX, dMapMaxY, x2, y2)
 
      Dim xc As Double = (x2 + x1) / 2
      Dim yc As Double = (y2 + y1) / 2
      ' The width in map units per screen pixel. For example, x1 0 and x2 2000 with Xpix 1000 give
      ' a zoom factor of 2 and a center x of 1000.
-     Dim zoomFactor As Double = (x2 - x1) / gpsMapEditor.MapScreen.Xpix
+     Dim zoomFactor As Double = (x2 - x1) / goPublic.MapScreen.Xpix
 
-     gpsMapEditor.MapScreen.Xc = xc
-     gpsMapEditor.MapScreen.Yc = yc
-     gpsMapEditor.MapScreen.ZoomFactor = zoomFactor
+     goPublic.MapScreen.Xc = xc
+     goPublic.MapScreen.Yc = yc
+     goPublic.MapScreen.ZoomFactor = zoomFactor
 
-     Call gpsMapEditor.CalculateMapScreenCoordinates()
-     Call gpsMapEditor.RedrawScreen(True, True, True, True, True)
+     Call goPublic.CalculateMapScreenCoordinates()
+     Call goPublic.RedrawScreen(True, True, True, True, True)
     End If
    Catch ex As Exception
    End Try
@@ -288,12 +288,12 @@ Public Class frmGoogleMaps
 
   Public Sub mouseMoveEvent(ByVal mousePos As String)
    Try
-    If (gpsMapEditor.Settings.GoogleMapsCrossLines) Then
-     gpsMapEditor.SuppressGoogleMapsDrawCross = True
+    If (goPublic.Settings.GoogleMapsCrossLines) Then
+     goPublic.SuppressGoogleMapsDrawCross = True
      Dim s As String() = mousePos.Trim(New Char() {"("c, ")"c}).Split(New Char() {","c})
      Dim mouseLongitude As Double = Convert.ToDouble(s(0))
      Dim mouseLatitude As Double = Convert.ToDouble(s(1))
-     gpsMapEditor.DrawCross(100, mouseLatitude, mouseLongitude)
+     goPublic.DrawCross(100, mouseLatitude, mouseLongitude)
     End If
    Catch ex As Exception
    End Try
@@ -313,9 +313,9 @@ Public Class frmGoogleMaps
    Dim webEnv = Await Microsoft.Web.WebView2.Core.CoreWebView2Environment.CreateAsync(Nothing, userdatapath, New Microsoft.Web.WebView2.Core.CoreWebView2EnvironmentOptions(Nothing, Nothing, Nothing, False))
    Await WebBrowser1.EnsureCoreWebView2Async(webEnv)
    WebBrowser1.Source = New Uri("file:///Map.html")
-   Call gpsMapEditor.SetGoogleMapsView(True, False, False)
+   Call goPublic.SetGoogleMapsView(True, False, False)
   Catch ex As Exception
-   Call gpsMapEditor.LogError(gpsMapEditor.Script.GetType.FullName, gpsMapEditor.Script.ToString, "frmGoogleMaps", "Start", "New", ex.Message, "", False)
+   Call goPublic.LogError(goPublic.Script.GetType.FullName, goPublic.Script.ToString, "frmGoogleMaps", "Start", "New", ex.Message, "", False)
    Return
   End Try
 
@@ -325,12 +325,12 @@ Public Class frmGoogleMaps
      Call SetMouseMove(Me)
      Call ReinitializeResources()
 
-     chkSyncPosition.Checked = gpsMapEditor.Settings.GoogleMapsSyncPosition
+     chkSyncPosition.Checked = goPublic.Settings.GoogleMapsSyncPosition
      ' Zoom sync is forced off on every load, and its checkbox is hidden.
-     gpsMapEditor.Settings.GoogleMapsSyncZoom = False
+     goPublic.Settings.GoogleMapsSyncZoom = False
 
      chkSyncZoom.Checked = False
-     chkCrossLines.Checked = gpsMapEditor.Settings.GoogleMapsCrossLines
+     chkCrossLines.Checked = goPublic.Settings.GoogleMapsCrossLines
 
      previousWindowState = WindowState
 
@@ -346,7 +346,7 @@ Public Class frmGoogleMaps
  End Sub
 
  Private Async Sub tmrGoogleEarthEvents_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrGoogleMapsEvents.Tick
-  If Not gpsMapEditor.GoogleMapsActive Then Exit Sub
+  If Not goPublic.GoogleMapsActive Then Exit Sub
   If Not Visible Then Exit Sub
 
   If Me.WindowState = FormWindowState.Minimized Then Exit Sub
@@ -356,11 +356,11 @@ Public Class frmGoogleMaps
   Else
    ' Real-time graphics are cleared once, when the cursor leaves the browser after being inside
    ' it.
-   If nCursorPosition = enGoogleMapsCursorPosition.GoogleMap Then gpsMapEditor.ClearRealTimeGraphics()
+   If nCursorPosition = enGoogleMapsCursorPosition.GoogleMap Then goPublic.ClearRealTimeGraphics()
    nCursorPosition = enGoogleMapsCursorPosition.Invalid
    Exit Sub
   End If
-  Dim dX As Double = gpsMapEditor.DefaultEmptyValue, dY As Double = gpsMapEditor.DefaultEmptyValue
+  Dim dX As Double = goPublic.DefaultEmptyValue, dY As Double = goPublic.DefaultEmptyValue
   Dim sCrsId As String = String.Empty
   Try
    ' ExecuteScriptAsync returns the result as JSON, so a string comes back quoted and must be
@@ -382,25 +382,25 @@ Public Class frmGoogleMaps
       If pos_arr.Length >= 3 Then
        ' Val reads only a period as the decimal separator, hence the replacement. Text it cannot
        ' parse gives 0, not DefaultEmptyValue, so it passes the check below.
-       dX = Val(pos_arr(0).Replace(gpsMapEditor.DecimalSeparator, "."))
-       dY = Val(pos_arr(1).Replace(gpsMapEditor.DecimalSeparator, "."))
+       dX = Val(pos_arr(0).Replace(goPublic.DecimalSeparator, "."))
+       dY = Val(pos_arr(1).Replace(goPublic.DecimalSeparator, "."))
        sCrsId = pos_arr(2).Trim
       End If
      End If
     End If
    End If
   Catch ex As Exception
-   Call gpsMapEditor.LogError(gpsMapEditor.Script.GetType.FullName, gpsMapEditor.Script.ToString, "frmGoogleMaps", "_getPositionDivContent", "frmGoogle.tmrGoogleEarthEvents_Tick", ex.Message, "", False)
+   Call goPublic.LogError(goPublic.Script.GetType.FullName, goPublic.Script.ToString, "frmGoogleMaps", "_getPositionDivContent", "frmGoogle.tmrGoogleEarthEvents_Tick", ex.Message, "", False)
    Exit Sub
   End Try
 
-  If dX = gpsMapEditor.DefaultEmptyValue Or dY = gpsMapEditor.DefaultEmptyValue Then
+  If dX = goPublic.DefaultEmptyValue Or dY = goPublic.DefaultEmptyValue Then
    Exit Sub
   End If
 
   ' The status bar Text properties are passed ByRef, so VB writes the converted values back into
   ' them after the call.
-  Dim b As Boolean = gpsMapEditor.WorldConverter.DisplayConvert(100, gpsMapEditor.MapScreen.DisplayCrdSysId,
+  Dim b As Boolean = goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId,
                                                        dX,
                                                        dY,
                                                        frmMain.sbarX.Text,
@@ -419,11 +419,11 @@ Public Class frmGoogleMaps
   dCenterLongitude = dY
   ' CrsId "0" only draws the cross and "1" recenters the main map. Any other id still updates the
   ' stored center.
-  If sCrsId = "0" And gpsMapEditor.Settings.GoogleMapsCrossLines Then
-   Call gpsMapEditor.DrawCross(100, dCenterLatitude, dCenterLongitude)
+  If sCrsId = "0" And goPublic.Settings.GoogleMapsCrossLines Then
+   Call goPublic.DrawCross(100, dCenterLatitude, dCenterLongitude)
   End If
-  If sCrsId = "1" And gpsMapEditor.Settings.GoogleMapsSyncPosition Then
-   Call gpsMapEditor.CenterMap(100, dCenterLatitude, dCenterLongitude, gpsMapEditor.Settings.GoogleMapsCrossLines)
+  If sCrsId = "1" And goPublic.Settings.GoogleMapsSyncPosition Then
+   Call goPublic.CenterMap(100, dCenterLatitude, dCenterLongitude, goPublic.Settings.GoogleMapsCrossLines)
   End If
  End Sub
 

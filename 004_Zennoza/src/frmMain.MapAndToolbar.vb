@@ -52,9 +52,9 @@ Partial Public Class frmMain
 
       ' Close any open map popup first, so a release never leaves a stale menu on screen, even
       ' when the rest of the handler exits early.
-      If (Not Ktm.MapPopupMenu Is Nothing) Then
-         Ktm.MapPopupMenu.Dismiss()
-         Ktm.MapPopupMenuIsShown = False
+      If (Not goPublic.MapPopupMenu Is Nothing) Then
+         goPublic.MapPopupMenu.Dismiss()
+         goPublic.MapPopupMenuIsShown = False
       End If
 
       If CheckIfScriptIsRunningOrRecording(e) Then Exit Sub
@@ -66,7 +66,7 @@ Partial Public Class frmMain
          Exit Sub
       End If
 
-      Ktm.SetMouseInfo(e.X, e.Y, False, Nothing)
+      goPublic.SetMouseInfo(e.X, e.Y, False, Nothing)
       ' Clear the pending drag and move requests before branching, so none of them carries over to
       ' the next press.
       DragMapRequest = False
@@ -74,50 +74,50 @@ Partial Public Class frmMain
 
       ' The branches are exclusive and checked in order: map drag, custom zoom, object move, then
       ' plain click. Only a plain click sends the MouseUp map message.
-      If Ktm.DragMapActive Then
+      If goPublic.DragMapActive Then
 
-         Ktm.DragMapActive = False
+         goPublic.DragMapActive = False
          LastMouseX = e.X
          LastMouseY = e.Y
 
-         Ktm.DragMap(MapInitial.All, LastMouseDownX, LastMouseDownY, LastMouseX, LastMouseY)
+         goPublic.DragMap(MapInitial.All, LastMouseDownX, LastMouseDownY, LastMouseX, LastMouseY)
 
          SetMapScreenMouseCursor()
 
-      ElseIf Ktm.CustomZoom Then
+      ElseIf goPublic.CustomZoom Then
 
          LastMouseX = e.X
          LastMouseY = e.Y
-         Ktm.DrawCustomZoom(MapInitial.All, LastMouseDownX, LastMouseDownY, LastMouseX, LastMouseY)
+         goPublic.DrawCustomZoom(MapInitial.All, LastMouseDownX, LastMouseDownY, LastMouseX, LastMouseY)
 
-      ElseIf Ktm.MovingMapObjects Then
+      ElseIf goPublic.MovingMapObjects Then
 
          ' Ghost objects are counted so that a move made only of ghosts changes nothing in the
          ' project state.
          Dim ObjectGhostCount As Integer = 0
-         For Each MapObj As cMapObject In Ktm.MoveActionMapObjects
-            MapObj.MoveMouseUp(Ktm.MouseInfo.LocalX, Ktm.MouseInfo.LocalY)
+         For Each MapObj As cMapObject In goPublic.MoveActionMapObjects
+            MapObj.MoveMouseUp(goPublic.MouseInfo.LocalX, goPublic.MouseInfo.LocalY)
             If MapObj.IsGhost Then ObjectGhostCount += 1
          Next
 
-         Ktm.MovingMapObjects = False
+         goPublic.MovingMapObjects = False
          SetMapScreenMouseCursor()
 
          ' redraw map
-         Ktm.RedrawScreen(False, True, True, False, True)
+         goPublic.RedrawScreen(False, True, True, False, True)
 
          ' The explorer refresh, profile redraw, unsaved flag and history entry happen only if at
          ' least one moved object is not a ghost. With an empty move list, 0 < 0 is false, so
          ' nothing is recorded.
-         If ObjectGhostCount < Ktm.MoveActionMapObjects.Count Then
+         If ObjectGhostCount < goPublic.MoveActionMapObjects.Count Then
             ' redraw explorer
             fExplorer.RefreshContent()
 
-            Ktm.RedrawProfile(-1, False)
+            goPublic.RedrawProfile(-1, False)
 
-            Ktm.ProjectSaved = False
-            Ktm.ProjectDefault = False
-            Ktm.Edit.RecordHistory(Ktm.GetLanguageValue(DisplayTextType.History_MovingObjects, "", "", "", "", "", "", ""))
+            goPublic.ProjectSaved = False
+            goPublic.ProjectDefault = False
+            goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(DisplayTextType.History_MovingObjects, "", "", "", "", "", "", ""))
          End If
 
 
@@ -125,23 +125,23 @@ Partial Public Class frmMain
 
          Select Case e.Button
             Case MouseButtons.Left
-               If Ktm.DrawingActive Then
-                  Ktm.ActiveMapObject.ActiveMouseUp(Nothing, Nothing, e)
+               If goPublic.DrawingActive Then
+                  goPublic.ActiveMapObject.ActiveMouseUp(Nothing, Nothing, e)
                End If
 
             Case MouseButtons.Right
 
                sbarXY.SetToolTip(picMap, "")
 
-               Dim Pnt As New cPoint(Ktm.MouseInfo.LocalX, Ktm.MouseInfo.LocalY,
-                                     Ktm.MouseInfo.Altitude, True)
+               Dim Pnt As New cPoint(goPublic.MouseInfo.LocalX, goPublic.MouseInfo.LocalY,
+                                     goPublic.MouseInfo.Altitude, True)
 
-               If Ktm.DrawingActive Then
+               If goPublic.DrawingActive Then
 
                   ' show the menu of the active object
-                  Ktm.MapPopupMenu.MenuCommands.Clear()
-                  Ktm.ActiveMapObject.ActiveMouseUp(Ktm.MapPopupMenu, Pnt, e)
-                  If Ktm.MapPopupMenu.MenuCommands.Count > 0 Then Ktm.MapPopupMenu.TrackPopup(sender.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
+                  goPublic.MapPopupMenu.MenuCommands.Clear()
+                  goPublic.ActiveMapObject.ActiveMouseUp(goPublic.MapPopupMenu, Pnt, e)
+                  If goPublic.MapPopupMenu.MenuCommands.Count > 0 Then goPublic.MapPopupMenu.TrackPopup(sender.PointToScreen(New System.Drawing.Point(e.X, e.Y)))
 
                Else
 
@@ -152,13 +152,13 @@ Partial Public Class frmMain
                   If Children.Count > 0 Then
                      CreateChildRightClickMenu(Children, sender, e)
 
-                  ElseIf Ktm.MapObjectsOnMouse.Count > 0 Then
+                  ElseIf goPublic.MapObjectsOnMouse.Count > 0 Then
 
-                     Ktm.CreateMapObjectsRightClickMenu(Ktm.MapObjectsOnMouse, True, sender, e)
+                     goPublic.CreateMapObjectsRightClickMenu(goPublic.MapObjectsOnMouse, True, sender, e)
 
-                  ElseIf Ktm.CommonFunctionsEnabled Then
+                  ElseIf goPublic.CommonFunctionsEnabled Then
 
-                     Ktm.CreateMainRightClickMenu(sender, e)
+                     goPublic.CreateMainRightClickMenu(sender, e)
                   End If
                End If
          End Select
@@ -172,13 +172,13 @@ Partial Public Class frmMain
       xOffsetToCenter = 0
       If picMagnifier.Visible Then picMagnifier.Visible = False
       If picInPicture.Visible Then picInPicture.Visible = False
-      Ktm.ClearRealTimeGraphics()
+      goPublic.ClearRealTimeGraphics()
    End Sub
 
 
    Private Sub picMap_MouseWheel(sender As Object, e As MouseEventArgs) Handles picMap.MouseWheel
       ' During a drag the wheel is ignored unless smooth pan is on.
-      If Ktm.DragMapActive And Not Ktm.MapScreen.SmoothPan Then Exit Sub
+      If goPublic.DragMapActive And Not goPublic.MapScreen.SmoothPan Then Exit Sub
 
       Dim Delta As Integer
       ' One wheel notch is 120 units, so a delta of 240 zooms 2 steps. Assigning the Double to an
@@ -191,23 +191,23 @@ Partial Public Class frmMain
             If btnZoomIn.Enabled = False Then Exit Sub
             ' The previous view is stored only when no action is running. Later wheel steps, while
             ' the stop button stays enabled, keep that first saved view.
-            If StopButtonActionMain.Enabled = False Then Ktm.MapScreen.SetPreviousMapView()
+            If StopButtonActionMain.Enabled = False Then goPublic.MapScreen.SetPreviousMapView()
 
             StopButtonActionMain.Enabled = False
             StopButtonActionMain.Enabled = True
             ' ZoomIn returns whether further zooming in is possible, so the button turns off at
             ' the limit. Zooming in always makes zooming out possible again.
-            btnZoomIn.Enabled = Ktm.ZoomIn(Ktm.MouseInfo.Xpix, Ktm.MouseInfo.Ypix, Delta, True)
+            btnZoomIn.Enabled = goPublic.ZoomIn(goPublic.MouseInfo.Xpix, goPublic.MouseInfo.Ypix, Delta, True)
             btnZoomOut.Enabled = True
 
          Case Else
             ' zoom out
             If btnZoomOut.Enabled = False Then Exit Sub
-            If StopButtonActionMain.Enabled = False Then Ktm.MapScreen.SetPreviousMapView()
+            If StopButtonActionMain.Enabled = False Then goPublic.MapScreen.SetPreviousMapView()
 
             StopButtonActionMain.Enabled = False
             StopButtonActionMain.Enabled = True
-            btnZoomOut.Enabled = Ktm.ZoomOut(Ktm.MouseInfo.Xpix, Ktm.MouseInfo.Ypix, Delta, True)
+            btnZoomOut.Enabled = goPublic.ZoomOut(goPublic.MouseInfo.Xpix, goPublic.MouseInfo.Ypix, Delta, True)
             btnZoomIn.Enabled = True
 
       End Select
@@ -217,20 +217,20 @@ Partial Public Class frmMain
    Private Sub picMap_Paint(sender As Object, e As PaintEventArgs) Handles picMap.Paint
       ' While the map is being drawn without smooth pan, only the base map and its brightness are
       ' painted.
-      If Not Ktm.MapScreen.SmoothPan And Ktm.DrawingMap Then
-         e.Graphics.DrawImage(Ktm.Img.Maps, 0, 0)
-         Ktm.DrawBrightness(e.Graphics, Ktm.MapScreen.MapBrightness, Ktm.MapScreen.Xpix, Ktm.MapScreen.Ypix)
+      If Not goPublic.MapScreen.SmoothPan And goPublic.DrawingMap Then
+         e.Graphics.DrawImage(goPublic.Img.Maps, 0, 0)
+         goPublic.DrawBrightness(e.Graphics, goPublic.MapScreen.MapBrightness, goPublic.MapScreen.Xpix, goPublic.MapScreen.Ypix)
       Else
          ' Overlays are painted only when not dragging and no action is running. Drawing order
          ' puts RealTime on top of Drawing, which sits on top of All.
-         If Not Ktm.DragMapActive And Not StopButtonActionMain.Enabled Then
+         If Not goPublic.DragMapActive And Not StopButtonActionMain.Enabled Then
 
-            e.Graphics.DrawImage(Ktm.Img.All, 0, 0)
-            e.Graphics.DrawImage(Ktm.Img.Drawing, 0, 0)
-            e.Graphics.DrawImage(Ktm.Img.RealTime, 0, 0)
+            e.Graphics.DrawImage(goPublic.Img.All, 0, 0)
+            e.Graphics.DrawImage(goPublic.Img.Drawing, 0, 0)
+            e.Graphics.DrawImage(goPublic.Img.RealTime, 0, 0)
 
          Else
-            e.Graphics.DrawImage(Ktm.Img.Maps, 0, 0)
+            e.Graphics.DrawImage(goPublic.Img.Maps, 0, 0)
          End If
 
       End If
@@ -261,64 +261,64 @@ Partial Public Class frmMain
 #Region " MAP FUNCTIONS MENU "
 
    Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
-      Ktm.PrepareNew(True, True)
+      goPublic.PrepareNew(True, True)
    End Sub
 
    Private Sub btnOpen_Click(sender As Object, e As EventArgs) Handles btnOpen.Click
-      Ktm.PrepareOpen(False)
+      goPublic.PrepareOpen(False)
    End Sub
 
    Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-      Ktm.PrepareSave(ProjectSaveAsType.Save)
+      goPublic.PrepareSave(ProjectSaveAsType.Save)
    End Sub
 
    Private Sub btnSaveAs_Click(sender As Object, e As EventArgs) Handles btnSaveAs.Click
-      Ktm.PrepareSave(ProjectSaveAsType.SaveAsNew)
+      goPublic.PrepareSave(ProjectSaveAsType.SaveAsNew)
    End Sub
 
    Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
-      Ktm.PrepareImport()
+      goPublic.PrepareImport()
    End Sub
 
    Private Sub btnExport_Click(sender As Object, e As EventArgs) Handles btnExport.Click
-      Ktm.PrepareExport()
+      goPublic.PrepareExport()
    End Sub
 
    Private Sub btnPrint_Click(sender As Object, e As EventArgs) Handles btnPrint.Click
-      Ktm.PreparePrint(Ktm.SelectionProject)
+      goPublic.PreparePrint(goPublic.SelectionProject)
    End Sub
 
    Private Sub btnPrintAdvanced_Click(sender As Object, e As EventArgs) Handles btnAdvancedPrint.Click
-      Ktm.PrepareAdvancedPrint()
+      goPublic.PrepareAdvancedPrint()
    End Sub
 
    Private Sub btnUndo_Click(sender As Object, e As EventArgs) Handles btnUndo.Click
-      Ktm.Edit.Action("undo")
+      goPublic.Edit.Action("undo")
    End Sub
 
    Private Sub btnRedo_Click(sender As Object, e As EventArgs) Handles btnRedo.Click
-      Ktm.Edit.Action("redo")
+      goPublic.Edit.Action("redo")
    End Sub
 
    Private Sub btnExplorer_Click(sender As Object, e As EventArgs) Handles btnExplorer.Click
       ' The command is the Window menu's, found by its Description (m_InitWindowsMenu). If that text
       ' changes, the button silently does nothing.
-      Dim mc As MenuCommand = Ktm.FindMenuCommand(mnuExplorer, "Shows or hides explorer tool window")
+      Dim mc As MenuCommand = goPublic.FindMenuCommand(mnuExplorer, "Shows or hides explorer tool window")
       If mc Is Nothing Then Exit Sub
 
       ChildFormShowHide(mc, fExplorer, False)
       ' Store the checked state only after toggling, so the setting matches the visible state.
-      Ktm.Settings.FormExplorerVisible = mc.Checked
+      goPublic.Settings.FormExplorerVisible = mc.Checked
    End Sub
 
    Private Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
-      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuExplorer, "Shows or hides search form")
+      Dim MenuCommand As MenuCommand = goPublic.FindMenuCommand(mnuExplorer, "Shows or hides search form")
       If MenuCommand Is Nothing Then Exit Sub
 
       ChildFormShowHide(MenuCommand, fSearch, False)
-      Ktm.Settings.FormSearchVisible = MenuCommand.Checked
+      goPublic.Settings.FormSearchVisible = MenuCommand.Checked
 
-      If Ktm.Settings.FormSearchVisible Then
+      If goPublic.Settings.FormSearchVisible Then
          ' A failure to focus the search box is ignored. Showing the form is what matters.
          Try
             fSearch.txtSearchName.Focus()
@@ -331,11 +331,11 @@ Partial Public Class frmMain
    End Sub
 
    Private Sub btnGoogleEarth_Click(sender As Object, e As EventArgs) Handles btnGoogleEarth.Click
-      Dim MenuCommand As MenuCommand = Ktm.FindMenuCommand(mnuExplorer, "Shows or hides the Google Earth tool")
+      Dim MenuCommand As MenuCommand = goPublic.FindMenuCommand(mnuExplorer, "Shows or hides the Google Earth tool")
       If MenuCommand Is Nothing Then Exit Sub
 
       ChildFormShowHide(MenuCommand, fGoogleMaps, False)
-      Ktm.Settings.FormGoogleEarthVisible = MenuCommand.Checked
+      goPublic.Settings.FormGoogleEarthVisible = MenuCommand.Checked
    End Sub
 
 
@@ -346,7 +346,7 @@ Partial Public Class frmMain
    Private Sub btnMapObjTools_Click(sender As Object, e As EventArgs) Handles btnWpts.Click, btnRoute.Click, btnTrack.Click, btnArea.Click
       ' The button's Name picks the drawing tool: "btnRoute" draws a "cRoute", so renaming a
       ' button changes which tool is activated.
-      Ktm.MapObjectTools.ActivateDrawing("c" & Mid(sender.Name, 4))
+      goPublic.MapObjectTools.ActivateDrawing("c" & Mid(sender.Name, 4))
    End Sub
 
 
@@ -356,7 +356,7 @@ Partial Public Class frmMain
 
    Private Sub btnMoveMap_Click(sender As Object, e As EventArgs) Handles btnMoveRight.Click, btnMoveLeft.Click, btnMoveUp.Click, btnMoveDown.Click
       ' Tag holds the move amount. A non-numeric Tag makes Val return 0.
-      Ktm.MoveMap(Val(sender.Tag))
+      goPublic.MoveMap(Val(sender.Tag))
    End Sub
 
 
@@ -366,19 +366,19 @@ Partial Public Class frmMain
 
    Private Sub btnCustomZoom_Click(sender As Object, e As EventArgs) Handles btnCustomZoom.Click
       btnCustomZoom.Checked = Not btnCustomZoom.Checked
-      Ktm.CustomZoom = btnCustomZoom.Checked
+      goPublic.CustomZoom = btnCustomZoom.Checked
       SetMapScreenMouseCursor()
-      SendSystemMessage("customzoom", "", Ktm.CustomZoom)
+      SendSystemMessage("customzoom", "", goPublic.CustomZoom)
    End Sub
 
    Private Sub btnZoomIn_Click(sender As Object, e As EventArgs) Handles btnZoomIn.Click
-      btnZoomIn.Enabled = Ktm.ZoomIn(-1, -1, 0, False)
+      btnZoomIn.Enabled = goPublic.ZoomIn(-1, -1, 0, False)
       btnZoomOut.Enabled = True
       SendSystemMessage("zoomin", "", Nothing)
    End Sub
 
    Private Sub btnZoomOut_Click(sender As Object, e As EventArgs) Handles btnZoomOut.Click
-      btnZoomOut.Enabled = Ktm.ZoomOut(-1, -1, 0, False)
+      btnZoomOut.Enabled = goPublic.ZoomOut(-1, -1, 0, False)
       btnZoomIn.Enabled = True
       SendSystemMessage("zoomout", "", Nothing)
    End Sub
@@ -389,10 +389,10 @@ Partial Public Class frmMain
 #Region " CARTOGRAPHY AND TECHNICAL MENU "
 
    Private Sub btnLayoutMode_Click(sender As Object, e As EventArgs)
-      Ktm.Script.StartScript()
+      goPublic.Script.StartScript()
    End Sub
    Private Sub btnZoomAreaDrawing_Click(sender As Object, e As EventArgs)
-      Ktm.Script.RecordScript()
+      goPublic.Script.RecordScript()
    End Sub
 #End Region
 
@@ -400,7 +400,7 @@ Partial Public Class frmMain
 
    Private Sub ZoomMapToolBarMenu_SelectClicked(sender As Object, e As EventArgs)
       ' Tag must hold the caption of a command in mnuMainView.
-      ExecuteMenuCommand(Ktm.FindMenuCommand(mnuMainView, CStr(sender.Tag)), e)
+      ExecuteMenuCommand(goPublic.FindMenuCommand(mnuMainView, CStr(sender.Tag)), e)
    End Sub
 
 
@@ -413,14 +413,14 @@ Partial Public Class frmMain
    ''' state.
    ''' </summary>
    Public Sub SetStatusBarShortcuts()
-      SetStatusPanelColor(sbarARP, Ktm.Settings.AutoRenamePointsAfterEdit)
-      SetStatusPanelColor(sbarCL, Ktm.MapScreen.CrossLines)
-      SetStatusPanelColor(sbarMAG, Ktm.MapScreen.UseMagnifier)
-      SetStatusPanelColor(sbarPP, Ktm.MapScreen.UseInPicture)
-      SetStatusPanelColor(sbarSMC, Ktm.MapScreen.SyncMouseToColor)
-      SetStatusPanelColor(sbarMR, Ktm.MapScreen.MapRulerEnabled)
-      SetStatusPanelColor(sbarRF, Ktm.MapScreen.ReliefEnabled)
-      SetStatusPanelColor(sbarOSG, Ktm.MapScreen.OSGridEnabled)
+      SetStatusPanelColor(sbarARP, goPublic.Settings.AutoRenamePointsAfterEdit)
+      SetStatusPanelColor(sbarCL, goPublic.MapScreen.CrossLines)
+      SetStatusPanelColor(sbarMAG, goPublic.MapScreen.UseMagnifier)
+      SetStatusPanelColor(sbarPP, goPublic.MapScreen.UseInPicture)
+      SetStatusPanelColor(sbarSMC, goPublic.MapScreen.SyncMouseToColor)
+      SetStatusPanelColor(sbarMR, goPublic.MapScreen.MapRulerEnabled)
+      SetStatusPanelColor(sbarRF, goPublic.MapScreen.ReliefEnabled)
+      SetStatusPanelColor(sbarOSG, goPublic.MapScreen.OSGridEnabled)
    End Sub
 
    ''' <summary>
@@ -443,12 +443,12 @@ Partial Public Class frmMain
    End Sub
 
    Private Sub sbarARP_Click(sender As Object, e As EventArgs) Handles sbarARP.Click
-      Ktm.Settings.AutoRenamePointsAfterEdit = Not Ktm.Settings.AutoRenamePointsAfterEdit
+      goPublic.Settings.AutoRenamePointsAfterEdit = Not goPublic.Settings.AutoRenamePointsAfterEdit
       SetStatusBarShortcuts()
    End Sub
 
    Private Sub sbarCL_Click(sender As Object, e As EventArgs) Handles sbarCL.Click
-      Ktm.MapScreen.CrossLines = Not Ktm.MapScreen.CrossLines
+      goPublic.MapScreen.CrossLines = Not goPublic.MapScreen.CrossLines
       SetStatusBarShortcuts()
    End Sub
 

@@ -48,9 +48,9 @@ Partial Public Class frmPreferences
 
         If bIgnoreEvent Then Exit Sub
 
-        QuoApp.Settings.MapInterpolation = cmbMapsInterpolation.SelectedIndex
+        goPublic.Settings.MapInterpolation = cmbMapsInterpolation.SelectedIndex
 
-        QuoApp.RedrawScreen(True, False, False, False, True)
+        goPublic.RedrawScreen(True, False, False, False, True)
 
     End Sub
 
@@ -61,10 +61,10 @@ Partial Public Class frmPreferences
 
         ' One combo drives both layer settings. Keep this pairing the same in btnOK_Click and
         ' btnCancel_Click.
-        QuoApp.Settings.Layers1Smoothing = cmbSmoothingMO.SelectedIndex
-        QuoApp.Settings.Layers2Smoothing = cmbSmoothingMO.SelectedIndex
+        goPublic.Settings.Layers1Smoothing = cmbSmoothingMO.SelectedIndex
+        goPublic.Settings.Layers2Smoothing = cmbSmoothingMO.SelectedIndex
 
-        QuoApp.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
     End Sub
 
@@ -73,10 +73,10 @@ Partial Public Class frmPreferences
 
         If bIgnoreEvent Then Exit Sub
 
-        QuoApp.Settings.DrawingSmoothing = cmbSmoothingRTO.SelectedIndex
-        QuoApp.Settings.RealTimeSmoothing = cmbSmoothingRTO.SelectedIndex
+        goPublic.Settings.DrawingSmoothing = cmbSmoothingRTO.SelectedIndex
+        goPublic.Settings.RealTimeSmoothing = cmbSmoothingRTO.SelectedIndex
 
-        QuoApp.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
     End Sub
 
@@ -85,9 +85,9 @@ Partial Public Class frmPreferences
 
         If bIgnoreEvent Then Exit Sub
 
-        QuoApp.Settings.PluginsSmoothing = cmbSmoothingP.SelectedIndex
+        goPublic.Settings.PluginsSmoothing = cmbSmoothingP.SelectedIndex
 
-        QuoApp.RedrawScreen(False, False, False, True, True)
+        goPublic.RedrawScreen(False, False, False, True, True)
 
     End Sub
 
@@ -117,16 +117,16 @@ Partial Public Class frmPreferences
 
         Dim dr As DialogResult
 
-        dr = MessageBox.Show(QuoApp.GetLanguageValue(1627, "", "", "", "", "", "", ""), _
-                             QuoApp.Script.Title + QuoApp.GetLanguageValue(1628, "", "", "", "", "", "", ""), _
+        dr = MessageBox.Show(goPublic.GetLanguageValue(1627, "", "", "", "", "", "", ""), _
+                             goPublic.Script.Title + goPublic.GetLanguageValue(1628, "", "", "", "", "", "", ""), _
                              MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
         ' Anything other than Yes leaves the folder untouched.
         If dr <> System.Windows.Forms.DialogResult.Yes Then Exit Sub
 
-        QuoApp.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
 
-        QuoApp.SetInfoText(QuoApp.GetLanguageValue(1629, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1629, "", "", "", "", "", "", ""), False)
 
         'remove the directories filled in tmp folder
 
@@ -135,10 +135,10 @@ Partial Public Class frmPreferences
         ' If the folder can't be listed, sDirs stays Nothing and the folder step is skipped. The
         ' file step still runs.
         Try
-            sDirs = Directory.GetDirectories(QuoApp.Settings.TempDownloadFolder)
+            sDirs = Directory.GetDirectories(goPublic.Settings.TempDownloadFolder)
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.ScriptName, QuoApp.Script.FunctionName, _
-                            "All", "Error", "Directories can't be read", ex.Message, QuoApp.Settings.TempDownloadFolder, True)
+            goPublic.LogError(goPublic.Script.ScriptName, goPublic.Script.FunctionName, _
+                            "All", "Error", "Directories can't be read", ex.Message, goPublic.Settings.TempDownloadFolder, True)
         End Try
 
         If sDirs IsNot Nothing Then
@@ -150,7 +150,7 @@ Partial Public Class frmPreferences
                 Try
                     Directory.Delete(sDir, True)
                 Catch ex As Exception
-                    QuoApp.LogError(QuoApp.Script.ScriptName, QuoApp.Script.FunctionName, _
+                    goPublic.LogError(goPublic.Script.ScriptName, goPublic.Script.FunctionName, _
                                     "All", "Error", "Directory can't be deleted", ex.Message, sDir, False)
                 End Try
 
@@ -165,10 +165,10 @@ Partial Public Class frmPreferences
         Try
             ' The subfolders are already removed, so this mostly finds top-level files.
             ' AllDirectories also catches files left in subfolders that failed to delete.
-            sFiles = Directory.GetFiles(QuoApp.Settings.TempDownloadFolder, "*.*", SearchOption.AllDirectories)
+            sFiles = Directory.GetFiles(goPublic.Settings.TempDownloadFolder, "*.*", SearchOption.AllDirectories)
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.ScriptName, QuoApp.Script.FunctionName, _
-                            "All", "Error", "Files can't be read", ex.Message, QuoApp.Settings.TempDownloadFolder, True)
+            goPublic.LogError(goPublic.Script.ScriptName, goPublic.Script.FunctionName, _
+                            "All", "Error", "Files can't be read", ex.Message, goPublic.Settings.TempDownloadFolder, True)
         End Try
 
         If sFiles IsNot Nothing Then
@@ -178,7 +178,7 @@ Partial Public Class frmPreferences
                 Try
                     File.Delete(sFile)
                 Catch ex As Exception
-                    QuoApp.LogError(QuoApp.Script.ScriptName, QuoApp.Script.FunctionName, _
+                    goPublic.LogError(goPublic.Script.ScriptName, goPublic.Script.FunctionName, _
                                     "All", "Error", "File can't be deleted", ex.Message, sFile, False)
                 End Try
 
@@ -187,9 +187,9 @@ Partial Public Class frmPreferences
         End If
 
         ' All errors above are caught and logged, so the info text and cursor are always reset.
-        QuoApp.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
 
-        QuoApp.SetMouseCursor(Cursors.Default)
+        goPublic.SetMouseCursor(Cursors.Default)
 
     End Sub
 
@@ -198,14 +198,14 @@ Partial Public Class frmPreferences
 
         Dim fbdDownloadFolder As New FolderBrowserDialog
 
-        fbdDownloadFolder.Description = QuoApp.GetLanguageValue(1626, "", "", "", "", "", "", "")
+        fbdDownloadFolder.Description = goPublic.GetLanguageValue(1626, "", "", "", "", "", "", "")
         fbdDownloadFolder.RootFolder = Environment.SpecialFolder.Desktop
         fbdDownloadFolder.SelectedPath = lbTempDownloadFolder.Text
         ' Only an existing folder can be chosen.
         fbdDownloadFolder.ShowNewFolderButton = False
 
         ' Only the label changes here. The setting is written on OK of this dialog.
-        If fbdDownloadFolder.ShowDialog(QuoApp.GetMainForm) = DialogResult.OK Then
+        If fbdDownloadFolder.ShowDialog(goPublic.GetMainForm) = DialogResult.OK Then
 
             lbTempDownloadFolder.Text = fbdDownloadFolder.SelectedPath
 
@@ -227,116 +227,116 @@ Partial Public Class frmPreferences
 
         'general
 
-        QuoApp.Settings.CountryCode = CType(cmbApplicationProfile.SelectedItem, cListItem).ItemData.ToString
+        goPublic.Settings.CountryCode = CType(cmbApplicationProfile.SelectedItem, cListItem).ItemData.ToString
 
         sRes = CType(cmbApplicationLanguage.SelectedItem, cListItem).ItemData.ToString
-        If sRes <> QuoApp.Settings.Language Then bApplyQUO2Settings = True
-        QuoApp.Settings.Language = sRes
+        If sRes <> goPublic.Settings.Language Then bApplyQUO2Settings = True
+        goPublic.Settings.Language = sRes
 
         ' The control shows transparency in percent, and the setting takes the opposite fraction.
         ' For example, 30 gives (100 - 30) / 100 = 0.7.
-        QuoApp.Settings.FormTransparencyValue = System.Convert.ToDouble((100 - numWindowTransparency.Value) _
+        goPublic.Settings.FormTransparencyValue = System.Convert.ToDouble((100 - numWindowTransparency.Value) _
                                        / 100)
 
-        QuoApp.Settings.MonitorWidthInMillimeters = CInt(numMonitorWidth.Value)
+        goPublic.Settings.MonitorWidthInMillimeters = CInt(numMonitorWidth.Value)
 
-        QuoApp.Settings.GradeConsideredAsLevel = CDbl(numGradeConsideredAsLevel.Value)
+        goPublic.Settings.GradeConsideredAsLevel = CDbl(numGradeConsideredAsLevel.Value)
 
-        QuoApp.Settings.SimplifyTolerance = CInt(numSimplifyTolerance.Value)
+        goPublic.Settings.SimplifyTolerance = CInt(numSimplifyTolerance.Value)
 
-        QuoApp.Settings.ShowTooltipOnMap = chkShowTooltipOnMap.Checked
+        goPublic.Settings.ShowTooltipOnMap = chkShowTooltipOnMap.Checked
 
         ' The list is sorted only when auto-sort is switched on now. If it was already on, the
         ' list is left as it is.
         If _
-            Not QuoApp.Settings.AutoSortLoadedMaps _
+            Not goPublic.Settings.AutoSortLoadedMaps _
             And chkAutoSortLoadedMaps.Checked _
         Then
 
-            QuoApp.LoadedMaps.Sort(New cComparer("Name", SortOrder.Descending))
+            goPublic.LoadedMaps.Sort(New cComparer("Name", SortOrder.Descending))
             frmMain.fExplorer.PopulateLoadedMaps("", False)
 
         End If
-        QuoApp.Settings.AutoSortLoadedMaps = chkAutoSortLoadedMaps.Checked
+        goPublic.Settings.AutoSortLoadedMaps = chkAutoSortLoadedMaps.Checked
 
-        QuoApp.Settings.AutoSetZoomLevelOnMapLoad = chkAutoSetZoomLevelOnMapLoad.Checked
-        QuoApp.Settings.LockMoveToPointsOnly = chkLockMoveToPointsOnly.Checked
-        QuoApp.Settings.OpenLastProjectAtStartup = chkOpenLastProjectAtStartup.Checked
-        QuoApp.Settings.CheckForQuoDvdOnStart = chkCheckForQuoDVD.Checked
+        goPublic.Settings.AutoSetZoomLevelOnMapLoad = chkAutoSetZoomLevelOnMapLoad.Checked
+        goPublic.Settings.LockMoveToPointsOnly = chkLockMoveToPointsOnly.Checked
+        goPublic.Settings.OpenLastProjectAtStartup = chkOpenLastProjectAtStartup.Checked
+        goPublic.Settings.CheckForQuoDvdOnStart = chkCheckForQuoDVD.Checked
 
-        QuoApp.Settings.ShowNoteInTooltipOnMap = chkShowNoteInTooltipOnMap.Checked
-        QuoApp.Settings.AutoRenamePointsAfterEdit = chkAutoRenamePointsAfterEdit.Checked
-        QuoApp.Settings.ShowNewWaypointWindow = chkShowNewWaypointWindow.Checked
+        goPublic.Settings.ShowNoteInTooltipOnMap = chkShowNoteInTooltipOnMap.Checked
+        goPublic.Settings.AutoRenamePointsAfterEdit = chkAutoRenamePointsAfterEdit.Checked
+        goPublic.Settings.ShowNewWaypointWindow = chkShowNewWaypointWindow.Checked
 
-        QuoApp.Settings.CreateProjectBakFileAfterOpen = chkCreateProjectBakFile.Checked
-        QuoApp.Settings.DeleteProjectsBakFilesOnExit = chkDeleteProjectsBakFiles.Checked
+        goPublic.Settings.CreateProjectBakFileAfterOpen = chkCreateProjectBakFile.Checked
+        goPublic.Settings.DeleteProjectsBakFilesOnExit = chkDeleteProjectsBakFiles.Checked
 
-        QuoApp.Settings.DrawGradeConsideredAsLevelOnProfile = chkDrawGradeConsideredAsLevelOnProfile.Checked
+        goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = chkDrawGradeConsideredAsLevelOnProfile.Checked
 
         ' The distance display is refreshed only when the bearing option actually changes.
-        If QuoApp.Settings.DisplayNegativeBearing <> chkDisplayNegativeBearing.Checked Then
-            QuoApp.Settings.DisplayNegativeBearing = chkDisplayNegativeBearing.Checked
-            QuoApp.DisplayChanged(EdDisplayType.dtDistance, False)
+        If goPublic.Settings.DisplayNegativeBearing <> chkDisplayNegativeBearing.Checked Then
+            goPublic.Settings.DisplayNegativeBearing = chkDisplayNegativeBearing.Checked
+            goPublic.DisplayChanged(EdDisplayType.dtDistance, False)
         End If
 
-        QuoApp.Settings.ProjectTreeCheckboxes = chkProjectTreeCheckboxes.Checked
+        goPublic.Settings.ProjectTreeCheckboxes = chkProjectTreeCheckboxes.Checked
         ' The tree's check mode is applied at once rather than at the next redraw.
-        If QuoApp.Settings.ProjectTreeCheckboxes Then
+        If goPublic.Settings.ProjectTreeCheckboxes Then
             frmMain.fExplorer.treeProject.CheckStates = CheckStates.TwoStateCheck
         Else
             frmMain.fExplorer.treeProject.CheckStates = CheckStates.None
         End If
 
-        QuoApp.Settings.MapInterpolation = cmbMapsInterpolation.SelectedIndex
-        QuoApp.Settings.MapBuffer = trkMapBuffer.Value
+        goPublic.Settings.MapInterpolation = cmbMapsInterpolation.SelectedIndex
+        goPublic.Settings.MapBuffer = trkMapBuffer.Value
 
-        QuoApp.Settings.Layers1Smoothing = cmbSmoothingMO.SelectedIndex
-        QuoApp.Settings.Layers2Smoothing = cmbSmoothingMO.SelectedIndex
-        QuoApp.Settings.DrawingSmoothing = cmbSmoothingRTO.SelectedIndex
-        QuoApp.Settings.RealTimeSmoothing = cmbSmoothingRTO.SelectedIndex
-        QuoApp.Settings.PluginsSmoothing = cmbSmoothingP.SelectedIndex
+        goPublic.Settings.Layers1Smoothing = cmbSmoothingMO.SelectedIndex
+        goPublic.Settings.Layers2Smoothing = cmbSmoothingMO.SelectedIndex
+        goPublic.Settings.DrawingSmoothing = cmbSmoothingRTO.SelectedIndex
+        goPublic.Settings.RealTimeSmoothing = cmbSmoothingRTO.SelectedIndex
+        goPublic.Settings.PluginsSmoothing = cmbSmoothingP.SelectedIndex
 
         ' Each value is compared with the stored setting before it is assigned. Assigning first
         ' would hide the change from bApplyQUO2Settings.
-        If chkUseQuo1xMaps.Checked <> QuoApp.Settings.UseQuo1xMaps Then bApplyQUO2Settings = True
-        QuoApp.Settings.UseQuo1xMaps = chkUseQuo1xMaps.Checked
+        If chkUseQuo1xMaps.Checked <> goPublic.Settings.UseQuo1xMaps Then bApplyQUO2Settings = True
+        goPublic.Settings.UseQuo1xMaps = chkUseQuo1xMaps.Checked
 
         sRes = lbQuo1xMapsFolder.Text
-        If sRes <> QuoApp.Settings.Quo1xMapsFolder Then bApplyQUO2Settings = True
-        QuoApp.Settings.Quo1xMapsFolder = sRes
+        If sRes <> goPublic.Settings.Quo1xMapsFolder Then bApplyQUO2Settings = True
+        goPublic.Settings.Quo1xMapsFolder = sRes
 
         sRes = lbMapsFolder.Text
-        If sRes <> QuoApp.Settings.MapsFolder Then bApplyQUO2Settings = True
-        QuoApp.Settings.MapsFolder = sRes
+        If sRes <> goPublic.Settings.MapsFolder Then bApplyQUO2Settings = True
+        goPublic.Settings.MapsFolder = sRes
 
         sRes = lbDataFolder.Text
-        If sRes <> QuoApp.Settings.DataFolder Then bApplyQUO2Settings = True
-        QuoApp.Settings.DataFolder = sRes
+        If sRes <> goPublic.Settings.DataFolder Then bApplyQUO2Settings = True
+        goPublic.Settings.DataFolder = sRes
 
         sRes = lbPluginsFolder.Text
-        If sRes <> QuoApp.Settings.PluginsFolder Then bApplyQUO2Settings = True
-        QuoApp.Settings.PluginsFolder = sRes
+        If sRes <> goPublic.Settings.PluginsFolder Then bApplyQUO2Settings = True
+        goPublic.Settings.PluginsFolder = sRes
 
-        QuoApp.Settings.ProxyEnabled = chkUseProxyServer.Checked
-        QuoApp.Settings.ProxyAddress = txtProxyAddress.Text
+        goPublic.Settings.ProxyEnabled = chkUseProxyServer.Checked
+        goPublic.Settings.ProxyAddress = txtProxyAddress.Text
         ' Val reads leading digits and gives 0 for text without them. For example, "8080x" gives
         ' 8080 and "" gives 0.
-        QuoApp.Settings.ProxyPort = CInt(Val(txtProxyPort.Text))
-        QuoApp.Settings.ProxyUsername = txtProxyUsername.Text
-        QuoApp.Settings.ProxyPassword = txtProxyPassword.Text
-        QuoApp.Settings.ProxyDomain = txtProxyDomain.Text
+        goPublic.Settings.ProxyPort = CInt(Val(txtProxyPort.Text))
+        goPublic.Settings.ProxyUsername = txtProxyUsername.Text
+        goPublic.Settings.ProxyPassword = txtProxyPassword.Text
+        goPublic.Settings.ProxyDomain = txtProxyDomain.Text
 
-        QuoApp.Settings.TempDownloadFolder = lbTempDownloadFolder.Text
+        goPublic.Settings.TempDownloadFolder = lbTempDownloadFolder.Text
 
-        QuoApp.Settings.GoogleEarthStartAtStartup = chkGoogleEarthStartAtStartup.Checked
+        goPublic.Settings.GoogleEarthStartAtStartup = chkGoogleEarthStartAtStartup.Checked
 
-        QuoApp.Settings.StartupPlugins = GetStartupPlugins()
+        goPublic.Settings.StartupPlugins = GetStartupPlugins()
 
         ' Saved after every setting is assigned and before the redraw that reads them.
-        QuoApp.Settings.Save()
+        goPublic.Settings.Save()
 
-        QuoApp.RedrawScreen(True, True, True, True, True)
-        QuoApp.RedrawProfile(True)
+        goPublic.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawProfile(True)
         frmMain.SetStatusBarShortcuts()
 
         Me.Close()
@@ -352,17 +352,17 @@ Partial Public Class frmPreferences
 
         bApplyQUO2Settings = False
 
-        QuoApp.Settings.GradeConsideredAsLevel = CDbl(numGradeConsideredAsLevel.Tag)
-        QuoApp.Settings.DrawGradeConsideredAsLevelOnProfile = CBool(chkDrawGradeConsideredAsLevelOnProfile.Tag)
-        QuoApp.Settings.MapInterpolation = CInt(cmbMapsInterpolation.Tag)
-        QuoApp.Settings.Layers1Smoothing = CInt(cmbSmoothingMO.Tag)
-        QuoApp.Settings.Layers2Smoothing = CInt(cmbSmoothingMO.Tag)
-        QuoApp.Settings.DrawingSmoothing = CInt(cmbSmoothingRTO.Tag)
-        QuoApp.Settings.RealTimeSmoothing = CInt(cmbSmoothingRTO.Tag)
-        QuoApp.Settings.PluginsSmoothing = CInt(cmbSmoothingP.Tag)
+        goPublic.Settings.GradeConsideredAsLevel = CDbl(numGradeConsideredAsLevel.Tag)
+        goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = CBool(chkDrawGradeConsideredAsLevelOnProfile.Tag)
+        goPublic.Settings.MapInterpolation = CInt(cmbMapsInterpolation.Tag)
+        goPublic.Settings.Layers1Smoothing = CInt(cmbSmoothingMO.Tag)
+        goPublic.Settings.Layers2Smoothing = CInt(cmbSmoothingMO.Tag)
+        goPublic.Settings.DrawingSmoothing = CInt(cmbSmoothingRTO.Tag)
+        goPublic.Settings.RealTimeSmoothing = CInt(cmbSmoothingRTO.Tag)
+        goPublic.Settings.PluginsSmoothing = CInt(cmbSmoothingP.Tag)
 
-        QuoApp.RedrawScreen(True, True, True, True, True)
-        QuoApp.RedrawProfile(True)
+        goPublic.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawProfile(True)
 
         Me.Close()
 

@@ -32,20 +32,20 @@ Public Class frmPrintToolbar
     End Function
     '#######################################################
     Public Sub PrepareEdit()
-        quoApp.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
     '#######################################################
     Private Sub LoadLanguage()
         ' Key 904 supplies the window title and the print button's text and tooltip.
-        Me.Text = quoApp.GetLanguageValue(904, "", "", "", "", "", "", "")
-        Me.btnPrint.Text = quoApp.GetLanguageValue(904, "", "", "", "", "", "", "")
-        Me.btnPrint.Tooltip = quoApp.GetLanguageValue(904, "", "", "", "", "", "", "")
-        Me.btnPrintPreview.Tooltip = quoApp.GetLanguageValue(912, "", "", "", "", "", "", "")
-        Me.btnAddPage.Tooltip = quoApp.GetLanguageValue(913, "", "", "", "", "", "", "")
-        Me.btnRemovePage.Tooltip = quoApp.GetLanguageValue(914, "", "", "", "", "", "", "")
-        Me.btnCancel.Text = quoApp.GetLanguageValue(374, "", "", "", "", "", "", "")
-        Me.btnCancel.Tooltip = quoApp.GetLanguageValue(374, "", "", "", "", "", "", "")
-        Me.chkMoveAll.Text = quoApp.GetLanguageValue(1319, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "")
+        Me.btnPrint.Text = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "")
+        Me.btnPrint.Tooltip = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "")
+        Me.btnPrintPreview.Tooltip = goPublic.GetLanguageValue(912, "", "", "", "", "", "", "")
+        Me.btnAddPage.Tooltip = goPublic.GetLanguageValue(913, "", "", "", "", "", "", "")
+        Me.btnRemovePage.Tooltip = goPublic.GetLanguageValue(914, "", "", "", "", "", "", "")
+        Me.btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Me.btnCancel.Tooltip = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Me.chkMoveAll.Text = goPublic.GetLanguageValue(1319, "", "", "", "", "", "", "")
     End Sub
     Private Sub ShowPages(ByVal SelIndex As Integer)
         Me.lstPages.Items.Clear()
@@ -77,7 +77,7 @@ Public Class frmPrintToolbar
         ' The centre is the midpoint of the bounds. For example, longitudes 10 and 12 give 11.
         Dim xc As Double = (iArea.Bounds.Longitude_Min + iArea.Bounds.Longitude_Max) / 2
         Dim yc As Double = (iArea.Bounds.Latitude_Min + iArea.Bounds.Latitude_Max) / 2
-        quoApp.CenterMap(100, xc, yc, True)
+        goPublic.CenterMap(100, xc, yc, True)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub lstPages_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstPages.SelectedIndexChanged
@@ -85,39 +85,39 @@ Public Class frmPrintToolbar
         Dim iArea As cArea = Me.lstPages.SelectedItem
         Dim xc As Double = (iArea.Bounds.Longitude_Min + iArea.Bounds.Longitude_Max) / 2
         Dim yc As Double = (iArea.Bounds.Latitude_Min + iArea.Bounds.Latitude_Max) / 2
-        quoApp.DrawCross(100, xc, yc)
+        goPublic.DrawCross(100, xc, yc)
     End Sub
     '#######################################################
     Private Sub btnAddPage_Click(sender As Object, e As EventArgs) Handles btnAddPage.Click
         frmMain.Cursor = Cursors.WaitCursor
-        quoApp.SetInfoText(quoApp.GetLanguageValue(915, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(915, "", "", "", "", "", "", ""), False)
         ' AddPage returns the index of the new page, which ShowPages then selects.
         Dim SelIndex As Integer = Me.PrintDocument.AddPage()
         Me.ShowPages(SelIndex)
-        quoApp.SetInfoText("", False)
+        goPublic.SetInfoText("", False)
         frmMain.Cursor = Cursors.Default
     End Sub
     '#######################################################
     Private Sub btnRemovePage_Click(sender As Object, e As EventArgs) Handles btnRemovePage.Click
         If Me.lstPages.SelectedIndex < 0 Then
-            MessageBox.Show(quoApp.GetLanguageValue(917, "", "", "", "", "", "", ""), quoApp.Script + quoApp.GetLanguageValue(918, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(917, "", "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(918, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
         ' At least one page must always remain in the layout.
         If Me.lstPages.Items.Count < 2 Then
-            MessageBox.Show(quoApp.GetLanguageValue(919, "", "", "", "", "", "", ""), quoApp.Script + quoApp.GetLanguageValue(918, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(919, "", "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(918, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
         '--------------------------------------------------------
-        Dim r As DialogResult = MessageBox.Show(quoApp.GetLanguageValue(920, Me.lstPages.SelectedItem.Text, "", "", "", "", "", ""), quoApp.Script + quoApp.GetLanguageValue(918, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+        Dim r As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(920, Me.lstPages.SelectedItem.Text, "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(918, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If r <> Windows.Forms.DialogResult.Yes Then Return
         frmMain.Cursor = Cursors.WaitCursor
-        quoApp.SetInfoText(quoApp.GetLanguageValue(916, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(916, "", "", "", "", "", "", ""), False)
         PrintDocument.RemovePage(Me.lstPages.SelectedIndex)
         ' The list still holds the old selection here, so this selects the page before the removed
         ' one. Removing page 0 passes -1, which falls back to the first page.
         Me.ShowPages(Me.lstPages.SelectedIndex - 1)
-        quoApp.SetInfoText("", False)
+        goPublic.SetInfoText("", False)
         frmMain.Cursor = Cursors.Default
     End Sub
     '#######################################################
@@ -132,14 +132,14 @@ Public Class frmPrintToolbar
         ' the document.
         Me.chkMoveAll.Checked = True
         ' PrintActive stays True while this window is open and is reset in FormClosed.
-        quoApp.PrintActive = True
+        goPublic.PrintActive = True
     End Sub
     '#############################################################
     Private Sub frmPrintToolbar_Closed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The document is disposed on every close, whether after printing or after cancelling. The
         ' form cannot be reused with the same document.
         PrintDocument.Dispose(True)
-        quoApp.PrintActive = False
+        goPublic.PrintActive = False
     End Sub
     '#######################################################
     Private Sub chkMoveAll_CheckedChanged(sender As Object, e As EventArgs) Handles chkMoveAll.CheckedChanged
@@ -160,7 +160,7 @@ Public Class frmPrintToolbar
     '#######################################################
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         ' No is the default button, so pressing Enter does not close the window.
-        Dim r As DialogResult = MessageBox.Show(quoApp.GetLanguageValue(942, "", "", "", "", "", "", ""), quoApp.Script + quoApp.GetLanguageValue(899, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+        Dim r As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(942, "", "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(899, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
         If r = System.Windows.Forms.DialogResult.Yes Then
             Me.Close()
         End If

@@ -80,44 +80,44 @@ Public Class frmSearch
 #End Region
 
     Public Sub PrepareEdit()
-        QuoApp.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
 
     Private Sub SetLanguage()
-        Text = QuoApp.GetLanguageValue(921)
-        tabSearch.Title = QuoApp.GetLanguageValue(921)
-        tabESearch.Title = QuoApp.GetLanguageValue(1334)
-        tabJumpToCoordinate.Title = QuoApp.GetLanguageValue(571)
+        Text = goPublic.GetLanguageValue(921)
+        tabSearch.Title = goPublic.GetLanguageValue(921)
+        tabESearch.Title = goPublic.GetLanguageValue(1334)
+        tabJumpToCoordinate.Title = goPublic.GetLanguageValue(571)
 
-        lbSearchDatabase.Text = QuoApp.GetLanguageValue(1000)
-        lbSearchDataType.Text = QuoApp.GetLanguageValue(1001)
-        lbSearchName.Text = QuoApp.GetLanguageValue(1002)
-        lbSearchResult.Text = QuoApp.GetLanguageValue(1003)
+        lbSearchDatabase.Text = goPublic.GetLanguageValue(1000)
+        lbSearchDataType.Text = goPublic.GetLanguageValue(1001)
+        lbSearchName.Text = goPublic.GetLanguageValue(1002)
+        lbSearchResult.Text = goPublic.GetLanguageValue(1003)
 
-        btnSearch.Text = QuoApp.GetLanguageValue(1004)
-        chkSearchVisibleAreaOnly.Text = QuoApp.GetLanguageValue(1010)
-        chkDrawSearchResult.Text = QuoApp.GetLanguageValue(1014)
-        chkDrawLabels.Text = QuoApp.GetLanguageValue(1172)
+        btnSearch.Text = goPublic.GetLanguageValue(1004)
+        chkSearchVisibleAreaOnly.Text = goPublic.GetLanguageValue(1010)
+        chkDrawSearchResult.Text = goPublic.GetLanguageValue(1014)
+        chkDrawLabels.Text = goPublic.GetLanguageValue(1172)
 
-        lbESearchInfo.Text = QuoApp.GetLanguageValue(1340)
-        lbESearchTables.Text = QuoApp.GetLanguageValue(1367)
-        lbESearchCategories.Text = QuoApp.GetLanguageValue(1368)
-        lbESearchValue.Text = QuoApp.GetLanguageValue(1369)
-        lbESearchResult.Text = QuoApp.GetLanguageValue(1370)
-        btnESearch.Text = QuoApp.GetLanguageValue(1004)
+        lbESearchInfo.Text = goPublic.GetLanguageValue(1340)
+        lbESearchTables.Text = goPublic.GetLanguageValue(1367)
+        lbESearchCategories.Text = goPublic.GetLanguageValue(1368)
+        lbESearchValue.Text = goPublic.GetLanguageValue(1369)
+        lbESearchResult.Text = goPublic.GetLanguageValue(1370)
+        btnESearch.Text = goPublic.GetLanguageValue(1004)
 
-        ttMain.SetToolTip(btnGeometry, QuoApp.GetLanguageValue(1364))
-        ttMain.SetToolTip(btnContent, QuoApp.GetLanguageValue(1365))
-        ttMain.SetToolTip(btnAddToProject, QuoApp.GetLanguageValue(1366))
+        ttMain.SetToolTip(btnGeometry, goPublic.GetLanguageValue(1364))
+        ttMain.SetToolTip(btnContent, goPublic.GetLanguageValue(1365))
+        ttMain.SetToolTip(btnAddToProject, goPublic.GetLanguageValue(1366))
 
-        chkESearchVisibleAreaOnly.Text = QuoApp.GetLanguageValue(1010)
-        chkDrawESearchResult.Text = QuoApp.GetLanguageValue(1014)
-        chkESearchDrawLabels.Text = QuoApp.GetLanguageValue(1172)
-        lbESearchResultInfo.Text = QuoApp.GetLanguageValue(1363)
+        chkESearchVisibleAreaOnly.Text = goPublic.GetLanguageValue(1010)
+        chkDrawESearchResult.Text = goPublic.GetLanguageValue(1014)
+        chkESearchDrawLabels.Text = goPublic.GetLanguageValue(1172)
+        lbESearchResultInfo.Text = goPublic.GetLanguageValue(1363)
 
 
-        lbCrdSys.Text = QuoApp.GetLanguageValue(232)
-        btnJump.Text = QuoApp.GetLanguageValue(1335)
+        lbCrdSys.Text = goPublic.GetLanguageValue(232)
+        btnJump.Text = goPublic.GetLanguageValue(1335)
     End Sub
 
 
@@ -131,7 +131,7 @@ Public Class frmSearch
         ' are the basic search checkboxes and 4 to 6 are the extended ones. A shorter list sets
         ' only its leading entries. A value that will not convert to Boolean throws, and every
         ' later entry is then skipped.
-        If (QuoApp.Settings.LoadFormSettingsEx(Me.Name, sArray)) Then
+        If (goPublic.Settings.LoadFormSettingsEx(Me.Name, sArray)) Then
             Try
                 If (sArray.Count > 0) Then
                     nS = sArray(0)
@@ -198,7 +198,7 @@ Public Class frmSearch
                     chkESearchDrawLabels.Checked = s.Value
                 End If
             Catch ex As Exception
-                QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, "", False)
             End Try
 
             ' The label checkboxes are only usable while drawing of the results is on. This runs
@@ -245,7 +245,7 @@ Public Class frmSearch
         s.Value = chkESearchDrawLabels.Checked.ToString
         sArray.Add(s)
 
-        QuoApp.Settings.SaveFormSettingsEx(Me.Name, sArray)
+        goPublic.Settings.SaveFormSettingsEx(Me.Name, sArray)
     End Sub
 #End Region
 
@@ -255,7 +255,7 @@ Public Class frmSearch
         lbESearchInfo.Dock = DockStyle.Fill
 
         ' The extended search tab is only kept when scripting is enabled.
-        If (QuoApp.Script.Enabled = False) Then
+        If (goPublic.Script.Enabled = False) Then
             tabSearchMain.TabPages.Remove(tabESearch)
         End If
 
@@ -387,7 +387,7 @@ Public Class frmSearch
     ''' Settings are saved on dispose, while the controls can still be read.
     ''' </summary>
     Private Sub myDisposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
-        QuoApp.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
 
         SaveSettingsEx()
     End Sub
@@ -410,7 +410,7 @@ Public Class frmSearch
             End If
             mSearchConnection = Nothing
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, "", False)
         End Try
     End Sub
 
@@ -418,8 +418,8 @@ Public Class frmSearch
         mSearchGroup = New cGroup
         mSearchGroup.Animated = False
         mSearchGroup.AppGroupPrint = True
-        ' The group is registered with QuoApp.AppGroups so the map draws both layers.
-        QuoApp.AppGroups.Add(mSearchGroup)
+        ' The group is registered with goPublic.AppGroups so the map draws both layers.
+        goPublic.AppGroups.Add(mSearchGroup)
 
         mSearchLayer = New cLayer
         mSearchLayer.Visible = chkDrawSearchResult.Checked
@@ -441,8 +441,8 @@ Public Class frmSearch
         cmbSearchDatabase.Items.Clear()
 
         Dim cd As cQuoSearch = Nothing
-        For i As Integer = 0 To QuoApp.SearchDbs.Count - 1
-            cd = QuoApp.SearchDbs(i)
+        For i As Integer = 0 To goPublic.SearchDbs.Count - 1
+            cd = goPublic.SearchDbs(i)
             cmbSearchDatabase.Items.Add(cd)
             If cd.Key = mSearchDatabaseKey Then
                 iIndex = i
@@ -457,7 +457,7 @@ Public Class frmSearch
 
     Private Function LoadSearchDatabase(ByVal cd As cQuoSearch) As Boolean
         frmMain.Cursor = Cursors.WaitCursor
-        QuoApp.SetInfoText(QuoApp.GetLanguageValue(1008), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1008), False)
 
         ' The old results and types are cleared before the old connection closes. Setting the text
         ' fires TextChanged, and with fewer than 3 characters that only clears the results.
@@ -475,11 +475,11 @@ Public Class frmSearch
         Try
             mSearchConnection = New System.Data.SQLite.SQLiteConnection
             ' The file is <DataFolder>\<Database>.dat.
-            mSearchConnection.ConnectionString = "Data Source=" + QuoApp.Settings.DataFolder + "\" + cd.Database + ".dat"
+            mSearchConnection.ConnectionString = "Data Source=" + goPublic.Settings.DataFolder + "\" + cd.Database + ".dat"
             mSearchConnection.Open()
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
-            MessageBox.Show(QuoApp.GetLanguageValue(1005, cd.Name), QuoApp.Script.GetActualMethod + QuoApp.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1005, cd.Name), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LoadSearchDatabase = False
             GoTo EndOfFunction
         End Try
@@ -489,15 +489,15 @@ Public Class frmSearch
         Dim sDR As System.Data.SQLite.SQLiteDataReader = Nothing
         Try
             'relation table
-            sSelect = "Select * From OUTP_DataType_" + QuoApp.Settings.Language
+            sSelect = "Select * From OUTP_DataType_" + goPublic.Settings.Language
             sCom = New System.Data.SQLite.SQLiteCommand(sSelect, mSearchConnection)
             sDR = sCom.ExecuteReader()
             cmbSearchDataType.BeginUpdate()
             cmbSearchDataType.Items.Clear()
             ' Index 0 is the "all types" entry with id -1, which SearchAction treats as no filter.
-            cmbSearchDataType.Items.Add(New cListItem(QuoApp.GetLanguageValue(1007), -1))
+            cmbSearchDataType.Items.Add(New cListItem(goPublic.GetLanguageValue(1007), -1))
             While sDR.Read
-                cmbSearchDataType.Items.Add(New cListItem(sDR.GetString(sDR.GetOrdinal("VALUE_" + QuoApp.Settings.Language)), sDR.GetInt32(sDR.GetOrdinal("DATATYPEID"))))
+                cmbSearchDataType.Items.Add(New cListItem(sDR.GetString(sDR.GetOrdinal("VALUE_" + goPublic.Settings.Language)), sDR.GetInt32(sDR.GetOrdinal("DATATYPEID"))))
             End While
             sDR.Close()
             sDR.Dispose()
@@ -505,8 +505,8 @@ Public Class frmSearch
             cmbSearchDataType.SelectedIndex = 0
             cmbSearchDataType.EndUpdate()
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
-            MessageBox.Show(QuoApp.GetLanguageValue(1005, cd.Name), QuoApp.Script.GetActualMethod + QuoApp.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1005, cd.Name), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LoadSearchDatabase = False
             GoTo EndOfFunction
         End Try
@@ -524,14 +524,14 @@ Public Class frmSearch
             While sDR.Read
                 Select Case sDR.GetString(sDR.GetOrdinal("NAME"))
                     Case "Column_Data_Type"
-                        lbSearchDataType.Text = sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + QuoApp.Settings.Language))
+                        lbSearchDataType.Text = sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + goPublic.Settings.Language))
                     Case "Column_Name"
-                        lbSearchName.Text = sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + QuoApp.Settings.Language))
+                        lbSearchName.Text = sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + goPublic.Settings.Language))
                     Case "MaxResult"
                         Try
                             ' Val ignores the culture and returns 0 for text that is not a number.
                             ' The check below turns 0 or a negative value into 1000.
-                            mMaxResult = Val(sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + QuoApp.Settings.Language)))
+                            mMaxResult = Val(sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + goPublic.Settings.Language)))
                         Catch ex As Exception
                             mMaxResult = 1000
                         End Try
@@ -543,13 +543,13 @@ Public Class frmSearch
                             ' FromArgb reads the number as AARRGGBB, so the alpha byte must be
                             ' set. Example: 255 gives alpha 0 and blue 255, which is a fully
                             ' transparent colour. Opaque colours are negative numbers.
-                            mSymbolBgColor = System.Drawing.Color.FromArgb(Val(sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + QuoApp.Settings.Language))))
+                            mSymbolBgColor = System.Drawing.Color.FromArgb(Val(sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + goPublic.Settings.Language))))
                         Catch ex As Exception
                             mSymbolBgColor = Color.Green
                         End Try
                     Case "Result_Symbol_Bg_Size"
                         Try
-                            mSymbolBgSize = Val(sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + QuoApp.Settings.Language)))
+                            mSymbolBgSize = Val(sDR.GetString(sDR.GetOrdinal("VALUE" + "_" + goPublic.Settings.Language)))
                         Catch ex As Exception
                             mSymbolBgSize = 200
                         End Try
@@ -560,8 +560,8 @@ Public Class frmSearch
             sDR.Dispose()
             sCom.Dispose()
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
-            MessageBox.Show(QuoApp.GetLanguageValue(1005, cd.Name), QuoApp.Script.GetActualMethod + QuoApp.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1005, cd.Name), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LoadSearchDatabase = False
             GoTo EndOfFunction
         End Try
@@ -571,7 +571,7 @@ Public Class frmSearch
 ' Every failure path jumps here so the wait cursor and info text are always reset. The result is
 ' True only when both tables were read.
 EndOfFunction:
-        QuoApp.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Function
 
@@ -583,7 +583,7 @@ EndOfFunction:
             Exit Sub
         End If
         frmMain.Cursor = Cursors.WaitCursor
-        QuoApp.SetInfoText(QuoApp.GetLanguageValue(1009), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1009), False)
 
         btnSearch.Enabled = False
         Dim iKey As Short = GetAsyncKeyState(Keys.Escape)
@@ -601,8 +601,8 @@ EndOfFunction:
 
         Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double
         If (chkSearchVisibleAreaOnly.Checked = True) Then
-            QuoApp.WorldConverter.MathConvert(QuoApp.MapScreen.CrdSysId, 100, QuoApp.MapScreen.X1, QuoApp.MapScreen.Y1, X1, Y1)
-            QuoApp.WorldConverter.MathConvert(QuoApp.MapScreen.CrdSysId, 100, QuoApp.MapScreen.X2, QuoApp.MapScreen.Y2, X2, Y2)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, X1, Y1)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, X2, Y2)
 
             ' Coordinates in the Data table are stored shifted by the database's CoordValue. The
             ' map bounds get the same offset so they compare with X and Y, and each row subtracts
@@ -613,7 +613,7 @@ EndOfFunction:
             Y2 += cds.CoordValue
         End If
 
-        ' The name is always matched against VALUE_HR, whatever QuoApp.Settings.Language is.
+        ' The name is always matched against VALUE_HR, whatever goPublic.Settings.Language is.
         Dim sSelect As String = "SELECT * FROM Data WHERE VALUE_HR Like @Name"
 
         ' Only positive ids filter by type. The first item in the type list has -1 and means all
@@ -625,10 +625,10 @@ EndOfFunction:
         If (chkSearchVisibleAreaOnly.Checked = True) Then
             ' ToString uses the current culture, so a "," decimal separator is replaced by "." for
             ' the SQL literal. Example: 15,5 becomes 15.5.
-            Dim sX1 As String = X1.ToString.Replace(QuoApp.DecimalSeparator, ".")
-            Dim sY1 As String = Y1.ToString.Replace(QuoApp.DecimalSeparator, ".")
-            Dim sX2 As String = X2.ToString.Replace(QuoApp.DecimalSeparator, ".")
-            Dim sY2 As String = Y2.ToString.Replace(QuoApp.DecimalSeparator, ".")
+            Dim sX1 As String = X1.ToString.Replace(goPublic.DecimalSeparator, ".")
+            Dim sY1 As String = Y1.ToString.Replace(goPublic.DecimalSeparator, ".")
+            Dim sX2 As String = X2.ToString.Replace(goPublic.DecimalSeparator, ".")
+            Dim sY2 As String = Y2.ToString.Replace(goPublic.DecimalSeparator, ".")
 
             ' This assumes the first corner is the top left, so Y1 is the upper bound and Y2 the
             ' lower bound.
@@ -667,8 +667,8 @@ EndOfFunction:
             sCom.Parameters.AddWithValue("@Name", sName)
             sDR = sCom.ExecuteReader()
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, sSelect, False)
-            MessageBox.Show(QuoApp.GetLanguageValue(1011), QuoApp.Script.GetActualMethod + QuoApp.GetLanguageValue(1012), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, sSelect, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1011), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1012), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo EndOfProcedure
         End Try
 
@@ -721,8 +721,8 @@ EndOfFunction:
                 End If
             End While
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, sSelect, False)
-            MessageBox.Show(QuoApp.GetLanguageValue(1011), QuoApp.Script.GetActualMethod + QuoApp.GetLanguageValue(1012), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, sSelect, False)
+            MessageBox.Show(goPublic.GetLanguageValue(1011), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1012), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo EndOfProcedure
         End Try
 
@@ -739,12 +739,12 @@ EndOfFunction:
         End If
         lbSearchCount.Refresh()
         btnSearch.Enabled = True
-        QuoApp.SetProgressBar(0, 0, 0, True)
-        QuoApp.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
         If (mSearchLayer.Visible = True) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
 
         Exit Sub
@@ -765,12 +765,12 @@ EndOfProcedure:
         lstSearchResult.EndUpdate()
         lstSearchResult.Refresh()
         btnSearch.Enabled = True
-        QuoApp.SetProgressBar(0, 0, 0, True)
-        QuoApp.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
         If (mSearchLayer.Visible = True) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -784,7 +784,7 @@ EndOfProcedure:
         If mSearchLayer.MapObjects.Count > 0 And mSearchLayer.Visible = True Then
             mSearchLayer.MapObjects.Clear()
             If bInvalidate = True Then
-                QuoApp.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
             End If
         Else
             mSearchLayer.MapObjects.Clear()
@@ -809,9 +809,9 @@ EndOfProcedure:
         Select Case Typ
             ' A single-point object. Its label mode is given as one of two language strings.
             Case "LÈP"
-                Dim sNP As String = QuoApp.GetLanguageValue(1209)
+                Dim sNP As String = goPublic.GetLanguageValue(1209)
                 If (chkDrawLabels.Checked = True) Then
-                    sNP = QuoApp.GetLanguageValue(1210)
+                    sNP = goPublic.GetLanguageValue(1210)
                 End If
                 Dim pt As New cWpts(Name, ID.ToString, True, False, False, sNP, 6, Color.Red, 0, True)
                 Dim p As New cPoint(X, Y, False)
@@ -826,7 +826,7 @@ EndOfProcedure:
                     Return Nothing
                 End If
 
-                Dim ar As New cArea(Name, ID.ToString, True, False, False, True, False, QuoApp.GetLanguageValue(1209), _
+                Dim ar As New cArea(Name, ID.ToString, True, False, False, True, False, goPublic.GetLanguageValue(1209), _
                     1, Color.Black, 0, "", _
                     4, Color.White, 0, mSymbolBgColor, mSymbolBgSize, "", _
                     Color.Green, True, chkDrawLabels.Checked)
@@ -885,7 +885,7 @@ EndOfProcedure:
         End If
 
         Dim pt As cPoint = lstSearchResult.SelectedItem
-        QuoApp.CenterMap(100, pt.Longitude, pt.Latitude, True)
+        goPublic.CenterMap(100, pt.Longitude, pt.Latitude, True)
     End Sub
 
 
@@ -896,7 +896,7 @@ EndOfProcedure:
 
         Dim pt As cPoint = lstSearchResult.SelectedItem
 
-        QuoApp.DrawCross(100, pt.Longitude, pt.Latitude)
+        goPublic.DrawCross(100, pt.Longitude, pt.Latitude)
     End Sub
 
 
@@ -910,7 +910,7 @@ EndOfProcedure:
         ' This only shows or hides existing objects and redraws only if there are any.
         mSearchLayer.Visible = chkDrawSearchResult.Checked
         If (mSearchLayer.MapObjects.Count > 0) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -929,9 +929,9 @@ EndOfProcedure:
                 Case "cWpts"
                     ptCO = mSearchLayer.MapObjects(i)
                     If (chkDrawLabels.Checked = True) Then
-                        ptCO.ShowLabels = QuoApp.GetLanguageValue(1210)
+                        ptCO.ShowLabels = goPublic.GetLanguageValue(1210)
                     Else
-                        ptCO.ShowLabels = QuoApp.GetLanguageValue(1209)
+                        ptCO.ShowLabels = goPublic.GetLanguageValue(1209)
                     End If
                 Case "cArea"
                     ptAO = mSearchLayer.MapObjects(i)
@@ -941,7 +941,7 @@ EndOfProcedure:
 
         Me.Cursor = Cursors.Default
         If (mSearchLayer.MapObjects.Count > 0) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -965,7 +965,7 @@ EndOfProcedure:
         Dim cst As cSearchTable = cmbSearchTables.SelectedItem
         Dim sr As cSearchResult = lstESearchResult.SelectedItem
         If sr IsNot Nothing Then
-            QuoApp.DrawCross(100, sr.X, sr.Y)
+            goPublic.DrawCross(100, sr.X, sr.Y)
 
             btnGeometry.Enabled = sr.HasGeometry
             btnContent.Enabled = sr.HasContent
@@ -979,7 +979,7 @@ EndOfProcedure:
 
         Dim sr As cSearchResult = lstESearchResult.SelectedItem
         If sr IsNot Nothing Then
-            QuoApp.CenterMap(100, sr.X, sr.Y, True)
+            goPublic.CenterMap(100, sr.X, sr.Y, True)
         End If
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -1002,11 +1002,11 @@ EndOfProcedure:
     Private Function ShowContent(ByVal ContentType As String, ByVal ContentUrl As String) As Boolean
         Select Case ContentType
             Case "URL"
-                Return QuoApp.RunFile(ContentUrl)
+                Return goPublic.RunFile(ContentUrl)
         End Select
         ' Only "URL" is handled. Any other type is logged, and the Function returns its default
         ' False.
-        QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", "", ContentType, False)
+        goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", "", ContentType, False)
     End Function
 
     Private Sub txtESearch_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtSearchValue.KeyDown
@@ -1027,7 +1027,7 @@ EndOfProcedure:
             ' The link text is started through the shell. A failure is logged and not shown.
             System.Diagnostics.Process.Start(lbSearchTableUrl.Text)
         Catch ex As Exception
-            QuoApp.LogError(QuoApp.Script.GetActualMethod, QuoApp.Script.GetActualFunction, "", "", "", ex.Message, lbSearchTableUrl.Text, False)
+            goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, lbSearchTableUrl.Text, False)
         End Try
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -1042,7 +1042,7 @@ EndOfProcedure:
 
         mESearchLayer.Visible = chkDrawESearchResult.Checked
         If (mESearchLayer.MapObjects.Count > 0) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -1055,15 +1055,15 @@ EndOfProcedure:
         ' Every object in the extended layer must be a cMapObject, or the loop throws.
         For Each mo As cMapObject In mESearchLayer.MapObjects
             If (chkESearchDrawLabels.Checked = True) Then
-                mo.ShowLabelsEx = QuoApp.GetLanguageValue(1210)
+                mo.ShowLabelsEx = goPublic.GetLanguageValue(1210)
             Else
-                mo.ShowLabelsEx = QuoApp.GetLanguageValue(1209)
+                mo.ShowLabelsEx = goPublic.GetLanguageValue(1209)
             End If
         Next
         Me.Cursor = Cursors.Default
 
         If (mESearchLayer.MapObjects.Count > 0) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -1080,13 +1080,13 @@ EndOfProcedure:
             If (frmMain.mnuDispCrdSys.MenuCommands(i).Text <> "-") = False Then
                 Continue For
             End If
-            If Not QuoApp.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands(i).Description, "2") Then
+            If Not goPublic.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands(i).Description, "2") Then
                 Continue For
             End If
 
             cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands(i).Text, frmMain.mnuDispCrdSys.MenuCommands(i).Description))
 
-            If frmMain.mnuDispCrdSys.MenuCommands(i).Description = QuoApp.MapScreen.DisplayCrdSysId.ToString Then
+            If frmMain.mnuDispCrdSys.MenuCommands(i).Description = goPublic.MapScreen.DisplayCrdSysId.ToString Then
                 [iS] = iI
             End If
             ' iI counts only added items, so [iS] is a combo index and not a menu index. If the
@@ -1109,7 +1109,7 @@ EndOfProcedure:
         Dim eY As String = ""
 
         ' The system's name and axis captions in the current language (CoordSys.xml).
-        QuoApp.GetCoordSysName(QuoApp.CoordSysNameKey(i), sX, sY)
+        goPublic.GetCoordSysName(goPublic.CoordSysNameKey(i), sX, sY)
         lbX.Text = sX
         lbY.Text = sY
 
@@ -1127,7 +1127,7 @@ EndOfProcedure:
         End If
 
         ' The text boxes are overwritten with example values each time the system changes.
-        QuoApp.GetCoordSysExample(i, lX, lY, eX, eY)
+        goPublic.GetCoordSysExample(i, lX, lY, eX, eY)
         lbFormatX.Text = lX
         lbFormatY.Text = lY
         txtX.Text = eX
@@ -1144,14 +1144,14 @@ EndOfProcedure:
         Dim sError As String = ""
         ' Coordinates are converted and centred only after validation passes. Otherwise the error
         ' text is shown and the map stays put.
-        If QuoApp.ValidateCoordinates(i, nX, nY, lbX.Text, lbY.Text, sError) Then
+        If goPublic.ValidateCoordinates(i, nX, nY, lbX.Text, lbY.Text, sError) Then
             Dim X As Double
             Dim Y As Double
 
             ' The input is converted into system 100, the same system used for the search results
             ' and for CenterMap.
-            QuoApp.WorldConverter.MathConvert(i, 100, nX, nY, X, Y)
-            QuoApp.CenterMap(100, X, Y, True)
+            goPublic.WorldConverter.MathConvert(i, 100, nX, nY, X, Y)
+            goPublic.CenterMap(100, X, Y, True)
 
             ' Visibility is read again from the checkbox for each jump.
             mJumpLayer.Visible = JumpDrawOnMapCheckBox.Checked
@@ -1172,11 +1172,11 @@ EndOfProcedure:
                 End If
 
                 If mJumpLayer.Visible = True Then
-                    QuoApp.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
             End If
         Else
-            MessageBox.Show(sError, QuoApp.Script.GetActualMethod + QuoApp.GetLanguageValue(1090, tabJumpToCoordinate.Title), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(sError, goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1090, tabJumpToCoordinate.Title), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
 
         Me.Cursor = Cursors.Default
@@ -1214,7 +1214,7 @@ EndOfProcedure:
 
         mJumpLayer.Visible = JumpDrawOnMapCheckBox.Checked
         If (mJumpLayer.MapObjects.Count > 0) Then
-            QuoApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 End Class
