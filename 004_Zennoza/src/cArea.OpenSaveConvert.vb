@@ -27,9 +27,9 @@ Partial Public Class cArea
 
         'v build 180
         mo_Note = BinReader.ReadString
-        oPublic.ReadBytes(BinReader, mo_TreeImageBytes)
-        mo_TreeImage = oPublic.ByteArrayToImage(mo_TreeImageBytes)
-        oPublic.ReadImageName(BinReader, Build, mo_TreeImage)
+        goPublic.ReadBytes(BinReader, mo_TreeImageBytes)
+        mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
+        goPublic.ReadImageName(BinReader, Build, mo_TreeImage)
         mo_PointDefaultName = BinReader.ReadString
         mo_Visible = BinReader.ReadBoolean
         mo_Detectable = BinReader.ReadBoolean
@@ -38,16 +38,16 @@ Partial Public Class cArea
         mo_ShowPoints = BinReader.ReadBoolean
 
         '190
-        Dim s_ShowLabels As String = oPublic.GetLanguageValue(1209, "", "", "", "", "", "", "")
+        Dim s_ShowLabels As String = goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "")
         ' Only build 200 files store this as a Boolean. Later builds store a language id string,
         ' and older files store nothing and keep the default text from id 1209.
         If Build = 200 Then
             'convert boolean values to strings
             If BinReader.ReadBoolean Then
-                s_ShowLabels = oPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                s_ShowLabels = goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
             End If
         ElseIf Build > 200 Then
-            s_ShowLabels = oPublic.LangIdToPropertyString(BinReader.ReadString)
+            s_ShowLabels = goPublic.LangIdToPropertyString(BinReader.ReadString)
         End If
         mo_ShowLabels = s_ShowLabels
 
@@ -65,7 +65,7 @@ Partial Public Class cArea
         ' Colors are stored as 32-bit ARGB values, matching ToArgb in Save.
         mo_LineColor = System.Drawing.Color.FromArgb(i_Color)
         mo_LineTransparency = BinReader.ReadInt32()
-        mo_LineStyle = oPublic.LangIdToPropertyString(BinReader.ReadString())
+        mo_LineStyle = goPublic.LangIdToPropertyString(BinReader.ReadString())
         mo_PointWidth = BinReader.ReadInt32()
         i_Color = BinReader.ReadInt32
         mo_PointColor = System.Drawing.Color.FromArgb(i_Color)
@@ -73,7 +73,7 @@ Partial Public Class cArea
         i_Color = BinReader.ReadInt32
         mo_FillColor = System.Drawing.Color.FromArgb(i_Color)
         mo_FillTransparency = BinReader.ReadInt32
-        mo_FillStyle = oPublic.LangIdToPropertyString(BinReader.ReadString())
+        mo_FillStyle = goPublic.LangIdToPropertyString(BinReader.ReadString())
         i_Color = BinReader.ReadInt32
         mo_FillStyleColor = System.Drawing.Color.FromArgb(i_Color)
 
@@ -83,7 +83,7 @@ Partial Public Class cArea
         Dim i_Style As Integer = BinReader.ReadInt32()
         ' The label font is rebuilt from name, size and style integer, which Save writes in the
         ' same order.
-        mo_LabelFont = New System.Drawing.Font(s_Name, d_Size, oPublic.IntegerToFontStyle(i_Style))
+        mo_LabelFont = New System.Drawing.Font(s_Name, d_Size, goPublic.IntegerToFontStyle(i_Style))
         i_Color = BinReader.ReadInt32
         mo_LabelForeColor = System.Drawing.Color.FromArgb(i_Color)
         i_Color = BinReader.ReadInt32
@@ -131,10 +131,10 @@ Partial Public Class cArea
             ' Local bounds come from the four corners of the stored longitude/latitude bounds, not
             ' from the points. The projection can skew the rectangle, so each local edge takes the
             ' outer value of its two corners. With no points the local bounds stay as they were.
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Min, Me.Bounds.Latitude_Max, d_X_LU, d_Y_LU)
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Max, Me.Bounds.Latitude_Max, d_X_RU, d_Y_RU)
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Max, Me.Bounds.Latitude_Min, d_X_RD, d_Y_RD)
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Min, Me.Bounds.Latitude_Min, d_X_LD, d_Y_LD)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Min, Me.Bounds.Latitude_Max, d_X_LU, d_Y_LU)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Max, Me.Bounds.Latitude_Max, d_X_RU, d_Y_RU)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Max, Me.Bounds.Latitude_Min, d_X_RD, d_Y_RD)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Me.Bounds.Longitude_Min, Me.Bounds.Latitude_Min, d_X_LD, d_Y_LD)
 
             Me.Bounds.LocalX_Min = d_X_LU
             If d_X_LD < Me.Bounds.LocalX_Min Then Me.Bounds.LocalX_Min = d_X_LD
@@ -165,8 +165,8 @@ Partial Public Class cArea
         BinWriter.Write(mo_Name)
 
         BinWriter.Write(mo_Note)
-        oPublic.WriteBytes(BinWriter, mo_TreeImageBytes)
-        oPublic.WriteImageName(BinWriter, mo_TreeImage)
+        goPublic.WriteBytes(BinWriter, mo_TreeImageBytes)
+        goPublic.WriteImageName(BinWriter, mo_TreeImage)
         BinWriter.Write(mo_PointDefaultName)
         BinWriter.Write(mo_Visible)
         BinWriter.Write(mo_Detectable)
@@ -175,25 +175,25 @@ Partial Public Class cArea
         BinWriter.Write(mo_ShowPoints)
         ' Save always writes the newest layout: the label setting as a language id string,
         ' followed by DrawNameInCenter.
-        BinWriter.Write(oPublic.PropertyStringToLangId(mo_ShowLabels))
+        BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowLabels))
 
         BinWriter.Write(mo_DrawNameInCenter)
 
         BinWriter.Write(Me.mo_LineWidth)
         BinWriter.Write(Me.mo_LineColor.ToArgb)
         BinWriter.Write(Me.mo_LineTransparency)
-        BinWriter.Write(oPublic.PropertyStringToLangId(mo_LineStyle))
+        BinWriter.Write(goPublic.PropertyStringToLangId(mo_LineStyle))
         BinWriter.Write(Me.mo_PointWidth)
         BinWriter.Write(Me.mo_PointColor.ToArgb)
         BinWriter.Write(Me.mo_PointTransparency)
         BinWriter.Write(Me.mo_FillColor.ToArgb)
         BinWriter.Write(Me.mo_FillTransparency)
-        BinWriter.Write(oPublic.PropertyStringToLangId(mo_FillStyle))
+        BinWriter.Write(goPublic.PropertyStringToLangId(mo_FillStyle))
         BinWriter.Write(Me.mo_FillStyleColor.ToArgb)
         'label
         BinWriter.Write(Me.mo_LabelFont.Name)
         BinWriter.Write(Me.mo_LabelFont.Size)
-        BinWriter.Write(oPublic.FontStyleToInteger(Me.mo_LabelFont.Style))
+        BinWriter.Write(goPublic.FontStyleToInteger(Me.mo_LabelFont.Style))
         BinWriter.Write(Me.mo_LabelForeColor.ToArgb)
         BinWriter.Write(Me.mo_LabelBackColor.ToArgb)
         BinWriter.Write(Me.mo_LabelBorderColor.ToArgb)
@@ -224,11 +224,11 @@ Partial Public Class cArea
 
         ' The root must carry the name, note and description attributes, because GetNamedItem
         ' returns Nothing for a missing one.
-        Me.Name = oPublic.CheckString(root.Attributes.GetNamedItem(Decoder.Decode(-1173920167 Xor -1173919253)).Value)
-        Me.Note = oPublic.CheckString(root.Attributes.GetNamedItem(Decoder.Decode(-872718912 Xor -2103157798 Xor 1230978694)).Value)
+        Me.Name = goPublic.CheckString(root.Attributes.GetNamedItem(Decoder.Decode(-1173920167 Xor -1173919253)).Value)
+        Me.Note = goPublic.CheckString(root.Attributes.GetNamedItem(Decoder.Decode(-872718912 Xor -2103157798 Xor 1230978694)).Value)
 
         'get description
-        Dim s_Description As String = oPublic.CheckString(root.Attributes.GetNamedItem(Decoder.Decode(1231725358 << 2 Xor 631944208)).Value)
+        Dim s_Description As String = goPublic.CheckString(root.Attributes.GetNamedItem(Decoder.Decode(1231725358 << 2 Xor 631944208)).Value)
         If s_Description <> "" Then
 
             If Me.mo_Note = "" Then
@@ -355,12 +355,12 @@ Partial Public Class cArea
                 d_X = Shape.X + Xoffset
                 d_Y = Shape.Y + Yoffset
                 'project points
-                oPublic.WorldConverter.MathConvert(CrdSysId, 100, d_X, d_Y, d_XW, d_YW)
+                goPublic.WorldConverter.MathConvert(CrdSysId, 100, d_X, d_Y, d_XW, d_YW)
                 'check altitude
                 If Shape.Z < 0.1 Then
                     ' Z below 0.1 is taken as missing and replaced by the altitude looked up at
                     ' the projected position.
-                    d_Z = oPublic.GetAltitude(100, d_XW, d_YW, False, "")
+                    d_Z = goPublic.GetAltitude(100, d_XW, d_YW, False, "")
                 Else
                     d_Z = Shape.Z
                 End If
@@ -368,7 +368,7 @@ Partial Public Class cArea
                 Point = New cPoint(d_XW, d_YW, d_Z, False)
                 ' Names are 1-based: node k = 0 gets "1", formatted with PointNameFormat, in place
                 ' of the placeholder in the default name.
-                Point.Name = Replace(Me.mo_PointDefaultName, Decoder.Decode(-670180508 Xor -670175484), (k + 1).ToString(oPublic.Settings.PointNameFormat))
+                Point.Name = Replace(Me.mo_PointDefaultName, Decoder.Decode(-670180508 Xor -670175484), (k + 1).ToString(goPublic.Settings.PointNameFormat))
                 ' Points are appended to any existing ones. After an exception, the points added
                 ' so far remain and AfterEdit is not run.
                 Me.Points.Add(Point)
@@ -377,8 +377,8 @@ Partial Public Class cArea
             Return True
 
         Catch ex As Exception
-            oPublic.LogError(CStr(CallByName(oPublic.Script, Decoder.Decode(-1173920167 Xor -1173920521), CallType.Get)),
-                             CStr(CallByName(oPublic.Script, Decoder.Decode(-310237071 Xor -310236739), CallType.Get)),
+            goPublic.LogError(CStr(CallByName(goPublic.Script, Decoder.Decode(-1173920167 Xor -1173920521), CallType.Get)),
+                             CStr(CallByName(goPublic.Script, Decoder.Decode(-310237071 Xor -310236739), CallType.Get)),
                              Decoder.Decode(-1995102117 Xor -1995105271), Decoder.Decode(1352105165 Xor 1352090661),
                              Decoder.Decode(1747482806 << 1 Xor -800001430), ex.Message, "", False)
             Return False
@@ -398,7 +398,7 @@ Partial Public Class cArea
 
             For k = 0 To Me.Points.Count - 1
                 Point = Me.Points(k)
-                oPublic.WorldConverter.MathConvert(100, CrdSysId, Point.Longitude, Point.Latitude, d_X, d_Y)
+                goPublic.WorldConverter.MathConvert(100, CrdSysId, Point.Longitude, Point.Latitude, d_X, d_Y)
                 ' All points go into a single shape, and the last node argument is always 0.
                 oShape.AddNode(d_X, d_Y, Point.Altitude, 0)
             Next
@@ -407,8 +407,8 @@ Partial Public Class cArea
             Return True
 
         Catch ex As Exception
-            oPublic.LogError(CStr(CallByName(oPublic.Script, Decoder.Decode(-2041245930 >> 2 Xor -510312085), CallType.Get)),
-                             CStr(CallByName(oPublic.Script, Decoder.Decode(-324537837 Xor -324537377), CallType.Get)),
+            goPublic.LogError(CStr(CallByName(goPublic.Script, Decoder.Decode(-2041245930 >> 2 Xor -510312085), CallType.Get)),
+                             CStr(CallByName(goPublic.Script, Decoder.Decode(-324537837 Xor -324537377), CallType.Get)),
                              Decoder.Decode(-2082709165 Xor 1163565243 Xor -964244038), Decoder.Decode(1215531268 Xor 1215541256),
                              Decoder.Decode(1658968879 Xor 1658968105), ex.Message, "", False)
             Return False
@@ -437,7 +437,7 @@ Partial Public Class cArea
 
         If b Then
             'no error calculating polygon area
-            Return oPublic.ConvertAreaValueToString(value, oPublic.Settings.DisplayAreaValueId)
+            Return goPublic.ConvertAreaValueToString(value, goPublic.Settings.DisplayAreaValueId)
         Else
             ' On failure the error message itself is returned as the area text, so callers always
             ' receive a string.
@@ -461,8 +461,8 @@ Partial Public Class cArea
         For Each Point In Me.Points
             ' Latitude comes before longitude. The local decimal separator is replaced, so the
             ' number text does not depend on the culture.
-            sl_Script.Add(Decoder.Decode(Not -91478261 Xor 91481080) & Point.Latitude.ToString.Replace(oPublic.DecimalSeparator, Decoder.Decode(-872718912 Xor -2103157798 Xor 1230965390)) &
-                          Decoder.Decode(-1581006004 Xor -1580999726) & Point.Longitude.ToString.Replace(oPublic.DecimalSeparator, Decoder.Decode(-524465759 Xor -524466891)) &
+            sl_Script.Add(Decoder.Decode(Not -91478261 Xor 91481080) & Point.Latitude.ToString.Replace(goPublic.DecimalSeparator, Decoder.Decode(-872718912 Xor -2103157798 Xor 1230965390)) &
+                          Decoder.Decode(-1581006004 Xor -1580999726) & Point.Longitude.ToString.Replace(goPublic.DecimalSeparator, Decoder.Decode(-524465759 Xor -524466891)) &
                           Decoder.Decode(1811597438 Xor 1811608388))
         Next
 
@@ -472,7 +472,7 @@ Partial Public Class cArea
 
         'create outline style
         sl_Script.Add(Decoder.Decode(Not -91478261 Xor 91481170) & Me.mo_LineWidth.ToString & Decoder.Decode(-1136814687 Xor -1136809615))
-        sl_Script.Add(Decoder.Decode(-1461876487 << 1 Xor 1371221290) & oPublic.ColorToGEScriptFormat(Me.mo_LineColor, Me.mo_LineTransparency) & Decoder.Decode(-1995421077 Xor -1995409541))
+        sl_Script.Add(Decoder.Decode(-1461876487 << 1 Xor 1371221290) & goPublic.ColorToGEScriptFormat(Me.mo_LineColor, Me.mo_LineTransparency) & Decoder.Decode(-1995421077 Xor -1995409541))
 
         'create fill style
         sl_Script.Add(Decoder.Decode(-1498535730 >> 2 Xor -374622423))

@@ -104,17 +104,17 @@ Imports System.Drawing.Design
         If Local Then
             mLocalX = X
             mLocalY = Y
-            oPublic.WorldConverter.MathConvert(oPublic.MapScreen.CrdSysId, 100, mLocalX, mLocalY, mLongitude, mLatitude)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, mLocalX, mLocalY, mLongitude, mLatitude)
         Else
             mLongitude = X
             mLatitude = Y
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
         End If
         mAltitude = Altitude
         mAnalysisAltitude = mAltitude
 
-        oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
-        mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+        mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
     End Sub
 
     ''' <summary>
@@ -127,11 +127,11 @@ Imports System.Drawing.Design
         If Not Local Then
             mLongitude = X
             mLatitude = Y
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
         Else
             mLocalX = X
             mLocalY = Y
-            oPublic.WorldConverter.MathConvert(oPublic.MapScreen.CrdSysId, 100, mLocalX, mLocalY, mLongitude, mLatitude)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, mLocalX, mLocalY, mLongitude, mLatitude)
         End If
     End Sub
 
@@ -149,8 +149,8 @@ Imports System.Drawing.Design
         mAltitude = Altitude
 
         mAnalysisAltitude = mAltitude
-        oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
-        mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+        mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
     End Sub
 
     Public Sub New(ByVal Wpt As DravaRex.gpx11.wptType, ByVal Name As String)
@@ -159,13 +159,13 @@ Imports System.Drawing.Design
         mLongitude = Wpt.lon
         mLatitude = Wpt.lat
 
-        oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+        goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
         If Wpt.eleSpecified Then
             mAltitude = Wpt.ele
         Else
             ' A waypoint without elevation gets its altitude from the map lookup. One without a
             ' time gets the current time, so GPX export always has a time to write.
-            mAltitude = oPublic.GetAltitude(100, mLongitude, mLatitude, False, "")
+            mAltitude = goPublic.GetAltitude(100, mLongitude, mLatitude, False, "")
         End If
         If Wpt.timeSpecified Then
             mDateTime = Wpt.time
@@ -173,31 +173,31 @@ Imports System.Drawing.Design
             mDateTime = Date.Now
         End If
         mAnalysisAltitude = mAltitude
-        mName = oPublic.CheckString(Wpt.name)
+        mName = goPublic.CheckString(Wpt.name)
         If mName = "" Then
             If Name <> "" Then
                 mName = Name
             End If
         End If
-        mNote = oPublic.CheckString(Wpt.desc)
+        mNote = goPublic.CheckString(Wpt.desc)
         ' The comment is appended to the description after a newline and "~" unless it equals the
         ' description. The "~" is later turned into ", " or " | " for text export and "<br>" for
         ' the web-map scripts.
-        If oPublic.CheckString(Wpt.cmt) <> "" Then
+        If goPublic.CheckString(Wpt.cmt) <> "" Then
             If mNote = "" Then
-                mNote = oPublic.CheckString(Wpt.cmt)
+                mNote = goPublic.CheckString(Wpt.cmt)
             Else
-                If oPublic.CheckString(Wpt.cmt) <> oPublic.CheckString(Wpt.desc) Then
-                    mNote = mNote & vbNewLine & "~" & oPublic.CheckString(Wpt.cmt)
+                If goPublic.CheckString(Wpt.cmt) <> goPublic.CheckString(Wpt.desc) Then
+                    mNote = mNote & vbNewLine & "~" & goPublic.CheckString(Wpt.cmt)
                 End If
             End If
         End If
 
         SetPointImageFromSymbol(Wpt.sym)
 
-        oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
-        mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
-        mDisplaySpeed = oPublic.ConvertSpeedToString(mSpeed, oPublic.Settings.DisplaySpeedId)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+        mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
+        mDisplaySpeed = goPublic.ConvertSpeedToString(mSpeed, goPublic.Settings.DisplaySpeedId)
         mDisplayDateTime = mDateTime.ToShortDateString & " " & mDateTime.ToLongTimeString
 
     End Sub
@@ -273,7 +273,7 @@ Imports System.Drawing.Design
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim oPoint As New cPoint
-        oPoint.Content = oPublic.CloneContent(Content)
+        oPoint.Content = goPublic.CloneContent(Content)
         oPoint.mTag = mTag
         oPoint.mLongitude = mLongitude
         oPoint.mLatitude = mLatitude
@@ -323,24 +323,24 @@ Imports System.Drawing.Design
         If Local Then
             mLocalX = X
             mLocalY = Y
-            oPublic.WorldConverter.MathConvert(oPublic.MapScreen.CrdSysId, 100, mLocalX, mLocalY, mLongitude, mLatitude)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, mLocalX, mLocalY, mLongitude, mLatitude)
         Else
             mLongitude = X
             mLatitude = Y
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
         End If
         ' Altitude is always re-read from the map at the new position, replacing any altitude the
         ' point had before.
-        mAltitude = oPublic.GetAltitude(oPublic.MapScreen.CrdSysId, mLocalX, mLocalY, False, "")
+        mAltitude = goPublic.GetAltitude(goPublic.MapScreen.CrdSysId, mLocalX, mLocalY, False, "")
         mAnalysisAltitude = mAltitude
-        oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
-        mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+        mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
 
         've slucaju map objekta koji je ghost (ucitan iz backup projekta) ne smije se promijeniti 
         'status snimanja projekta na 'promijenjen'
         If MapObjectIsGhost = False Then
-            oPublic.ProjectSaved = False
-            oPublic.ProjectDefault = False
+            goPublic.ProjectSaved = False
+            goPublic.ProjectDefault = False
         End If
     End Sub
 #End Region
@@ -355,7 +355,7 @@ Imports System.Drawing.Design
         ' grows downwards. Example: X1=1000, LocalX=1500, ZoomFactor=10 gives x=50. Y2=2000,
         ' LocalY=1800, ZoomFactor=10, correction 1 gives y=20.
         Dim Xint As Single = ((mLocalX - X1) / ZoomFactor)
-        Dim Yint As Single = ((Y2 - mLocalY) / (ZoomFactor / oPublic.MapScreen.ZoomCorrectionY))
+        Dim Yint As Single = ((Y2 - mLocalY) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY))
 
         If Not (mPointImage Is Nothing) Then
             g.DrawImage(mPointImage, CSng((Xint - (mPointImage.Width / 2))), CSng((Yint - (mPointImage.Height / 2))))
@@ -386,9 +386,9 @@ Imports System.Drawing.Design
 #Region "IsOnPosition"
     Public Function IsOnPosition(ByVal LocalX As Double, ByVal LocalY As Double, ByVal SensitivePixels As Single, ByVal PointWidth As Integer) As Boolean
         Dim Xp As Single, Yp As Single
-        oPublic.MapScreenXYToPix(LocalX, LocalY, Xp, Yp)
+        goPublic.MapScreenXYToPix(LocalX, LocalY, Xp, Yp)
         Dim Xpt As Single, Ypt As Single
-        oPublic.MapScreenXYToPix(mLocalX, mLocalY, Xpt, Ypt)
+        goPublic.MapScreenXYToPix(mLocalX, mLocalY, Xpt, Ypt)
         ' The hit box is the point square plus SensitivePixels on each side. Example: PointWidth 8
         ' and SensitivePixels 3 accept a click within 7 pixels of the centre on both axes. The box
         ' uses PointWidth even when an icon image is drawn. An early exit returns the default
@@ -408,11 +408,11 @@ Imports System.Drawing.Design
     ''' </summary>
     Public Sub MarkOnMap(ByVal g As Graphics, ByVal PointWidth As Integer)
         Dim Xp As Single, Yp As Single
-        oPublic.MapScreenXYToPix(mLocalX, mLocalY, Xp, Yp)
-        Dim MarkWidth As Single = PointWidth + (oPublic.Settings.MapObjectMarkPixels)
+        goPublic.MapScreenXYToPix(mLocalX, mLocalY, Xp, Yp)
+        Dim MarkWidth As Single = PointWidth + (goPublic.Settings.MapObjectMarkPixels)
         Dim oRect As New Rectangle(CInt(Xp - (MarkWidth / 2)), CInt(Yp - (MarkWidth / 2)), MarkWidth, MarkWidth)
 
-        Dim oColor4 As Color = oPublic.MapObjectTools.GetMapObjectMarkColor()
+        Dim oColor4 As Color = goPublic.MapObjectTools.GetMapObjectMarkColor()
 
         Dim oSolidBrush As New SolidBrush(oColor4)
         g.FillRectangle(oSolidBrush, oRect)
@@ -431,7 +431,7 @@ Imports System.Drawing.Design
     ''' switch of map coordinate system.
     ''' </summary>
     Public Sub LocalCrdSysChanged()
-        oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+        goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
     End Sub
 
     ''' <summary>
@@ -439,7 +439,7 @@ Imports System.Drawing.Design
     ''' DisplayChanged.
     ''' </summary>
     Public Sub DisplayCrdSysChanged()
-        oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
     End Sub
 
     ''' <summary>
@@ -449,14 +449,14 @@ Imports System.Drawing.Design
     Public Sub DisplayChanged(ByVal DisplayType As Integer)
         Select Case DisplayType
             Case 1
-                mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
+                mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
             Case 2 'changed distance
-                mDisplayDistance = oPublic.ConvertDistanceToString(mDistance, oPublic.Settings.DisplayDistanceId)
-                mDisplayTotalDistance = oPublic.ConvertDistanceToString(mTotalDistance, oPublic.Settings.DisplayDistanceId)
+                mDisplayDistance = goPublic.ConvertDistanceToString(mDistance, goPublic.Settings.DisplayDistanceId)
+                mDisplayTotalDistance = goPublic.ConvertDistanceToString(mTotalDistance, goPublic.Settings.DisplayDistanceId)
             Case 3 'changed speed
-                mDisplaySpeed = oPublic.ConvertSpeedToString(mSpeed, oPublic.Settings.DisplaySpeedId)
+                mDisplaySpeed = goPublic.ConvertSpeedToString(mSpeed, goPublic.Settings.DisplaySpeedId)
             Case 4 'changed angle 
-                mDisplayBearing = oPublic.ConvertBearingToString(mBearing, 0)
+                mDisplayBearing = goPublic.ConvertBearingToString(mBearing, 0)
             Case 5 'changed temperature
         End Select
     End Sub
@@ -470,7 +470,7 @@ Imports System.Drawing.Design
     ''' </summary>
     Public Sub RightClickMouseUp(ByVal PopupMenu As Crownwood.DotNetMagic.Menus.PopupMenu)
         Dim oMenu As Object = Nothing
-        If oPublic.MenuProjectObjects.Count > 1 Then
+        If goPublic.MenuProjectObjects.Count > 1 Then
             oMenu = New Crownwood.DotNetMagic.Menus.MenuCommand(mName)
             PopupMenu.MenuCommands.Add(oMenu)
         Else
@@ -481,22 +481,22 @@ Imports System.Drawing.Design
         Dim MenuCommand1 As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
         'Show Point
-        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(139, "", "", "", "", "", "", "") & " """ & mName & """")
+        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(139, "", "", "", "", "", "", "") & " """ & mName & """")
         MenuCommand1.Enabled = False
         oMenu.MenuCommands.Add(MenuCommand1)
 
         MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand("MenuItem_19")
         oMenu.MenuCommands.Add(MenuCommand1)
 
-        Dim sProjectName As String = oPublic.SelectionProject(0).Name
+        Dim sProjectName As String = goPublic.SelectionProject(0).Name
 
 
         ' The project-name item is offered only for an intermediate node, not the first or last,
         ' and only for a named project other than "Measurement".
         If sProjectName <> "" And sProjectName <> "Measurement" Then
 
-            Dim iNodeIndex As Integer = oPublic.SelectionProject(0).GetPointIndex(Me)
-            Dim iNodesCount As Integer = oPublic.SelectionProject(0).Points.Count
+            Dim iNodeIndex As Integer = goPublic.SelectionProject(0).GetPointIndex(Me)
+            Dim iNodesCount As Integer = goPublic.SelectionProject(0).Points.Count
 
             If iNodesCount > 1 Then
                 Select Case iNodeIndex
@@ -517,42 +517,42 @@ Imports System.Drawing.Design
         End If
 
         'Add as Node
-        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(388, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
+        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(388, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVcI8cKYTn9g"
         MenuCommand1.Tag = "2"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Add Waypoint to Project
-        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(1273, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
+        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1273, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVci1xfvSNkM"
         MenuCommand1.Tag = "3"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Change coordinate
-        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(383, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
+        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(383, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVc8AC77qPQx"
         MenuCommand1.Tag = "4"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Edit.........
-        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(874, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
+        MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(874, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
         MenuCommand1.Description = "mLVcI8svvdn6o"
         MenuCommand1.Tag = "7"
         oMenu.MenuCommands.Add(MenuCommand1)
 
         'Manage Content
-        If oPublic.Script.Enabled = True Then
+        If goPublic.Script.Enabled = True Then
 
-            MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
+            MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1410, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             MenuCommand1.Description = "mLVcI8cGVghqr"
             MenuCommand1.Tag = "11"
             oMenu.MenuCommands.Add(MenuCommand1)
 
         End If
 
-        If oPublic.IsUrlValid(mUrl, False) Then
+        If goPublic.IsUrlValid(mUrl, False) Then
 
-            MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(oPublic.GetLanguageValue(1462, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
+            MenuCommand1 = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1462, "", "", "", "", "", "", ""), AddressOf OnRightClickMenuClick)
             MenuCommand1.Description = "mLVcI8fuuES29"
             MenuCommand1.Tag = "13"
             oMenu.MenuCommands.Add(MenuCommand1)
@@ -566,61 +566,61 @@ Imports System.Drawing.Design
     Public Sub OnRightClickMenuClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Select Case sender.Tag
             Case "1"
-                oPublic.SelectionProject(0).Split(Me)
+                goPublic.SelectionProject(0).Split(Me)
 
             Case "2"    'C center point
-                oPublic.CenterMap(100, mLongitude, mLatitude, True)
+                goPublic.CenterMap(100, mLongitude, mLatitude, True)
 
             Case "3"    'copy to clipboard
 
-                oPublic.CopyCoordinateToClipboard(DisplayX, DisplayY)
+                goPublic.CopyCoordinateToClipboard(DisplayX, DisplayY)
             Case "4" 'change coordinate
                 Dim oFrmChangeCoordinate As New frmChangeCoordinate
 
                 oFrmChangeCoordinate.Longitude = mLongitude
                 oFrmChangeCoordinate.Latitude = mLatitude
 
-                If oFrmChangeCoordinate.ShowDialog(oPublic.GetMainForm()) = System.Windows.Forms.DialogResult.OK Then
+                If oFrmChangeCoordinate.ShowDialog(goPublic.GetMainForm()) = System.Windows.Forms.DialogResult.OK Then
                     My.Forms.frmMain.Cursor = Cursors.WaitCursor
-                    oPublic.SetInfoText(oPublic.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
+                    goPublic.SetInfoText(goPublic.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
 
                     ' The order matters here. Update moves the point and marks the project
                     ' unsaved, the measurement is recalculated from the new position, and the
                     ' explorer, profile and screen are then redrawn before the history entry
                     ' records the result.
                     Update(oFrmChangeCoordinate.Longitude, oFrmChangeCoordinate.Latitude, False, False)
-                    oPublic.SelectionProject(0).AfterEdit()
+                    goPublic.SelectionProject(0).AfterEdit()
                     My.Forms.frmMain.fExplorer.RefreshContent()
 
                     Dim oMapObject As cMapObject
-                    oMapObject = oPublic.SelectionProject(0)
+                    oMapObject = goPublic.SelectionProject(0)
                     If oMapObject.ProfileIndex <> -1 Then
-                        oPublic.RedrawProfile(oMapObject.ProfileIndex, True)
+                        goPublic.RedrawProfile(oMapObject.ProfileIndex, True)
                     End If
-                    oPublic.RedrawScreen(False, True, True, False, True)
-                    oPublic.Edit.RecordHistory(oPublic.GetLanguageValue(385, "", "", "", "", "", "", ""))
+                    goPublic.RedrawScreen(False, True, True, False, True)
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(385, "", "", "", "", "", "", ""))
 
-                    oPublic.SetInfoText("", True)
+                    goPublic.SetInfoText("", True)
                     My.Forms.frmMain.Cursor = Cursors.Default
                 End If
                 ' The dialog is disposed whether or not it returned OK.
                 oFrmChangeCoordinate.Dispose()
 
             Case "7" 'edit project content
-                oPublic.ManageContent(Me, Name, Content)
+                goPublic.ManageContent(Me, Name, Content)
 
             Case "11" 'show in GE
 
-                oPublic.SetMouseCursor(Cursors.WaitCursor)
-                oPublic.SetInfoText(oPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
 
                 ShowInGoogleMaps()
 
-                oPublic.SetInfoText("", True)
-                oPublic.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case "13"
-                oPublic.OpenUrl(mUrl)
+                goPublic.OpenUrl(mUrl)
 
         End Select
     End Sub
@@ -659,11 +659,11 @@ Imports System.Drawing.Design
         ' Unspecified whatever it was when saved.
         mDateTime = New Date(ticks)
 
-        oPublic.ReadBytes(BinReader, mPointImageBytes)
-        mPointImage = oPublic.ByteArrayToImage(mPointImageBytes)
+        goPublic.ReadBytes(BinReader, mPointImageBytes)
+        mPointImage = goPublic.ByteArrayToImage(mPointImageBytes)
         ' The image name is read right after the image bytes, which matches the WriteBytes then
         ' WriteImageName order in Save.
-        oPublic.ReadImageName(BinReader, Build, mPointImage)
+        goPublic.ReadImageName(BinReader, Build, mPointImage)
 
         Dim iContentCount As Integer = BinReader.ReadInt32
         For i As Integer = 0 To iContentCount - 1
@@ -672,13 +672,13 @@ Imports System.Drawing.Design
             Content.Add(oContent)
         Next
 
-        oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
-        oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
-        mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
-        mDisplayDistance = oPublic.ConvertDistanceToString(mDistance, oPublic.Settings.DisplayDistanceId)
-        mDisplayTotalDistance = oPublic.ConvertDistanceToString(mTotalDistance, oPublic.Settings.DisplayDistanceId)
-        mDisplayBearing = oPublic.ConvertBearingToString(mBearing, 0)
-        mDisplaySpeed = oPublic.ConvertSpeedToString(mSpeed, oPublic.Settings.DisplaySpeedId)
+        goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+        mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
+        mDisplayDistance = goPublic.ConvertDistanceToString(mDistance, goPublic.Settings.DisplayDistanceId)
+        mDisplayTotalDistance = goPublic.ConvertDistanceToString(mTotalDistance, goPublic.Settings.DisplayDistanceId)
+        mDisplayBearing = goPublic.ConvertBearingToString(mBearing, 0)
+        mDisplaySpeed = goPublic.ConvertSpeedToString(mSpeed, goPublic.Settings.DisplaySpeedId)
         mDisplayDateTime = mDateTime.ToShortDateString & " " & mDateTime.ToLongTimeString
         mAnalysisAltitude = mAltitude
     End Sub
@@ -700,8 +700,8 @@ Imports System.Drawing.Design
         BinWriter.Write(mAltitude)
         BinWriter.Write(mSpeed)
         BinWriter.Write(mDateTime.Ticks)
-        oPublic.WriteBytes(BinWriter, mPointImageBytes)
-        oPublic.WriteImageName(BinWriter, mPointImage)
+        goPublic.WriteBytes(BinWriter, mPointImageBytes)
+        goPublic.WriteImageName(BinWriter, mPointImage)
         ' The count comes first so Open knows how many cContent records follow. Each item is cast
         ' to cContent, so any other object in Content throws here.
         BinWriter.Write(Content.Count)
@@ -743,7 +743,7 @@ Imports System.Drawing.Design
             End If
             Return Wpt
         Catch ex As Exception
-            oPublic.LogError(oPublic.Script.FuncName, oPublic.Script.ErrDscrText, "", "", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.FuncName, goPublic.Script.ErrDscrText, "", "", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -759,9 +759,9 @@ Imports System.Drawing.Design
     ''' </summary>
     Public Function FromXml(ByVal x As System.Xml.XmlElement) As Boolean
         Try
-            mName = oPublic.CheckString(x.Attributes("name").Value)
-            mNote = oPublic.CheckString(x.Attributes("desc").Value)
-            Dim ocmt As String = oPublic.CheckString(x.Attributes("cmt").Value)
+            mName = goPublic.CheckString(x.Attributes("name").Value)
+            mNote = goPublic.CheckString(x.Attributes("desc").Value)
+            Dim ocmt As String = goPublic.CheckString(x.Attributes("cmt").Value)
             If ocmt <> "" Then
                 If mNote = "" Then
                     mNote = ocmt
@@ -777,20 +777,20 @@ Imports System.Drawing.Design
             mLongitude = Val(x.Attributes("lon").Value)
             mLatitude = Val(x.Attributes("lat").Value)
 
-            oPublic.WorldConverter.MathConvert(100, oPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
-            mAltitude = oPublic.GetAltitude(100, mLongitude, mLatitude, False, "")
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, mLongitude, mLatitude, mLocalX, mLocalY)
+            mAltitude = goPublic.GetAltitude(100, mLongitude, mLatitude, False, "")
             mDateTime = Date.Now
-            Dim sym As String = oPublic.CheckString(x.Attributes("sym").Value)
+            Dim sym As String = goPublic.CheckString(x.Attributes("sym").Value)
             SetPointImageFromSymbol(sym)
             mAnalysisAltitude = mAltitude
-            oPublic.WorldConverter.DisplayConvert(100, oPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
-            mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
-            mDisplaySpeed = oPublic.ConvertSpeedToString(mSpeed, oPublic.Settings.DisplaySpeedId)
+            goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, mLongitude, mLatitude, mDisplayX, mDisplayY)
+            mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
+            mDisplaySpeed = goPublic.ConvertSpeedToString(mSpeed, goPublic.Settings.DisplaySpeedId)
             mDisplayDateTime = mDateTime.ToShortDateString & " " & mDateTime.ToLongTimeString
 
             Return True
         Catch ex As Exception
-            oPublic.LogError(oPublic.Script.FuncName, oPublic.Script.ErrDscrText, "", "", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.FuncName, goPublic.Script.ErrDscrText, "", "", "", ex.Message, "", False)
             Return False
         End Try
     End Function
@@ -823,12 +823,12 @@ Imports System.Drawing.Design
 
         Dim ex5 As System.Xml.XmlAttribute
         ex5 = xdoc.CreateAttribute("lon")
-        ex5.Value = mLongitude.ToString.Replace(oPublic.DecimalSeparator, ".")
+        ex5.Value = mLongitude.ToString.Replace(goPublic.DecimalSeparator, ".")
         x.Attributes.Append(ex5)
 
         Dim ex6 As System.Xml.XmlAttribute
         ex6 = xdoc.CreateAttribute("lat")
-        ex6.Value = mLatitude.ToString.Replace(oPublic.DecimalSeparator, ".")
+        ex6.Value = mLatitude.ToString.Replace(goPublic.DecimalSeparator, ".")
         x.Attributes.Append(ex6)
 
 
@@ -864,9 +864,9 @@ Imports System.Drawing.Design
         ConvertToTextLineEx = mName.Replace(Delimiter, "") & Delimiter _
                    & mNote.Replace(Delimiter, "").Replace("~", " | ") & Delimiter _
                    & mUrl.Replace(Delimiter, "") & Delimiter _
-                   & mLongitude.ToString.Replace(oPublic.DecimalSeparator, ".").Replace(Delimiter, "") & Delimiter _
-                   & mLatitude.ToString.Replace(oPublic.DecimalSeparator, ".").Replace(Delimiter, "") & Delimiter _
-                   & mAltitude.ToString.Replace(oPublic.DecimalSeparator, ".").Replace(Delimiter, "")
+                   & mLongitude.ToString.Replace(goPublic.DecimalSeparator, ".").Replace(Delimiter, "") & Delimiter _
+                   & mLatitude.ToString.Replace(goPublic.DecimalSeparator, ".").Replace(Delimiter, "") & Delimiter _
+                   & mAltitude.ToString.Replace(goPublic.DecimalSeparator, ".").Replace(Delimiter, "")
 
     End Function
 
@@ -887,9 +887,9 @@ Imports System.Drawing.Design
     ''' </summary>
     Private Sub SetPointImageFromSymbol(ByVal SymbolName As String)
         'point image
-        mPointImageBytes = oPublic.QResources.GetCustomIconBytesFromSymbolName(SymbolName)
+        mPointImageBytes = goPublic.QResources.GetCustomIconBytesFromSymbolName(SymbolName)
         If Not mPointImageBytes Is Nothing Then
-            mPointImage = oPublic.ByteArrayToImageEx(mPointImageBytes)
+            mPointImage = goPublic.ByteArrayToImageEx(mPointImageBytes)
             If Not mPointImage Is Nothing Then
                 mPointImage.Tag = SymbolName
             Else
@@ -897,7 +897,7 @@ Imports System.Drawing.Design
             End If
         End If
         If mPointImageBytes Is Nothing Then
-            mPointImage = oPublic.QResources.GetInternalIconFromSymbolName(oPublic.Settings.DefaultGpsIconSize, SymbolName)
+            mPointImage = goPublic.QResources.GetInternalIconFromSymbolName(goPublic.Settings.DefaultGpsIconSize, SymbolName)
             If Not mPointImage Is Nothing Then
                 mPointImage.Tag = SymbolName
                 Dim ms As New System.IO.MemoryStream
@@ -924,8 +924,8 @@ Imports System.Drawing.Design
         oArrayList.Add("skinnyPlacemark.setDescription('" & EscapeJs(mNote.Replace("""", "'").Replace("~", "<br>").Replace("%", "")) & "');")
         oArrayList.Add("skinnyPoint = ge.createPoint('');")
         oArrayList.Add("skinnyPoint.setAltitudeMode(ge.ALTITUDE_ABSOLUTE);")
-        oArrayList.Add("skinnyPoint.setLatitude(" & mLatitude.ToString.Replace(oPublic.DecimalSeparator, ".") & ");")
-        oArrayList.Add("skinnyPoint.setLongitude(" & mLongitude.ToString.Replace(oPublic.DecimalSeparator, ".") & ");")
+        oArrayList.Add("skinnyPoint.setLatitude(" & mLatitude.ToString.Replace(goPublic.DecimalSeparator, ".") & ");")
+        oArrayList.Add("skinnyPoint.setLongitude(" & mLongitude.ToString.Replace(goPublic.DecimalSeparator, ".") & ");")
         ' The altitude is always sent as 0, even in absolute altitude mode; mAltitude is not used
         ' here.
         oArrayList.Add("skinnyPoint.setAltitude(0);")
@@ -961,7 +961,7 @@ Imports System.Drawing.Design
 
 
         Dim oGoogleMapsScript As ArrayList = GetGoogleMapScripts()
-        Return oPublic.ExecuteGoogleMapsScripts(oGoogleMapsScript)
+        Return goPublic.ExecuteGoogleMapsScripts(oGoogleMapsScript)
     End Function
 #End Region
 
@@ -1044,18 +1044,18 @@ Imports System.Drawing.Design
             mAltitude = value
             
             mAnalysisAltitude = mAltitude
-            mDisplayAltitude = oPublic.ConvertDistanceToString(mAltitude, oPublic.Settings.DisplayAltitudeId)
+            mDisplayAltitude = goPublic.ConvertDistanceToString(mAltitude, goPublic.Settings.DisplayAltitudeId)
             ' Keeps the analysis and display altitude in step with the raw value. When a selection
             ' exists, the profile of the selected object may also be redrawn.
-            If oPublic.SelectionProject.Count > 0 Then
-                Select Case oPublic.SelectionProject(0).GetType.Name
+            If goPublic.SelectionProject.Count > 0 Then
+                Select Case goPublic.SelectionProject(0).GetType.Name
                     Case "cMapObject", "cProfileObject"
 
                     Case Else
                         Dim oMapObject As cMapObject
-                        oMapObject = oPublic.SelectionProject(0)
+                        oMapObject = goPublic.SelectionProject(0)
                         If oMapObject.ProfileIndex <> -1 Then
-                            oPublic.RedrawProfile(oMapObject.ProfileIndex, True)
+                            goPublic.RedrawProfile(oMapObject.ProfileIndex, True)
                         End If
 
                 End Select
@@ -1069,7 +1069,7 @@ Imports System.Drawing.Design
         End Get
         Set(ByVal Value As Double)
             mDistance = Value
-            mDisplayDistance = oPublic.ConvertDistanceToString(mDistance, oPublic.Settings.DisplayDistanceId)
+            mDisplayDistance = goPublic.ConvertDistanceToString(mDistance, goPublic.Settings.DisplayDistanceId)
         End Set
     End Property
     <Browsable(False)> _
@@ -1079,7 +1079,7 @@ Imports System.Drawing.Design
         End Get
         Set(ByVal Value As Double)
             mBearing = Value
-            mDisplayBearing = oPublic.ConvertBearingToString(mBearing, 0)
+            mDisplayBearing = goPublic.ConvertBearingToString(mBearing, 0)
         End Set
     End Property
     <Browsable(False)> _
@@ -1089,7 +1089,7 @@ Imports System.Drawing.Design
         End Get
         Set(ByVal Value As Double)
             mTotalDistance = Value
-            mDisplayTotalDistance = oPublic.ConvertDistanceToString(mTotalDistance, oPublic.Settings.DisplayDistanceId)
+            mDisplayTotalDistance = goPublic.ConvertDistanceToString(mTotalDistance, goPublic.Settings.DisplayDistanceId)
         End Set
     End Property
     <Browsable(False)> _
@@ -1322,12 +1322,12 @@ Imports System.Drawing.Design
         Set(ByVal value As System.Drawing.Image)
             mPointImage = value
             If Not mPointImage Is Nothing Then
-                mPointImage.Tag = oPublic.ImagePropertyTag
+                mPointImage.Tag = goPublic.ImagePropertyTag
             End If
-            ' The bytes and the tag come from oPublic.ImageBytes and oPublic.ImagePropertyTag, not
+            ' The bytes and the tag come from goPublic.ImageBytes and goPublic.ImagePropertyTag, not
             ' from value. Those must already describe the new image before this assignment,
             ' because Save writes mPointImageBytes and the GPX sym comes from the tag.
-            mPointImageBytes = oPublic.ImageBytes
+            mPointImageBytes = goPublic.ImageBytes
         End Set
     End Property
 
@@ -1366,7 +1366,7 @@ Imports System.Drawing.Design
         End Get
         Set(ByVal Value As Double)
             mSpeed = Value
-            mDisplaySpeed = oPublic.ConvertSpeedToString(mSpeed, oPublic.Settings.DisplaySpeedId)
+            mDisplaySpeed = goPublic.ConvertSpeedToString(mSpeed, goPublic.Settings.DisplaySpeedId)
         End Set
     End Property
 

@@ -26,22 +26,22 @@ Public Class cQuo1x
         frmMain.Cursor = Cursors.WaitCursor
 
         'set label info
-        Pub.SetInfoText(Pub.GetLanguageValue(566), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(566), False)
 
         'open project to memory
         Dim mS As New MemoryStream
 
         'load project from Quo1x
-        If Not Pub.Zip.UncompressFromFileToStream(Quo1xProjectFile, "project", mS) Then
+        If Not goPublic.Zip.UncompressFromFileToStream(Quo1xProjectFile, "project", mS) Then
             ' Only the unpacking failure is logged here; the two stages below log their own
             ' exceptions.
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "ConvertToProject", "", Pub.Zip.LastError.Message, Quo1xProjectFile, False)
-            MessageBox.Show(Pub.GetLanguageValue(564, Quo1xProjectFile),
-                            Pub.Script.ApplicationName + Pub.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "ConvertToProject", "", goPublic.Zip.LastError.Message, Quo1xProjectFile, False)
+            MessageBox.Show(goPublic.GetLanguageValue(564, Quo1xProjectFile),
+                            goPublic.Script.ApplicationName + goPublic.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
             'hide progress bar
-            Pub.SetProgressBar(0, 0, 0, True)
+            goPublic.SetProgressBar(0, 0, 0, True)
             'set label info
-            Pub.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
             frmMain.Cursor = Cursors.Default
             Return Nothing
         End If
@@ -49,12 +49,12 @@ Public Class cQuo1x
         'open project to Quo1x structure
         Dim OpenLayers As ArrayList = Nothing
         If Not OpenQuo1xProject(mS, OpenLayers) Then
-            MessageBox.Show(Pub.GetLanguageValue(568, Quo1xProjectFile),
-                            Pub.Script.ApplicationName + Pub.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(goPublic.GetLanguageValue(568, Quo1xProjectFile),
+                            goPublic.Script.ApplicationName + goPublic.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
             'hide progress bar
-            Pub.SetProgressBar(0, 0, 0, True)
+            goPublic.SetProgressBar(0, 0, 0, True)
             'set label info
-            Pub.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
             frmMain.Cursor = Cursors.Default
             Return Nothing
         End If
@@ -62,20 +62,20 @@ Public Class cQuo1x
         'convert from Quo1x to Zennoza
         Dim G As cGroup = ConvertToGroup(Quo1xProjectFile, OpenLayers)
         If G Is Nothing Then
-            MessageBox.Show(Pub.GetLanguageValue(569, Quo1xProjectFile),
-                            Pub.Script.ApplicationName + Pub.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(goPublic.GetLanguageValue(569, Quo1xProjectFile),
+                            goPublic.Script.ApplicationName + goPublic.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Error)
             'hide progress bar
-            Pub.SetProgressBar(0, 0, 0, True)
+            goPublic.SetProgressBar(0, 0, 0, True)
             'set label info
-            Pub.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
             frmMain.Cursor = Cursors.Default
             Return Nothing
         End If
 
         'hide progress bar
-        Pub.SetProgressBar(0, 0, 0, True)
+        goPublic.SetProgressBar(0, 0, 0, True)
         'set label info
-        Pub.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
 
         frmMain.Cursor = Cursors.Default
 
@@ -86,7 +86,7 @@ Public Class cQuo1x
 
     Private Function ConvertToGroup(Quo1xProjectFile As String, OpenLayers As ArrayList) As cGroup
 
-        Pub.SetInfoText(Pub.GetLanguageValue(567), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(567), False)
 
         'get number of entities
         Dim xLr As New sLayer
@@ -99,7 +99,7 @@ Public Class cQuo1x
         Next
 
         'set progress bar
-        Pub.SetProgressBar(0, EntCount, 0, False)
+        goPublic.SetProgressBar(0, EntCount, 0, False)
 
         'define error counters
         Dim KmlErrCount As Integer = 0
@@ -145,9 +145,9 @@ Public Class cQuo1x
                             If R IsNot Nothing Then
                                 'labels
                                 If xLr.LabelVisible Then
-                                    R.ShowLabels = Pub.GetLanguageValue(1210)
+                                    R.ShowLabels = goPublic.GetLanguageValue(1210)
                                 Else
-                                    R.ShowLabels = Pub.GetLanguageValue(1209)
+                                    R.ShowLabels = goPublic.GetLanguageValue(1209)
                                 End If
                                 'add to map objects
                                 L.MapObjects.Add(R)
@@ -161,9 +161,9 @@ Public Class cQuo1x
                             If W IsNot Nothing Then
                                 'labels
                                 If xLr.LabelVisible Then
-                                    W.ShowLabels = Pub.GetLanguageValue(1210)
+                                    W.ShowLabels = goPublic.GetLanguageValue(1210)
                                 Else
-                                    W.ShowLabels = Pub.GetLanguageValue(1209)
+                                    W.ShowLabels = goPublic.GetLanguageValue(1209)
                                 End If
                                 'add to map objects
                                 L.MapObjects.Add(W)
@@ -175,9 +175,9 @@ Public Class cQuo1x
                             If A IsNot Nothing Then
                                 'labels
                                 If xLr.LabelVisible Then
-                                    A.ShowLabels = Pub.GetLanguageValue(1210)
+                                    A.ShowLabels = goPublic.GetLanguageValue(1210)
                                 Else
-                                    A.ShowLabels = Pub.GetLanguageValue(1209)
+                                    A.ShowLabels = goPublic.GetLanguageValue(1209)
                                 End If
                                 'add to map objects
                                 L.MapObjects.Add(A)
@@ -189,9 +189,9 @@ Public Class cQuo1x
                             If S IsNot Nothing Then
                                 'labels
                                 If xLr.LabelVisible Then
-                                    S.ShowLabels = Pub.GetLanguageValue(1210)
+                                    S.ShowLabels = goPublic.GetLanguageValue(1210)
                                 Else
-                                    S.ShowLabels = Pub.GetLanguageValue(1209)
+                                    S.ShowLabels = goPublic.GetLanguageValue(1209)
                                 End If
                                 'add to temporary Segments array list
                                 SegmentList.Add(S)
@@ -201,7 +201,7 @@ Public Class cQuo1x
                     End Select
 
                     'update progress bar
-                    Pub.Progress.Value += 1
+                    goPublic.Progress.Value += 1
 
                 Next
 
@@ -211,21 +211,21 @@ Public Class cQuo1x
                 End If
 
                 'update progress bar
-                Pub.Progress.Value += 1
+                goPublic.Progress.Value += 1
 
             Next
 
             'show info message about error entities
             If KmlErrCount > 0 Then
-                MessageBox.Show(Pub.GetLanguageValue(570),
-                                Pub.Script.ApplicationName + Pub.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(goPublic.GetLanguageValue(570),
+                                goPublic.Script.ApplicationName + goPublic.GetLanguageValue(565), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
 
             'set result value
             Return G
 
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "ConvertToGroup", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "ConvertToGroup", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -243,7 +243,7 @@ Public Class cQuo1x
             Dim R As New cRoute
             R.Name = xEnt.eName
             R.Note = xEnt.eNote
-            R.TreeImage = Pub.ByteArrayToImage(xEnt.dImage)
+            R.TreeImage = goPublic.ByteArrayToImage(xEnt.dImage)
             R.Detectable = xEnt.eEditable
             R.Visible = xEnt.eVisible
 
@@ -254,7 +254,7 @@ Public Class cQuo1x
             R.LineTransparency = 255 - R.LineColor.A
 
             'LineStyle
-            R.LineStyle = Pub.DashStyleToString(xEnt.dPen.DashStyle)
+            R.LineStyle = goPublic.DashStyleToString(xEnt.dPen.DashStyle)
             R.LineWidth = xEnt.dPen.Width
 
             'PointWidth
@@ -283,7 +283,7 @@ Public Class cQuo1x
                 Dim P As New cPoint(EntPt.X, EntPt.Y, EntPt.Z, False)
                 ' Points are numbered from 1, because the count is read before the point is added.
                 ' An empty default name leaves the points unnamed.
-                P.Name = If(R.PointDefaultName <> "", Replace(R.PointDefaultName, FORMAT_NAME_NO, (R.Points.Count + 1).ToString(Pub.Settings.PointNameFormat)), "")
+                P.Name = If(R.PointDefaultName <> "", Replace(R.PointDefaultName, FORMAT_NAME_NO, (R.Points.Count + 1).ToString(goPublic.Settings.PointNameFormat)), "")
                 P.Note = GetAtributeTagValue(EntPt, VERTEX_NOTE)
                 P.DateTime = PreparePointDateTime(EntPt)
                 R.Points.Add(P)
@@ -294,7 +294,7 @@ Public Class cQuo1x
             'set result
             Return R
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateRoute", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "CreateRoute", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -311,7 +311,7 @@ Public Class cQuo1x
             Dim W As New cWpts
             W.Name = xEnt.eName
             W.Note = xEnt.eNote
-            W.TreeImage = Pub.ByteArrayToImage(xEnt.dImage)
+            W.TreeImage = goPublic.ByteArrayToImage(xEnt.dImage)
             W.Detectable = xEnt.eEditable
             W.Visible = xEnt.eVisible
 
@@ -344,7 +344,7 @@ Public Class cQuo1x
                 P.Name = xEnt.eName
                 P.Note = GetAtributeTagValue(EntPt, VERTEX_NOTE)
                 P.DateTime = PreparePointDateTime(EntPt)
-                P.PointImage = Pub.ByteArrayToImage(xEnt.dImage)
+                P.PointImage = goPublic.ByteArrayToImage(xEnt.dImage)
                 W.Points.Add(P)
             Next
 
@@ -364,7 +364,7 @@ Public Class cQuo1x
             'set result
             Return W
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateWpts", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "CreateWpts", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -382,7 +382,7 @@ Public Class cQuo1x
             Dim A As New cArea
             A.Name = xEnt.eName
             A.Note = xEnt.eNote
-            A.TreeImage = Pub.ByteArrayToImage(xEnt.dImage)
+            A.TreeImage = goPublic.ByteArrayToImage(xEnt.dImage)
             A.Detectable = xEnt.eEditable
             A.Visible = xEnt.eVisible
 
@@ -415,7 +415,7 @@ Public Class cQuo1x
             Dim EntPt As New sEntPoint
             For Each EntPt In PtList
                 Dim P As New cPoint(EntPt.X, EntPt.Y, EntPt.Z, False)
-                P.Name = If(A.PointDefaultName <> "", Replace(A.PointDefaultName, FORMAT_NAME_NO, (A.Points.Count + 1).ToString(Pub.Settings.PointNameFormat)), "")
+                P.Name = If(A.PointDefaultName <> "", Replace(A.PointDefaultName, FORMAT_NAME_NO, (A.Points.Count + 1).ToString(goPublic.Settings.PointNameFormat)), "")
                 P.Note = GetAtributeTagValue(EntPt, VERTEX_NOTE)
                 P.DateTime = PreparePointDateTime(EntPt)
                 A.Points.Add(P)
@@ -426,7 +426,7 @@ Public Class cQuo1x
             'set result
             Return A
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateArea", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "CreateArea", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -445,7 +445,7 @@ Public Class cQuo1x
             S = New cSegment
             S.Name = xEnt.eName
             S.Note = xEnt.eNote
-            S.TreeImage = Pub.ByteArrayToImage(xEnt.dImage)
+            S.TreeImage = goPublic.ByteArrayToImage(xEnt.dImage)
             ' The track index is carried in Tag for CreateTracksFromSegments; Nothing becomes ""
             ' so the Replace and Split calls there still get a string.
             If xEnt.eParam1 IsNot Nothing Then
@@ -461,7 +461,7 @@ Public Class cQuo1x
             S.LineTransparency = 255 - S.LineColor.A
 
             'LineStyle
-            S.LineStyle = Pub.DashStyleToString(xEnt.dPen.DashStyle)
+            S.LineStyle = goPublic.DashStyleToString(xEnt.dPen.DashStyle)
             S.LineWidth = xEnt.dPen.Width
 
             'PointWidth
@@ -488,7 +488,7 @@ Public Class cQuo1x
             Dim EntPt As New sEntPoint
             For Each EntPt In xEnt.pWgsPts
                 Dim P As New cPoint(EntPt.X, EntPt.Y, EntPt.Z, False)
-                P.Name = If(S.PointDefaultName <> "", Replace(S.PointDefaultName, FORMAT_NAME_NO, (S.Points.Count + 1).ToString(Pub.Settings.PointNameFormat)), "")
+                P.Name = If(S.PointDefaultName <> "", Replace(S.PointDefaultName, FORMAT_NAME_NO, (S.Points.Count + 1).ToString(goPublic.Settings.PointNameFormat)), "")
                 P.Note = GetAtributeTagValue(EntPt, VERTEX_NOTE)
                 P.DateTime = PreparePointDateTime(EntPt)
                 S.Points.Add(P)
@@ -499,7 +499,7 @@ Public Class cQuo1x
             'set result
             Return S
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateSegment", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "CreateSegment", "", ex.Message, "", False)
             Return Nothing
         End Try
 
@@ -522,31 +522,31 @@ Public Class cQuo1x
                 'LineColor
                 Area.LineColor = Color.FromArgb(Ent.dPen.Color)
                 Area.LineTransparency = 255 - Area.LineColor.A
-                Area.LineStyle = Pub.DashStyleToString(Ent.dPen.DashStyle)
+                Area.LineStyle = goPublic.DashStyleToString(Ent.dPen.DashStyle)
                 Area.LineWidth = Ent.dPen.Width
 
                 'FillColor
                 Area.FillColor = Color.FromArgb(Ent.dBrushEx.Color1)
                 Area.FillTransparency = 255 - Area.FillColor.A
-                Area.FillStyle = Pub.HatchStyleToString(Ent.dBrushEx.Style)
+                Area.FillStyle = goPublic.HatchStyleToString(Ent.dBrushEx.Style)
                 Area.FillStyleColor = Color.FromArgb(Ent.dBrushEx.Color2)
 
                 'ShowPoints
                 Area.ShowPoints = False
-                Area.ShowLabels = Pub.GetLanguageValue(1209)
+                Area.ShowLabels = goPublic.GetLanguageValue(1209)
 
             Case QuareRo.cLayers.KEY_POINT_AREA_EX
 
                 'LineColor
                 Area.LineColor = Color.FromArgb(Ent.dPen.Color)
                 Area.LineTransparency = 255 - Area.LineColor.A
-                Area.LineStyle = Pub.DashStyleToString(Ent.dPen.DashStyle)
+                Area.LineStyle = goPublic.DashStyleToString(Ent.dPen.DashStyle)
                 Area.LineWidth = Ent.dPen.Width
 
                 'FillColor
                 Area.FillColor = Color.FromArgb(Ent.dBrushEx.Color1)
                 Area.FillTransparency = 255 - Area.FillColor.A
-                Area.FillStyle = Pub.HatchStyleToString(Ent.dBrushEx.Style)
+                Area.FillStyle = goPublic.HatchStyleToString(Ent.dBrushEx.Style)
                 Area.FillStyleColor = Color.FromArgb(Ent.dBrushEx.Color2)
 
                 'PointWidth
@@ -563,13 +563,13 @@ Public Class cQuo1x
 
     ''' <summary>
     ''' The Font constructor throws for sizes of zero or less; such labels fall back to
-    ''' Pub.FontRegular.
+    ''' goPublic.FontRegular.
     ''' </summary>
     Private Function GetFont(ByVal xEnt As sEntities) As Font
         Try
             Return New Font(xEnt.lFont.Name, xEnt.lFont.Size, CType(xEnt.lFont.Style, FontStyle))
         Catch ex As Exception
-            Return Pub.FontRegular
+            Return goPublic.FontRegular
         End Try
 
     End Function
@@ -617,7 +617,7 @@ Public Class cQuo1x
                     T.Visible = S.Visible
 
                     'set segment name and tag
-                    S.Name = Pub.GetLanguageValue(533) & ": " & (T.Segments.Count + 1)
+                    S.Name = goPublic.GetLanguageValue(533) & ": " & (T.Segments.Count + 1)
                     S.Tag = ""
 
                     'add segment to track
@@ -628,7 +628,7 @@ Public Class cQuo1x
                     TIndex = SIndex
                 Else
                     'set segment name and tag
-                    S.Name = Pub.GetLanguageValue(533) & ": " & (T.Segments.Count + 1)
+                    S.Name = goPublic.GetLanguageValue(533) & ": " & (T.Segments.Count + 1)
                     S.Tag = ""
 
                     'add segment to track
@@ -638,7 +638,7 @@ Public Class cQuo1x
 
             Return True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateTracksFromSegments", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "CreateTracksFromSegments", "", ex.Message, "", False)
             Return False
         End Try
 
@@ -680,7 +680,7 @@ Public Class cQuo1x
 
         If Not Note = "" Then
             'temp file
-            Dim f As String = Pub.TemporaryFolder & "aaa.txt"
+            Dim f As String = goPublic.TemporaryFolder & "aaa.txt"
             'delete old file
             Try
                 ' A failed delete is ignored; the StreamWriter below overwrites the file anyway.
@@ -697,7 +697,7 @@ Public Class cQuo1x
 
                 C = New cContent(f)
             Catch ex As Exception
-                Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "CreateContentFromNote", "", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "CreateContentFromNote", "", ex.Message, "", False)
             End Try
         End If
 
@@ -728,16 +728,16 @@ Public Class cQuo1x
                 ' The result depends on the map screen's current coordinate system and pixel
                 ' mapping, so converting the same file with a different view can give different
                 ' corners.
-                Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, P1.X, P1.Y, P1ScrX, P1ScrY)
+                goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, P1.X, P1.Y, P1ScrX, P1ScrY)
                 Dim P2ScrX As Double, P2ScrY As Double
-                Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, P2.X, P2.Y, P2ScrX, P2ScrY)
+                goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, P2.X, P2.Y, P2ScrX, P2ScrY)
 
                 Dim P1XPix As Double
                 Dim P1YPix As Double
-                Pub.MapScreenXYToPix(P1ScrX, P1ScrY, P1XPix, P1YPix)
+                goPublic.MapScreenXYToPix(P1ScrX, P1ScrY, P1XPix, P1YPix)
                 Dim P2XPix As Double
                 Dim P2YPix As Double
-                Pub.MapScreenXYToPix(P2ScrX, P2ScrY, P2XPix, P2YPix)
+                goPublic.MapScreenXYToPix(P2ScrX, P2ScrY, P2XPix, P2YPix)
 
                 ' Rounded to whole pixels, e.g. P1 at (100,100) and P2 at (103,104) give rW = 5
                 ' and corners (95,105), (105,105), (105,95), (95,95).
@@ -749,13 +749,13 @@ Public Class cQuo1x
                 Dim Y2 As Integer = P1YPix - rW
 
                 Dim L1X As Double, L1Y As Double
-                Pub.MapScreenPixToXY(X1, Y1, L1X, L1Y)
+                goPublic.MapScreenPixToXY(X1, Y1, L1X, L1Y)
                 Dim L2X As Double, L2Y As Double
-                Pub.MapScreenPixToXY(X2, Y1, L2X, L2Y)
+                goPublic.MapScreenPixToXY(X2, Y1, L2X, L2Y)
                 Dim L3X As Double, L3Y As Double
-                Pub.MapScreenPixToXY(X2, Y2, L3X, L3Y)
+                goPublic.MapScreenPixToXY(X2, Y2, L3X, L3Y)
                 Dim L4X As Double, L4Y As Double
-                Pub.MapScreenPixToXY(X1, Y2, L4X, L4Y)
+                goPublic.MapScreenPixToXY(X1, Y2, L4X, L4Y)
 
                 Dim EntPt1 As New sEntPoint
                 Dim EntPt2 As New sEntPoint
@@ -767,10 +767,10 @@ Public Class cQuo1x
                 EntPt3.pAtr = New ArrayList
                 EntPt4.pAtr = New ArrayList
 
-                Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, L1X, L1Y, EntPt1.X, EntPt1.Y)
-                Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, L2X, L2Y, EntPt2.X, EntPt2.Y)
-                Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, L3X, L3Y, EntPt3.X, EntPt3.Y)
-                Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, L4X, L4Y, EntPt4.X, EntPt4.Y)
+                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, L1X, L1Y, EntPt1.X, EntPt1.Y)
+                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, L2X, L2Y, EntPt2.X, EntPt2.Y)
+                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, L3X, L3Y, EntPt3.X, EntPt3.Y)
+                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, L4X, L4Y, EntPt4.X, EntPt4.Y)
 
                 al.Add(EntPt1)
                 al.Add(EntPt2)
@@ -786,9 +786,9 @@ Public Class cQuo1x
                 Dim P2 As sEntPoint = pWgsPts(1)
 
                 Dim P1ScrX As Double, P1ScrY As Double
-                Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, P1.X, P1.Y, P1ScrX, P1ScrY)
+                goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, P1.X, P1.Y, P1ScrX, P1ScrY)
                 Dim P2ScrX As Double, P2ScrY As Double
-                Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, P2.X, P2.Y, P2ScrX, P2ScrY)
+                goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, P2.X, P2.Y, P2ScrX, P2ScrY)
 
                 Dim EntPt2 As New sEntPoint
                 Dim EntPt4 As New sEntPoint
@@ -796,8 +796,8 @@ Public Class cQuo1x
                 EntPt2.pAtr = New ArrayList
                 EntPt4.pAtr = New ArrayList
 
-                Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, P2ScrX, P1ScrY, EntPt2.X, EntPt2.Y)
-                Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, P1ScrX, P2ScrY, EntPt4.X, EntPt4.Y)
+                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, P2ScrX, P1ScrY, EntPt2.X, EntPt2.Y)
+                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, P1ScrX, P2ScrY, EntPt4.X, EntPt4.Y)
 
                 al.Add(P1)
                 al.Add(EntPt2)
@@ -812,13 +812,13 @@ Public Class cQuo1x
                 Dim P1 As sEntPoint = pWgsPts(0)
                 Dim P2 As sEntPoint = pWgsPts(1)
 
-                Dim Dist As Double = Pub.CalculateDistanceWgs(P1.X, P1.Y, P2.X, P2.Y)
+                Dim Dist As Double = goPublic.CalculateDistanceWgs(P1.X, P1.Y, P2.X, P2.Y)
 
                 For Bearing As Double = 0 To 359
                     Dim L1 As New sEntPoint
                     L1.pAtr = New ArrayList
 
-                    Pub.CalculateLonLatFromDistBearing(P1.X, P1.Y, Bearing, Dist, L1.X, L1.Y)
+                    goPublic.CalculateLonLatFromDistBearing(P1.X, P1.Y, Bearing, Dist, L1.X, L1.Y)
                     al.Add(L1)
                 Next
 
@@ -830,16 +830,16 @@ Public Class cQuo1x
                 Dim P2 As sEntPoint = pWgsPts(1)
 
                 Dim P1ScrX As Double, P1ScrY As Double
-                Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, P1.X, P1.Y, P1ScrX, P1ScrY)
+                goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, P1.X, P1.Y, P1ScrX, P1ScrY)
                 Dim P2ScrX As Double, P2ScrY As Double
-                Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, P2.X, P2.Y, P2ScrX, P2ScrY)
+                goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, P2.X, P2.Y, P2ScrX, P2ScrY)
 
                 Dim P1XPix As Integer
                 Dim P1YPix As Integer
-                Pub.MapScreenXYToPix(P1ScrX, P1ScrY, P1XPix, P1YPix)
+                goPublic.MapScreenXYToPix(P1ScrX, P1ScrY, P1XPix, P1YPix)
                 Dim P2XPix As Integer
                 Dim P2YPix As Integer
-                Pub.MapScreenXYToPix(P2ScrX, P2ScrY, P2XPix, P2YPix)
+                goPublic.MapScreenXYToPix(P2ScrX, P2ScrY, P2XPix, P2YPix)
 
                 Dim XPix As Integer = (P1XPix + P2XPix) / 2
                 Dim YPix As Integer = (P1YPix + P2YPix) / 2
@@ -857,11 +857,11 @@ Public Class cQuo1x
                     LYPix = LYPix + YPix
 
                     Dim LX As Double, LY As Double
-                    Pub.MapScreenPixToXY(LXPix, LYPix, LX, LY)
+                    goPublic.MapScreenPixToXY(LXPix, LYPix, LX, LY)
 
                     Dim L1 As New sEntPoint
                     L1.pAtr = New ArrayList
-                    Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, LX, LY, L1.X, L1.Y)
+                    goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, LX, LY, L1.X, L1.Y)
                     al.Add(L1)
                 Next
 
@@ -889,7 +889,7 @@ Public Class cQuo1x
             Try
                 Return DateTime.Parse(Note)
             Catch ex As Exception
-                Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "PreparePointDateTime", "", ex.Message, Note, False)
+                goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "PreparePointDateTime", "", ex.Message, Note, False)
                 Return DateTime.Now.ToString()
             End Try
         End If
@@ -930,7 +930,7 @@ Public Class cQuo1x
             ' This count sizes the progress bar only; the loops use the per-layer counts.
             Dim EntCount As Integer = StreamIn.ReadInt32()
             'set progress bar
-            Pub.SetProgressBar(0, EntCount, 0, False)
+            goPublic.SetProgressBar(0, EntCount, 0, False)
 
             OpenLayers = New ArrayList
             For i As Integer = 0 To MaxLayers - 1
@@ -1148,7 +1148,7 @@ Public Class cQuo1x
                     xLayer.Ent.Add(xEnt)
 
                     'set progress bar
-                    Pub.Progress.Value += 1
+                    goPublic.Progress.Value += 1
                 Next
 
                 'add layer to list of open layers, exclude lang plug
@@ -1163,11 +1163,11 @@ Public Class cQuo1x
             StreamIn.Close()
             OpenOK = True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.ApplicationName, Pub.Script.ModuleName, "cQuo1x", "OpenQuo1xProject", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ApplicationName, goPublic.Script.ModuleName, "cQuo1x", "OpenQuo1xProject", "", ex.Message, "", False)
             OpenOK = False
         End Try
 
-        Pub.SetProgressBar(0, 0, 0, True)
+        goPublic.SetProgressBar(0, 0, 0, True)
 
         Return OpenOK
 

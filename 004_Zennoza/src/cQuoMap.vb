@@ -174,14 +174,14 @@ Public Class cQuoMap : Inherits cMap
         Dim msDecrypted As New MemoryStream()
 
         'read map file from archive
-        If Not oPublic.Zip.UncompressFromFileToStream(FileName, ZipPassword, msArchive) Then
-            LastError = oPublic.Zip.LastError
+        If Not goPublic.Zip.UncompressFromFileToStream(FileName, ZipPassword, msArchive) Then
+            LastError = goPublic.Zip.LastError
             Return False
         End If
 
         'decrypt file
-        If Not oPublic.Security.DecryptStreamFromMemory(msArchive, EncryptionPassword, msDecrypted) Then
-            LastError = oPublic.Security.LastError
+        If Not goPublic.Security.DecryptStreamFromMemory(msArchive, EncryptionPassword, msDecrypted) Then
+            LastError = goPublic.Security.LastError
             Return False
         End If
 
@@ -344,14 +344,14 @@ Public Class cQuoMap : Inherits cMap
             'encrypt file
             Dim msEncrypted As New MemoryStream()
             ' Encrypt first, then zip. ReadMapFile undoes the steps in the reverse order.
-            If Not oPublic.Security.EncryptStreamToMemory(ms, EncryptionPassword, msEncrypted) Then
-                LastError = oPublic.Security.LastError
+            If Not goPublic.Security.EncryptStreamToMemory(ms, EncryptionPassword, msEncrypted) Then
+                LastError = goPublic.Security.LastError
                 Return False
             End If
 
             'compress file
-            If Not oPublic.Zip.CompressFromStreamToFile(msEncrypted, FileName, ZipPassword) Then
-                LastError = oPublic.Zip.LastError
+            If Not goPublic.Zip.CompressFromStreamToFile(msEncrypted, FileName, ZipPassword) Then
+                LastError = goPublic.Zip.LastError
                 Return False
             End If
 
@@ -383,8 +383,8 @@ Public Class cQuoMap : Inherits cMap
 
         'read file info in memory stream
         Dim ms As New MemoryStream()
-        If Not oPublic.Zip.UncompressFromFileToStream(FileName, "", ms) Then
-            LastError = oPublic.Zip.LastError
+        If Not goPublic.Zip.UncompressFromFileToStream(FileName, "", ms) Then
+            LastError = goPublic.Zip.LastError
             Return False
         End If
         Dim doc As System.Xml.XPath.XPathDocument = Nothing
@@ -549,7 +549,7 @@ Public Class cQuoMap : Inherits cMap
 
     Public Overrides Sub LoadTilesInfoFile()
         If Not ReadTilesInfo(DataFolder & Replace(HeaderFile, QPFileExtension, QTFileExtension)) Then
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Load of vector map failed.", LastError.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Load of vector map failed.", LastError.Message, "", False)
         End If
     End Sub
 
@@ -578,7 +578,7 @@ Public Class cQuoMap : Inherits cMap
                     n.Tooltip = ti.Subscription.ToString()
                 Else
                     n.ForeColor = Color.Red
-                    n.Tooltip = oPublic.GetLanguageValue(1161, "", "", "", "", "", "", "")
+                    n.Tooltip = goPublic.GetLanguageValue(1161, "", "", "", "", "", "", "")
                 End If
             End If
             MapNode.Nodes.Add(n)
@@ -590,14 +590,14 @@ Public Class cQuoMap : Inherits cMap
         If mtIndx < 0 Or mtIndx > mTiles.Tiles.Count - 1 Then Return
 
         Dim ti As sTileInfo = CType(mTiles.Tiles(mtIndx), sTileInfo)
-        oPublic.DrawCross(mTiles.Code, ti.CenterX, ti.CenterY)
+        goPublic.DrawCross(mTiles.Code, ti.CenterX, ti.CenterY)
     End Sub
 
     Public Overrides Sub CenterMapTile(ByVal MapKey As String, ByVal mtIndx As Integer)
         If mtIndx < 0 Or mtIndx > mTiles.Tiles.Count - 1 Then Return
 
         Dim ti As sTileInfo = CType(mTiles.Tiles(mtIndx), sTileInfo)
-        oPublic.CenterMap(mTiles.Code, ti.CenterX, ti.CenterY, True)
+        goPublic.CenterMap(mTiles.Code, ti.CenterX, ti.CenterY, True)
     End Sub
 
     Public Overrides Function GetMapTileQmsPath(ByVal TileIndex As Integer) As String
@@ -699,7 +699,7 @@ Public Class cQuoMap : Inherits cMap
 
         ' Corrections are reset and read before the header and tiles are read, because both
         ' readers add them. They are zeroed again if the lookup fails.
-        If Not oPublic.GetMapCorrection(Key, mCorrX, mCorrY, mGrayCorrX, mGrayCorrY) Then
+        If Not goPublic.GetMapCorrection(Key, mCorrX, mCorrY, mGrayCorrX, mGrayCorrY) Then
             mCorrX = 0
             mCorrY = 0
             mGrayCorrX = 0
@@ -711,13 +711,13 @@ Public Class cQuoMap : Inherits cMap
 
         'read header file into memory variable
         If Not ReadMapFile(DataFolder & HeaderFile, ZipPass, EncPass) Then
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Load of vector map failed.", LastError.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Load of vector map failed.", LastError.Message, "", False)
             Return False
         End If
 
         'read Tiles info
         If Not ReadTilesInfo(DataFolder & Replace(HeaderFile, QPFileExtension, QTFileExtension)) Then
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Load of vector map tiles failed.", LastError.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Load of vector map tiles failed.", LastError.Message, "", False)
             Return False
         End If
 
@@ -737,7 +737,7 @@ Public Class cQuoMap : Inherits cMap
         End If
 
         'check if map zoom is correctly defined
-        If oPublic.GetMapZoomRange(Key, ZMIN, ZMAX) Then
+        If goPublic.GetMapZoomRange(Key, ZMIN, ZMAX) Then
             If ((ZMIN < ZMAX) And (ZMIN <> 0) And (ZMAX <> 0)) Then
                 mMinZoom = ZMIN
                 mMaxZoom = ZMAX
@@ -780,7 +780,7 @@ Public Class cQuoMap : Inherits cMap
 
         Catch ex As System.Exception
             LastError = ex
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Load of vector map failed.", LastError.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Load of vector map failed.", LastError.Message, "", False)
             Return False
         End Try
 
@@ -799,7 +799,7 @@ Public Class cQuoMap : Inherits cMap
             Return True
         Catch ex As System.Exception
             LastError = ex
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Unload of vector map failed.", LastError.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Unload of vector map failed.", LastError.Message, "", False)
             Return False
         End Try
     End Function
@@ -833,7 +833,7 @@ Public Class cQuoMap : Inherits cMap
         Dim OverlapY As Double
         Dim ImageArray() As Byte
 
-        oPublic.DrawingMap = True
+        goPublic.DrawingMap = True
         LastError = Nothing
         'Don't draw the map if zoom is unreasonable.
         If Not OverrideForceZoom Then
@@ -842,7 +842,7 @@ Public Class cQuoMap : Inherits cMap
             ' the zoom test.
             If (Not mForceZoomIn) And (Not mForceZoomOut) Then
                 If (ZoomFactor < mMinZoom) Or (ZoomFactor > mMaxZoom) Then
-                    oPublic.DrawingMap = False
+                    goPublic.DrawingMap = False
                     Return False
                 End If
             End If
@@ -850,7 +850,7 @@ Public Class cQuoMap : Inherits cMap
             'If zoom in is forced we only check for maximum zoom factor.
             If (mForceZoomIn) And (Not mForceZoomOut) Then
                 If (ZoomFactor > mMaxZoom) Then
-                    oPublic.DrawingMap = False
+                    goPublic.DrawingMap = False
                     Return False
                 End If
             End If
@@ -858,7 +858,7 @@ Public Class cQuoMap : Inherits cMap
             'If zoom out is forced we only check for minimum zoom factor.
             If (Not mForceZoomIn) And (mForceZoomOut) Then
                 If (ZoomFactor < mMinZoom) Then
-                    oPublic.DrawingMap = False
+                    goPublic.DrawingMap = False
                     Return False
                 End If
             End If
@@ -872,7 +872,7 @@ Public Class cQuoMap : Inherits cMap
            qMap.mQuoArray.Ymin > Y2 Then
             ' The map lies wholly outside the view. This test treats Y1 as the bottom and Y2
             ' as the top of the view.
-            oPublic.DrawingMap = False
+            goPublic.DrawingMap = False
             Return False
         End If
 
@@ -880,7 +880,7 @@ Public Class cQuoMap : Inherits cMap
         ' tiles are drawn unchanged.
         Select Case mOpacity
             Case 0
-                oPublic.DrawingMap = False
+                goPublic.DrawingMap = False
                 Return False
             Case 1
                 attr.ClearColorMatrix()
@@ -920,12 +920,12 @@ Public Class cQuoMap : Inherits cMap
             ' negative when the view starts inside a tile. A zero extent or grid leaves mXRes
             ' NaN or infinite, and then CLng above throws and is logged.
             LeftXScreen = CInt(Math.Round((FirstTileRefPointX - X1) / ZoomFactor, 0))
-            UpYScreen = CInt(Math.Round((Y2 - FirstTileRefPointY) / (ZoomFactor / oPublic.MapScreen.ZoomCorrectionY), 0))
+            UpYScreen = CInt(Math.Round((Y2 - FirstTileRefPointY) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY), 0))
 
         Catch ex As System.Exception
             LastError = ex
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Calculating tile first pixel failed.", LastError.Message, "", False)
-            oPublic.DrawingMap = False
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Calculating tile first pixel failed.", LastError.Message, "", False)
+            goPublic.DrawingMap = False
             Return False
         End Try
 
@@ -946,7 +946,7 @@ Public Class cQuoMap : Inherits cMap
             ' screen pixel. Y is also scaled by ZoomCorrectionY, the same factor used for
             ' UpYScreen.
             Xdim = qMap.mNodes.XStep * mXRes / ZoomFactor
-            Ydim = qMap.mNodes.YStep * mYRes / ZoomFactor * oPublic.MapScreen.ZoomCorrectionY
+            Ydim = qMap.mNodes.YStep * mYRes / ZoomFactor * goPublic.MapScreen.ZoomCorrectionY
 
             ' The tile is drawn at the floored width plus tmprt (1 px). OverlapX carries the
             ' dropped fraction into SourceX so rounding does not add up across a row. Example:
@@ -957,8 +957,8 @@ Public Class cQuoMap : Inherits cMap
 
         Catch ex As System.Exception
             LastError = ex
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Calculating tile dimensions failed.", LastError.Message, "", False)
-            oPublic.DrawingMap = False
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Calculating tile dimensions failed.", LastError.Message, "", False)
+            goPublic.DrawingMap = False
             Return False
         End Try
 
@@ -985,8 +985,8 @@ Public Class cQuoMap : Inherits cMap
                 StartAddress = Zoom_y_Centre * qMap.mNodes.Xnum * qMap.ImageLength + Zoom_x_Centre * qMap.ImageLength
             Catch ex As System.Exception
                 LastError = ex
-                oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Computing tile address failed.", LastError.Message, "", False)
-                oPublic.DrawingMap = False
+                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Computing tile address failed.", LastError.Message, "", False)
+                goPublic.DrawingMap = False
                 Return False
             End Try
 
@@ -1030,8 +1030,8 @@ Public Class cQuoMap : Inherits cMap
                     End If
                 Catch ex As System.Exception
                     LastError = ex
-                    oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Computing tile info failed.", LastError.Message, "", False)
-                    oPublic.DrawingMap = False
+                    goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Computing tile info failed.", LastError.Message, "", False)
+                    goPublic.DrawingMap = False
                     Return False
                 End Try
 
@@ -1041,8 +1041,8 @@ Public Class cQuoMap : Inherits cMap
                 If UseTileBuffer Then
                     ' Cache entries match on file offset, length and tile file name together.
                     ' A hit does not move the entry within the buffer.
-                    For i As Integer = 0 To oPublic.TileBufferQMS.Count - 1
-                        Dim TileP As sTileQMS = CType(oPublic.TileBufferQMS(i), sTileQMS)
+                    For i As Integer = 0 To goPublic.TileBufferQMS.Count - 1
+                        Dim TileP As sTileQMS = CType(goPublic.TileBufferQMS(i), sTileQMS)
                         If SeekImageAddress = TileP.FS And ImageLength = TileP.FL And ImageID = TileP.QMS Then
                             Try
                                 g.DrawImage(TileP.Tile, New System.Drawing.Rectangle(ScreenX, ScreenY, wx + tmprt, wy + tmprt), 0, 0, TileP.Tile.Width, TileP.Tile.Height, GraphicsUnit.Pixel, attr)
@@ -1050,14 +1050,14 @@ Public Class cQuoMap : Inherits cMap
 
                             Catch ex As System.Exception
                                 LastError = ex
-                                oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Drawing tile failed.", LastError.Message, "", False)
-                                oPublic.DrawingMap = False
+                                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Drawing tile failed.", LastError.Message, "", False)
+                                goPublic.DrawingMap = False
                                 Return False
                             End Try
 
                             ' Refreshing after each tile during a non-smooth mouse pan shows
                             ' tiles as they arrive.
-                            If Source = "MouseMove" And Not oPublic.MapScreen.SmoothPan Then My.Forms.frmMain.picMap.Refresh()
+                            If Source = "MouseMove" And Not goPublic.MapScreen.SmoothPan Then My.Forms.frmMain.picMap.Refresh()
                             GoTo NextTile
                         End If
                     Next
@@ -1089,7 +1089,7 @@ Public Class cQuoMap : Inherits cMap
                             TileLoaded = True
                         Catch ex As System.Exception
                             LastError = ex
-                            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Loading tile image failed.", LastError.Message, "", False)
+                            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Loading tile image failed.", LastError.Message, "", False)
                             TileLoaded = False
                         End Try
 
@@ -1163,23 +1163,23 @@ Public Class cQuoMap : Inherits cMap
                                     ' Below MapBuffer entries new tiles are appended. At
                                     ' capacity the last entry's bitmap is disposed, the entry
                                     ' is removed, and the new tile goes to the front.
-                                    If oPublic.TileBufferQMS.Count < oPublic.Settings.MapBuffer Then
-                                        oPublic.TileBufferQMS.Add(ve)
+                                    If goPublic.TileBufferQMS.Count < goPublic.Settings.MapBuffer Then
+                                        goPublic.TileBufferQMS.Add(ve)
 
                                     Else
-                                        Dim sz As sTileQMS = CType(oPublic.TileBufferQMS(oPublic.TileBufferQMS.Count - 1), sTileQMS)
+                                        Dim sz As sTileQMS = CType(goPublic.TileBufferQMS(goPublic.TileBufferQMS.Count - 1), sTileQMS)
                                         If sz.Tile IsNot Nothing Then
                                             sz.Tile.Dispose()
                                         End If
 
-                                        oPublic.TileBufferQMS.RemoveAt(oPublic.TileBufferQMS.Count - 1)
-                                        oPublic.TileBufferQMS.Insert(0, ve)
+                                        goPublic.TileBufferQMS.RemoveAt(goPublic.TileBufferQMS.Count - 1)
+                                        goPublic.TileBufferQMS.Insert(0, ve)
                                     End If
                                 End If
 
                             Catch ex As System.Exception
                                 LastError = ex
-                                oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Loading tile into buffer failed.", LastError.Message, "", False)
+                                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Loading tile into buffer failed.", LastError.Message, "", False)
                                 TileLoaded = False
                             End Try
                         End If
@@ -1190,8 +1190,8 @@ Public Class cQuoMap : Inherits cMap
                                 DrawnTilesCount += 1
                             Catch ex As System.Exception
                                 LastError = ex
-                                oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Drawing tile failed.", LastError.Message, "", False)
-                                oPublic.DrawingMap = False
+                                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Drawing tile failed.", LastError.Message, "", False)
+                                goPublic.DrawingMap = False
                                 Return False
                             End Try
                         Else
@@ -1205,8 +1205,8 @@ Public Class cQuoMap : Inherits cMap
                                 FailedTile.Dispose()
                             Catch ex As System.Exception
                                 LastError = ex
-                                oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Drawing failed tile area failed.", LastError.Message, "", False)
-                                oPublic.DrawingMap = False
+                                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Drawing failed tile area failed.", LastError.Message, "", False)
+                                goPublic.DrawingMap = False
                                 Return False
                             End Try
                         End If
@@ -1218,7 +1218,7 @@ Public Class cQuoMap : Inherits cMap
                             ve = Nothing
                         End If
 
-                        If Source = "MouseMove" And Not oPublic.MapScreen.SmoothPan Then My.Forms.frmMain.picMap.Refresh()
+                        If Source = "MouseMove" And Not goPublic.MapScreen.SmoothPan Then My.Forms.frmMain.picMap.Refresh()
 
                     End If
                 End If
@@ -1249,14 +1249,14 @@ NextTile:
 
             Catch ex As System.Exception
                 LastError = ex
-                oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "Going to next tile failed.", LastError.Message, "", False)
-                oPublic.DrawingMap = False
+                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "Going to next tile failed.", LastError.Message, "", False)
+                goPublic.DrawingMap = False
                 Return False
             End Try
 
         End While
 
-        oPublic.DrawingMap = False
+        goPublic.DrawingMap = False
         Return True
     End Function
 
@@ -1276,8 +1276,8 @@ NextTile:
                 Dim x2 As Integer
                 Dim y2 As Integer
 
-                oPublic.MapScreenXYToPix(ti.Xmin, ti.Ymax, x1, y1)
-                oPublic.MapScreenXYToPix(ti.Xmax, ti.Ymin, x2, y2)
+                goPublic.MapScreenXYToPix(ti.Xmin, ti.Ymax, x1, y1)
+                goPublic.MapScreenXYToPix(ti.Xmax, ti.Ymin, x2, y2)
                 Ap(i) = New RectangleF(x1, y1, Math.Abs(x2 - x1), Math.Abs(y2 - y1))
             Next
 
@@ -1288,7 +1288,7 @@ NextTile:
             fb.Dispose()
             bp.Dispose()
         Catch ex As System.Exception
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "", ex.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "", ex.Message, "", False)
         End Try
     End Sub
 
@@ -1306,8 +1306,8 @@ NextTile:
                 Dim x2 As Integer
                 Dim y2 As Integer
 
-                oPublic.MapScreenXYToPix(ti.Xmin, ti.Ymax, x1, y1)
-                oPublic.MapScreenXYToPix(ti.Xmax, ti.Ymin, x2, y2)
+                goPublic.MapScreenXYToPix(ti.Xmin, ti.Ymax, x1, y1)
+                goPublic.MapScreenXYToPix(ti.Xmax, ti.Ymin, x2, y2)
                 Ap(i) = New RectangleF(x1, y1, Math.Abs(x2 - x1), Math.Abs(y2 - y1))
 
                 Dim sz As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(ti.Name).ToUpper, New Font("Arial", 10))
@@ -1337,7 +1337,7 @@ NextTile:
             fb.Dispose()
             bp.Dispose()
         Catch ex As System.Exception
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "", ex.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "", ex.Message, "", False)
         End Try
     End Sub
 
@@ -1346,11 +1346,11 @@ NextTile:
 
         Try
             MapSource = qMap.mSource
-            cImage = oPublic.ByteArrayToImage(qMap.qmCopyright)
+            cImage = goPublic.ByteArrayToImage(qMap.qmCopyright)
             Return True
         Catch ex As System.Exception
             LastError = ex
-            oPublic.LogError(CStr(oPublic.Script.Name), CStr(oPublic.Script.Version), "World files", "", "", LastError.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "World files", "", "", LastError.Message, "", False)
             Return False
         End Try
     End Function
@@ -1426,9 +1426,9 @@ NextTile:
             If n IsNot Nothing Then
                 ' The flag is raised only around the check change, so the tree's after-check
                 ' handling sees it for this assignment alone.
-                oPublic.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 n.Checked = value
-                oPublic.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property

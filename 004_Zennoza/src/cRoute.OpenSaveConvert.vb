@@ -27,27 +27,27 @@ Partial Public Class cRoute
         mo_Name = BinReader.ReadString
         mo_Note = BinReader.ReadString
         'Image open
-        Pub.ReadBytes(BinReader, mo_TreeImageBytes)
-        mo_TreeImage = Pub.ByteArrayToImage(mo_TreeImageBytes)
-        Pub.ReadImageName(BinReader, Build, mo_TreeImage)
+        goPublic.ReadBytes(BinReader, mo_TreeImageBytes)
+        mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
+        goPublic.ReadImageName(BinReader, Build, mo_TreeImage)
         mo_PointDefaultName = BinReader.ReadString
         mo_Visible = BinReader.ReadBoolean
         mo_Detectable = BinReader.ReadBoolean
         mo_Moveable = BinReader.ReadBoolean
         mo_ShowLine = BinReader.ReadBoolean
-        mo_ShowDirection = Pub.LangIdToPropertyString(BinReader.ReadString)
+        mo_ShowDirection = goPublic.LangIdToPropertyString(BinReader.ReadString)
         mo_ShowPoints = BinReader.ReadBoolean
         'ShowLabel
-        Dim SLbl As String = Pub.GetLanguageValue(1209)
+        Dim SLbl As String = goPublic.GetLanguageValue(1209)
         ' Build 200 stored ShowLabel as a boolean, where True means text 1210 and False keeps text
         ' 1209. Later builds store a language id string. Older builds store nothing, so the 1209
         ' default stays.
         Select Case Build
             Case 200
                 Dim BoolTmp As Boolean = BinReader.ReadBoolean
-                If BoolTmp Then SLbl = Pub.GetLanguageValue(1210)
+                If BoolTmp Then SLbl = goPublic.GetLanguageValue(1210)
             Case Is > 200
-                SLbl = Pub.LangIdToPropertyString(BinReader.ReadString)
+                SLbl = goPublic.LangIdToPropertyString(BinReader.ReadString)
         End Select
         mo_ShowLabels = SLbl
         mo_ShowCurve = BinReader.ReadBoolean
@@ -56,7 +56,7 @@ Partial Public Class cRoute
         Argb = BinReader.ReadInt32()
         mo_LineColor = Color.FromArgb(Argb)
         mo_LineTransparency = BinReader.ReadInt32()
-        mo_LineStyle = Pub.LangIdToPropertyString(BinReader.ReadString)
+        mo_LineStyle = goPublic.LangIdToPropertyString(BinReader.ReadString)
         ' Files from build 221 and earlier have no cap size field, so mo_LineCapSize keeps its
         ' current value. Save always writes this field.
         If Build > 221 Then mo_LineCapSize = BinReader.ReadInt32
@@ -67,7 +67,7 @@ Partial Public Class cRoute
         Dim FontName As String = BinReader.ReadString()
         Dim FontSize As Single = BinReader.ReadSingle()
         Dim FontStyle As Integer = BinReader.ReadInt32()
-        mo_LabelFont = New Font(FontName, FontSize, Pub.IntegerToFontStyle(FontStyle))
+        mo_LabelFont = New Font(FontName, FontSize, goPublic.IntegerToFontStyle(FontStyle))
         Argb = BinReader.ReadInt32()
         mo_LabelForeColor = Color.FromArgb(Argb)
         Argb = BinReader.ReadInt32()
@@ -114,10 +114,10 @@ Partial Public Class cRoute
             ' All four corners of the geographic box are projected because a projected box can be
             ' skewed. Each local limit is then the outer of the two corners on that side: west
             ' corners for X min, east for X max, south for Y min, north for Y max.
-            Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, Bounds.Longitude_Min, Bounds.Latitude_Max, toXtmp, toYtmp)
-            Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, Bounds.Longitude_Max, Bounds.Latitude_Max, toX2tmp, toY2tmp)
-            Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, Bounds.Longitude_Max, Bounds.Latitude_Min, toX3tmp, toY3tmp)
-            Pub.WorldConverter.MathConvert(100, Pub.MapScreen.CrdSysId, Bounds.Longitude_Min, Bounds.Latitude_Min, toX4tmp, toY4tmp)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Bounds.Longitude_Min, Bounds.Latitude_Max, toXtmp, toYtmp)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Bounds.Longitude_Max, Bounds.Latitude_Max, toX2tmp, toY2tmp)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Bounds.Longitude_Max, Bounds.Latitude_Min, toX3tmp, toY3tmp)
+            goPublic.WorldConverter.MathConvert(100, goPublic.MapScreen.CrdSysId, Bounds.Longitude_Min, Bounds.Latitude_Min, toX4tmp, toY4tmp)
             Bounds.LocalX_Min = toXtmp
             If toX4tmp < Bounds.LocalX_Min Then Bounds.LocalX_Min = toX4tmp
             Bounds.LocalX_Max = toX2tmp
@@ -144,28 +144,28 @@ Partial Public Class cRoute
         BinWriter.Write(mo_Name)
         BinWriter.Write(mo_Note)
         'Image bytes
-        Pub.WriteBytes(BinWriter, mo_TreeImageBytes)
-        Pub.WriteImageName(BinWriter, mo_TreeImage)
+        goPublic.WriteBytes(BinWriter, mo_TreeImageBytes)
+        goPublic.WriteImageName(BinWriter, mo_TreeImage)
         BinWriter.Write(mo_PointDefaultName)
         BinWriter.Write(mo_Visible)
         BinWriter.Write(mo_Detectable)
         BinWriter.Write(mo_Moveable)
         BinWriter.Write(mo_ShowLine)
-        BinWriter.Write(Pub.PropertyStringToLangId(mo_ShowDirection))
+        BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowDirection))
         BinWriter.Write(mo_ShowPoints)
-        BinWriter.Write(Pub.PropertyStringToLangId(mo_ShowLabels))
+        BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowLabels))
         BinWriter.Write(mo_ShowCurve)
         BinWriter.Write(mo_LineWidth)
         BinWriter.Write(mo_LineColor.ToArgb)
         BinWriter.Write(mo_LineTransparency)
-        BinWriter.Write(Pub.PropertyStringToLangId(mo_LineStyle))
+        BinWriter.Write(goPublic.PropertyStringToLangId(mo_LineStyle))
         BinWriter.Write(mo_LineCapSize)
         BinWriter.Write(mo_PointWidth)
         BinWriter.Write(mo_PointColor.ToArgb)
         BinWriter.Write(mo_PointTransparency)
         BinWriter.Write(mo_LabelFont.Name)
         BinWriter.Write(mo_LabelFont.Size)
-        BinWriter.Write(Pub.FontStyleToInteger(mo_LabelFont.Style))
+        BinWriter.Write(goPublic.FontStyleToInteger(mo_LabelFont.Style))
         BinWriter.Write(mo_LabelForeColor.ToArgb)
         BinWriter.Write(mo_LabelBackColor.ToArgb)
         BinWriter.Write(mo_LabelBorderColor.ToArgb)
@@ -192,16 +192,16 @@ Partial Public Class cRoute
     Public Function ConvertFromGpx(ByVal Rte As DravaRex.gpx11.rteType) As Boolean
         Try
             'Fix ref to basic element "name"
-            mo_Name = Pub.CheckString(Rte.name)
-            If mo_Name = "" Then mo_Name = Pub.GetLanguageValue(168)
-            mo_Note = Pub.CheckString(Rte.desc)
+            mo_Name = goPublic.CheckString(Rte.name)
+            If mo_Name = "" Then mo_Name = goPublic.GetLanguageValue(168)
+            mo_Note = goPublic.CheckString(Rte.desc)
             ' The GPX comment is appended to the description on a new line. When there is no
             ' description, it becomes the whole note.
-            If Pub.CheckString(Rte.cmt) <> "" Then
+            If goPublic.CheckString(Rte.cmt) <> "" Then
                 If mo_Note = "" Then
-                    mo_Note = Pub.CheckString(Rte.cmt)
+                    mo_Note = goPublic.CheckString(Rte.cmt)
                 Else
-                    mo_Note = mo_Note & vbNewLine & Pub.CheckString(Rte.cmt)
+                    mo_Note = mo_Note & vbNewLine & goPublic.CheckString(Rte.cmt)
                 End If
             End If
             'Pick up the extensions for full route reconstruction
@@ -219,7 +219,7 @@ Partial Public Class cRoute
             AfterEdit(True)
             Return True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.CodeName, Pub.Script.Name, "cRoute", "ReadGPX", "Class: cRoute", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.CodeName, goPublic.Script.Name, "cRoute", "ReadGPX", "Class: cRoute", ex.Message, "", False)
             Return False
         End Try
     End Function
@@ -246,7 +246,7 @@ Partial Public Class cRoute
             Next
             Return Rte
         Catch ex As Exception
-            Pub.LogError(Pub.Script.CodeName, Pub.Script.Name, "cRoute", "WriteGPX", "Class: cRoute", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.CodeName, goPublic.Script.Name, "cRoute", "WriteGPX", "Class: cRoute", ex.Message, "", False)
             Return Nothing
         End Try
     End Function
@@ -291,26 +291,26 @@ Partial Public Class cRoute
                 Dim X As Double = Shape.X + Xoffset
                 Dim Y As Double = Shape.Y + Yoffset
                 Dim Lon As Double, Lat As Double
-                Pub.WorldConverter.MathConvert(CrdSysId, 100, X, Y, Lon, Lat)
+                goPublic.WorldConverter.MathConvert(CrdSysId, 100, X, Y, Lon, Lat)
                 Dim H As Double
                 ' A Z below 0.1 is taken as a missing height and is looked up instead. Real
                 ' heights under 0.1 are replaced as well.
                 If Shape.Z < 0.1 Then
-                    H = Pub.GetAltitude(100, Lon, Lat, False, "")
+                    H = goPublic.GetAltitude(100, Lon, Lat, False, "")
                 Else
                     H = Shape.Z
                 End If
                 Dim Pnt As New cPoint(Lon, Lat, H, False)
                 ' The index is 1-based and formatted with PointNameFormat. With format "000", the
                 ' fifth node gives "005".
-                Pnt.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (C + 1).ToString(Pub.Settings.PointNameFormat))
+                Pnt.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (C + 1).ToString(goPublic.Settings.PointNameFormat))
                 Points.Add(Pnt)
             Next
             AfterEdit(False)
 
             Return True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.CodeName, Pub.Script.Name, "cRoute", "ReadQFDB", "Class: cRoute", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.CodeName, goPublic.Script.Name, "cRoute", "ReadQFDB", "Class: cRoute", ex.Message, "", False)
             Return False
         End Try
     End Function
@@ -325,7 +325,7 @@ Partial Public Class cRoute
             For I = 0 To Points.Count - 1
                 Pnt = CType(Points.Item(I), cPoint)
                 Dim X As Double, Y As Double
-                Pub.WorldConverter.MathConvert(100, CrdSysId, Pnt.Longitude, Pnt.Latitude, X, Y)
+                goPublic.WorldConverter.MathConvert(100, CrdSysId, Pnt.Longitude, Pnt.Latitude, X, Y)
                 Shape.AddNode(X, Y, Pnt.Altitude, 0)
             Next
 
@@ -333,7 +333,7 @@ Partial Public Class cRoute
 
             Return True
         Catch ex As Exception
-            Pub.LogError(Pub.Script.CodeName, Pub.Script.Name, "cRoute", "WriteQFDB", "Class: cRoute", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.CodeName, goPublic.Script.Name, "cRoute", "WriteQFDB", "Class: cRoute", ex.Message, "", False)
             Return False
         End Try
     End Function

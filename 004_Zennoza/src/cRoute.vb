@@ -10,15 +10,15 @@ Partial Public Class cRoute
 
         mo_HasActiveDrawing = True
 
-        mo_SplitActionText = Pub.GetLanguageValue(312, "", "", "", "", "", "", "")
+        mo_SplitActionText = goPublic.GetLanguageValue(312, "", "", "", "", "", "", "")
 
         'default tree image
-        mo_TreeImageBytes = Pub.GetEmbeddedResourceBytes("rte.bmp")
+        mo_TreeImageBytes = goPublic.GetEmbeddedResourceBytes("rte.bmp")
 
-        mo_Name = Pub.GetLanguageValue(168, "", "", "", "", "", "", "")
+        mo_Name = goPublic.GetLanguageValue(168, "", "", "", "", "", "", "")
 
         'tree image
-        mo_TreeImage = Pub.ByteArrayToImage(mo_TreeImageBytes)
+        mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
 
         'lines
         mo_LineColor = Color.Blue
@@ -50,9 +50,9 @@ Partial Public Class cRoute
         route = New cRoute
 
         'must first clone points and segments - references to other map objects
-        route.Points = Pub.ClonePoints(Me.Points)
-        route.Segments = Pub.CloneMapObjects(Me.Segments)
-        route.Content = Pub.CloneContent(Me.Content)
+        route.Points = goPublic.ClonePoints(Me.Points)
+        route.Segments = goPublic.CloneMapObjects(Me.Segments)
+        route.Content = goPublic.CloneContent(Me.Content)
 
         'other private variables (other exceptions: object references - images, fonts, documents etc.
         route.mo_Expanded = mo_Expanded
@@ -137,9 +137,9 @@ Partial Public Class cRoute
         If Points.Count < 1 Then Return
 
         ' mo_ShowLabels holds display text, so every label mode is matched against
-        ' Pub.GetLanguageValue strings rather than constants. The mode names must match that text
+        ' goPublic.GetLanguageValue strings rather than constants. The mode names must match that text
         ' exactly. With line, points and labels all off, nothing is drawn.
-        If mo_ShowLine = False And mo_ShowPoints = False And mo_ShowLabels = Pub.GetLanguageValue(1209, "", "", "", "", "", "", "") Then Return
+        If mo_ShowLine = False And mo_ShowPoints = False And mo_ShowLabels = goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then Return
 
         If Bounds.LocalX_Min > X2 Then Return
         If Bounds.LocalX_Max < X1 Then Return
@@ -154,7 +154,7 @@ Partial Public Class cRoute
         ' ls 0 draws no cap and any value above 0 adds an end cap. ls 2 draws every segment as its
         ' own DrawLine inside the point loop, so each segment gets a cap. Otherwise the whole
         ' route is one polyline and only its last end is capped.
-        ls = Pub.StringToDirectionStyle(mo_ShowDirection)
+        ls = goPublic.StringToDirectionStyle(mo_ShowDirection)
 
         'translate transparent percents to alpha value
         Dim LineColor As System.Drawing.Color
@@ -167,11 +167,11 @@ Partial Public Class cRoute
         Dim apen As Pen
 
         apen = New Pen(LineColor, CSng(mo_LineWidth))
-        apen.DashStyle = Pub.StringToDashStyle(mo_LineStyle)
+        apen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
         ' A bevel join keeps sharp turns from producing long miter spikes with wide pens.
         apen.LineJoin = LineJoin.Bevel
 
-        If ls > 0 Then apen.CustomEndCap = Pub.GetCustomLineCap(mo_LineCapSize)
+        If ls > 0 Then apen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
 
         '----coordinates and point rectangles----
 
@@ -213,7 +213,7 @@ Partial Public Class cRoute
             ' Screen Y grows downward while local Y grows upward, so Y is measured down from the
             ' top edge Y2. ZoomCorrectionY rescales the vertical axis only. Example: LocalX 110,
             ' X1 100, ZoomFactor 2 gives X = 5 px.
-            RoutePoints(i).Y = CSng((Y2 - p.LocalY) / (ZoomFactor / Pub.MapScreen.ZoomCorrectionY))
+            RoutePoints(i).Y = CSng((Y2 - p.LocalY) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY))
 
             'draw point (perform in a second run to display points above lines)
             If p.PointImage IsNot Nothing Then
@@ -240,10 +240,10 @@ Partial Public Class cRoute
             End If
 
             'create label rectangle
-            If mo_ShowLabels <> Pub.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+            If mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
                 'label size
                 Select Case mo_ShowLabels
-                    Case Pub.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
                         If p.Name <> "" Then
                             LabelSize = g.MeasureString(p.Name, mo_LabelFont)
                             'rectangle for clicking on label
@@ -256,7 +256,7 @@ Partial Public Class cRoute
                             LabelRect(i).Height = LabelSize.Height + 2
                         End If
 
-                    Case Pub.GetLanguageValue(1211, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
                         If p.Note <> "" Then
                             LabelSize = g.MeasureString(p.Note, mo_LabelFont)
                             'rectangle for clicking on label
@@ -266,7 +266,7 @@ Partial Public Class cRoute
                             LabelRect(i).Height = LabelSize.Height + 2
                         End If
 
-                    Case Pub.GetLanguageValue(1276, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
                         If p.DisplayXY <> "" Then
                             LabelSize = g.MeasureString(p.DisplayXY, mo_LabelFont)
                             'rectangle for clicking on label
@@ -277,7 +277,7 @@ Partial Public Class cRoute
                         End If
 
                     ' Distance labels are never empty, so they are measured without a text check.
-                    Case Pub.GetLanguageValue(1756, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1756, "", "", "", "", "", "", "")
                         LabelSize = g.MeasureString(GetLabelText(p), mo_LabelFont)
                         'rectangle for clicking on label
                         LabelRect(i).X = RoutePoints(i).X + mo_LabelPositionX
@@ -285,7 +285,7 @@ Partial Public Class cRoute
                         LabelRect(i).Width = LabelSize.Width + 2
                         LabelRect(i).Height = LabelSize.Height + 2
 
-                    Case Pub.GetLanguageValue(1757, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1757, "", "", "", "", "", "", "")
                         LabelSize = g.MeasureString(GetLabelText(p, True), mo_LabelFont)
                         'rectangle for clicking on label
                         LabelRect(i).X = RoutePoints(i).X + mo_LabelPositionX
@@ -362,7 +362,7 @@ Partial Public Class cRoute
         ImagePoints.Clear()
 
         '----draw labels----
-        If mo_ShowLabels <> Pub.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+        If mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
             Dim LabelBackColor As System.Drawing.Color
             Dim SolidBrush As SolidBrush
 
@@ -389,26 +389,26 @@ Partial Public Class cRoute
                 p = CType(Points(i), cPoint)
 
                 Select Case mo_ShowLabels
-                    Case Pub.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
                         If p.Name <> "" Then
                             g.DrawString(p.Name, mo_LabelFont, SolidBrush, LabelRect(i).X + 1, LabelRect(i).Y + 1)
                         End If
 
-                    Case Pub.GetLanguageValue(1211, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
                         If p.Note <> "" Then
                             g.DrawString(p.Note, mo_LabelFont, SolidBrush, LabelRect(i).X + 1, LabelRect(i).Y + 1)
                         End If
 
-                    Case Pub.GetLanguageValue(1276, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
                         If p.DisplayXY <> "" Then
                             g.DrawString(p.DisplayXY, mo_LabelFont, SolidBrush, LabelRect(i).X + 1, LabelRect(i).Y + 1)
                         End If
 
-                    Case Pub.GetLanguageValue(1756, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1756, "", "", "", "", "", "", "")
                         g.DrawString(GetLabelText(p), mo_LabelFont, _
                             SolidBrush, LabelRect(i).X + 1, LabelRect(i).Y + 1)
 
-                    Case Pub.GetLanguageValue(1757, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1757, "", "", "", "", "", "", "")
                         g.DrawString(GetLabelText(p, True), mo_LabelFont, _
                             SolidBrush, LabelRect(i).X + 1, LabelRect(i).Y + 1)
                 End Select
@@ -431,7 +431,7 @@ Partial Public Class cRoute
         Dim Lbl As String
         Lbl = p.DisplayTotalDistance
 
-        If Pub.Settings.RtePtsLabelsDispTotDistOnly = False Then
+        If goPublic.Settings.RtePtsLabelsDispTotDistOnly = False Then
             If p.DisplayDistance <> p.DisplayTotalDistance Then
                 Lbl = Lbl & " (" & p.DisplayDistance & ")"
             End If
@@ -454,7 +454,7 @@ Partial Public Class cRoute
         If mo_PointDefaultName <> "" Then
             ' Every counter slot (cPublic.mcParamPointsCount) becomes the 1-based number of the new point in PointNameFormat, so with 3
             ' existing points the slot becomes 4 in that format.
-            Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Points.Count + 1).ToString(Pub.Settings.PointNameFormat))
+            Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Points.Count + 1).ToString(goPublic.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If
@@ -471,19 +471,19 @@ Partial Public Class cRoute
 
         If Points.Count > 0 Then
             PrecPoint = CType(Points(Points.Count - 1), cPoint)
-            Point.Distance = Pub.CalculateDistanceWgs(PrecPoint.Longitude, PrecPoint.Latitude, Point.Longitude, Point.Latitude)
+            Point.Distance = goPublic.CalculateDistanceWgs(PrecPoint.Longitude, PrecPoint.Latitude, Point.Longitude, Point.Latitude)
             Point.TotalDistance = PrecPoint.TotalDistance + Point.Distance
             ' The bearing is stored on the preceding point, pointing toward the new one. Distance
             ' and TotalDistance accumulate on the new point, and the first point keeps 0 for both.
-            PrecPoint.Bearing = Pub.CalculateBearingWgs(PrecPoint.Longitude, PrecPoint.Latitude, Point.Longitude, Point.Latitude, True)
+            PrecPoint.Bearing = goPublic.CalculateBearingWgs(PrecPoint.Longitude, PrecPoint.Latitude, Point.Longitude, Point.Latitude, True)
         End If
 
         Dim g As Graphics
 
-        ' Draws only the new segment and marker straight onto Pub.Img.Drawing, without redrawing
+        ' Draws only the new segment and marker straight onto goPublic.Img.Drawing, without redrawing
         ' the whole map.
-        g = Graphics.FromImage(Pub.Img.Drawing)
-        g.SmoothingMode = CType(Pub.Settings.DrawingSmoothing, Drawing2D.SmoothingMode)
+        g = Graphics.FromImage(goPublic.Img.Drawing)
+        g.SmoothingMode = CType(goPublic.Settings.DrawingSmoothing, Drawing2D.SmoothingMode)
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
         'draw on to cPublc.Img.Drawing buffer image drawing
@@ -495,15 +495,15 @@ Partial Public Class cRoute
         ' PrecPoint is set only when Points.Count > 0, so this same condition must guard its use.
         If mo_ShowLine = True And Points.Count > 0 Then
 
-            Pub.MapScreenXYToPix(PrecPoint.LocalX, PrecPoint.LocalY, x1, y1)
-            Pub.MapScreenXYToPix(Point.LocalX, Point.LocalY, x2, y2)
+            goPublic.MapScreenXYToPix(PrecPoint.LocalX, PrecPoint.LocalY, x1, y1)
+            goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, x2, y2)
 
             '----line----
 
             'line direction style
             Dim ls As Integer
 
-            ls = Pub.StringToDirectionStyle(mo_ShowDirection)
+            ls = goPublic.StringToDirectionStyle(mo_ShowDirection)
 
             'translate transparent percents to alpha value
             Dim LineColor As System.Drawing.Color
@@ -514,10 +514,10 @@ Partial Public Class cRoute
             Dim apen As Pen
 
             apen = New Pen(LineColor, CSng(mo_LineWidth))
-            apen.DashStyle = Pub.StringToDashStyle(mo_LineStyle)
+            apen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
             apen.LineJoin = LineJoin.Bevel
 
-            If ls > 0 Then apen.CustomEndCap = Pub.GetCustomLineCap(mo_LineCapSize)
+            If ls > 0 Then apen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
 
             g.DrawLine(apen, x1, y1, x2, y2)
 
@@ -528,25 +528,25 @@ Partial Public Class cRoute
 
         '----points----
         If mo_ShowPoints Then
-            Point.Draw(Pub.MapScreen.ZoomFactor, Pub.MapScreen.X1, Pub.MapScreen.Y1, Pub.MapScreen.X2, Pub.MapScreen.Y2, CInt(Pub.MapScreen.Xpix), CInt(Pub.MapScreen.Ypix), _
+            Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), _
                 g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
         End If
 
         ' Bounds grow to include the new point, so the culling in Draw does not hide it later.
         PrepareBounds(Point)
 
-        Pub.ProjectSaved = False
-        Pub.ProjectDefault = False
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
 
         Dim idx As Integer
         ' The returned idx is the position of the new point within Points.
         idx = Points.Add(Point)
 
         '----update profile----
-        If mo_ProfileIndex <> -1 Then Pub.RedrawProfile(mo_ProfileIndex, True)
+        If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
 
         ' History is recorded last so the undo entry contains the added point.
-        Pub.Edit.RecordHistory(Pub.GetLanguageValue(336, "", "", "", "", "", "", ""))
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(336, "", "", "", "", "", "", ""))
 
         Return idx
     End Function
@@ -575,21 +575,21 @@ Partial Public Class cRoute
 
             ' The mouse position is converted into x2, y2 for the WGS distance and bearing calls,
             ' which take longitude and latitude.
-            Pub.WorldConverter.MathConvert(Pub.MapScreen.CrdSysId, 100, MouseLocalX, MouseLocalY, x2, y2)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, MouseLocalX, MouseLocalY, x2, y2)
 
             'NOTE point coordinates can be local, just use MapScreenXYToPix
             p2 = CType(Points(Points.Count - 1), cPoint)
-            Pub.MapScreenXYToPix(p2.LocalX, p2.LocalY, X1, Y1)
-            LineLength = Pub.CalculateDistanceWgs(p2.Longitude, p2.Latitude, x2, y2)
+            goPublic.MapScreenXYToPix(p2.LocalX, p2.LocalY, X1, Y1)
+            LineLength = goPublic.CalculateDistanceWgs(p2.Longitude, p2.Latitude, x2, y2)
             TotalDistance = p2.TotalDistance + LineLength
-            Bearing = Pub.CalculateBearingWgs(p2.Longitude, p2.Latitude, x2, y2, True)
+            Bearing = goPublic.CalculateBearingWgs(p2.Longitude, p2.Latitude, x2, y2, True)
 
             '----draw line and distance to mouse position - rubber band mode
 
             'line direction style
             Dim ls As Integer
 
-            ls = Pub.StringToDirectionStyle(mo_ShowDirection)
+            ls = goPublic.StringToDirectionStyle(mo_ShowDirection)
 
             'line
             Dim apen As Pen
@@ -599,7 +599,7 @@ Partial Public Class cRoute
             apen.DashStyle = Drawing2D.DashStyle.Solid
             apen.LineJoin = LineJoin.Bevel
 
-            If ls > 0 Then apen.CustomEndCap = Pub.GetCustomLineCap(mo_LineCapSize)
+            If ls > 0 Then apen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
 
             g.DrawLine(apen, X1, Y1, MouseXpix, MouseYpix)
 
@@ -638,11 +638,11 @@ Partial Public Class cRoute
 
             ' Segment distance, total distance and bearing, separated by spaces; the leading space
             ' pads the box.
-            Text = " " & Pub.ConvertDistanceToString(LineLength, Pub.Settings.DisplayDistanceId) & _
-                " " & Pub.ConvertDistanceToString(TotalDistance, Pub.Settings.DisplayDistanceId) & _
-                " " & Pub.ConvertBearingToString(Bearing, 0)
+            Text = " " & goPublic.ConvertDistanceToString(LineLength, goPublic.Settings.DisplayDistanceId) & _
+                " " & goPublic.ConvertDistanceToString(TotalDistance, goPublic.Settings.DisplayDistanceId) & _
+                " " & goPublic.ConvertBearingToString(Bearing, 0)
 
-            TextSize = g.MeasureString(Text, Pub.FontRegular)
+            TextSize = g.MeasureString(Text, goPublic.FontRegular)
 
             TextBrush = New SolidBrush(Color.White)
             ' The box sits 14 px below and right of the cursor so the pointer does not cover it.
@@ -653,16 +653,16 @@ Partial Public Class cRoute
                     TextSize.Width + 1, _
                     TextSize.Height + 1)
 
-            g.DrawString(Text, Pub.FontRegular, TextBrush, MouseXpix + 15, MouseYpix + 15)
+            g.DrawString(Text, goPublic.FontRegular, TextBrush, MouseXpix + 15, MouseYpix + 15)
             TextBrush.Dispose()
 
             '----profile control----
             If mo_ProfileIndex <> -1 Then
-                ' The preview point at the cursor takes its altitude from Pub.GetAltitude, so the
+                ' The preview point at the cursor takes its altitude from goPublic.GetAltitude, so the
                 ' profile can show the pending segment before the click.
-                Dim alt As Double = Pub.GetAltitude(100, x2, y2, False, "")
+                Dim alt As Double = goPublic.GetAltitude(100, x2, y2, False, "")
                 Dim PreviewPoint As cPoint = New cPoint(x2, y2, alt, False)
-                Pub.CreateRealTimeProfile(Me, p2, PreviewPoint, LineLength)
+                goPublic.CreateRealTimeProfile(Me, p2, PreviewPoint, LineLength)
             End If
 
         End If

@@ -15,24 +15,24 @@ Partial Public Class cSegment
             Case "Activate" ' Geselecteerd onderdeel activeren
                 ' The current active object is deactivated before this one takes its place, so
                 ' only one object is active at a time.
-                Pub.MapObjectTools.DeactiveActiveMapObject(True, False)
-                Pub.ActiveMapObject = Me
-                Pub.DrawingActive = HasActiveDrawing
+                goPublic.MapObjectTools.DeactiveActiveMapObject(True, False)
+                goPublic.ActiveMapObject = Me
+                goPublic.DrawingActive = HasActiveDrawing
                 Me.Activate()
 
             Case "ReversePoints" ' Draairichting omkeren
                 frmMain.Cursor = Cursors.WaitCursor
-                Pub.SetInfoText(Pub.GetLanguageValue(543, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(543, "", "", "", "", "", "", ""), False)
                 Points.Reverse()
                 AfterEdit(False)
                 ' The points grid is refreshed only when this segment is the first selected item.
                 ' Otherwise the grid shows some other object.
-                If Pub.SelectionProject.Count > 0 Then
-                  If Pub.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                  If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 End If
-                Pub.RedrawScreen(False, True, True, False, True)
-                Pub.Edit.RecordHistory(Pub.GetLanguageValue(544, "", "", "", "", "", "", ""))
-                Pub.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(544, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "Simplify"
@@ -40,28 +40,28 @@ Partial Public Class cSegment
 
             Case "Delete" ' Onderdeel verwijderen 
 
-                Dim DialogResult As System.Windows.Forms.DialogResult = MessageBox.Show(Pub.GetLanguageValue(754, Name, "", "", "", "", "", ""), CStr(Pub.Script.Title + Pub.GetLanguageValue(755, "", "", "", "", "", "", "")), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                Dim DialogResult As System.Windows.Forms.DialogResult = MessageBox.Show(goPublic.GetLanguageValue(754, Name, "", "", "", "", "", ""), CStr(goPublic.Script.Title + goPublic.GetLanguageValue(755, "", "", "", "", "", "", "")), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 ' Any answer other than Yes leaves before anything is changed.
                 If DialogResult <> System.Windows.Forms.DialogResult.Yes Then Exit Sub
 
                 frmMain.Cursor = Cursors.WaitCursor
-                Pub.SetInfoText(Pub.GetLanguageValue(545, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(545, "", "", "", "", "", "", ""), False)
                 ' The segment's place in the project is read from its explorer node key as group,
                 ' layer, track and segment indices. It is then removed from its owning track by
                 ' that index.
                 Dim Info As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
-                Dim oGroup As cGroup = Pub.Groups.Item(Info.GroupIndex)
+                Dim oGroup As cGroup = goPublic.Groups.Item(Info.GroupIndex)
                 Dim oLayer As cLayer = oGroup.Layers.Item(Info.LayerIndex)
                 Dim oTrack As cTrack = oLayer.MapObjects.Item(Info.MapObjectIndex)
                 oTrack.Segments.RemoveAt(Info.SegmentIndex)
                 ' The whole project tree is rebuilt because this segment's node no longer belongs
                 ' to any track.
                 frmMain.fExplorer.PopulateProject("", True)
-                Pub.RedrawScreen(False, True, True, False, True)
-                Pub.ProjectSaved = False
-                Pub.ProjectDefault = False
-                Pub.Edit.RecordHistory(Pub.GetLanguageValue(546, "", "", "", "", "", "", ""))
-                Pub.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(546, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "Split"
@@ -70,10 +70,10 @@ Partial Public Class cSegment
             Case "ShowInExplorer" ' Onderdeel zoeken in de Projectverkenner
                 frmMain.Cursor = Cursors.WaitCursor
                 If Not frmMain.fExplorer.Visible Then
-                    Dim oCommand As MenuCommand = Pub.FindMenuCommand(frmMain.CommandBarManager, "ExtraVenster_Explorer")
+                    Dim oCommand As MenuCommand = goPublic.FindMenuCommand(frmMain.CommandBarManager, "ExtraVenster_Explorer")
                     If Not oCommand Is Nothing Then
                         frmMain.ChildFormShowHide(oCommand, frmMain.fExplorer, False)
-                        Pub.Settings.FormExplorerVisible = oCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = oCommand.Checked
                     End If
                 End If
                 ' SelectSameLevel is off only while the node is selected from code. It is always
@@ -102,38 +102,38 @@ Partial Public Class cSegment
                 SaveDefaultProperties("Segment")
 
             Case "Content"
-                Pub.ManageContent(Me, Name, Content)
+                goPublic.ManageContent(Me, Name, Content)
 
             Case "RouteCard"
-                Pub.CreateRouteCard(Me)
+                goPublic.CreateRouteCard(Me)
 
             Case "Summary"
-                Pub.ShowSummary(Me)
+                goPublic.ShowSummary(Me)
 
             Case "AddToProfile"
                 ' The profile index is kept so that later point edits can redraw that profile. A
                 ' value of -1 means the segment is on no profile.
-                mo_ProfileIndex = Pub.AddToProfile(Me)
+                mo_ProfileIndex = goPublic.AddToProfile(Me)
 
             Case "RemoveFromProfile"
-                Pub.RemoveFromProfile(Me, True)
+                goPublic.RemoveFromProfile(Me, True)
 
             Case "EditPointsDateTime"
-                Pub.EditPointsDateTime(Name, Points)
+                goPublic.EditPointsDateTime(Name, Points)
 
             Case "ShowInGoogleMaps"
-                Pub.SetMouseCursor(Cursors.WaitCursor)
-                Pub.SetInfoText(Pub.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 ShowInGoogleMaps()
-                Pub.SetInfoText("", True)
-                Pub.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case "OpenUrl"
-                Pub.OpenUrl(mo_Note)
+                goPublic.OpenUrl(mo_Note)
 
             Case "OpenUrlOnPoint", "OpenUrlOnPosition"
                 frmMain.Cursor = Cursors.WaitCursor
-                Pub.SetInfoText(Pub.GetLanguageValue(298, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(298, "", "", "", "", "", "", ""), False)
                     Dim Index1 As Integer = -1
                     Dim Index2 As Integer = -1
                     Dim Index3 As Integer = -1
@@ -154,16 +154,16 @@ Partial Public Class cSegment
 
                     Dim pOld1 As cPoint = Points.Item(Index1)
                     Dim pOld2 As cPoint = Points.Item(Index2)
-                    Dim dDistance As Double = Pub.CalculateDistanceWgs(pOld1.Longitude, pOld1.Latitude, pOld2.Longitude, pOld2.Latitude)
-                    Dim dBearing As Double = Pub.CalculateBearingWgs(pOld1.Longitude, pOld1.Latitude, pOld2.Longitude, pOld2.Latitude, True)
+                    Dim dDistance As Double = goPublic.CalculateDistanceWgs(pOld1.Longitude, pOld1.Latitude, pOld2.Longitude, pOld2.Latitude)
+                    Dim dBearing As Double = goPublic.CalculateBearingWgs(pOld1.Longitude, pOld1.Latitude, pOld2.Longitude, pOld2.Latitude, True)
                     ' Halving the distance and walking that far from pOld1 on the bearing toward
                     ' pOld2 puts the new point midway along the line. Example: points 800 m apart
                     ' give a point 400 m from pOld1.
                     dDistance = dDistance / 2
                     Dim newLongitude As Double
                     Dim newLatitude As Double
-                    Pub.CalculateLonLatFromDistBearing(pOld1.Longitude, pOld1.Latitude, dBearing, dDistance, newLongitude, newLatitude)
-                Dim newAltitude As Double = Pub.GetAltitude(100, newLongitude, newLatitude, False, "")
+                    goPublic.CalculateLonLatFromDistBearing(pOld1.Longitude, pOld1.Latitude, dBearing, dDistance, newLongitude, newLatitude)
+                Dim newAltitude As Double = goPublic.GetAltitude(100, newLongitude, newLatitude, False, "")
                     Dim p As New cPoint(newLongitude, newLatitude, newAltitude, False)
                     ' The new point is named after both neighbours, e.g. "A" and "B" give "A/B".
                     p.Name = pOld1.Name & "/" & pOld2.Name
@@ -172,37 +172,37 @@ Partial Public Class cSegment
                     Points.Insert(Index3, p)
 
                 AfterEdit(False)
-                If Pub.SelectionProject.Count > 0 Then
-                  If Pub.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(Index3, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                  If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(Index3, True)
                 End If
-                Pub.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
                 ' Only a segment added to a profile has its profile redrawn.
-                If mo_ProfileIndex <> -1 Then Pub.RedrawProfile(mo_ProfileIndex, True)
-                Pub.Edit.RecordHistory(Pub.GetLanguageValue(338, "", "", "", "", "", "", ""))
-                Pub.SetInfoText("", True)
+                If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(338, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "DeletePoint"
                 frmMain.Cursor = Cursors.WaitCursor
-                Pub.SetInfoText(Pub.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
                 Me.Points.RemoveAt(mo_PointOnPositionIndex)
                 AfterEdit(False)
-                If Pub.SelectionProject.Count > 0 Then
-                  If Pub.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
+                If goPublic.SelectionProject.Count > 0 Then
+                  If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(-1, True)
                 End If
-                Pub.RedrawScreen(False, True, True, False, True)
-                If mo_ProfileIndex <> -1 Then Pub.RedrawProfile(mo_ProfileIndex, True)
-                Pub.Edit.RecordHistory(Pub.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                Pub.SetInfoText("", True)
+                goPublic.RedrawScreen(False, True, True, False, True)
+                If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case "ShowPointInExplorer" ' Punt zoeken in de Projectverkenner
                 frmMain.Cursor = Cursors.WaitCursor
                 If Not frmMain.fExplorer.Visible Then
-                    Dim oCommand As MenuCommand = Pub.FindMenuCommand(frmMain.CommandBarManager, "ExtraVenster_Explorer")
+                    Dim oCommand As MenuCommand = goPublic.FindMenuCommand(frmMain.CommandBarManager, "ExtraVenster_Explorer")
                     If Not oCommand Is Nothing Then
                         frmMain.ChildFormShowHide(oCommand, frmMain.fExplorer, False)
-                        Pub.Settings.FormExplorerVisible = oCommand.Checked
+                        goPublic.Settings.FormExplorerVisible = oCommand.Checked
                     End If
                 End If
                 frmMain.fExplorer.treeProject.SelectSameLevel = False
@@ -227,25 +227,25 @@ Partial Public Class cSegment
                 ' mo_PointOnPositionIndex must be a valid point index here and in the point
                 ' actions below.
                 Dim p As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                Pub.CopyCoordinateToClipboard(p.DisplayX, p.DisplayY)
+                goPublic.CopyCoordinateToClipboard(p.DisplayX, p.DisplayY)
 
             Case "ChangeCoordinate"
                 Dim p As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
                 Dim ChangeCoord As New frmChangeCoordinate
                 ChangeCoord.Longitude = p.Longitude
                 ChangeCoord.Latitude = p.Latitude
-                If ChangeCoord.ShowDialog(Pub.GetMainForm()) = Windows.Forms.DialogResult.OK Then
+                If ChangeCoord.ShowDialog(goPublic.GetMainForm()) = Windows.Forms.DialogResult.OK Then
                   frmMain.Cursor = Cursors.WaitCursor
-                  Pub.SetInfoText(Pub.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
+                  goPublic.SetInfoText(goPublic.GetLanguageValue(386, "", "", "", "", "", "", ""), False)
                   p.Update(ChangeCoord.Longitude, ChangeCoord.Latitude, False, False)
                   AfterEdit(False)
-                  If Pub.SelectionProject.Count > 0 Then
-                    If Pub.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(mo_PointOnPositionIndex, True)
+                  If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject.Item(0) Is Me Then frmMain.fExplorer.PopulateContent(mo_PointOnPositionIndex, True)
                   End If
-                  Pub.RedrawScreen(False, True, True, False, True)
-                  If mo_ProfileIndex <> -1 Then Pub.RedrawProfile(mo_ProfileIndex, True)
-                  Pub.Edit.RecordHistory(Pub.GetLanguageValue(385, "", "", "", "", "", "", ""))
-                  Pub.SetInfoText("", True)
+                  goPublic.RedrawScreen(False, True, True, False, True)
+                  If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
+                  goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(385, "", "", "", "", "", "", ""))
+                  goPublic.SetInfoText("", True)
                   frmMain.Cursor = Cursors.Default
                 End If
                 ' The dialog is disposed whether it ended with OK or not.
@@ -253,19 +253,19 @@ Partial Public Class cSegment
 
             Case "EditPointContent"
                 Dim p As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                Pub.ManageContent(p, p.Name, p.Content)
+                goPublic.ManageContent(p, p.Name, p.Content)
 
             Case "ShowPointInGoogleMaps"
                 Dim p As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                Pub.SetMouseCursor(Cursors.WaitCursor)
-                Pub.SetInfoText(Pub.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
+                goPublic.SetMouseCursor(Cursors.WaitCursor)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(1411, "", "", "", "", "", "", ""), False)
                 p.ShowInGoogleMaps()
-                Pub.SetInfoText("", True)
-                Pub.SetMouseCursor(Cursors.Default)
+                goPublic.SetInfoText("", True)
+                goPublic.SetMouseCursor(Cursors.Default)
 
             Case "OpenPointUrl"
                 Dim p As cPoint = CType(Points.Item(mo_PointOnPositionIndex), cPoint)
-                Pub.OpenUrl(p.Url)
+                goPublic.OpenUrl(p.Url)
 
         End Select
 

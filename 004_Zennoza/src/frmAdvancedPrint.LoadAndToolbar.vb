@@ -23,8 +23,8 @@ Partial Public Class frmAdvancedPrint
 
         lstMaps.BeginUpdate()
         lstMaps.Items.Clear()
-        For i = 0 To _MyFrmMain.LoadedMaps.Count - 1
-            lMap = CType(_MyFrmMain.LoadedMaps(i), cMap)
+        For i = 0 To goPublic.LoadedMaps.Count - 1
+            lMap = CType(goPublic.LoadedMaps(i), cMap)
             lChecked = False
             ' lstMaps.Tag holds the same "key|key|" list that GetCheckedMapList builds. A map is
             ' pre-checked when its key followed by "|" appears in it.
@@ -57,8 +57,8 @@ Partial Public Class frmAdvancedPrint
 
         lbPrinterInfo.Text = PrintDocument.PrinterSettings.PrinterName
 
-        Dim lLines As String = _MyFrmMain.GetLanguageValue(886, "", "", "", "", "", "", "")
-        If PrintDocument.DefaultPageSettings.Landscape Then lLines = _MyFrmMain.GetLanguageValue(887, "", "", "", "", "", "", "")
+        Dim lLines As String = goPublic.GetLanguageValue(886, "", "", "", "", "", "", "")
+        If PrintDocument.DefaultPageSettings.Landscape Then lLines = goPublic.GetLanguageValue(887, "", "", "", "", "", "", "")
 
         Dim lPage As String = PrintDocument.DefaultPageSettings.PaperSize.PaperName
         ' PaperSize reports hundredths of an inch, and multiplying by 0.254 gives millimetres,
@@ -219,7 +219,7 @@ Partial Public Class frmAdvancedPrint
         ' The document must exist before the FormLoad_ steps and the page info below read its
         ' settings.
         PrintDocument = New Printing.PrintDocument()
-        PrintDocument.DocumentName = _Script & _MyFrmMain.GetLanguageValue(1639, "", "", "", "", "", "", "")
+        PrintDocument.DocumentName = _Script & goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")
         m_lPageCountHor = 2
         m_bMovingTitle = False
         m_bMovingVectorMaps = False
@@ -240,12 +240,12 @@ Partial Public Class frmAdvancedPrint
 
         frmMain.AddToLoadedForms(Me)
 
-        _MyFrmMain.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
         FormLoadLast(sender, e)
 
         ' The main form sees this dialog as active only after loading has fully completed.
-        _MyFrmMain.AdvancedPrintActive = True
-        _MyFrmMain.AdvancedPrintForm = Me
+        goPublic.AdvancedPrintActive = True
+        goPublic.AdvancedPrintForm = Me
 
     End Sub
 
@@ -262,8 +262,8 @@ Partial Public Class frmAdvancedPrint
 
         ' Me.Tag is the key under which this form is registered among the loaded forms.
         frmMain.RemoveFromLoadedForms(CStr(Me.Tag))
-        _MyFrmMain.AdvancedPrintActive = False
-        _MyFrmMain.AdvancedPrintForm = Nothing
+        goPublic.AdvancedPrintActive = False
+        goPublic.AdvancedPrintForm = Nothing
 
     End Sub
 
@@ -281,24 +281,24 @@ Partial Public Class frmAdvancedPrint
     Private Sub btnOpenPrintScript_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpenPrintScript.Click
 
         Dim lD As OpenFileDialog = New OpenFileDialog
-        lD.Title = _MyFrmMain.GetLanguageValue(1690, "", "", "", "", "", "", "")
-        lD.Filter = _MyFrmMain.GetLanguageValue(1689, "", "", "", "", "", "", "")
-        lD.InitialDirectory = _MyFrmMain.Settings.LastFolderAdvancedPrintScript
+        lD.Title = goPublic.GetLanguageValue(1690, "", "", "", "", "", "", "")
+        lD.Filter = goPublic.GetLanguageValue(1689, "", "", "", "", "", "", "")
+        lD.InitialDirectory = goPublic.Settings.LastFolderAdvancedPrintScript
         ' If the remembered folder no longer exists, the dialog's starting folder is restored
         ' afterwards.
-        lD.RestoreDirectory = Not Directory.Exists(_MyFrmMain.Settings.LastFolderAdvancedPrintScript)
+        lD.RestoreDirectory = Not Directory.Exists(goPublic.Settings.LastFolderAdvancedPrintScript)
 
         If lD.ShowDialog() = DialogResult.OK Then
-            _MyFrmMain.Settings.LastFolderAdvancedPrintScript = Path.GetDirectoryName(lD.FileName)
-            _MyFrmMain.RefreshWindows()
-            _MyFrmMain.SetMouseCursor(Cursors.WaitCursor)
-            _MyFrmMain.SetInfoText(_MyFrmMain.GetLanguageValue(1699, "", "", "", "", "", "", ""), False)
+            goPublic.Settings.LastFolderAdvancedPrintScript = Path.GetDirectoryName(lD.FileName)
+            goPublic.RefreshWindows()
+            goPublic.SetMouseCursor(Cursors.WaitCursor)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1699, "", "", "", "", "", "", ""), False)
             If Not LoadPrintScript(lD.FileName) Then
-                MessageBox.Show(_MyFrmMain.GetLanguageValue(1692, "", "", "", "", "", "", ""), _Script & _MyFrmMain.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(goPublic.GetLanguageValue(1692, "", "", "", "", "", "", ""), _Script & goPublic.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
             ' The info text and cursor are reset whether loading succeeds or fails.
-            _MyFrmMain.SetInfoText("", True)
-            _MyFrmMain.SetMouseCursor(Cursors.Default)
+            goPublic.SetInfoText("", True)
+            goPublic.SetMouseCursor(Cursors.Default)
         End If
         lD.Dispose()
 
@@ -308,22 +308,22 @@ Partial Public Class frmAdvancedPrint
     Private Sub btnSavePrintScript_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSavePrintScript.Click
 
         Dim lD As SaveFileDialog = New SaveFileDialog
-        lD.Title = _MyFrmMain.GetLanguageValue(1691, "", "", "", "", "", "", "")
-        lD.Filter = _MyFrmMain.GetLanguageValue(1689, "", "", "", "", "", "", "")
+        lD.Title = goPublic.GetLanguageValue(1691, "", "", "", "", "", "", "")
+        lD.Filter = goPublic.GetLanguageValue(1689, "", "", "", "", "", "", "")
         lD.OverwritePrompt = True
-        lD.InitialDirectory = _MyFrmMain.Settings.LastFolderAdvancedPrintScript
-        lD.RestoreDirectory = Not Directory.Exists(_MyFrmMain.Settings.LastFolderAdvancedPrintScript)
+        lD.InitialDirectory = goPublic.Settings.LastFolderAdvancedPrintScript
+        lD.RestoreDirectory = Not Directory.Exists(goPublic.Settings.LastFolderAdvancedPrintScript)
 
         If lD.ShowDialog() = DialogResult.OK Then
-            _MyFrmMain.Settings.LastFolderAdvancedPrintScript = Path.GetDirectoryName(lD.FileName)
-            _MyFrmMain.RefreshWindows()
-            _MyFrmMain.SetMouseCursor(Cursors.WaitCursor)
-            _MyFrmMain.SetInfoText(_MyFrmMain.GetLanguageValue(1700, "", "", "", "", "", "", ""), False)
+            goPublic.Settings.LastFolderAdvancedPrintScript = Path.GetDirectoryName(lD.FileName)
+            goPublic.RefreshWindows()
+            goPublic.SetMouseCursor(Cursors.WaitCursor)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1700, "", "", "", "", "", "", ""), False)
             If Not SavePrintScript(lD.FileName) Then
-                MessageBox.Show(_MyFrmMain.GetLanguageValue(1693, "", "", "", "", "", "", ""), _Script & _MyFrmMain.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(goPublic.GetLanguageValue(1693, "", "", "", "", "", "", ""), _Script & goPublic.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
-            _MyFrmMain.SetInfoText("", True)
-            _MyFrmMain.SetMouseCursor(Cursors.Default)
+            goPublic.SetInfoText("", True)
+            goPublic.SetMouseCursor(Cursors.Default)
         End If
         lD.Dispose()
 
@@ -332,43 +332,43 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub btnAddToProjectContent_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddToProjectContent.Click
 
-        Dim lMapObject As cMapObject = GetMapObject(_MyFrmMain.SelectionProject)
+        Dim lMapObject As cMapObject = GetMapObject(goPublic.SelectionProject)
         If lMapObject Is Nothing Then
-            MessageBox.Show(_MyFrmMain.GetLanguageValue(1697, "", "", "", "", "", "", ""), _Script & _MyFrmMain.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(1697, "", "", "", "", "", "", ""), _Script & goPublic.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
-        Dim lInputBox As String = InputBox(_MyFrmMain.GetLanguageValue(1702, "", "", "", "", "", "", ""), _MyFrmMain.GetLanguageValue(1696, "", "", "", "", "", "", ""), _MyFrmMain.GetLanguageValue(1698, "", "", "", "", "", "", "").Trim)
+        Dim lInputBox As String = InputBox(goPublic.GetLanguageValue(1702, "", "", "", "", "", "", ""), goPublic.GetLanguageValue(1696, "", "", "", "", "", "", ""), goPublic.GetLanguageValue(1698, "", "", "", "", "", "", "").Trim)
         lInputBox = lInputBox.Trim
         ' InputBox returns an empty string on Cancel, so a cancel or a blank name both abort
         ' before anything is written.
         If lInputBox = "" Then Exit Sub
 
-        _MyFrmMain.SetMouseCursor(Cursors.WaitCursor)
-        _MyFrmMain.SetInfoText(_MyFrmMain.GetLanguageValue(1701, "", "", "", "", "", "", ""), False)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1701, "", "", "", "", "", "", ""), False)
 
-        Dim lScriptFilePath As String = Path.GetTempPath & _MyFrmMain.GetLanguageValue(1698, _MyFrmMain.NameToFileName(lMapObject.NameEx).Trim, "", "", "", "", "", "").Trim & ".err"
+        Dim lScriptFilePath As String = Path.GetTempPath & goPublic.GetLanguageValue(1698, goPublic.NameToFileName(lMapObject.NameEx).Trim, "", "", "", "", "", "").Trim & ".err"
         ' Any earlier file at this temporary path is removed before the script is saved there.
-        _MyFrmMain.DeleteFile(lScriptFilePath)
+        goPublic.DeleteFile(lScriptFilePath)
 
         If SavePrintScript(lScriptFilePath) Then
             ' The content entry points at the temporary file just written.
             Dim lContent As cContent = New cContent(lScriptFilePath)
             lContent.Name = lInputBox
-            lContent.Note = lbPageInfo.Text & ", " & _MyFrmMain.GetLanguageValue(903, "", "", "", "", "", "", "") & numMapScale.Value.ToString
+            lContent.Note = lbPageInfo.Text & ", " & goPublic.GetLanguageValue(903, "", "", "", "", "", "", "") & numMapScale.Value.ToString
             lMapObject.Content.Add(lContent)
             frmMain.fExplorer.PopulateFileContent(lMapObject)
             ' Attaching content changes the project, so it is marked unsaved and recorded in the
             ' undo history.
-            _MyFrmMain.ProjectSaved = False
-            _MyFrmMain.ProjectDefault = False
-            _MyFrmMain.Edit.RecordHistory(_MyFrmMain.GetLanguageValue(863, "", "", "", "", "", "", ""))
+            goPublic.ProjectSaved = False
+            goPublic.ProjectDefault = False
+            goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(863, "", "", "", "", "", "", ""))
         Else
-            MessageBox.Show(_MyFrmMain.GetLanguageValue(1693, "", "", "", "", "", "", ""), _Script & _MyFrmMain.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(goPublic.GetLanguageValue(1693, "", "", "", "", "", "", ""), _Script & goPublic.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
 
-        _MyFrmMain.SetInfoText("", True)
-        _MyFrmMain.SetMouseCursor(Cursors.Default)
+        goPublic.SetInfoText("", True)
+        goPublic.SetMouseCursor(Cursors.Default)
 
     End Sub
 
@@ -379,9 +379,9 @@ Partial Public Class frmAdvancedPrint
         ' lArea stays Nothing unless the source is the current selection. An empty selection stops
         ' here with a message.
         If rbSourceSelection.Checked Then
-            lArea = _MyFrmMain.MapObjectTools.GetMapObjectsOrPoints(_MyFrmMain.SelectionProject)
+            lArea = goPublic.MapObjectTools.GetMapObjectsOrPoints(goPublic.SelectionProject)
             If lArea.Count < 1 Then
-                MessageBox.Show(_MyFrmMain.GetLanguageValue(1642, "", "", "", "", "", "", ""), _Script & _MyFrmMain.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(1642, "", "", "", "", "", "", ""), _Script & goPublic.GetLanguageValue(1639, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
         End If

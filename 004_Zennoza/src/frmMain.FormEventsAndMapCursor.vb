@@ -32,7 +32,7 @@ Partial Public Class frmMain
     Private Sub frmMain_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
 
-        If Pub.CheckSave() = False Then
+        If goPublic.CheckSave() = False Then
 
             e.Cancel = True
 
@@ -40,7 +40,7 @@ Partial Public Class frmMain
 
             ' UnloadingApplication is set only if no other handler has already cancelled the
             ' close.
-            If e.Cancel = False Then Pub.UnloadingApplication = True
+            If e.Cancel = False Then goPublic.UnloadingApplication = True
 
         End If
 
@@ -60,17 +60,17 @@ Partial Public Class frmMain
             Pub.Script.NetworkLogoff()
         End If
 
-        Pub.DeleteProjectsBackupFiles()
+        goPublic.DeleteProjectsBackupFiles()
 
         ' Loaded maps are saved before they are unloaded, and user maps likewise, so nothing is
         ' dropped unsaved.
-        Pub.MapScreen.SaveLoadedMaps()
-        Pub.MapScreen.UnloadLoadedMaps()
-        Pub.SaveUserMaps()
-        Pub.UnloadUserMaps()
-        Pub.MapScreen.Save()
-        Pub.Settings.Save()
-        Pub.Edit.Dispose()
+        goPublic.MapScreen.SaveLoadedMaps()
+        goPublic.MapScreen.UnloadLoadedMaps()
+        goPublic.SaveUserMaps()
+        goPublic.UnloadUserMaps()
+        goPublic.MapScreen.Save()
+        goPublic.Settings.Save()
+        goPublic.Edit.Dispose()
 
         frm = Nothing
 
@@ -85,7 +85,7 @@ Partial Public Class frmMain
             End Try
         Next
 
-        For Each dmt In Pub.LoadedDmts
+        For Each dmt In goPublic.LoadedDmts
             dmt.Unload()
         Next
 
@@ -94,17 +94,17 @@ Partial Public Class frmMain
             fExplorer.Dispose()
             fSearch.Dispose()
             fSyncMouseToColor.Dispose()
-            Pub.FontRegular.Dispose()
-            Pub.FontBold.Dispose()
+            goPublic.FontRegular.Dispose()
+            goPublic.FontBold.Dispose()
         Catch ex As Exception
 
         End Try
 
-        Pub.QResources.Dispose()
-        Pub.QResources = Nothing
+        goPublic.QResources.Dispose()
+        goPublic.QResources = Nothing
 
         ' Cleared last, after all saving and unloading is done.
-        Pub.UnloadingApplication = False
+        goPublic.UnloadingApplication = False
 
     End Sub
 
@@ -122,46 +122,46 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        Pub.MapScreen.Xpix = picMap.ClientSize.Width
-        Pub.MapScreen.Ypix = picMap.ClientSize.Height
+        goPublic.MapScreen.Xpix = picMap.ClientSize.Width
+        goPublic.MapScreen.Ypix = picMap.ClientSize.Height
 
         ' Sizes are kept at least 1 so the coordinate calculation never sees a zero-sized map
         ' area.
-        If Pub.MapScreen.Xpix < 1 Then Pub.MapScreen.Xpix = 1
-        If Pub.MapScreen.Ypix < 1 Then Pub.MapScreen.Ypix = 1
+        If goPublic.MapScreen.Xpix < 1 Then goPublic.MapScreen.Xpix = 1
+        If goPublic.MapScreen.Ypix < 1 Then goPublic.MapScreen.Ypix = 1
 
-        Pub.CalculateMapScreenCoordinates()
+        goPublic.CalculateMapScreenCoordinates()
 
         ' During startup the sizes are updated but nothing is redrawn.
-        If Pub.LoadingApplication = True Then Exit Sub
+        If goPublic.LoadingApplication = True Then Exit Sub
 
-        If WindowState = FormWindowState.Maximized And Pub.MapScreen.FormState <> FormWindowState.Maximized Then
-            Pub.MapScreen.FormState = WindowState
-            Pub.RedrawScreen(True, True, True, True, True)
+        If WindowState = FormWindowState.Maximized And goPublic.MapScreen.FormState <> FormWindowState.Maximized Then
+            goPublic.MapScreen.FormState = WindowState
+            goPublic.RedrawScreen(True, True, True, True, True)
         End If
         ' FormState 0 is FormWindowState.Normal, so like the maximized case this redraws only when
         ' the state actually changes.
-        If WindowState = FormWindowState.Normal And Pub.MapScreen.FormState <> 0 Then
-            Pub.MapScreen.FormState = WindowState
-            Pub.RedrawScreen(True, True, True, True, True)
+        If WindowState = FormWindowState.Normal And goPublic.MapScreen.FormState <> 0 Then
+            goPublic.MapScreen.FormState = WindowState
+            goPublic.RedrawScreen(True, True, True, True, True)
         End If
 
-        Pub.RedrawLicensesOnMap()
+        goPublic.RedrawLicensesOnMap()
 
     End Sub
 
     Private Sub RedrawScreenHandler(sender As Object, e As System.EventArgs)
 
-        If Pub.LoadingApplication = True Then Exit Sub
+        If goPublic.LoadingApplication = True Then Exit Sub
 
-        Pub.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawScreen(True, True, True, True, True)
 
     End Sub
 
     Private Sub numMapScale_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles numMapScale.KeyDown
 
         If e.KeyCode = Keys.Enter Then
-            Pub.SetMapScale(CInt(numMapScale.Value))
+            goPublic.SetMapScale(CInt(numMapScale.Value))
 
         End If
 
@@ -171,10 +171,10 @@ Partial Public Class frmMain
 
         ' The timer is turned off first, so each enable gives a single run.
         tmrExecuteScriptFile.Enabled = False
-        Pub.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Cursor = Cursors.Default
         ' An empty path skips running the script.
-        If m_StartupScriptFile <> "" Then Pub.RunScriptFile(m_StartupScriptFile)
+        If m_StartupScriptFile <> "" Then goPublic.RunScriptFile(m_StartupScriptFile)
 
     End Sub
 
@@ -208,7 +208,7 @@ Partial Public Class frmMain
         ' One-shot: redraws once, then sends the CURSOR message.
         tmrSendXYMessage.Enabled = False
 
-        Pub.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawScreen(True, True, True, True, True)
 
         SendSystemMessage("CURSOR", "", Nothing)
 
@@ -229,25 +229,25 @@ Partial Public Class frmMain
 
         ' Modes are checked in priority order; the MouseCursor setting applies only when no mode
         ' is active.
-        If Pub.DragMapActive = True Then
+        If goPublic.DragMapActive = True Then
             picMap.Cursor = CursorDragMap
-        ElseIf Pub.CustomZoom = True Then
+        ElseIf goPublic.CustomZoom = True Then
             picMap.Cursor = CursorCustomZoom
-        ElseIf Pub.PickColorFromMap = True Then
+        ElseIf goPublic.PickColorFromMap = True Then
             picMap.Cursor = CursorPickColor
-        ElseIf Pub.MovingMapObjects = True Then
+        ElseIf goPublic.MovingMapObjects = True Then
             picMap.Cursor = CursorMoveMapObjects
-        ElseIf Pub.SyncMouseToColorActive = True Then
+        ElseIf goPublic.SyncMouseToColorActive = True Then
             picMap.Cursor = CursorSyncMouseToColor
         Else
             ' The setting is matched against language strings, so a value matching none of them
             ' gives the default cursor.
-            Select Case Pub.MapScreen.MouseCursor
-                Case Pub.GetLanguageValue(137, "", "", "", "", "", "", "")
+            Select Case goPublic.MapScreen.MouseCursor
+                Case goPublic.GetLanguageValue(137, "", "", "", "", "", "", "")
                     picMap.Cursor = Cursors.Default
-                Case Pub.GetLanguageValue(138, "", "", "", "", "", "", "")
+                Case goPublic.GetLanguageValue(138, "", "", "", "", "", "", "")
                     picMap.Cursor = Cursors.Cross
-                Case Pub.GetLanguageValue(139, "", "", "", "", "", "", "")
+                Case goPublic.GetLanguageValue(139, "", "", "", "", "", "", "")
                     picMap.Cursor = klU0M4T6oE
                 Case Else
                     picMap.Cursor = Cursors.Default
@@ -258,19 +258,19 @@ Partial Public Class frmMain
 
     Public Sub DisableCustomZoom(bCancelMouseUp As Boolean)
 
-        Pub.CustomZoom = False
+        goPublic.CustomZoom = False
         btnCustomZoom.Checked = False
         SetMapScreenMouseCursor()
         m_CancelMouseUp = bCancelMouseUp
 
         ' Sent after CustomZoom is cleared, so the message carries False.
-        SendSystemMessage("CUSTOMZOOM", "", Pub.CustomZoom)
+        SendSystemMessage("CUSTOMZOOM", "", goPublic.CustomZoom)
 
     End Sub
 
     Private Function CheckMapEdgeCursor(ByVal e As MouseEventArgs) As Boolean
 
-        If Pub.DragMapActive = True OrElse Pub.CustomZoom = True Then
+        If goPublic.DragMapActive = True OrElse goPublic.CustomZoom = True Then
             MapEdgeDirection = 0
             SetMapScreenMouseCursor()
             Return False
@@ -312,7 +312,7 @@ Partial Public Class frmMain
         ' edge bands and the map does not move.
         Select Case MapEdgeDirection
             Case 1, 2, 3, 4
-                Pub.MoveMap(MapEdgeDirection)
+                goPublic.MoveMap(MapEdgeDirection)
                 Return True
         End Select
 
@@ -328,7 +328,7 @@ Partial Public Class frmMain
         Dim gr2 As Graphics
         Dim pn5 As Pen
 
-        If Pub.MapScreen.UseMagnifier = True Then
+        If goPublic.MapScreen.UseMagnifier = True Then
 
             SrcRectMap = New System.Drawing.Rectangle(CInt(e.X - picMagnifier.ClientSize.Width / 2), CInt(e.Y - picMagnifier.ClientSize.Height / 2), picMagnifier.ClientSize.Width, picMagnifier.ClientSize.Height)
             ' The destination is three times the magnifier size and starts one size up and left,
@@ -337,17 +337,17 @@ Partial Public Class frmMain
             ' and destination (-100,-100,300,300); source point (400,300) lands at bitmap (50,50).
             Rct = New System.Drawing.Rectangle(0 - picMagnifier.ClientSize.Width, 0 - picMagnifier.ClientSize.Height, picMagnifier.ClientSize.Width * 3, picMagnifier.ClientSize.Height * 3)
             gr2 = System.Drawing.Graphics.FromImage(m_MagnifierBitmap)
-            gr2.Clear(Pub.MapScreen.MapBackgroundColor)
+            gr2.Clear(goPublic.MapScreen.MapBackgroundColor)
 
-            gr2.InterpolationMode = CType(Pub.Settings.MapInterpolation, System.Drawing.Drawing2D.InterpolationMode)
+            gr2.InterpolationMode = CType(goPublic.Settings.MapInterpolation, System.Drawing.Drawing2D.InterpolationMode)
 
-            Select Case Pub.MapScreen.MagnifierType
-                Case Pub.GetLanguageValue(140, "", "", "", "", "", "", "")
-                    gr2.DrawImage(Pub.Img.Maps, Rct, SrcRectMap, GraphicsUnit.Pixel)
-                Case Pub.GetLanguageValue(141, "", "", "", "", "", "", "")
-                    gr2.DrawImage(Pub.Img.All, Rct, SrcRectMap, GraphicsUnit.Pixel)
+            Select Case goPublic.MapScreen.MagnifierType
+                Case goPublic.GetLanguageValue(140, "", "", "", "", "", "", "")
+                    gr2.DrawImage(goPublic.Img.Maps, Rct, SrcRectMap, GraphicsUnit.Pixel)
+                Case goPublic.GetLanguageValue(141, "", "", "", "", "", "", "")
+                    gr2.DrawImage(goPublic.Img.All, Rct, SrcRectMap, GraphicsUnit.Pixel)
                 Case Else
-                    gr2.DrawImage(Pub.Img.All, Rct, SrcRectMap, GraphicsUnit.Pixel)
+                    gr2.DrawImage(goPublic.Img.All, Rct, SrcRectMap, GraphicsUnit.Pixel)
             End Select
 
             pn5 = New System.Drawing.Pen(System.Drawing.Color.Red)
@@ -386,12 +386,12 @@ Partial Public Class frmMain
         Dim CurrentCursorPos As System.Drawing.Point
         Dim s As String
 
-        If Pub.MapScreen.UseInPicture = True Then
+        If goPublic.MapScreen.UseInPicture = True Then
 
             MapIndex = -1
             ' Only the first loaded map with UseInPicture set is shown.
-            For i = 0 To Pub.LoadedMaps.Count - 1
-                m = CType(Pub.LoadedMaps.Item(i), cMap)
+            For i = 0 To goPublic.LoadedMaps.Count - 1
+                m = CType(goPublic.LoadedMaps.Item(i), cMap)
                 If m.UseInPicture = True Then
                     MapIndex = i
                     Exit For
@@ -406,7 +406,7 @@ Partial Public Class frmMain
 
                 Dim fnt As New System.Drawing.Font("", 8, System.Drawing.FontStyle.Regular)
                 Dim brs As New System.Drawing.SolidBrush(System.Drawing.Color.Red)
-                s = Pub.GetLanguageValue(86, "", "", "", "", "", "", "")
+                s = goPublic.GetLanguageValue(86, "", "", "", "", "", "", "")
                 gr2.DrawString(s, fnt, brs, 5, 5)
                 gr2.Dispose()
                 fnt.Dispose()
@@ -414,7 +414,7 @@ Partial Public Class frmMain
 
             Else
 
-                m = CType(Pub.LoadedMaps.Item(MapIndex), cMap)
+                m = CType(goPublic.LoadedMaps.Item(MapIndex), cMap)
 
                 LoopX = picInPicture.ClientSize.Width
                 Dim LoopY As Integer = picInPicture.ClientSize.Height
@@ -424,11 +424,11 @@ Partial Public Class frmMain
                 ' divided by ZoomCorrectionY.
                 MinX = MapX - LoopX / 2 * m.ZoomFactor
                 MaxX = MapX + LoopX / 2 * m.ZoomFactor
-                MinY = MapY - LoopY / 2 * (m.ZoomFactor / Pub.MapScreen.ZoomCorrectionY)
-                MaxY = MapY + LoopY / 2 * (m.ZoomFactor / Pub.MapScreen.ZoomCorrectionY)
+                MinY = MapY - LoopY / 2 * (m.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
+                MaxY = MapY + LoopY / 2 * (m.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
                 gr2 = System.Drawing.Graphics.FromImage(m_InPictureBitmap)
-                gr2.Clear(Pub.MapScreen.MapBackgroundColor)
+                gr2.Clear(goPublic.MapScreen.MapBackgroundColor)
                 m.DrawMap("", m.ZoomFactor, MinX, MinY, MaxX, MaxY, LoopX, LoopY, gr2, False, True, False, 0)
 
                 pn5 = New System.Drawing.Pen(System.Drawing.Color.Red)
@@ -441,7 +441,7 @@ Partial Public Class frmMain
             End If
 
             CurrentCursorPos = New System.Drawing.Point(picMap.Left + e.X + 10, picMap.Top + e.Y + 10)
-            If Pub.MapScreen.UseMagnifier = True Then
+            If goPublic.MapScreen.UseMagnifier = True Then
                 ' With the magnifier shown, the preview's right edge sits at the cursor and the
                 ' magnifier starts 20 pixels to its right, so the two do not overlap.
                 picInPicture.Left = CurrentCursorPos.X - (picInPicture.Width + 10)
@@ -478,23 +478,23 @@ Partial Public Class frmMain
             ' Dragging begins only after the mouse leaves a square of DragStartTolerancePix pixels around the
             ' press point. Example: with 3 and a press at X=100, X=104 starts a drag and X=103
             ' does not.
-            If e.X < Pub.MouseInfo.DownXpix - DragStartTolerancePix Then Pub.DragMapActive = True
-            If e.X > Pub.MouseInfo.DownXpix + DragStartTolerancePix Then Pub.DragMapActive = True
-            If e.Y < Pub.MouseInfo.DownYpix - DragStartTolerancePix Then Pub.DragMapActive = True
-            If e.Y > Pub.MouseInfo.DownYpix + DragStartTolerancePix Then Pub.DragMapActive = True
-            If Pub.DragMapActive = True Then
+            If e.X < goPublic.MouseInfo.DownXpix - DragStartTolerancePix Then goPublic.DragMapActive = True
+            If e.X > goPublic.MouseInfo.DownXpix + DragStartTolerancePix Then goPublic.DragMapActive = True
+            If e.Y < goPublic.MouseInfo.DownYpix - DragStartTolerancePix Then goPublic.DragMapActive = True
+            If e.Y > goPublic.MouseInfo.DownYpix + DragStartTolerancePix Then goPublic.DragMapActive = True
+            If goPublic.DragMapActive = True Then
                 SetMapScreenMouseCursor()
                 DragMapRequest = False
                 ' Runs once per drag, when the drag starts, so the view from before the drag is
                 ' kept.
-                Pub.MapScreen.SetPreviousMapView()
+                goPublic.MapScreen.SetPreviousMapView()
 
             End If
         End If
-        If Pub.DragMapActive = True Then
+        If goPublic.DragMapActive = True Then
             DragCurrentX = e.X
             DragCurrentY = e.Y
-            Pub.DragMap(2, DragStartX, DragStartY, CInt(DragCurrentX), CInt(DragCurrentY))
+            goPublic.DragMap(2, DragStartX, DragStartY, CInt(DragCurrentX), CInt(DragCurrentY))
         End If
 
     End Sub
@@ -506,7 +506,7 @@ Partial Public Class frmMain
 
     Private Sub picMap_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles picMap.LostFocus
         ' Losing focus ends custom zoom without cancelling the mouse-up.
-        If Pub.CustomZoom = True Then DisableCustomZoom(False)
+        If goPublic.CustomZoom = True Then DisableCustomZoom(False)
     End Sub
 
 End Class

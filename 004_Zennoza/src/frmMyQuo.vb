@@ -17,7 +17,7 @@ Public Class frmMyQuo
 
     Private Sub InitControls()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        Ap.SetInfoText(Ap.GetLanguageValue(1393, Ap.Script.MyQuo))
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1393, goPublic.Script.MyQuo))
 
         Dim ItemNode As Node = Nothing
         Dim DmtNode As Node = Nothing
@@ -25,12 +25,12 @@ Public Class frmMyQuo
 		Dim sTxt As String = Nothing
 
 		treeMyQuo.Nodes.Clear()
-		Dim MyNode As New Node(Ap.GetLanguageValue(1392, Ap.Script.MyQuo))
+		Dim MyNode As New Node(goPublic.GetLanguageValue(1392, goPublic.Script.MyQuo))
 		treeMyQuo.Nodes.Add(MyNode)
 
-		Dim MapMyNode As New Node(Ap.GetLanguageValue(38, "", "", "", "", "", "Default"))
+		Dim MapMyNode As New Node(goPublic.GetLanguageValue(38, "", "", "", "", "", "Default"))
 		MyNode.Nodes.Add(MapMyNode)
-        For Each Map As cMap In Ap.Maps
+        For Each Map As cMap In goPublic.Maps
             ItemNode = New Node(Map.FullName)
             ItemNode.Tooltip = Map.Note
             ' Activated items keep the default colour and plain tooltip. Otherwise blue means a
@@ -47,19 +47,19 @@ Public Class frmMyQuo
                     ItemNode.Tooltip &= ":" & Map.Subscription.ToString
                 Else
                     ItemNode.ForeColor = Color.Red
-                    ItemNode.Tooltip &= ":" & Ap.GetLanguageValue(1160)
+                    ItemNode.Tooltip &= ":" & goPublic.GetLanguageValue(1160)
                 End If
             End If
 			' Tile info is read from disk only for maps not already loaded, and it must be present
 			' before PopulateMapTiles adds the map's child nodes.
-			If Not Ap.IsMapLoaded(Map.Key) Then Map.LoadTilesInfoFile()
+			If Not goPublic.IsMapLoaded(Map.Key) Then Map.LoadTilesInfoFile()
 			Map.PopulateMapTiles(ItemNode)
 			MapMyNode.Nodes.Add(ItemNode)
 		Next
 
-		Dim DmtMyNode As New Node(Ap.GetLanguageValue(1397))
+		Dim DmtMyNode As New Node(goPublic.GetLanguageValue(1397))
 		MyNode.Nodes.Add(DmtMyNode)
-		For Each Dmt As cQuoDmt In Ap.Dmts
+		For Each Dmt As cQuoDmt In goPublic.Dmts
 			ItemNode = New Node(Dmt.Name)
 			ItemNode.Tooltip = Dmt.Note
 			If Not Dmt.Activated Then
@@ -68,16 +68,16 @@ Public Class frmMyQuo
 					ItemNode.Tooltip &= ":" & Dmt.Subscription.ToString
 				Else
 					ItemNode.ForeColor = Color.Red
-                    ItemNode.Tooltip &= ":" & Ap.GetLanguageValue(1398)
+                    ItemNode.Tooltip &= ":" & goPublic.GetLanguageValue(1398)
                 End If
 			End If
 			DmtMyNode.Nodes.Add(ItemNode)
 		Next
 
-        Dim SrcMyNode As New Node(Ap.GetLanguageValue(1575))
+        Dim SrcMyNode As New Node(goPublic.GetLanguageValue(1575))
         MyNode.Nodes.Add(SrcMyNode)
 
-        sTxt = Ap.GetLanguageValue(1395)
+        sTxt = goPublic.GetLanguageValue(1395)
         DmtNode = New Node(sTxt)
         ' A source is marked red, with text 1394 naming it, when its activation value reads back
         ' as an empty string.
@@ -87,7 +87,7 @@ Public Class frmMyQuo
         End If
         SrcMyNode.Nodes.Add(DmtNode)
 
-        sTxt = Ap.GetLanguageValue(1396)
+        sTxt = goPublic.GetLanguageValue(1396)
         DmtNode = New Node(sTxt)
 		If Ap.ReadActVal("eMIm") = "" Then
 			DmtNode.ForeColor = Color.Red
@@ -95,7 +95,7 @@ Public Class frmMyQuo
 		End If
         SrcMyNode.Nodes.Add(DmtNode)
 
-        sTxt = Ap.GetLanguageValue(573)
+        sTxt = goPublic.GetLanguageValue(573)
         DmtNode = New Node(sTxt)
 		If Ap.ReadActVal("eMIl") = "" Then
 			DmtNode.ForeColor = Color.Red
@@ -103,7 +103,7 @@ Public Class frmMyQuo
 		End If
         SrcMyNode.Nodes.Add(DmtNode)
 
-        sTxt = Ap.GetLanguageValue(574)
+        sTxt = goPublic.GetLanguageValue(574)
         DmtNode = New Node(sTxt)
 		If Ap.ReadActVal("eMIs") = "" Then
 			DmtNode.ForeColor = Color.Red
@@ -111,7 +111,7 @@ Public Class frmMyQuo
 		End If
         SrcMyNode.Nodes.Add(DmtNode)
 
-        sTxt = Ap.GetLanguageValue(904)
+        sTxt = goPublic.GetLanguageValue(904)
         DmtNode = New Node(sTxt)
 		If Ap.ReadActVal("eMIa") = "" Then
 			DmtNode.ForeColor = Color.Red
@@ -119,7 +119,7 @@ Public Class frmMyQuo
 		End If
         SrcMyNode.Nodes.Add(DmtNode)
 
-        sTxt = Ap.GetLanguageValue(824)
+        sTxt = goPublic.GetLanguageValue(824)
         DmtNode = New Node(sTxt)
 		If Ap.ReadActVal("eMIw") = "" Then
 			DmtNode.ForeColor = Color.Red
@@ -127,9 +127,9 @@ Public Class frmMyQuo
 		End If
         SrcMyNode.Nodes.Add(DmtNode)
 
-        Dim SearchMyNode As New Node(Ap.GetLanguageValue(921))
+        Dim SearchMyNode As New Node(goPublic.GetLanguageValue(921))
         MyNode.Nodes.Add(SearchMyNode)
-		For Each Search As cQuoSearch In Ap.SearchDbs
+		For Each Search As cQuoSearch In goPublic.SearchDbs
 			ItemNode = New Node(Search.Name)
 			If Not Search.Activated Then
 				If Search.Subscription.Exists Then
@@ -139,13 +139,13 @@ Public Class frmMyQuo
 					ItemNode.Tooltip = Search.Subscription.ToString
 				Else
 					ItemNode.ForeColor = Color.Red
-                    ItemNode.Tooltip = Ap.GetLanguageValue(1399, Search.Name)
+                    ItemNode.Tooltip = goPublic.GetLanguageValue(1399, Search.Name)
                 End If
 			End If
 			SearchMyNode.Nodes.Add(ItemNode)
 		Next
 
-		Dim SymbMyNode As New Node(Ap.GetLanguageValue(39, "", "", "", "", "", "Default"))
+		Dim SymbMyNode As New Node(goPublic.GetLanguageValue(39, "", "", "", "", "", "Default"))
 		MyNode.Nodes.Add(SymbMyNode)
         For Each MenuCmd As MenuCommand In My.Forms.frmMain.Mnu.MenuCommands
             ' Menu separators have the text "-" and are not symbol sets, so they are skipped.
@@ -154,9 +154,9 @@ Public Class frmMyQuo
             SymbMyNode.Nodes.Add(ItemNode)
         Next
 
-        Dim DbMyNode As New Node(Ap.GetLanguageValue(962, "", "", "", "", "", "Default"))
+        Dim DbMyNode As New Node(goPublic.GetLanguageValue(962, "", "", "", "", "", "Default"))
 		MyNode.Nodes.Add(DbMyNode)
-		For Each db As cDatabase In Ap.Databases
+		For Each db As cDatabase In goPublic.Databases
 			ItemNode = New Node(db.Name)
 			If Not db.Activated Then
 				If db.Subscription.Exists Then
@@ -164,7 +164,7 @@ Public Class frmMyQuo
 					ItemNode.Tooltip = db.Subscription.ToString
 				Else
 					ItemNode.ForeColor = Color.Red
-                    ItemNode.Tooltip = Ap.GetLanguageValue(1400, db.Name)
+                    ItemNode.Tooltip = goPublic.GetLanguageValue(1400, db.Name)
                 End If
 			End If
 			DbMyNode.Nodes.Add(ItemNode)
@@ -177,44 +177,44 @@ Public Class frmMyQuo
 		MyNode.Expand()
 
 		' Clears the info text set at the start of InitControls and restores the cursor.
-		Ap.SetInfoText("", True)
+		goPublic.SetInfoText("", True)
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Sub
 
 	Private Sub frmMyQuo_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Me.Text = Ap.GetLanguageValue(1392, Ap.Script.MyQuo)
-        lbInfo.Text = Ap.GetLanguageValue(1401, Ap.Script.ReadMe)
-		btnMobileInstaller.Text = Ap.GetLanguageValue(1086)
-		btnPreferences.Text = Ap.GetLanguageValue(25, "", "", "", "", "", "Default")
-		btnActivation.Text = Ap.GetLanguageValue(1018)
-		btnEShop.Text = Ap.GetLanguageValue(1026, "", "", "", "", "", "Default")
-		btnOpenInstallerFile.Text = Ap.GetLanguageValue(1167, "", "", "", "", "", "Default")
-		btnCheckForUpdates.Text = Ap.GetLanguageValue(1024, "", "", "", "", "", "Default")
-		btnViewLogFile.Text = Ap.GetLanguageValue(360, "", "", "", "", "", "Default")
-		btnClose.Text = Ap.GetLanguageValue(215)
+        Me.Text = goPublic.GetLanguageValue(1392, goPublic.Script.MyQuo)
+        lbInfo.Text = goPublic.GetLanguageValue(1401, goPublic.Script.ReadMe)
+		btnMobileInstaller.Text = goPublic.GetLanguageValue(1086)
+		btnPreferences.Text = goPublic.GetLanguageValue(25, "", "", "", "", "", "Default")
+		btnActivation.Text = goPublic.GetLanguageValue(1018)
+		btnEShop.Text = goPublic.GetLanguageValue(1026, "", "", "", "", "", "Default")
+		btnOpenInstallerFile.Text = goPublic.GetLanguageValue(1167, "", "", "", "", "", "Default")
+		btnCheckForUpdates.Text = goPublic.GetLanguageValue(1024, "", "", "", "", "", "Default")
+		btnViewLogFile.Text = goPublic.GetLanguageValue(360, "", "", "", "", "", "Default")
+		btnClose.Text = goPublic.GetLanguageValue(215)
 
 		' Reset here as well as at declaration, so a form instance that is shown again starts with
 		' no action chosen.
 		Me.Result = -1
 
-		btnActivation.Enabled = Ap.Script.ActivationEnabled
-		btnActivation.Visible = Ap.Script.ActivationVisible
+		btnActivation.Enabled = goPublic.Script.ActivationEnabled
+		btnActivation.Visible = goPublic.Script.ActivationVisible
 
-		btnEShop.Enabled = Ap.Script.EShopEnabled
-		btnEShop.Visible = Ap.Script.EShopVisible
+		btnEShop.Enabled = goPublic.Script.EShopEnabled
+		btnEShop.Visible = goPublic.Script.EShopVisible
 
 		' The tile shop button is always hidden and disabled, so Result 4 cannot be chosen from
 		' this dialog.
 		btnTileShop.Enabled = False
 		btnTileShop.Visible = False
-		btnOpenInstallerFile.Enabled = Ap.Script.AssociationEnabled
-		btnOpenInstallerFile.Visible = Ap.Script.AssociationVisible
-		btnCheckForUpdates.Enabled = Ap.Script.CheckForUpdatesEnabled
-		btnCheckForUpdates.Visible = Ap.Script.CheckForUpdatesVisible
+		btnOpenInstallerFile.Enabled = goPublic.Script.AssociationEnabled
+		btnOpenInstallerFile.Visible = goPublic.Script.AssociationVisible
+		btnCheckForUpdates.Enabled = goPublic.Script.CheckForUpdatesEnabled
+		btnCheckForUpdates.Visible = goPublic.Script.CheckForUpdatesVisible
 
         ' Button texts and visibility are set first, then the tree is built.
         InitControls()
-		Ap.PrepareFixedSizeFormAutoScroll(Me)
+		goPublic.PrepareFixedSizeFormAutoScroll(Me)
 	End Sub
 
 
@@ -227,16 +227,16 @@ Public Class frmMyQuo
     Private Sub btnMobileInstaller_Click(sender As Object, e As EventArgs) Handles btnMobileInstaller.Click
         ' The installer name depends on the language setting; with language "en" it is
         ' QuoSetup_Q2_en.exe in the application folder.
-        Dim MobileApp As String = Ap.ApplicationFolder & "\QuoSetup_Q2_" & Ap.Settings.Language & ".exe"
+        Dim MobileApp As String = goPublic.ApplicationFolder & "\QuoSetup_Q2_" & goPublic.Settings.Language & ".exe"
         If Not IO.File.Exists(MobileApp) Then
-            Ap.LogError(Ap.Script.ErrorSource, Ap.Script.ErrorModule, "frmMyQuo", "btnMobileInstaller_Click", "Sub", "FileNotFound", "", False)
-            MessageBox.Show(Ap.GetLanguageValue(1081), CStr(Ap.Script.Error + Ap.GetLanguageValue(1082)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.ErrorSource, goPublic.Script.ErrorModule, "frmMyQuo", "btnMobileInstaller_Click", "Sub", "FileNotFound", "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(1081), CStr(goPublic.Script.Error + goPublic.GetLanguageValue(1082)), MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             Me.Cursor = Cursors.WaitCursor
             Try
                 Process.Start(MobileApp)
             Catch ex As Exception
-                Ap.LogError(Ap.Script.ErrorSource, Ap.Script.ErrorModule, "frmMyQuo", "btnMobileInstaller_Click", "Info", ex.Message, "", True)
+                goPublic.LogError(goPublic.Script.ErrorSource, goPublic.Script.ErrorModule, "frmMyQuo", "btnMobileInstaller_Click", "Info", ex.Message, "", True)
             End Try
             Me.Cursor = Cursors.Default
         End If
@@ -278,7 +278,7 @@ Public Class frmMyQuo
     End Sub
 
     Private Sub btnRetrievePassword_Click(sender As Object, e As EventArgs) Handles btnRetrievePassword.Click
-        Dim sEMail As String = Ap.Script.EMail
+        Dim sEMail As String = goPublic.Script.EMail
         ' The stored e-mail is used when there is one; otherwise the user is asked. Input that is
         ' empty after trimming is refused.
         If sEMail <> "" Then
@@ -294,7 +294,7 @@ Public Class frmMyQuo
             Else
                 ' Cancelling the prompt is shown as a failure and logged.
                 MessageBox.Show("FailedRetrievePassword" & Environment.NewLine & "TryLater", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Ap.LogError(Ap.Script.ErrorContext, Ap.Script.ErrorModule, "frmMyQuo", "btnRetrievePassword_Click", "Info", "frmMyQuoPasswordPrompt.DialogResult", "", False)
+                goPublic.LogError(goPublic.Script.ErrorContext, goPublic.Script.ErrorModule, "frmMyQuo", "btnRetrievePassword_Click", "Info", "frmMyQuoPasswordPrompt.DialogResult", "", False)
             End If
         End If
     End Sub
@@ -314,13 +314,13 @@ Public Class frmMyQuo
                 End If
             Catch ex As Exception
                 MessageBox.Show("Error" & Environment.NewLine & "FailedRetrievePassword", "RetrievePassword", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Ap.LogError(Ap.Script.ErrorSource, Ap.Script.ErrorModule, "frmMyQuo", "btnRetrievePassword_Click", "Sub", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.ErrorSource, goPublic.Script.ErrorModule, "frmMyQuo", "btnRetrievePassword_Click", "Sub", ex.Message, "", False)
             End Try
         End If
     End Sub
 
     Private Sub btnDownloadLinks_Click(sender As Object, e As EventArgs) Handles btnDownloadLinks.Click
-        Dim sEMail As String = Ap.Script.EMail
+        Dim sEMail As String = goPublic.Script.EMail
         ' Without a stored e-mail no request is made; the user is told to activate first.
         If sEMail <> "" Then
             If MessageBox.Show("AskConfirmLoadingFromAddress " & sEMail & Environment.NewLine & "AskConfirmLoadLinks", "Confirmation", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK Then
@@ -336,12 +336,12 @@ Public Class frmMyQuo
                     End If
                 Catch ex As Exception
                     MessageBox.Show("Error LoadingDownloadLinks" & Environment.NewLine & "TryLater", "DownloadLinks", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Ap.LogError(Ap.Script.ErrorSource, Ap.Script.ErrorModule, "frmMyQuo", "btnDownloadLinks_Click", "Sub", ex.Message, "", False)
+                    goPublic.LogError(goPublic.Script.ErrorSource, goPublic.Script.ErrorModule, "frmMyQuo", "btnDownloadLinks_Click", "Sub", ex.Message, "", False)
                 End Try
             End If
         Else
             MessageBox.Show("EMailError" & Environment.NewLine & "AskActivateQuo", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Ap.LogError(Ap.Script.ErrorSource, Ap.Script.ErrorModule, "frmMyQuo", "btnDownload_Click", "Info", "EMail Error", "", False)
+            goPublic.LogError(goPublic.Script.ErrorSource, goPublic.Script.ErrorModule, "frmMyQuo", "btnDownload_Click", "Info", "EMail Error", "", False)
         End If
     End Sub
 
