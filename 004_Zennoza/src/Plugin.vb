@@ -21,15 +21,15 @@ Public Class Plugin
     ''' A package is listed only if its assembly path points to an existing file.
     ''' </summary>
     Public Shared Function FindPlugins() As AvailablePlugin()
-        Dim Dif As New IO.DirectoryInfo(CurMgr.Settings.PluginsFolder)
+        Dim Dif As New IO.DirectoryInfo(goPublic.Settings.PluginsFolder)
         Dim Files() As IO.FileInfo = Dif.GetFiles("*.qpf")
         Dim f As IO.FileInfo
         For Each f In Files
             If f.Exists Then
                 Dim ms0 As New IO.MemoryStream
                 Dim ms1 As New IO.MemoryStream
-                If CurMgr.Zip.UncompressFromFileToStream(f.FullName, "<ZIP_PASSWORD>", ms0) Then
-                    If CurMgr.Security.DecryptStreamFromMemory(ms0, "<DECRYPT_PASSWORD>", ms1) Then
+                If goPublic.Zip.UncompressFromFileToStream(f.FullName, "<ZIP_PASSWORD>", ms0) Then
+                    If goPublic.Security.DecryptStreamFromMemory(ms0, "<DECRYPT_PASSWORD>", ms1) Then
                         Dim xml As System.Xml.XPath.XPathDocument = Nothing
                         Dim nav As System.Xml.XPath.XPathNavigator = Nothing
                         Try
@@ -41,7 +41,7 @@ Public Class Plugin
                             ' The $PluginsDir token lets a package name its assembly relative
                             ' to the plugins folder. For example, "$PluginsDir\a.dll" becomes
                             ' "<PluginsFolder>\a.dll".
-                            Dim apf As String = ReadValueFromXml(nav, "AVAILABLE_PLUGIN/ASSEMBLY_PATH").Replace("$PluginsDir", CurMgr.Settings.PluginsFolder)
+                            Dim apf As String = ReadValueFromXml(nav, "AVAILABLE_PLUGIN/ASSEMBLY_PATH").Replace("$PluginsDir", goPublic.Settings.PluginsFolder)
                             If System.IO.File.Exists(apf) Then
                                 Dim Avp As New AvailablePlugin
                                 Avp.AssemblyPath = apf

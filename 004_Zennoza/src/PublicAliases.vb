@@ -101,11 +101,6 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property Ue() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property Form1() As cPublic
         Get
             Return goPublic
@@ -126,32 +121,12 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property QuoInstance() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property qApp() As cPublic
         Get
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property Let2() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property MyApp() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property WMS() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property gVars() As cPublic
         Get
             Return goPublic
         End Get
@@ -162,11 +137,6 @@ Public Module modPublicAliases
         End Get
     End Property
     Public ReadOnly Property Functions() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property gen() As cPublic
         Get
             Return goPublic
         End Get
@@ -226,22 +196,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property CurMgr() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property gClassLocales() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property General() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property gClass() As cPublic
         Get
             Return goPublic
         End Get
@@ -256,17 +211,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property ShellForm() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property Common() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property ParentForm() As cPublic
         Get
             Return goPublic
         End Get

@@ -19,7 +19,7 @@ Partial Public Class cArea
         If Not Point Is Nothing Then
             MainMenu = PopupMenu
         Else
-            If QuoInstance.MenuProjectObjects.Count > 1 Then
+            If goPublic.MenuProjectObjects.Count > 1 Then
                 MainMenu = New MenuCommand(CurrentLanguage.layertree & " " & mo_Name)
                 PopupMenu.MenuCommands.Add(MainMenu)
             Else
@@ -29,12 +29,12 @@ Partial Public Class cArea
         cmd = Nothing
 
 
-        cmd = New MenuCommand(QuoInstance.GetLanguageValue(460, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        cmd = New MenuCommand(goPublic.GetLanguageValue(460, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         cmd.Description = CurrentLanguage.descriptionnewarea
         MainMenu.MenuCommands.Add(cmd)
 
         If Not Point Is Nothing Then 'Add point
-            cmd = New MenuCommand(QuoInstance.GetLanguageValue(461, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+            cmd = New MenuCommand(goPublic.GetLanguageValue(461, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
             cmd.Description = CurrentLanguage.descriptionnewpointongps
             cmd.Tag = Point
             MainMenu.MenuCommands.Add(cmd)
@@ -43,12 +43,12 @@ Partial Public Class cArea
         cmd = New MenuCommand(CurrentLanguage.addvertex)
         MainMenu.MenuCommands.Add(cmd)
 
-        cmd = New MenuCommand(QuoInstance.GetLanguageValue(228, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        cmd = New MenuCommand(goPublic.GetLanguageValue(228, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         cmd.Description = CurrentLanguage.descriptionaddarea
         MainMenu.MenuCommands.Add(cmd)
         ' The handler for this command indexes the last vertex, so the command stays disabled
         ' while Points is empty.
-        cmd = New MenuCommand(QuoInstance.GetLanguageValue(229, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        cmd = New MenuCommand(goPublic.GetLanguageValue(229, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         cmd.Description = CurrentLanguage.descriptionremovearea
         If Points.Count < 1 Then cmd.Enabled = False
         MainMenu.MenuCommands.Add(cmd)
@@ -56,7 +56,7 @@ Partial Public Class cArea
         MainMenu.MenuCommands.Add(cmd)
         ' The handler for this command also indexes the last vertex, hence the same guard on an
         ' empty Points list.
-        cmd = New MenuCommand(QuoInstance.GetLanguageValue(1275, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+        cmd = New MenuCommand(goPublic.GetLanguageValue(1275, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
         cmd.Description = CurrentLanguage.setareacolor
         If Points.Count < 1 Then cmd.Enabled = False
         MainMenu.MenuCommands.Add(cmd)
@@ -64,7 +64,7 @@ Partial Public Class cArea
         If Not Point Is Nothing Then
             cmd = New MenuCommand(CurrentLanguage.removeandconnect)
             MainMenu.MenuCommands.Add(cmd)
-            cmd = New MenuCommand(QuoInstance.GetLanguageValue(215, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
+            cmd = New MenuCommand(goPublic.GetLanguageValue(215, "", "", "", "", "", "", ""), AddressOf Me.OnPopupMenuClick)
             cmd.Description = CurrentLanguage.descriptionremovepoint
             MainMenu.MenuCommands.Add(cmd)
         End If
@@ -77,44 +77,44 @@ Partial Public Class cArea
         Select Case sender.Description
             Case CurrentLanguage.descriptionnewarea
                 Deactivate()
-                QuoInstance.DrawingActive = False
-                QuoInstance.ActiveMapObject = Nothing
-                QuoInstance.RedrawScreen(False, True, True, False, True)
+                goPublic.DrawingActive = False
+                goPublic.ActiveMapObject = Nothing
+                goPublic.RedrawScreen(False, True, True, False, True)
             Case CurrentLanguage.descriptionnewpointongps
                 Dim ActivePoint As Integer
                 ActivePoint = ActiveMouseDown(sender.Tag, True, False)
                 ' On -1 the method returns with the object still active and drawing still on.
                 If ActivePoint = -1 Then Exit Sub
-                QuoInstance.UpdateActiveContent(ActivePoint)
+                goPublic.UpdateActiveContent(ActivePoint)
                 Deactivate()
-                QuoInstance.DrawingActive = False
-                QuoInstance.ActiveMapObject = Nothing
-                QuoInstance.RedrawScreen(False, True, True, False, True)
+                goPublic.DrawingActive = False
+                goPublic.ActiveMapObject = Nothing
+                goPublic.RedrawScreen(False, True, True, False, True)
             Case CurrentLanguage.descriptionaddarea
-                QuoInstance.UserCreatePointXY()
+                goPublic.UserCreatePointXY()
 
             Case CurrentLanguage.descriptionremovearea
-                QuoInstance.UserCreatePointDistBearing(CType(Points(Points.Count - 1), cPoint))
+                goPublic.UserCreatePointDistBearing(CType(Points(Points.Count - 1), cPoint))
 
             Case CurrentLanguage.setareacolor
                 frmMain.Cursor = Cursors.WaitCursor
-                QuoInstance.SetInfoText(QuoInstance.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297, "", "", "", "", "", "", ""), False)
                 Points.RemoveAt(Points.Count - 1)
                 AfterEdit(False)
-                If QuoInstance.SelectionProject.Count > 0 Then
-                    If QuoInstance.SelectionProject(0) Is Me Then
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then
                         Call frmMain.fExplorer.PopulateContent(-1, True)
                     End If
                 End If
                 If Points.Count > 0 Then
                     Dim p As cPoint
                     p = Points(Points.Count - 1)
-                    QuoInstance.CenterMap(100, p.Longitude, p.Latitude, False)
+                    goPublic.CenterMap(100, p.Longitude, p.Latitude, False)
                 Else
-                    QuoInstance.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
-                QuoInstance.Edit.RecordHistory(QuoInstance.GetLanguageValue(339, "", "", "", "", "", "", ""))
-                QuoInstance.SetInfoText("", True)
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339, "", "", "", "", "", "", ""))
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = Cursors.Default
 
             Case CurrentLanguage.descriptionremovepoint
@@ -144,21 +144,21 @@ Partial Public Class cArea
         mo_PointOnPositionIndex = -1
 
         '//Exit if out of bounds, thus touching the object's outer limits
-        If LocalX < Bounds.LocalX_Min - SensitivePixels * QuoInstance.MapScreen.ZoomFactor Then
+        If LocalX < Bounds.LocalX_Min - SensitivePixels * goPublic.MapScreen.ZoomFactor Then
             IsOnPosition = False
             Exit Function
         End If
-        If LocalX > Bounds.LocalX_Max + SensitivePixels * QuoInstance.MapScreen.ZoomFactor Then
+        If LocalX > Bounds.LocalX_Max + SensitivePixels * goPublic.MapScreen.ZoomFactor Then
             IsOnPosition = False
             Exit Function
         End If
         ' Y uses ZoomFactor divided by ZoomCorrectionY, so the vertical margin can differ from the
         ' horizontal one.
-        If LocalY < Bounds.LocalY_Min - SensitivePixels * (QuoInstance.MapScreen.ZoomFactor / QuoInstance.MapScreen.ZoomCorrectionY) Then
+        If LocalY < Bounds.LocalY_Min - SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY) Then
             IsOnPosition = False
             Exit Function
         End If
-        If LocalY > Bounds.LocalY_Max + SensitivePixels * (QuoInstance.MapScreen.ZoomFactor / QuoInstance.MapScreen.ZoomCorrectionY) Then
+        If LocalY > Bounds.LocalY_Max + SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY) Then
             IsOnPosition = False
             Exit Function
         End If
@@ -188,13 +188,13 @@ Partial Public Class cArea
             If mo_Active = False And mo_ShowLine Then
                 Dim p1 As cPoint = Nothing
                 Dim p2 As cPoint = Nothing
-                QuoInstance.MapScreenXYToPix(LocalX, LocalY, CalibratedClickLocationX, CalibratedClickLocationY)
+                goPublic.MapScreenXYToPix(LocalX, LocalY, CalibratedClickLocationX, CalibratedClickLocationY)
                 For i As Integer = 1 To Points.Count - 1
                     p1 = Points(i - 1)
                     p2 = Points(i)
-                    QuoInstance.MapScreenXYToPix(p1.LocalX, p1.LocalY, CalibratedPoint1X, CalibratedPoint1Y)
-                    QuoInstance.MapScreenXYToPix(p2.LocalX, p2.LocalY, CalibratedPoint2X, CalibratedPoint2Y)
-                    LineDistance = QuoInstance.DistanceFromPointToLine(CalibratedClickLocationX, CalibratedClickLocationY, CalibratedPoint1X, CalibratedPoint1Y, CalibratedPoint2X, CalibratedPoint2Y, NearestPointX, NearestPointY)
+                    goPublic.MapScreenXYToPix(p1.LocalX, p1.LocalY, CalibratedPoint1X, CalibratedPoint1Y)
+                    goPublic.MapScreenXYToPix(p2.LocalX, p2.LocalY, CalibratedPoint2X, CalibratedPoint2Y)
+                    LineDistance = goPublic.DistanceFromPointToLine(CalibratedClickLocationX, CalibratedClickLocationY, CalibratedPoint1X, CalibratedPoint1Y, CalibratedPoint2X, CalibratedPoint2Y, NearestPointX, NearestPointY)
                     ' A segment counts as hit within half the line width plus the tolerance; e.g.
                     ' width 4 and 3 sensitive pixels give 5 pixels. Negative distances never count
                     ' as a hit.
@@ -208,9 +208,9 @@ Partial Public Class cArea
                 If Points.Count > 0 Then
                     p1 = Points(Points.Count - 1)
                     p2 = Points(0)
-                    QuoInstance.MapScreenXYToPix(p1.LocalX, p1.LocalY, CalibratedPoint1X, CalibratedPoint1Y)
-                    QuoInstance.MapScreenXYToPix(p2.LocalX, p2.LocalY, CalibratedPoint2X, CalibratedPoint2Y)
-                    LineDistance = QuoInstance.DistanceFromPointToLine(CalibratedClickLocationX, CalibratedClickLocationY, CalibratedPoint1X, CalibratedPoint1Y, CalibratedPoint2X, CalibratedPoint2Y, NearestPointX, NearestPointY)
+                    goPublic.MapScreenXYToPix(p1.LocalX, p1.LocalY, CalibratedPoint1X, CalibratedPoint1Y)
+                    goPublic.MapScreenXYToPix(p2.LocalX, p2.LocalY, CalibratedPoint2X, CalibratedPoint2Y)
+                    LineDistance = goPublic.DistanceFromPointToLine(CalibratedClickLocationX, CalibratedClickLocationY, CalibratedPoint1X, CalibratedPoint1Y, CalibratedPoint2X, CalibratedPoint2Y, NearestPointX, NearestPointY)
                     If LineDistance >= 0 And LineDistance <= mo_LineWidth / 2 + SensitivePixels Then
                         IsOnPosition = True
                         Exit Function
@@ -223,7 +223,7 @@ Partial Public Class cArea
             If mo_Active = False And mo_FillTransparency < 255 Then
                 Dim CalibratedClickLocation As Point
                 CalibratedClickLocation = New Point
-                QuoInstance.MapScreenXYToPix(LocalX, LocalY, CalibratedClickLocation.X, CalibratedClickLocation.Y)
+                goPublic.MapScreenXYToPix(LocalX, LocalY, CalibratedClickLocation.X, CalibratedClickLocation.Y)
                 Dim Point As cPoint = Nothing
                 ' The VB upper bound is Points.Count, so there is one extra slot; it repeats the
                 ' first vertex to close the polygon.
@@ -232,11 +232,11 @@ Partial Public Class cArea
                 ' current zoom.
                 For i As Integer = 0 To Points.Count - 1
                     Point = Points(i)
-                    QuoInstance.MapScreenXYToPix(Point.LocalX, Point.LocalY, CalibratedPoints(i).X, CalibratedPoints(i).Y)
+                    goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, CalibratedPoints(i).X, CalibratedPoints(i).Y)
                 Next
                 Point = Points(0)
-                QuoInstance.MapScreenXYToPix(Point.LocalX, Point.LocalY, CalibratedPoints(Points.Count).X, CalibratedPoints(Points.Count).Y)
-                IsOnPosition = QuoInstance.IsPointInsidePolygon(CalibratedClickLocation, CalibratedPoints) '//Sensitive whole object only works as deviation of pixels outside/inside is minimal 
+                goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, CalibratedPoints(Points.Count).X, CalibratedPoints(Points.Count).Y)
+                IsOnPosition = goPublic.IsPointInsidePolygon(CalibratedClickLocation, CalibratedPoints) '//Sensitive whole object only works as deviation of pixels outside/inside is minimal 
                 Exit Function
             End If
         End If

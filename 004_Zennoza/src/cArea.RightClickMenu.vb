@@ -15,7 +15,7 @@ Partial Public Class cArea
         Dim o_popupMenu As Object = Nothing
         ' With more than one project object under the click, this area's items go into a submenu
         ' named after it; otherwise they go straight into the given menu.
-        If gVars.MenuProjectObjects.Count > 1 Then
+        If goPublic.MenuProjectObjects.Count > 1 Then
             o_popupMenu = New MenuCommand(mo_Name)
             Call PopupMenu.MenuCommands.Add(o_popupMenu)
         Else
@@ -23,7 +23,7 @@ Partial Public Class cArea
         End If
 
         ' A disabled title line that only shows the area's name.
-        mc = New MenuCommand(gVars.GetLanguageValue(371) & mo_Name, AddressOf OnRightClickMenuClick)
+        mc = New MenuCommand(goPublic.GetLanguageValue(371) & mo_Name, AddressOf OnRightClickMenuClick)
         mc.Enabled = False
         Call o_popupMenu.MenuCommands.Add(mc)
 
@@ -32,7 +32,7 @@ Partial Public Class cArea
 
 
         'scaling
-        mc = New MenuCommand(gVars.GetLanguageValue(462), AddressOf OnRightClickMenuClick)
+        mc = New MenuCommand(goPublic.GetLanguageValue(462), AddressOf OnRightClickMenuClick)
         mc.Description = "ScaleObject"
         Call o_popupMenu.MenuCommands.Add(mc)
 
@@ -40,17 +40,17 @@ Partial Public Class cArea
         ' offered, and only when the area has points.
         If FromMap Then
             'rotating
-            mc = New MenuCommand(gVars.GetLanguageValue(463), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(463), AddressOf OnRightClickMenuClick)
             mc.Description = "RotateObject"
             Call o_popupMenu.MenuCommands.Add(mc)
             'shifting whole object
-            mc = New MenuCommand(gVars.GetLanguageValue(464), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(464), AddressOf OnRightClickMenuClick)
             mc.Description = "ShiftObjectDialog"
             Call o_popupMenu.MenuCommands.Add(mc)
         Else
             'rotating
             If Points.Count > 0 Then
-                mc = New MenuCommand(gVars.GetLanguageValue(388), AddressOf OnRightClickMenuClick)
+                mc = New MenuCommand(goPublic.GetLanguageValue(388), AddressOf OnRightClickMenuClick)
                 mc.Description = "RotateObjectPoint"
                 Call o_popupMenu.MenuCommands.Add(mc)
             End If
@@ -58,19 +58,19 @@ Partial Public Class cArea
 
 
         'BUFFER OF AREA
-        mc = New MenuCommand(gVars.GetLanguageValue(659), AddressOf OnRightClickMenuClick)
+        mc = New MenuCommand(goPublic.GetLanguageValue(659), AddressOf OnRightClickMenuClick)
         mc.Description = "AreaBuffer"
         Call o_popupMenu.MenuCommands.Add(mc)
 
         i_mc = Nothing
 
-        i_mc = New MenuCommand(gVars.GetLanguageValue(54), AddressOf OnRightClickMenuClick)
+        i_mc = New MenuCommand(goPublic.GetLanguageValue(54), AddressOf OnRightClickMenuClick)
         i_mc.Description = "AreaProperties"
         Call mc.MenuCommands.Add(i_mc)
-        i_mc = New MenuCommand(gVars.GetLanguageValue(55), AddressOf OnRightClickMenuClick)
+        i_mc = New MenuCommand(goPublic.GetLanguageValue(55), AddressOf OnRightClickMenuClick)
         i_mc.Description = "AreaPropertiesAdjustSize"
         ' Adjust size is greyed out until map object properties exist.
-        If gVars.MapObjectProperties Is Nothing Then
+        If goPublic.MapObjectProperties Is Nothing Then
             i_mc.Enabled = False
         End If
         Call mc.MenuCommands.Add(i_mc)
@@ -81,37 +81,37 @@ Partial Public Class cArea
 
 
         'ZOOM TO selected object
-        i_mc = New MenuCommand(gVars.GetLanguageValue(672), AddressOf OnRightClickMenuClick)
+        i_mc = New MenuCommand(goPublic.GetLanguageValue(672), AddressOf OnRightClickMenuClick)
         i_mc.Description = "ZoomToObject"
         Call mc.MenuCommands.Add(i_mc)
 
         If Points.Count > 0 Then 'GROUPS - NE RABI NA GROUPS
             'convert to ...
-            mc = gVars.MapObjectTools.PrepareConvertToMenu(Me)
+            mc = goPublic.MapObjectTools.PrepareConvertToMenu(Me)
             Call o_popupMenu.MenuCommands.Add(mc)
         End If
 
 
-        mc = New MenuCommand(gVars.GetLanguageValue(861), AddressOf OnRightClickMenuClick)
+        mc = New MenuCommand(goPublic.GetLanguageValue(861), AddressOf OnRightClickMenuClick)
         mc.Description = "GeographicPropertiesCentroid"
         Call o_popupMenu.MenuCommands.Add(mc)
 
         If Points.Count > 0 Then 'GROUPS - NE RABI NA GROUPS
             'accurate area and length
-            mc = New MenuCommand(gVars.GetLanguageValue(1730), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(1730), AddressOf OnRightClickMenuClick)
             mc.Description = "ObjectCorrectAKAFunctions"
             Call o_popupMenu.MenuCommands.Add(mc)
         End If
 
-        If gVars.Script.Enabled = True And Points.Count > 0 Then
-            mc = New MenuCommand(gVars.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
+        If goPublic.Script.Enabled = True And Points.Count > 0 Then
+            mc = New MenuCommand(goPublic.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
             mc.Description = "ObjectScriptFunctionsMenu"
             Call o_popupMenu.MenuCommands.Add(mc)
         End If
 
         ' The link entry appears only when the area's note is a valid URL.
-        If gVars.IsUrlValid(mo_Note, False) Then
-            mc = New MenuCommand(gVars.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
+        If goPublic.IsUrlValid(mo_Note, False) Then
+            mc = New MenuCommand(goPublic.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
             mc.Description = "ObjectMapNoteSubmenu"
             Call o_popupMenu.MenuCommands.Add(mc)
         End If
@@ -123,7 +123,7 @@ Partial Public Class cArea
             mc = New MenuCommand("|")
             Call o_popupMenu.MenuCommands.Add(mc)
 
-            mc = New MenuCommand(gVars.GetLanguageValue(139) & p.Name, AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(139) & p.Name, AddressOf OnRightClickMenuClick)
             mc.Enabled = False
             Call o_popupMenu.MenuCommands.Add(mc)
 
@@ -134,11 +134,11 @@ Partial Public Class cArea
             If Points.Count > 1 Then
                 If Points.Count > 2 Then
                     'remove point from object
-                    mc = New MenuCommand(gVars.GetLanguageValue(290), AddressOf OnRightClickMenuClick)
+                    mc = New MenuCommand(goPublic.GetLanguageValue(290), AddressOf OnRightClickMenuClick)
                     mc.Description = "RemovePointFromObjectDialog"
                     Call o_popupMenu.MenuCommands.Add(mc)
                     'copy point to another object
-                    mc = New MenuCommand(gVars.GetLanguageValue(289), AddressOf OnRightClickMenuClick)
+                    mc = New MenuCommand(goPublic.GetLanguageValue(289), AddressOf OnRightClickMenuClick)
                     mc.Description = "CopyPointToObjectDialog"
                     Call o_popupMenu.MenuCommands.Add(mc)
                 Else
@@ -148,21 +148,21 @@ Partial Public Class cArea
                     Select Case mo_PointOnPositionIndex
                         Case 0
                             'copy point to another object
-                            mc = New MenuCommand(gVars.GetLanguageValue(289), AddressOf OnRightClickMenuClick)
+                            mc = New MenuCommand(goPublic.GetLanguageValue(289), AddressOf OnRightClickMenuClick)
                             mc.Description = "CopyPointToObjectDialog"
                             Call o_popupMenu.MenuCommands.Add(mc)
                         Case Points.Count - 1
                             'remove point from object
-                            mc = New MenuCommand(gVars.GetLanguageValue(290), AddressOf OnRightClickMenuClick)
+                            mc = New MenuCommand(goPublic.GetLanguageValue(290), AddressOf OnRightClickMenuClick)
                             mc.Description = "RemovePointFromObjectDialog"
                             Call o_popupMenu.MenuCommands.Add(mc)
                         Case Else
                             'remove point from object
-                            mc = New MenuCommand(gVars.GetLanguageValue(290), AddressOf OnRightClickMenuClick)
+                            mc = New MenuCommand(goPublic.GetLanguageValue(290), AddressOf OnRightClickMenuClick)
                             mc.Description = "RemovePointFromObjectDialog"
                             Call o_popupMenu.MenuCommands.Add(mc)
                             'copy point to another object
-                            mc = New MenuCommand(gVars.GetLanguageValue(289), AddressOf OnRightClickMenuClick)
+                            mc = New MenuCommand(goPublic.GetLanguageValue(289), AddressOf OnRightClickMenuClick)
                             mc.Description = "CopyPointToObjectDialog"
                             Call o_popupMenu.MenuCommands.Add(mc)
                     End Select
@@ -171,40 +171,40 @@ Partial Public Class cArea
 
 
             'add point before current point
-            mc = New MenuCommand(gVars.GetLanguageValue(291), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(291), AddressOf OnRightClickMenuClick)
             mc.Description = "PointAddBefore"
             Call o_popupMenu.MenuCommands.Add(mc)
 
             'add point after current point
-            mc = New MenuCommand(gVars.GetLanguageValue(531), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(531), AddressOf OnRightClickMenuClick)
             mc.Description = "PointAddAfter"
             Call o_popupMenu.MenuCommands.Add(mc)
 
             'add photo (point)
-            mc = New MenuCommand(gVars.GetLanguageValue(1273), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(1273), AddressOf OnRightClickMenuClick)
             mc.Description = "PointAddPhoto"
             Call o_popupMenu.MenuCommands.Add(mc)
 
             'convert to ...
-            mc = New MenuCommand(gVars.GetLanguageValue(383), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(383), AddressOf OnRightClickMenuClick)
             mc.Description = "ConvertTo"
             Call o_popupMenu.MenuCommands.Add(mc)
 
 
             'elevation profile
-            mc = New MenuCommand(gVars.GetLanguageValue(874), AddressOf OnRightClickMenuClick)
+            mc = New MenuCommand(goPublic.GetLanguageValue(874), AddressOf OnRightClickMenuClick)
             mc.Description = "ElevationProfile"
             Call o_popupMenu.MenuCommands.Add(mc)
 
-            If gVars.Script.Enabled = True Then
-                mc = New MenuCommand(gVars.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
+            If goPublic.Script.Enabled = True Then
+                mc = New MenuCommand(goPublic.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)
                 mc.Description = "ObjectScriptFunctionsMenu"
                 Call o_popupMenu.MenuCommands.Add(mc)
             End If
 
             ' Checks the point's own Url, not the area's note, and uses its own Description.
-            If gVars.IsUrlValid(p.Url, False) Then
-                mc = New MenuCommand(gVars.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
+            If goPublic.IsUrlValid(p.Url, False) Then
+                mc = New MenuCommand(goPublic.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
                 mc.Description = "PointMapNoteSubmenu"
                 Call o_popupMenu.MenuCommands.Add(mc)
             End If

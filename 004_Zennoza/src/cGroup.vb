@@ -64,7 +64,7 @@ Imports DravaRex
         Me.Layers = New ArrayList
 
         'group properties
-        Me.mUniqueId = Zennoza.ShellForm.CreateUniqueId
+        Me.mUniqueId = goPublic.CreateUniqueId
         Me.mAnimated = False
         Me.mExpanded = True
         Me.mTag = ""
@@ -93,12 +93,12 @@ Imports DravaRex
         For Each layer As cLayer In Layers
             For Each mapObject As cMapObject In layer.MapObjects
                 If Not mapObject.ProfileIndex = -1 Then
-                    Zennoza.ShellForm.RemoveFromProfile(mapObject, False)
+                    goPublic.RemoveFromProfile(mapObject, False)
                 End If
 
                 For Each segment As cMapObject In mapObject.Segments
                     If Not segment.ProfileIndex = -1 Then
-                        Zennoza.ShellForm.RemoveFromProfile(segment, False)
+                        goPublic.RemoveFromProfile(segment, False)
                     End If
                 Next
             Next
@@ -140,7 +140,7 @@ Imports DravaRex
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim newGroup As New cGroup
 
-        newGroup.Layers = Zennoza.ShellForm.CloneLayers(Me.Layers)
+        newGroup.Layers = goPublic.CloneLayers(Me.Layers)
 
 
         newGroup.mAnimated = Me.mAnimated
@@ -290,47 +290,47 @@ Imports DravaRex
         Select Case action
             Case "exchild"
                 frmMain.Cursor = System.Windows.Forms.Cursors.WaitCursor
-                Zennoza.ShellForm.SetInfoText(GetLanguageValue(589), False)
+                goPublic.SetInfoText(GetLanguageValue(589), False)
                 ' The range is 0 to Count - 1, matching Progress.Value = i in the loop.
-                Zennoza.ShellForm.SetProgressBar(0, Me.Layers.Count - 1, 0, False)
+                goPublic.SetProgressBar(0, Me.Layers.Count - 1, 0, False)
                 Dim layer As cLayer = Nothing
                 For i As Integer = 0 To Me.Layers.Count - 1
                     layer = Me.Layers.Item(i)
                     layer.Expanded = True
                     layer.ProjectNode.Expanded = True
-                    Zennoza.ShellForm.Progress.Value = i
+                    goPublic.Progress.Value = i
                 Next
                 ' Expanding changes saved state, so the project is marked unsaved and an undo step
                 ' is recorded.
-                Zennoza.ShellForm.ProjectSaved = False
-                Zennoza.ShellForm.ProjectDefault = False
-                Zennoza.ShellForm.Edit.RecordHistory(GetLanguageValue(592))
-                Zennoza.ShellForm.SetProgressBar(0, 0, 0, True)
-                Zennoza.ShellForm.SetInfoText("", True)
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(GetLanguageValue(592))
+                goPublic.SetProgressBar(0, 0, 0, True)
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = System.Windows.Forms.Cursors.Default
 
             Case "clchild"
                 frmMain.Cursor = System.Windows.Forms.Cursors.WaitCursor
-                Zennoza.ShellForm.SetInfoText(GetLanguageValue(590), False)
-                Zennoza.ShellForm.SetProgressBar(0, Me.Layers.Count - 1, 0, False)
+                goPublic.SetInfoText(GetLanguageValue(590), False)
+                goPublic.SetProgressBar(0, Me.Layers.Count - 1, 0, False)
                 Dim layer As cLayer = Nothing
                 For i As Integer = 0 To Me.Layers.Count - 1
                     layer = Me.Layers.Item(i)
                     layer.Expanded = False
                     layer.ProjectNode.Expanded = False
-                    Zennoza.ShellForm.Progress.Value = i
+                    goPublic.Progress.Value = i
                 Next
-                Zennoza.ShellForm.ProjectSaved = False
-                Zennoza.ShellForm.ProjectDefault = False
-                Zennoza.ShellForm.Edit.RecordHistory(GetLanguageValue(593))
-                Zennoza.ShellForm.SetProgressBar(0, 0, 0, True)
-                Zennoza.ShellForm.SetInfoText("", True)
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(GetLanguageValue(593))
+                goPublic.SetProgressBar(0, 0, 0, True)
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = System.Windows.Forms.Cursors.Default
 
             Case "all"
                 'select all layers in group
                 frmMain.Cursor = System.Windows.Forms.Cursors.WaitCursor
-                Zennoza.ShellForm.SetInfoText(GetLanguageValue(90), False)
+                goPublic.SetInfoText(GetLanguageValue(90), False)
                 ' SelectionInProgress is set and SelectSameLevel is cleared while layer nodes are
                 ' selected one by one. Then AfterSelection runs once at the end, so the flags must
                 ' be restored before it.
@@ -347,18 +347,18 @@ Imports DravaRex
                 frmMain.fExplorer.SelectionInProgress = False
                 frmMain.fExplorer.AfterSelection()
                 frmMain.fExplorer.treeProject.ResumeLayout()
-                Zennoza.ShellForm.SetInfoText("", True)
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = System.Windows.Forms.Cursors.Default
 
             Case "sort"
                 'sort collection of layers
-                Zennoza.ShellForm.SortProject(Me.Layers, False)
+                goPublic.SortProject(Me.Layers, False)
 
             Case "copy"
                 frmMain.Cursor = System.Windows.Forms.Cursors.WaitCursor
-                Zennoza.ShellForm.SetInfoText(GetLanguageValue(591), False)
+                goPublic.SetInfoText(GetLanguageValue(591), False)
 
-                Zennoza.ShellForm.SetProgressBar(0, Me.Layers.Count - 1, 0, False)
+                goPublic.SetProgressBar(0, Me.Layers.Count - 1, 0, False)
 
                 'make copy of map objects of all layers in a new layer
                 Dim newLayer As New cLayer
@@ -368,8 +368,8 @@ Imports DravaRex
                 Dim layer As cLayer = Nothing
                 For i As Integer = 0 To Me.Layers.Count - 1
                     layer = Me.Layers.Item(i)
-                    newLayer.MapObjects.AddRange(Zennoza.ShellForm.CloneMapObjects(layer.MapObjects))
-                    Zennoza.ShellForm.Progress.Value = i
+                    newLayer.MapObjects.AddRange(goPublic.CloneMapObjects(layer.MapObjects))
+                    goPublic.Progress.Value = i
                 Next
 
                 ' The copy is appended, so newIndex is always the last index.
@@ -382,12 +382,12 @@ Imports DravaRex
                 ' is looked up from ProjectNode.Key, so ProjectNode must be set here.
                 frmMain.fExplorer.PopulateProject("G" & info.GroupIndex.ToString & "_" & newIndex.ToString & "_", True)
 
-                Zennoza.ShellForm.ProjectSaved = False
-                Zennoza.ShellForm.ProjectDefault = False
-                Zennoza.ShellForm.Edit.RecordHistory(GetLanguageValue(594))
+                goPublic.ProjectSaved = False
+                goPublic.ProjectDefault = False
+                goPublic.Edit.RecordHistory(GetLanguageValue(594))
 
-                Zennoza.ShellForm.SetProgressBar(0, 0, 0, True)
-                Zennoza.ShellForm.SetInfoText("", True)
+                goPublic.SetProgressBar(0, 0, 0, True)
+                goPublic.SetInfoText("", True)
                 frmMain.Cursor = System.Windows.Forms.Cursors.Default
         End Select
     End Sub
@@ -409,10 +409,10 @@ Imports DravaRex
         Me.mName = BinReader.ReadString
         Me.mNote = BinReader.ReadString
 
-        Zennoza.ShellForm.ReadBytes(BinReader, Me.mImageBytes)
+        goPublic.ReadBytes(BinReader, Me.mImageBytes)
 
         Me.mTreeImage = ByteArrayToImage(Me.mImageBytes)
-        Zennoza.ShellForm.ReadImageName(BinReader, Build, Me.mTreeImage)
+        goPublic.ReadImageName(BinReader, Build, Me.mTreeImage)
 
         Me.mVisible = BinReader.ReadBoolean
         Me.mDetectable = BinReader.ReadBoolean
@@ -424,7 +424,7 @@ Imports DravaRex
             Dim layer As New cLayer
             layer.Open(BinReader, ShowProgress, IsProtected, Build)
             Me.Layers.Add(layer)
-            If ShowProgress Then Zennoza.ShellForm.Progress.Value += 1
+            If ShowProgress Then goPublic.Progress.Value += 1
         Next
 
     End Sub
@@ -447,8 +447,8 @@ Imports DravaRex
 
         BinWriter.Write(Me.mName)
         BinWriter.Write(Me.mNote)
-        Zennoza.ShellForm.WriteBytes(BinWriter, Me.mImageBytes)
-        Zennoza.ShellForm.WriteImageName(BinWriter, Me.mTreeImage)
+        goPublic.WriteBytes(BinWriter, Me.mImageBytes)
+        goPublic.WriteImageName(BinWriter, Me.mTreeImage)
         BinWriter.Write(Me.mVisible)
         BinWriter.Write(Me.mDetectable)
 
@@ -465,7 +465,7 @@ Imports DravaRex
         For Each layer As cLayer In Me.Layers
             If layer.Copyright < 1 Then
                 layer.Save(BinWriter, ShowProgress)
-                If ShowProgress Then Zennoza.ShellForm.Progress.Value += 1
+                If ShowProgress Then goPublic.Progress.Value += 1
             End If
         Next
 
@@ -514,11 +514,11 @@ Imports DravaRex
         Dim wpt As DravaRex.gpx11.wptType = Nothing
 
 
-        gpx.creator = CStr(Zennoza.ShellForm.Script.ProductName)
+        gpx.creator = CStr(goPublic.Script.ProductName)
         gpx.version = "1.1"
 
         gpx.metadata = New DravaRex.gpx11.metadataType
-        gpx.metadata.desc = GetLanguageValue(443, CStr(Zennoza.ShellForm.Script.ProductName))
+        gpx.metadata.desc = GetLanguageValue(443, CStr(goPublic.Script.ProductName))
         gpx.metadata.time = Date.Now
         gpx.metadata.timeSpecified = True
 
@@ -526,8 +526,8 @@ Imports DravaRex
         gpx.metadata.link = New DravaRex.gpx11.linkType(1) {}
 
         Dim link As New DravaRex.gpx11.linkType
-        link.text = CStr(Zennoza.ShellForm.Script.ProductName)
-        link.href = CStr(Zennoza.ShellForm.Script.Website)
+        link.text = CStr(goPublic.Script.ProductName)
+        link.href = CStr(goPublic.Script.Website)
         gpx.metadata.link(0) = link
 
         ' VB array bounds are upper bounds, so each array gets one more slot than it has items.
@@ -715,12 +715,12 @@ Imports DravaRex
             Me.mTreeImage = Value
 
             If Me.mTreeImage IsNot Nothing Then
-                Me.mTreeImage.Tag = Zennoza.ShellForm.ImagePropertyTag
+                Me.mTreeImage.Tag = goPublic.ImagePropertyTag
             End If
 
-            ' The stored bytes come from ShellForm.ImageBytes, not from Value. That must hold the
+            ' The stored bytes come from goPublic.ImageBytes, not from Value. That must hold the
             ' bytes of the image being assigned, because Save writes mImageBytes.
-            Me.mImageBytes = Zennoza.ShellForm.ImageBytes 'save image as byte array
+            Me.mImageBytes = goPublic.ImageBytes 'save image as byte array
 
             If Not Me.ProjectNode Is Nothing Then
                 Me.ProjectNode.Image = Me.mTreeImage
@@ -737,9 +737,9 @@ Imports DravaRex
             If Not Me.ProjectNode Is Nothing Then
                 ' The event is suppressed so that checking the node does not feed back into the
                 ' visibility handling. It is re-enabled right after.
-                Zennoza.ShellForm.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 Me.ProjectNode.Checked = Value
-                Zennoza.ShellForm.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property
@@ -759,6 +759,6 @@ Imports DravaRex
 
     ' The first value a saved group writes: the language of the program that saved it.
     Private Function GetLanguageID() As String
-        Return Zennoza.ShellForm.Settings.Language
+        Return goPublic.Settings.Language
     End Function
 End Class

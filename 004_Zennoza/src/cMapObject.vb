@@ -131,7 +131,7 @@ Public MustInherit Class cMapObject
         Segments = New ArrayList
         Content = New ArrayList
         ' Every instance, including a copy, gets its own id.
-        mo_UniqueId = gen.CreateUniqueId
+        mo_UniqueId = goPublic.CreateUniqueId
         mo_Expanded = True
         mo_Tag = ""
         mo_Selected = False
@@ -159,28 +159,28 @@ Public MustInherit Class cMapObject
         mo_Name = ""
         mo_Note = ""
         mo_TreeImage = Nothing
-        mo_PointDefaultName = gen.GetLanguageValue(gen.mcLanguage_LabelPointAbbreviation) & gen.mcParamPointsCount & gen.mcEmptyString
+        mo_PointDefaultName = goPublic.GetLanguageValue(goPublic.mcLanguage_LabelPointAbbreviation) & goPublic.mcParamPointsCount & goPublic.mcEmptyString
         mo_Visible = True
         mo_Detectable = True
         mo_Moveable = True
         mo_ShowLine = True
-        mo_ShowDirection = gen.GetLanguageValue(gen.mcLanguage_ValueNo)
+        mo_ShowDirection = goPublic.GetLanguageValue(goPublic.mcLanguage_ValueNo)
         mo_ShowPoints = True
-        mo_ShowLabels = gen.GetLanguageValue(gen.mcLanguage_ValueNone)
+        mo_ShowLabels = goPublic.GetLanguageValue(goPublic.mcLanguage_ValueNone)
         mo_ShowCurve = False
         mo_LineWidth = 4
         mo_LineColor = Color.Blue
         mo_LineTransparency = 0
-        mo_LineStyle = gen.GetLanguageValue(gen.mcLanguage_ValueSolid)
+        mo_LineStyle = goPublic.GetLanguageValue(goPublic.mcLanguage_ValueSolid)
         mo_LineCapSize = 3
         mo_PointWidth = 4
         mo_PointColor = Color.White
         mo_PointTransparency = 0
         mo_FillColor = Color.White
         mo_FillTransparency = 120
-        mo_FillStyle = gen.GetLanguageValue(gen.mcLanguage_ValueSolid)
+        mo_FillStyle = goPublic.GetLanguageValue(goPublic.mcLanguage_ValueSolid)
         mo_FillStyleColor = Color.Black
-        mo_LabelFont = New Font(gen.mcFont_MicrosoftSansSerif, 8, FontStyle.Regular)
+        mo_LabelFont = New Font(goPublic.mcFont_MicrosoftSansSerif, 8, FontStyle.Regular)
         mo_LabelForeColor = Color.Black
         mo_LabelBackColor = Color.White
         mo_LabelBorderColor = Color.Black
@@ -206,7 +206,7 @@ Public MustInherit Class cMapObject
         Points = New ArrayList
         Segments = New ArrayList
         Content = New ArrayList
-        mo_UniqueId = gen.CreateUniqueId
+        mo_UniqueId = goPublic.CreateUniqueId
         mo_Expanded = MapObject.Expanded
         mo_Tag = MapObject.Tag
         mo_Selected = False
@@ -482,8 +482,8 @@ Public MustInherit Class cMapObject
 
                 ' The bearing describes the leg leaving PrevPoint, which is why it is stored on
                 ' the previous point and not on this one.
-                PrevPoint.Bearing = gen.CalculateBearingWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude, True)
-                Point.Distance = gen.CalculateDistanceWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude)
+                PrevPoint.Bearing = goPublic.CalculateBearingWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude, True)
+                Point.Distance = goPublic.CalculateDistanceWgs(PrevPoint.Longitude, PrevPoint.Latitude, Point.Longitude, Point.Latitude)
                 ' Running sum from the first point. For example, legs of 100 and 250 give totals
                 ' 0, 100 and 350.
                 Point.TotalDistance = PrevPoint.TotalDistance + Point.Distance
@@ -501,11 +501,11 @@ Public MustInherit Class cMapObject
             ' current points exactly.
             PrepareBounds(Point)
 
-            ' gen.mcParamPointsCount in the default name is replaced by the 1-based position
+            ' goPublic.mcParamPointsCount in the default name is replaced by the 1-based position
             ' formatted with settings.PointNameFormat; with format "000" the third point gets 003.
             ' Names follow position, so inserting a point renumbers every point after it.
             If settings.AutoRenamePointsAfterEdit And mo_PointDefaultName <> "" Then
-                Point.Name = Replace(mo_PointDefaultName, gen.mcParamPointsCount, (i + 1).ToString(settings.PointNameFormat))
+                Point.Name = Replace(mo_PointDefaultName, goPublic.mcParamPointsCount, (i + 1).ToString(settings.PointNameFormat))
             End If
         Next
 
@@ -596,7 +596,7 @@ Public MustInherit Class cMapObject
     ''' </summary>
     Public Overridable Function LoadDefaultProperties(ByVal MapObjectType As String) As Boolean
 
-        Dim ConfigFileName As String = gen.ApplicationDataFolder & gen.mcFolder_MapObjects & MapObjectType & gen.mcExtension_PreConfigFile
+        Dim ConfigFileName As String = goPublic.ApplicationDataFolder & goPublic.mcFolder_MapObjects & MapObjectType & goPublic.mcExtension_PreConfigFile
         If Not System.IO.File.Exists(ConfigFileName) Then Return False
 
         Try
@@ -609,9 +609,9 @@ Public MustInherit Class cMapObject
             ' field names, so one inserted or reordered field shifts every value after it.
             mo_Expanded = BinReader.ReadBoolean
             mo_DrawNameInCenter = BinReader.ReadBoolean
-            gen.ReadBytes(BinReader, mo_TreeImageBytes)
-            mo_TreeImage = gen.ByteArrayToImage(mo_TreeImageBytes)
-            gen.ReadImageName(BinReader, CInt(Script.ApplicationImageCount), mo_TreeImage)
+            goPublic.ReadBytes(BinReader, mo_TreeImageBytes)
+            mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
+            goPublic.ReadImageName(BinReader, CInt(Script.ApplicationImageCount), mo_TreeImage)
             mo_PointDefaultName = BinReader.ReadString
             mo_Visible = BinReader.ReadBoolean
             mo_Detectable = BinReader.ReadBoolean
@@ -619,16 +619,16 @@ Public MustInherit Class cMapObject
             mo_ShowLine = BinReader.ReadBoolean
             ' These display strings are stored as language ids and mapped back here, so the file
             ' does not depend on the interface language in which it was saved.
-            mo_ShowDirection = gen.LangIdToPropertyString(BinReader.ReadString)
+            mo_ShowDirection = goPublic.LangIdToPropertyString(BinReader.ReadString)
             mo_ShowPoints = BinReader.ReadBoolean
-            mo_ShowLabels = gen.LangIdToPropertyString(BinReader.ReadString)
+            mo_ShowLabels = goPublic.LangIdToPropertyString(BinReader.ReadString)
             mo_ShowCurve = BinReader.ReadBoolean
             mo_LineWidth = BinReader.ReadInt32
             ' Colours are stored as ToArgb integers, alpha included.
             Color = BinReader.ReadInt32
             mo_LineColor = System.Drawing.Color.FromArgb(Color)
             mo_LineTransparency = BinReader.ReadInt32
-            mo_LineStyle = gen.LangIdToPropertyString(BinReader.ReadString)
+            mo_LineStyle = goPublic.LangIdToPropertyString(BinReader.ReadString)
             mo_LineCapSize = BinReader.ReadInt32
             mo_PointWidth = BinReader.ReadInt32
             Color = BinReader.ReadInt32
@@ -637,15 +637,15 @@ Public MustInherit Class cMapObject
             Color = BinReader.ReadInt32
             mo_FillColor = System.Drawing.Color.FromArgb(Color)
             mo_FillTransparency = BinReader.ReadInt32
-            mo_FillStyle = gen.LangIdToPropertyString(BinReader.ReadString)
+            mo_FillStyle = goPublic.LangIdToPropertyString(BinReader.ReadString)
             Color = BinReader.ReadInt32
             mo_FillStyleColor = System.Drawing.Color.FromArgb(Color)
             Dim FontName As String = BinReader.ReadString
             Dim FontSize As Single = BinReader.ReadSingle
             Dim FontStyle As Integer = BinReader.ReadInt32
-            ' The style is stored as an integer through gen.FontStyleToInteger and restored
-            ' through gen.IntegerToFontStyle.
-            mo_LabelFont = New Font(FontName, FontSize, gen.IntegerToFontStyle(FontStyle))
+            ' The style is stored as an integer through goPublic.FontStyleToInteger and restored
+            ' through goPublic.IntegerToFontStyle.
+            mo_LabelFont = New Font(FontName, FontSize, goPublic.IntegerToFontStyle(FontStyle))
             Color = BinReader.ReadInt32
             mo_LabelForeColor = System.Drawing.Color.FromArgb(Color)
             Color = BinReader.ReadInt32
@@ -697,39 +697,39 @@ Public MustInherit Class cMapObject
 
         Try
 
-            Dim ConfigFileName As String = gen.ApplicationDataFolder & gen.mcFolder_MapObjects & MapObjectType & gen.mcExtension_PreConfigFile
+            Dim ConfigFileName As String = goPublic.ApplicationDataFolder & goPublic.mcFolder_MapObjects & MapObjectType & goPublic.mcExtension_PreConfigFile
             Dim MapObjectPropertiesFile As New System.IO.FileStream(ConfigFileName, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Read)
             Dim BinWriter As New System.IO.BinaryWriter(MapObjectPropertiesFile)
 
             ' This write order is the file format read by LoadDefaultProperties.
             BinWriter.Write(mo_Expanded)
             BinWriter.Write(mo_DrawNameInCenter)
-            gen.WriteBytes(BinWriter, mo_TreeImageBytes)
-            gen.WriteImageName(BinWriter, mo_TreeImage)
+            goPublic.WriteBytes(BinWriter, mo_TreeImageBytes)
+            goPublic.WriteImageName(BinWriter, mo_TreeImage)
             BinWriter.Write(mo_PointDefaultName)
             BinWriter.Write(mo_Visible)
             BinWriter.Write(mo_Detectable)
             BinWriter.Write(mo_Moveable)
             BinWriter.Write(mo_ShowLine)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_ShowDirection))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowDirection))
             BinWriter.Write(mo_ShowPoints)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_ShowLabels))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowLabels))
             BinWriter.Write(mo_ShowCurve)
             BinWriter.Write(mo_LineWidth)
             BinWriter.Write(mo_LineColor.ToArgb)
             BinWriter.Write(mo_LineTransparency)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_LineStyle))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_LineStyle))
             BinWriter.Write(mo_LineCapSize)
             BinWriter.Write(mo_PointWidth)
             BinWriter.Write(mo_PointColor.ToArgb)
             BinWriter.Write(mo_PointTransparency)
             BinWriter.Write(mo_FillColor.ToArgb)
             BinWriter.Write(mo_FillTransparency)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_FillStyle))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_FillStyle))
             BinWriter.Write(mo_FillStyleColor.ToArgb)
             BinWriter.Write(mo_LabelFont.Name)
             BinWriter.Write(mo_LabelFont.Size)
-            BinWriter.Write(gen.FontStyleToInteger(mo_LabelFont.Style))
+            BinWriter.Write(goPublic.FontStyleToInteger(mo_LabelFont.Style))
             BinWriter.Write(mo_LabelForeColor.ToArgb)
             BinWriter.Write(mo_LabelBackColor.ToArgb)
             BinWriter.Write(mo_LabelBorderColor.ToArgb)
@@ -755,7 +755,7 @@ Public MustInherit Class cMapObject
             LogError(Script.CurrentSub, Script.CurrentSource, "cMapObject", "SaveDefaultProperties", c1, ex.Message, "", True)
         End Try
 
-        SetInfoText(gen.mcEmptyString, True)
+        SetInfoText(goPublic.mcEmptyString, True)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -783,23 +783,23 @@ Public MustInherit Class cMapObject
         Dim Group As cGroup = CType(Groups(ObjectInfo.GroupIndex), cGroup)
         Dim Layer As cLayer = CType(Group.Layers(ObjectInfo.LayerIndex), cLayer)
 
-        Dim ObjectPath As String = gen.mcEmptyString
+        Dim ObjectPath As String = goPublic.mcEmptyString
         If Temp.mo_IsSegment Then
             Dim MapObject As cMapObject = CType(Layer.MapObjects(ObjectInfo.MapObjectIndex), cMapObject)
             MapObject.Segments.Insert(ObjectInfo.SegmentIndex + 1, Temp)
             ' The path names the inserted copy so PopulateProject can select it. Its +1 must stay
             ' in step with the Insert index above.
-            ObjectPath = Temp.GetType.Name & gen.ptGroupIndex & ObjectInfo.GroupIndex.ToString & gen.ptLayerIndex & ObjectInfo.LayerIndex.ToString & gen.ptObjectIndex & ObjectInfo.MapObjectIndex.ToString & gen.ptSegmentIndex & (ObjectInfo.SegmentIndex + 1).ToString
+            ObjectPath = Temp.GetType.Name & goPublic.ptGroupIndex & ObjectInfo.GroupIndex.ToString & goPublic.ptLayerIndex & ObjectInfo.LayerIndex.ToString & goPublic.ptObjectIndex & ObjectInfo.MapObjectIndex.ToString & goPublic.ptSegmentIndex & (ObjectInfo.SegmentIndex + 1).ToString
         Else
             Layer.MapObjects.Insert(ObjectInfo.MapObjectIndex + 1, Temp)
-            ObjectPath = Temp.GetType.Name & gen.ptGroupIndex & ObjectInfo.GroupIndex.ToString & gen.ptLayerIndex & ObjectInfo.LayerIndex.ToString & gen.ptObjectIndex & (ObjectInfo.MapObjectIndex + 1).ToString & gen.ptSegmentIndex & ObjectInfo.SegmentIndex.ToString
+            ObjectPath = Temp.GetType.Name & goPublic.ptGroupIndex & ObjectInfo.GroupIndex.ToString & goPublic.ptLayerIndex & ObjectInfo.LayerIndex.ToString & goPublic.ptObjectIndex & (ObjectInfo.MapObjectIndex + 1).ToString & goPublic.ptSegmentIndex & ObjectInfo.SegmentIndex.ToString
         End If
 
         frmMain.fExplorer.PopulateProject(ObjectPath, True)
         RedrawScreen(False, True, True, False, True)
         Edit.RecordHistory(GetLanguageValue(1303, mo_Name, "", "", "", "", "", ""))
 
-        SetInfoText(gen.mcEmptyString, True)
+        SetInfoText(goPublic.mcEmptyString, True)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -847,7 +847,7 @@ Public MustInherit Class cMapObject
             If Distance >= 0 And Distance <= mo_LineWidth / 2 + settings.MouseMoveSensitivityPix Then
 
                 Index = i
-                Point.Name = PointA.Name & gen.mcPointNameSeparator & PointB.Name
+                Point.Name = PointA.Name & goPublic.mcPointNameSeparator & PointB.Name
                 ' Inserting at index i puts the new point between PointA (i - 1) and PointB (i),
                 ' which keeps the order along the line.
                 Points.Insert(Index, Point)
@@ -874,7 +874,7 @@ Public MustInherit Class cMapObject
         If Not mo_ProfileIndex = -1 Then RedrawProfile(mo_ProfileIndex, True)
         If bFromMiddleClick = False Then Edit.RecordHistory(GetLanguageValue(1556, "", "", "", "", "", "", ""))
         If bFromMiddleClick = False Then
-            SetInfoText(gen.mcEmptyString, True)
+            SetInfoText(goPublic.mcEmptyString, True)
             frmMain.Cursor = Cursors.Default
         End If
 
@@ -969,7 +969,7 @@ Public MustInherit Class cMapObject
         Else
             frmMain.btnZoomOut.Enabled = True
         End If
-        frmMain.SendSystemMessage(gen.mcEventFindOnMap, "", Nothing)
+        frmMain.SendSystemMessage(goPublic.mcEventFindOnMap, "", Nothing)
 
         ' The real-time image is cleared first, so an earlier mark is wiped before MarkOnMap draws
         ' this object.
@@ -1068,15 +1068,15 @@ Public MustInherit Class cMapObject
                 mo_Detectable = BinReader.ReadBoolean
                 mo_Moveable = BinReader.ReadBoolean
                 mo_ShowLine = BinReader.ReadBoolean
-                mo_ShowDirection = gen.LangIdToPropertyString(BinReader.ReadString)
+                mo_ShowDirection = goPublic.LangIdToPropertyString(BinReader.ReadString)
                 mo_ShowPoints = BinReader.ReadBoolean
-                mo_ShowLabels = gen.LangIdToPropertyString(BinReader.ReadString)
+                mo_ShowLabels = goPublic.LangIdToPropertyString(BinReader.ReadString)
                 mo_ShowCurve = BinReader.ReadBoolean
                 mo_LineWidth = BinReader.ReadInt32
                 Color = BinReader.ReadInt32
                 mo_LineColor = System.Drawing.Color.FromArgb(Color)
                 mo_LineTransparency = BinReader.ReadInt32
-                mo_LineStyle = gen.LangIdToPropertyString(BinReader.ReadString)
+                mo_LineStyle = goPublic.LangIdToPropertyString(BinReader.ReadString)
                 mo_LineCapSize = BinReader.ReadInt32
                 mo_PointWidth = BinReader.ReadInt32
                 Color = BinReader.ReadInt32
@@ -1085,13 +1085,13 @@ Public MustInherit Class cMapObject
                 Color = BinReader.ReadInt32
                 mo_FillColor = System.Drawing.Color.FromArgb(Color)
                 mo_FillTransparency = BinReader.ReadInt32
-                mo_FillStyle = gen.LangIdToPropertyString(BinReader.ReadString)
+                mo_FillStyle = goPublic.LangIdToPropertyString(BinReader.ReadString)
                 Color = BinReader.ReadInt32
                 mo_FillStyleColor = System.Drawing.Color.FromArgb(Color)
                 Dim FontName As String = BinReader.ReadString
                 Dim FontSize As Single = BinReader.ReadSingle
                 Dim FontStyle As Integer = BinReader.ReadInt32
-                mo_LabelFont = New Font(FontName, FontSize, gen.IntegerToFontStyle(FontStyle))
+                mo_LabelFont = New Font(FontName, FontSize, goPublic.IntegerToFontStyle(FontStyle))
                 Color = BinReader.ReadInt32
                 mo_LabelForeColor = System.Drawing.Color.FromArgb(Color)
                 Color = BinReader.ReadInt32
@@ -1152,7 +1152,7 @@ Public MustInherit Class cMapObject
         End If
 
         If MultiMode = False Then
-            SetInfoText(gen.mcEmptyString, True)
+            SetInfoText(goPublic.mcEmptyString, True)
             SetMouseCursor(Cursors.Default)
         End If
 
@@ -1180,25 +1180,25 @@ Public MustInherit Class cMapObject
             BinWriter.Write(mo_Detectable)
             BinWriter.Write(mo_Moveable)
             BinWriter.Write(mo_ShowLine)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_ShowDirection))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowDirection))
             BinWriter.Write(mo_ShowPoints)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_ShowLabels))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_ShowLabels))
             BinWriter.Write(mo_ShowCurve)
             BinWriter.Write(mo_LineWidth)
             BinWriter.Write(mo_LineColor.ToArgb)
             BinWriter.Write(mo_LineTransparency)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_LineStyle))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_LineStyle))
             BinWriter.Write(mo_LineCapSize)
             BinWriter.Write(mo_PointWidth)
             BinWriter.Write(mo_PointColor.ToArgb)
             BinWriter.Write(mo_PointTransparency)
             BinWriter.Write(mo_FillColor.ToArgb)
             BinWriter.Write(mo_FillTransparency)
-            BinWriter.Write(gen.PropertyStringToLangId(mo_FillStyle))
+            BinWriter.Write(goPublic.PropertyStringToLangId(mo_FillStyle))
             BinWriter.Write(mo_FillStyleColor.ToArgb)
             BinWriter.Write(mo_LabelFont.Name)
             BinWriter.Write(mo_LabelFont.Size)
-            BinWriter.Write(gen.FontStyleToInteger(mo_LabelFont.Style))
+            BinWriter.Write(goPublic.FontStyleToInteger(mo_LabelFont.Style))
             BinWriter.Write(mo_LabelForeColor.ToArgb)
             BinWriter.Write(mo_LabelBackColor.ToArgb)
             BinWriter.Write(mo_LabelBorderColor.ToArgb)
@@ -1236,7 +1236,7 @@ Public MustInherit Class cMapObject
                             MessageBoxIcon.Error)
         End Try
 
-        SetInfoText(gen.mcEmptyString, True)
+        SetInfoText(goPublic.mcEmptyString, True)
         SetMouseCursor(Cursors.Default)
 
     End Sub
@@ -1249,7 +1249,7 @@ Public MustInherit Class cMapObject
 
     ''' <summary>
     ''' One longitude and latitude pair per point, longitude first. The local decimal separator is
-    ''' swapped for gen.mcDecimalPoint so the text is the same on every culture. No points give an
+    ''' swapped for goPublic.mcDecimalPoint so the text is the same on every culture. No points give an
     ''' empty string.
     ''' </summary>
     Public Function PointsToString() As String
@@ -1257,18 +1257,18 @@ Public MustInherit Class cMapObject
         Dim Result As String = ""
 
         For Each Point As cPoint In Points
-            Result = Result & Point.Longitude.ToString.Replace(DecimalSeparator, gen.mcDecimalPoint) & gen.mcValueSeparator & Point.Latitude.ToString.Replace(DecimalSeparator, gen.mcDecimalPoint) & gen.mcItemSeparator
+            Result = Result & Point.Longitude.ToString.Replace(DecimalSeparator, goPublic.mcDecimalPoint) & goPublic.mcValueSeparator & Point.Latitude.ToString.Replace(DecimalSeparator, goPublic.mcDecimalPoint) & goPublic.mcItemSeparator
         Next
 
         ' TrimEnd strips trailing '#' characters, so it removes the final item separator only
-        ' while gen.mcItemSeparator is "#".
+        ' while goPublic.mcItemSeparator is "#".
         Return Result.TrimEnd("#"c)
 
     End Function
 
     ''' <summary>
     ''' One name and note pair per point, in the same order as PointsToString. Separators in names
-    ''' and notes, and line breaks in notes, become gen.mcSeparatorReplacement, so splitting the
+    ''' and notes, and line breaks in notes, become goPublic.mcSeparatorReplacement, so splitting the
     ''' result cannot break a pair apart.
     ''' </summary>
     Public Function PointsToInfo() As String
@@ -1276,7 +1276,7 @@ Public MustInherit Class cMapObject
         Dim Result As String = ""
 
         For Each Point As cPoint In Points
-            Result = Result & Point.Name.Replace(gen.mcItemSeparator, gen.mcSeparatorReplacement).Replace(gen.mcValueSeparator, gen.mcSeparatorReplacement) & gen.mcValueSeparator & Point.Note.Replace(gen.mcLineBreak, gen.mcSeparatorReplacement).Replace(gen.mcItemSeparator, gen.mcSeparatorReplacement).Replace(gen.mcValueSeparator, gen.mcSeparatorReplacement) & gen.mcItemSeparator
+            Result = Result & Point.Name.Replace(goPublic.mcItemSeparator, goPublic.mcSeparatorReplacement).Replace(goPublic.mcValueSeparator, goPublic.mcSeparatorReplacement) & goPublic.mcValueSeparator & Point.Note.Replace(goPublic.mcLineBreak, goPublic.mcSeparatorReplacement).Replace(goPublic.mcItemSeparator, goPublic.mcSeparatorReplacement).Replace(goPublic.mcValueSeparator, goPublic.mcSeparatorReplacement) & goPublic.mcItemSeparator
         Next
 
         Return Result.TrimEnd("#"c)
@@ -1544,20 +1544,20 @@ Public MustInherit Class cMapObject
         DrawingToDelimitedString &= mo_Visible.ToString & Delimiter
         DrawingToDelimitedString &= mo_ShowPoints.ToString & Delimiter
         DrawingToDelimitedString &= mo_PointWidth.ToString & Delimiter
-        DrawingToDelimitedString &= gen.ColorToRgbString(mo_PointColor) & Delimiter
+        DrawingToDelimitedString &= goPublic.ColorToRgbString(mo_PointColor) & Delimiter
         DrawingToDelimitedString &= mo_PointTransparency.ToString & Delimiter
         DrawingToDelimitedString &= mo_ShowLine.ToString & Delimiter
         DrawingToDelimitedString &= mo_LineWidth.ToString & Delimiter
-        DrawingToDelimitedString &= gen.ColorToRgbString(mo_LineColor) & Delimiter
+        DrawingToDelimitedString &= goPublic.ColorToRgbString(mo_LineColor) & Delimiter
         DrawingToDelimitedString &= mo_LineTransparency.ToString & Delimiter
         ' Line style goes out as the numeric DashStyle value, not the localized text.
-        DrawingToDelimitedString &= Val(gen.StringToDashStyle(mo_LineStyle)).ToString & Delimiter
+        DrawingToDelimitedString &= Val(goPublic.StringToDashStyle(mo_LineStyle)).ToString & Delimiter
         DrawingToDelimitedString &= mo_LineCapSize.ToString & Delimiter
-        DrawingToDelimitedString &= gen.ColorToRgbString(mo_FillColor) & Delimiter
+        DrawingToDelimitedString &= goPublic.ColorToRgbString(mo_FillColor) & Delimiter
         DrawingToDelimitedString &= mo_FillTransparency.ToString & Delimiter
         ' "False" marks no fill style; otherwise the numeric HatchStyle value is written.
-        DrawingToDelimitedString = DrawingToDelimitedString + IIf(mo_FillStyle = gen.NoneValue, "False", Val(gen.StringToHatchStyle(mo_FillStyle)).ToString) + Delimiter
-        DrawingToDelimitedString &= gen.ColorToRgbString(mo_FillStyleColor)
+        DrawingToDelimitedString = DrawingToDelimitedString + IIf(mo_FillStyle = goPublic.NoneValue, "False", Val(goPublic.StringToHatchStyle(mo_FillStyle)).ToString) + Delimiter
+        DrawingToDelimitedString &= goPublic.ColorToRgbString(mo_FillStyleColor)
 
     End Function
 
@@ -1571,28 +1571,28 @@ Public MustInherit Class cMapObject
             ' Any other field count leaves the style unchanged and also skips ValidateProperties.
             If Not Properties.Length = 15 Then Exit Sub
 
-            mo_Visible = gen.ConvertToBoolean(Properties(0), True)
-            mo_ShowPoints = gen.ConvertToBoolean(Properties(1), True)
+            mo_Visible = goPublic.ConvertToBoolean(Properties(0), True)
+            mo_ShowPoints = goPublic.ConvertToBoolean(Properties(1), True)
             ' Val returns 0 for text that is not numeric; ValidateProperties later raises such
             ' widths to 1.
             mo_PointWidth = CInt(Val(Properties(2)))
-            mo_PointColor = gen.RgbStringToColor(Properties(3))
+            mo_PointColor = goPublic.RgbStringToColor(Properties(3))
             mo_PointTransparency = CInt(Val(Properties(4)))
-            mo_ShowLine = gen.ConvertToBoolean(Properties(5), True)
+            mo_ShowLine = goPublic.ConvertToBoolean(Properties(5), True)
             mo_LineWidth = CInt(Val(Properties(6)))
-            mo_LineColor = gen.RgbStringToColor(Properties(7))
+            mo_LineColor = goPublic.RgbStringToColor(Properties(7))
             mo_LineTransparency = CInt(Val(Properties(8)))
-            mo_LineStyle = gen.DashStyleToString(CInt(Val(Properties(9))))
+            mo_LineStyle = goPublic.DashStyleToString(CInt(Val(Properties(9))))
             mo_LineCapSize = CInt(Val(Properties(10)))
-            mo_FillColor = gen.RgbStringToColor(Properties(11))
+            mo_FillColor = goPublic.RgbStringToColor(Properties(11))
             mo_FillTransparency = CInt(Val(Properties(12)))
-            mo_FillStyle = CStr(IIf(Properties(13) = "False", gen.NoneValue, gen.HatchStyleToString(CInt(Val(Properties(13))))))
-            mo_FillStyleColor = gen.RgbStringToColor(Properties(14))
+            mo_FillStyle = CStr(IIf(Properties(13) = "False", goPublic.NoneValue, goPublic.HatchStyleToString(CInt(Val(Properties(13))))))
+            mo_FillStyleColor = goPublic.RgbStringToColor(Properties(14))
 
         Catch ex As Exception
             ' Fields parsed before an exception keep their new values, and validation below still
             ' runs.
-            LogError(Script.CurrentSub, Script.CurrentSource, "cMapObject", "DelimitedStringToDrawing", c1, ex.Message, Value & gen.mcValueSeparator & Delimiter, False)
+            LogError(Script.CurrentSub, Script.CurrentSource, "cMapObject", "DelimitedStringToDrawing", c1, ex.Message, Value & goPublic.mcValueSeparator & Delimiter, False)
         End Try
 
         ValidateProperties()
@@ -1605,28 +1605,28 @@ Public MustInherit Class cMapObject
     ''' </summary>
     Public Function DrawingToXml(ByVal xdoc As System.Xml.XmlDocument) As System.Xml.XmlNode
 
-        DrawingToXml = xdoc.CreateElement(gen.mcXmlDrawing)
+        DrawingToXml = xdoc.CreateElement(goPublic.mcXmlDrawing)
 
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeVisible, mo_Visible.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeShowPoints, mo_ShowPoints.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributePointWidth, mo_PointWidth.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributePointColor, gen.ColorToRgbString(mo_PointColor))
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributePointTransparency, mo_PointTransparency.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeShowLine, mo_ShowLine.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeLineWidth, mo_LineWidth.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeLineColor, gen.ColorToRgbString(mo_LineColor))
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeLineTransparency, mo_LineTransparency.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeLineStyle, Val(gen.StringToDashStyle(mo_LineStyle)).ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeLineCapSize, mo_LineCapSize.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeFillColor, gen.ColorToRgbString(mo_FillColor))
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeFillTransparency, mo_FillTransparency.ToString)
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeFillStyle, CStr(IIf(mo_FillStyle = gen.NoneValue, "False", Val(gen.StringToHatchStyle(mo_FillStyle)).ToString)))
-        XmlAppendAttribute(xdoc, DrawingToXml, gen.mcXmlAttributeFillStyleColor, gen.ColorToRgbString(mo_FillStyleColor))
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeVisible, mo_Visible.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeShowPoints, mo_ShowPoints.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributePointWidth, mo_PointWidth.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributePointColor, goPublic.ColorToRgbString(mo_PointColor))
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributePointTransparency, mo_PointTransparency.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeShowLine, mo_ShowLine.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeLineWidth, mo_LineWidth.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeLineColor, goPublic.ColorToRgbString(mo_LineColor))
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeLineTransparency, mo_LineTransparency.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeLineStyle, Val(goPublic.StringToDashStyle(mo_LineStyle)).ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeLineCapSize, mo_LineCapSize.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeFillColor, goPublic.ColorToRgbString(mo_FillColor))
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeFillTransparency, mo_FillTransparency.ToString)
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeFillStyle, CStr(IIf(mo_FillStyle = goPublic.NoneValue, "False", Val(goPublic.StringToHatchStyle(mo_FillStyle)).ToString)))
+        XmlAppendAttribute(xdoc, DrawingToXml, goPublic.mcXmlAttributeFillStyleColor, goPublic.ColorToRgbString(mo_FillStyleColor))
 
     End Function
 
     ''' <summary>
-    ''' Only the first element named gen.mcXmlDrawing among the GPX extensions is read; the rest are
+    ''' Only the first element named goPublic.mcXmlDrawing among the GPX extensions is read; the rest are
     ''' ignored. Missing attributes read as empty, so booleans fall back to True and numbers to 0
     ''' before clamping.
     ''' </summary>
@@ -1642,22 +1642,22 @@ Public MustInherit Class cMapObject
 
                 Select Case x.Name
 
-                    Case gen.mcXmlDrawing
-                        mo_Visible = gen.ConvertToBoolean(XmlAttributeToString(x, gen.mcXmlAttributeVisible), True)
-                        mo_ShowPoints = gen.ConvertToBoolean(XmlAttributeToString(x, gen.mcXmlAttributeShowPoints), True)
-                        mo_PointWidth = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributePointWidth)))
-                        mo_PointColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributePointColor))
-                        mo_PointTransparency = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributePointTransparency)))
-                        mo_ShowLine = gen.ConvertToBoolean(XmlAttributeToString(x, gen.mcXmlAttributeShowLine), True)
-                        mo_LineWidth = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineWidth)))
-                        mo_LineColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributeLineColor))
-                        mo_LineTransparency = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineTransparency)))
-                        mo_LineStyle = gen.DashStyleToString(CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineStyle))))
-                        mo_LineCapSize = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineCapSize)))
-                        mo_FillColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributeFillColor))
-                        mo_FillTransparency = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeFillTransparency)))
-                        mo_FillStyle = CStr(IIf(XmlAttributeToString(x, gen.mcXmlAttributeFillStyle) = "False", gen.NoneValue, gen.HatchStyleToString(CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeFillStyle))))))
-                        mo_FillStyleColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributeFillStyleColor))
+                    Case goPublic.mcXmlDrawing
+                        mo_Visible = goPublic.ConvertToBoolean(XmlAttributeToString(x, goPublic.mcXmlAttributeVisible), True)
+                        mo_ShowPoints = goPublic.ConvertToBoolean(XmlAttributeToString(x, goPublic.mcXmlAttributeShowPoints), True)
+                        mo_PointWidth = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributePointWidth)))
+                        mo_PointColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributePointColor))
+                        mo_PointTransparency = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributePointTransparency)))
+                        mo_ShowLine = goPublic.ConvertToBoolean(XmlAttributeToString(x, goPublic.mcXmlAttributeShowLine), True)
+                        mo_LineWidth = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineWidth)))
+                        mo_LineColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributeLineColor))
+                        mo_LineTransparency = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineTransparency)))
+                        mo_LineStyle = goPublic.DashStyleToString(CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineStyle))))
+                        mo_LineCapSize = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineCapSize)))
+                        mo_FillColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributeFillColor))
+                        mo_FillTransparency = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeFillTransparency)))
+                        mo_FillStyle = CStr(IIf(XmlAttributeToString(x, goPublic.mcXmlAttributeFillStyle) = "False", goPublic.NoneValue, goPublic.HatchStyleToString(CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeFillStyle))))))
+                        mo_FillStyleColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributeFillStyleColor))
                         Exit For
 
                 End Select
@@ -1686,22 +1686,22 @@ Public MustInherit Class cMapObject
 
                 Select Case x.Name
 
-                    Case gen.mcXmlDrawing
-                        mo_Visible = gen.ConvertToBoolean(XmlAttributeToString(x, gen.mcXmlAttributeVisible), True)
-                        mo_ShowPoints = gen.ConvertToBoolean(XmlAttributeToString(x, gen.mcXmlAttributeShowPoints), True)
-                        mo_PointWidth = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributePointWidth)))
-                        mo_PointColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributePointColor))
-                        mo_PointTransparency = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributePointTransparency)))
-                        mo_ShowLine = gen.ConvertToBoolean(XmlAttributeToString(x, gen.mcXmlAttributeShowLine), True)
-                        mo_LineWidth = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineWidth)))
-                        mo_LineColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributeLineColor))
-                        mo_LineTransparency = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineTransparency)))
-                        mo_LineStyle = gen.DashStyleToString(CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineStyle))))
-                        mo_LineCapSize = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeLineCapSize)))
-                        mo_FillColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributeFillColor))
-                        mo_FillTransparency = CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeFillTransparency)))
-                        mo_FillStyle = CStr(IIf(XmlAttributeToString(x, gen.mcXmlAttributeFillStyle) = "False", gen.NoneValue, gen.HatchStyleToString(CInt(Val(XmlAttributeToString(x, gen.mcXmlAttributeFillStyle))))))
-                        mo_FillStyleColor = gen.RgbStringToColor(XmlAttributeToString(x, gen.mcXmlAttributeFillStyleColor))
+                    Case goPublic.mcXmlDrawing
+                        mo_Visible = goPublic.ConvertToBoolean(XmlAttributeToString(x, goPublic.mcXmlAttributeVisible), True)
+                        mo_ShowPoints = goPublic.ConvertToBoolean(XmlAttributeToString(x, goPublic.mcXmlAttributeShowPoints), True)
+                        mo_PointWidth = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributePointWidth)))
+                        mo_PointColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributePointColor))
+                        mo_PointTransparency = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributePointTransparency)))
+                        mo_ShowLine = goPublic.ConvertToBoolean(XmlAttributeToString(x, goPublic.mcXmlAttributeShowLine), True)
+                        mo_LineWidth = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineWidth)))
+                        mo_LineColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributeLineColor))
+                        mo_LineTransparency = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineTransparency)))
+                        mo_LineStyle = goPublic.DashStyleToString(CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineStyle))))
+                        mo_LineCapSize = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeLineCapSize)))
+                        mo_FillColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributeFillColor))
+                        mo_FillTransparency = CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeFillTransparency)))
+                        mo_FillStyle = CStr(IIf(XmlAttributeToString(x, goPublic.mcXmlAttributeFillStyle) = "False", goPublic.NoneValue, goPublic.HatchStyleToString(CInt(Val(XmlAttributeToString(x, goPublic.mcXmlAttributeFillStyle))))))
+                        mo_FillStyleColor = goPublic.RgbStringToColor(XmlAttributeToString(x, goPublic.mcXmlAttributeFillStyleColor))
                         Exit For
 
                 End Select
@@ -1723,18 +1723,18 @@ Public MustInherit Class cMapObject
     End Sub
 
     ''' <summary>
-    ''' A missing attribute or value gives gen.mcEmptyString, never Nothing.
+    ''' A missing attribute or value gives goPublic.mcEmptyString, never Nothing.
     ''' </summary>
     Private Function XmlAttributeToString(ByVal x As System.Xml.XmlElement, ByVal Name As String) As String
 
-        If x.Attributes(Name) Is Nothing Then Return gen.mcEmptyString
-        If x.Attributes(Name).Value Is Nothing Then Return gen.mcEmptyString
+        If x.Attributes(Name) Is Nothing Then Return goPublic.mcEmptyString
+        If x.Attributes(Name).Value Is Nothing Then Return goPublic.mcEmptyString
 
         Try
             Return x.Attributes(Name).Value
         Catch ex As Exception
             LogError(Script.CurrentSub, Script.CurrentSource, "cMapObject", "XmlAttributeToString", c1, ex.Message, Name, False)
-            Return gen.mcEmptyString
+            Return goPublic.mcEmptyString
         End Try
 
     End Function

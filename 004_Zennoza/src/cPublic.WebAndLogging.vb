@@ -159,7 +159,7 @@ Partial Public Class cPublic
         Next
 
         Try
-            Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = ParentForm.FindMenuCommand(frmMain.GetMainMenu, "Shows or hides the Google Earth tool")
+            Dim vMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetMainMenu, "Shows or hides the Google Earth tool")
             If vMenuCommand IsNot Nothing Then
                 ' The map window is shown before the script is sent. If the menu command is not
                 ' found, the function falls through and returns the default False.

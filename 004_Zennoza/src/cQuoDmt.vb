@@ -53,7 +53,7 @@ Imports DravaRex
 				AltBytes = 2
 		End Select
 
-		Dim sFolder As String = Let2.PrepareFolder(DataFolder & "/" & FileName)
+		Dim sFolder As String = goPublic.PrepareFolder(DataFolder & "/" & FileName)
 		Try
 			' ReadWrite sharing lets the file stay open while other processes write to it. A
 			' failed open is logged and returns False, leaving the reader Nothing, so GiveMeAlt
@@ -61,7 +61,7 @@ Imports DravaRex
 			Dim fs As New IO.FileStream(sFolder, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
 			mBinaryReader = New IO.BinaryReader(fs)
 		Catch xError As Exception
-			Let2.LogError(Let2.Script.procedure, Let2.Script.name, "cQuoDmt", "Load", "Error", xError.Message, sFolder, True)
+			goPublic.LogError(goPublic.Script.procedure, goPublic.Script.name, "cQuoDmt", "Load", "Error", xError.Message, sFolder, True)
 			Return False
 		End Try
 
@@ -75,7 +75,7 @@ Imports DravaRex
 			If Not mBinaryReader Is Nothing Then mBinaryReader.Close()
 			mBinaryReader = Nothing
 		Catch xError As Exception
-			Let2.LogError(Let2.Script.procedure, Let2.Script.name, "cQuoDmt", "Unload", "Error", xError.Message, "", False)
+			goPublic.LogError(goPublic.Script.procedure, goPublic.Script.name, "cQuoDmt", "Unload", "Error", xError.Message, "", False)
 			Return False
 		End Try
 		Return True
@@ -83,16 +83,16 @@ Imports DravaRex
 
 	Public Function GiveMeAlt(PointCrdSysId As Integer, X As Double, Y As Double) As Double
 
-		If mBinaryReader Is Nothing Then Return Let2.DefaultEmptyValue
+		If mBinaryReader Is Nothing Then Return goPublic.DefaultEmptyValue
 
-		Let2.WorldConverter.MathConvert(PointCrdSysId, CrdSysId, X, Y, X, Y)
+		goPublic.WorldConverter.MathConvert(PointCrdSysId, CrdSysId, X, Y, X, Y)
 
 		' Accepts X1 <= X < X2 and Y1 < Y <= Y2. Rows are counted down from Y2, so the top edge is
 		' inside and the bottom edge is not.
-		If X < X1 Then Return Let2.DefaultEmptyValue
-		If Y > Y2 Then Return Let2.DefaultEmptyValue
-		If X >= X2 Then Return Let2.DefaultEmptyValue
-		If Y <= Y1 Then Return Let2.DefaultEmptyValue
+		If X < X1 Then Return goPublic.DefaultEmptyValue
+		If Y > Y2 Then Return goPublic.DefaultEmptyValue
+		If X >= X2 Then Return goPublic.DefaultEmptyValue
+		If Y <= Y1 Then Return goPublic.DefaultEmptyValue
 
 		Dim mPoints As New ArrayList
 
@@ -102,28 +102,28 @@ Imports DravaRex
 			Dim pY1 As Double = CInt(Math.Floor(Y / Resolution)) * Resolution
 			Dim pZ1 As Double = GetAltFromFile(pX1, pY1)
 			If pX1 = X And pY1 = Y Then Return pZ1
-			If pZ1 <> Let2.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX1, pY1, pZ1))
+			If pZ1 <> goPublic.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX1, pY1, pZ1))
 
 			' 2.
 			Dim pX2 As Double = pX1 + Resolution
 			Dim pY2 As Double = pY1
 			Dim pZ2 As Double = GetAltFromFile(pX2, pY2)
 			If pX2 = X And pY2 = Y Then Return pZ2
-			If pZ2 <> Let2.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX2, pY2, pZ2))
+			If pZ2 <> goPublic.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX2, pY2, pZ2))
 
 			' 3.
 			Dim pX3 As Double = pX1 + Resolution
 			Dim pY3 As Double = pY1 + Resolution
 			Dim pZ3 As Double = GetAltFromFile(pX3, pY3)
 			If pX3 = X And pY3 = Y Then Return pZ3
-			If pZ3 <> Let2.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX3, pY3, pZ3))
+			If pZ3 <> goPublic.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX3, pY3, pZ3))
 
 			' 4.
 			Dim pX4 As Double = pX1
 			Dim pY4 As Double = pY1 + Resolution
 			Dim pZ4 As Double = GetAltFromFile(pX4, pY4)
 			If pX4 = X And pY4 = Y Then Return pZ4
-			If pZ4 <> Let2.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX4, pY4, pZ4))
+			If pZ4 <> goPublic.DefaultEmptyValue Then mPoints.Add(New cSimplePoint(pX4, pY4, pZ4))
 
 			' Corners holding the empty value are left out. What remains decides the method: one
 			' corner is used as is, two are averaged, three define a plane, four are blended
@@ -145,12 +145,12 @@ Imports DravaRex
 					' upper-right, which is what the bilinear formula expects.
 					Return AltBilinearInterpolation(X, Y, pX1, pX2, pY1, pY3, pZ1, pZ2, pZ4, pZ3)
 				Case Else
-					Return Let2.DefaultEmptyValue
+					Return goPublic.DefaultEmptyValue
 			End Select
 
 		Catch xError As Exception
-			Let2.LogError(Let2.Script.procedure, Let2.Script.name, "cQuoDmt", "GiveMeAlt", "Error", xError.Message, "", False)
-			Return Let2.DefaultEmptyValue
+			goPublic.LogError(goPublic.Script.procedure, goPublic.Script.name, "cQuoDmt", "GiveMeAlt", "Error", xError.Message, "", False)
+			Return goPublic.DefaultEmptyValue
 		End Try
 	End Function
 
@@ -166,14 +166,14 @@ Imports DravaRex
 
 			' Positions outside the file give the empty value instead of a read past the end.
 			' Every call seeks first because all lookups share one reader position.
-			If mPosition < 0 Then Return Let2.DefaultEmptyValue
-			If mPosition >= mBinaryReader.BaseStream.Length Then Return Let2.DefaultEmptyValue
+			If mPosition < 0 Then Return goPublic.DefaultEmptyValue
+			If mPosition >= mBinaryReader.BaseStream.Length Then Return goPublic.DefaultEmptyValue
 
 			mBinaryReader.BaseStream.Seek(mPosition, IO.SeekOrigin.Begin)
 
 			' Any AltType other than "short" or "float" reads nothing and returns the empty value,
 			' even though Load gave it AltBytes 2.
-			Dim mAlt As Double = Let2.DefaultEmptyValue
+			Dim mAlt As Double = goPublic.DefaultEmptyValue
 			Select Case AltType
 				Case "short"
 					mAlt = mBinaryReader.ReadInt16
@@ -184,8 +184,8 @@ Imports DravaRex
 			Return mAlt
 
 		Catch xError As Exception
-			Let2.LogError(Let2.Script.procedure, Let2.Script.name, "cQuoDmt", "GetAltFromFile", "Error", xError.Message, "", False)
-			Return Let2.DefaultEmptyValue
+			goPublic.LogError(goPublic.Script.procedure, goPublic.Script.name, "cQuoDmt", "GetAltFromFile", "Error", xError.Message, "", False)
+			Return goPublic.DefaultEmptyValue
 		End Try
 	End Function
 
@@ -205,8 +205,8 @@ Imports DravaRex
 			Return z0 + z1 * a1 + z2 * a2 + z4 * a1 * a2
 
 		Catch xError As Exception
-			Let2.LogError(Let2.Script.procedure, Let2.Script.name, "cQuoDmt", "AltBilinearInterpolation", "Error", xError.Message, "", False)
-			Return Let2.DefaultEmptyValue
+			goPublic.LogError(goPublic.Script.procedure, goPublic.Script.name, "cQuoDmt", "AltBilinearInterpolation", "Error", xError.Message, "", False)
+			Return goPublic.DefaultEmptyValue
 		End Try
 	End Function
 
@@ -223,18 +223,18 @@ Imports DravaRex
 			If c <> 0 Then
 				Return -(a * x + b * y - d) / c
 			Else
-				Return Let2.DefaultEmptyValue
+				Return goPublic.DefaultEmptyValue
 			End If
 		Catch xError As Exception
-			Let2.LogError(Let2.Script.procedure, Let2.Script.name, "cQuoDmt", "AltTriangleInterpolation", "Error", xError.Message, "", False)
-			Return Let2.DefaultEmptyValue
+			goPublic.LogError(goPublic.Script.procedure, goPublic.Script.name, "cQuoDmt", "AltTriangleInterpolation", "Error", xError.Message, "", False)
+			Return goPublic.DefaultEmptyValue
 		End Try
 	End Function
 
 
 	Public ReadOnly Property Path As String
 		Get
-			Return Let2.PrepareFolder(DataFolder & "/" & FileName)
+			Return goPublic.PrepareFolder(DataFolder & "/" & FileName)
 		End Get
 	End Property
 

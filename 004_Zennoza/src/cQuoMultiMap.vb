@@ -78,8 +78,8 @@ Public Class cQuoMultiMap
             End If
         Next
         If CurChildMap Is Nothing Then
-            CurMgr.LogError(CurMgr.Script.GetName, _
-                CurMgr.Script.Version, _
+            goPublic.LogError(goPublic.Script.GetName, _
+                goPublic.Script.Version, _
                 "Err1279", _
                 "Err1277", _
                 "Err1278", _
@@ -249,9 +249,9 @@ Public Class cQuoMultiMap
             Dim Node As Crownwood.DotNetMagic2005.Controls.Node = _
             frmMain.fExplorer.treeMaps.GetNodeFromKey(Me.Key)
             If Node IsNot Nothing Then
-                CurMgr.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 Node.Checked = Value
-                CurMgr.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property

@@ -31,12 +31,12 @@ Partial Public Class cRoute
         Dim ly2 As Single = Nothing
 
         ' Check wether the position is on the bounds of the object
-        If LocalX < Me.Bounds.LocalX_Min - (SensitivePixels * WMS.MapScreen.ZoomFactor) Then Return False
-        If LocalX > Me.Bounds.LocalX_Max + (SensitivePixels * WMS.MapScreen.ZoomFactor) Then Return False
+        If LocalX < Me.Bounds.LocalX_Min - (SensitivePixels * goPublic.MapScreen.ZoomFactor) Then Return False
+        If LocalX > Me.Bounds.LocalX_Max + (SensitivePixels * goPublic.MapScreen.ZoomFactor) Then Return False
         ' The Y margin is divided by ZoomCorrectionY because local Y units map to pixels at a
         ' different scale than X.
-        If LocalY < Me.Bounds.LocalY_Min - (SensitivePixels * (WMS.MapScreen.ZoomFactor / WMS.MapScreen.ZoomCorrectionY)) Then Return False
-        If LocalY > Me.Bounds.LocalY_Max + (SensitivePixels * (WMS.MapScreen.ZoomFactor / WMS.MapScreen.ZoomCorrectionY)) Then Return False
+        If LocalY < Me.Bounds.LocalY_Min - (SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)) Then Return False
+        If LocalY > Me.Bounds.LocalY_Max + (SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)) Then Return False
 
         If Me.mo_ShowPoints Then
 
@@ -65,7 +65,7 @@ Partial Public Class cRoute
             p2 = Nothing
 
             ' Calculate mouse pixel positions
-            WMS.MapScreenXYToPix(LocalX, LocalY, mX, mY)
+            goPublic.MapScreenXYToPix(LocalX, LocalY, mX, mY)
 
             ' Starts at 1 to pair each point with its predecessor; a route with fewer than two
             ' points has no segments and ends up returning False.
@@ -73,11 +73,11 @@ Partial Public Class cRoute
                 p1 = Me.Points.Item(ip - 1)
                 p2 = Me.Points.Item(ip)
 
-                WMS.MapScreenXYToPix(p1.LocalX, p1.LocalY, lx1, ly1)
-                WMS.MapScreenXYToPix(p2.LocalX, p2.LocalY, lx2, ly2)
+                goPublic.MapScreenXYToPix(p1.LocalX, p1.LocalY, lx1, ly1)
+                goPublic.MapScreenXYToPix(p2.LocalX, p2.LocalY, lx2, ly2)
 
                 ' Measured in pixels, so the tolerance below stays the same on screen at any zoom.
-                d = WMS.DistanceFromPointToLine(mX, mY, lx1, ly1, lx2, ly2, nX, nY)
+                d = goPublic.DistanceFromPointToLine(mX, mY, lx1, ly1, lx2, ly2, nX, nY)
                 ' A negative distance is never a hit. Example: line width 4 and SensitivePixels 3
                 ' give a hit within 5 pixels of the segment.
                 If d >= 0 And d <= ((mo_LineWidth / 2) + SensitivePixels) Then Return True
@@ -109,7 +109,7 @@ Partial Public Class cRoute
             ' The last point's running total is the length of the whole route.
             Dim pp As cPoint = Me.Points.Item(Points.Count - 1)
             Dim tip As String = mo_Name & StringResources.GetString(862776760 Xor 862778818) & pp.DisplayTotalDistance & StringResources.GetString(-629001093 Xor -629014027) & mo_PointOnPosition.Name & StringResources.GetString(-1882264493 Xor -1882262487) & mo_PointOnPosition.DisplayTotalDistance & StringResources.GetString(-310237071 Xor -310234921)
-            If WMS.Settings.ShowNoteInTooltipOnMap And mo_PointOnPosition.Note <> "" Then
+            If goPublic.Settings.ShowNoteInTooltipOnMap And mo_PointOnPosition.Note <> "" Then
                 tip &= StringResources.GetString((402064087 >> 5) Xor 12561870) & mo_PointOnPosition.Note
             End If
 
@@ -124,13 +124,13 @@ Partial Public Class cRoute
             ' Create a path array signifying the lines to be drawn.
             For iStart = 0 To Points.Count - 1
                 p = Points.Item(iStart)
-                WMS.MapScreenXYToPix(p.LocalX, p.LocalY, pPathArray(iStart).X, pPathArray(iStart).Y)
+                goPublic.MapScreenXYToPix(p.LocalX, p.LocalY, pPathArray(iStart).X, pPathArray(iStart).Y)
             Next
 
-            color = WMS.Settings.MapObjectNormalMarkColor
+            color = goPublic.Settings.MapObjectNormalMarkColor
 
             ' only draw when normal
-            Dim pen As System.Drawing.Pen = New System.Drawing.Pen(color, mo_LineWidth + WMS.Settings.MapObjectMarkPixels)
+            Dim pen As System.Drawing.Pen = New System.Drawing.Pen(color, mo_LineWidth + goPublic.Settings.MapObjectMarkPixels)
             ' Bevel joins keep a wide pen from drawing long spikes at sharp corners.
             pen.LineJoin = System.Drawing.Drawing2D.LineJoin.Bevel
 
@@ -147,7 +147,7 @@ Partial Public Class cRoute
             p = Me.Points.Item(Points.Count - 1)
 
             Dim tip As String = mo_Name & StringResources.GetString((402064087 >> 5) Xor 12558444) & p.DisplayTotalDistance & StringResources.GetString(1522144122 Xor 1522142172)
-            If WMS.Settings.ShowNoteInTooltipOnMap And mo_Note <> "" Then
+            If goPublic.Settings.ShowNoteInTooltipOnMap And mo_Note <> "" Then
                 tip &= StringResources.GetString(-1173920167 Xor -1173916799) & mo_Note
             End If
             Return tip
@@ -165,7 +165,7 @@ Partial Public Class cRoute
         If Me.mo_IsGhost Then Return True
 
         ' No moves when locked at trackpoint
-        If WMS.Settings.LockMoveToPointsOnly Then
+        If goPublic.Settings.LockMoveToPointsOnly Then
             ' With the lock on, only a drag that starts on a point may move; a whole-route move is
             ' refused. Ghosts return earlier and are not affected.
             If Not Me.mo_PointOnPositionIndex <> -1 Then Return False
@@ -223,7 +223,7 @@ Partial Public Class cRoute
                 p1 = Nothing
                 p2 = Nothing
 
-                WMS.MapScreenXYToPix(MouseLocalX, MouseLocalY, p1X, p1y)
+                goPublic.MapScreenXYToPix(MouseLocalX, MouseLocalY, p1X, p1y)
                 ' Assigning Single to Integer rounds to whole pixels.
                 i2y = p1y
                 i2x = p1X
@@ -234,7 +234,7 @@ Partial Public Class cRoute
                     ' with two points index 1 falls to the next case.
                     Case 0
                         p2 = Points.Item(1)
-                        WMS.MapScreenXYToPix(p2.LocalX, p2.LocalY, p1X, p1y)
+                        goPublic.MapScreenXYToPix(p2.LocalX, p2.LocalY, p1X, p1y)
                         i3y = p1y
                         i3X = p1X
                         g.DrawLine(pen, i2x, i2y, i3X, i3y)
@@ -242,7 +242,7 @@ Partial Public Class cRoute
                     ' The last point only has a preceding neighbour.
                     Case Is = Me.Points.Count - 1
                         p1 = Points.Item(Points.Count - 2)
-                        WMS.MapScreenXYToPix(p1.LocalX, p1.LocalY, p1X, p1y)
+                        goPublic.MapScreenXYToPix(p1.LocalX, p1.LocalY, p1X, p1y)
                         i3y = p1y
                         i3X = p1X
                         g.DrawLine(pen, i2x, i2y, i3X, i3y)
@@ -250,10 +250,10 @@ Partial Public Class cRoute
                     Case Else
                         p1 = Me.Points.Item(mo_MoveActionPointIndex - 1)
                         p2 = Me.Points.Item(mo_MoveActionPointIndex + 1)
-                        WMS.MapScreenXYToPix(p1.LocalX, p1.LocalY, p1X, p1y)
+                        goPublic.MapScreenXYToPix(p1.LocalX, p1.LocalY, p1X, p1y)
                         i3y = p1y
                         i3X = p1X
-                        WMS.MapScreenXYToPix(p2.LocalX, p2.LocalY, p1X, p1y)
+                        goPublic.MapScreenXYToPix(p2.LocalX, p2.LocalY, p1X, p1y)
                         i1y = p1y
                         i1X = p1X
                         g.DrawLine(pen, i2x, i2y, i3X, i3y)
@@ -274,7 +274,7 @@ Partial Public Class cRoute
 
             For ip = 0 To Me.Points.Count - 1
                 p = Me.Points.Item(ip)
-                WMS.MapScreenXYToPix(p.LocalX + dx, p.LocalY + dy, pPath(ip).X, pPath(ip).Y)
+                goPublic.MapScreenXYToPix(p.LocalX + dx, p.LocalY + dy, pPath(ip).X, pPath(ip).Y)
             Next
 
             ' DrawLines and DrawCurve need at least two points.
@@ -338,7 +338,7 @@ Partial Public Class cRoute
         AfterEdit(False)
 
         ' If not ghost move then redraw profile
-        If Me.mo_ProfileIndex <> -1 Then WMS.RecreateProfilePoints(Me.mo_ProfileIndex)
+        If Me.mo_ProfileIndex <> -1 Then goPublic.RecreateProfilePoints(Me.mo_ProfileIndex)
 
     End Sub
 
@@ -367,19 +367,19 @@ Partial Public Class cRoute
         frmMain.Cursor = Cursors.WaitCursor
 
         ' Give user info.
-        WMS.SetInfoText(WMS.GetLanguageValue(317, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(317, "", "", "", "", "", "", ""), False)
 
         ' The parts are named after this route with suffixes ":01" and ":02".
-        ln1 = Me.mo_Name & "." & WMS.GetLanguageValue(318, "", "", "", "", "", "", "") & ":01"
-        ln2 = Me.mo_Name & "." & WMS.GetLanguageValue(318, "", "", "", "", "", "", "") & ":02"
+        ln1 = Me.mo_Name & "." & goPublic.GetLanguageValue(318, "", "", "", "", "", "", "") & ":01"
+        ln2 = Me.mo_Name & "." & goPublic.GetLanguageValue(318, "", "", "", "", "", "", "") & ":02"
 
         pt = CType(Points.Item(PointIndex), cPoint)
         ' Deselected before cloning so neither part starts with the split point selected.
         pt.Selected = False
         ' The split point is in both parts. Example: 10 points split at index 4 give points 0 to 4
         ' here and points 4 to 9 in the second part.
-        pl1 = WMS.ClonePoints(Me.Points.GetRange(0, PointIndex + 1))
-        pl2 = WMS.ClonePoints(Me.Points.GetRange(PointIndex, Me.Points.Count - PointIndex))
+        pl1 = goPublic.ClonePoints(Me.Points.GetRange(0, PointIndex + 1))
+        pl2 = goPublic.ClonePoints(Me.Points.GetRange(PointIndex, Me.Points.Count - PointIndex))
 
         ' First change this object OK so I re-use myself BAD !!! :)
         mo_Name = ln1
@@ -406,7 +406,7 @@ Partial Public Class cRoute
         oi = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
 
         ' Add the object to the layers list of objects.
-        Dim g As cGroup = WMS.Groups.Item(oi.GroupIndex)
+        Dim g As cGroup = goPublic.Groups.Item(oi.GroupIndex)
         Dim l As cLayer = g.Layers.Item(oi.LayerIndex)
         l.MapObjects.Insert(oi.MapObjectIndex + 1, r)
 
@@ -414,15 +414,15 @@ Partial Public Class cRoute
         frmMain.fExplorer.PopulateProject(ProjectNode.Key, True)
 
         ' Redraw Screen
-        WMS.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
-        If Me.mo_ProfileIndex <> -1 Then WMS.RedrawProfile(Me.mo_ProfileIndex, True)
+        If Me.mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(Me.mo_ProfileIndex, True)
 
         ' MM / Undo Redo
-        WMS.Edit.RecordHistory(WMS.GetLanguageValue(340, "", "", "", "", "", "", ""))
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(340, "", "", "", "", "", "", ""))
 
         ' Blank info
-        WMS.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
 
         ' The wait cursor set at the start is restored only after all redraws and the history
         ' record.

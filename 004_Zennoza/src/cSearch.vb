@@ -50,13 +50,13 @@ Public Class cSearchResult
     End Function
 
     Public Function ToWpts(ByVal bShowLabels As Boolean) As cWpts
-        Dim LabelType As String = gClass.GetLanguageValue(1209, "", "", "", "", "", "", "")
-        If bShowLabels Then LabelType = gClass.GetLanguageValue(1210, "", "", "", "", "", "", "")
+        Dim LabelType As String = goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "")
+        If bShowLabels Then LabelType = goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
 
         ' The set holds only this one hit, named after it, with the label style picked from
         ' the two language entries by bShowLabels.
         Dim sWpts As New cWpts(Name, "Db", True, False, False, LabelType, 6, Color.Blue, 0, True)
-        Dim WptsPoint As New cPoint(X, Y, gClass.GetAltitude(100, X, Y, False, ""), False)
+        Dim WptsPoint As New cPoint(X, Y, goPublic.GetAltitude(100, X, Y, False, ""), False)
         WptsPoint.Name = Name
         sWpts.Points.Add(WptsPoint)
         ' Bounds are built from the single point, so they enclose just this hit.

@@ -12,15 +12,15 @@ Partial Public Class cSegment
   Public Sub New()
     MyBase.New()
     mo_HasActiveDrawing = True
-    mo_SplitActionText = Ue.GetLanguageValue(541, "", "", "", "", "", "", "")
+    mo_SplitActionText = goPublic.GetLanguageValue(541, "", "", "", "", "", "", "")
     mo_IsSegment = True
     mo_ParentChildType = eParentChild.Segment
     mo_TreeImageBytes = Nothing
-    mo_Name = Ue.GetLanguageValue(533, "", "", "", "", "", "", "")
+    mo_Name = goPublic.GetLanguageValue(533, "", "", "", "", "", "", "")
     mo_TreeImage = Nothing
     mo_ShowPoints = False
     mo_LineColor = System.Drawing.Color.Red
-    mo_LineStyle = Ue.GetLanguageValue(178, "", "", "", "", "", "", "")
+    mo_LineStyle = goPublic.GetLanguageValue(178, "", "", "", "", "", "", "")
     mo_ProfileFillColor = System.Drawing.Color.Red
     LoadDefaultProperties(eDefaultPropertyGroup.Segment)
   End Sub
@@ -48,11 +48,11 @@ Partial Public Class cSegment
     ' The clone starts from the parameterless constructor, so any field not copied below keeps the
     ' value that constructor and LoadDefaultProperties give it.
     MapObject = New cSegment
-    ' Points, sub-segments and content are copied through Ue helpers rather than by reference, so
+    ' Points, sub-segments and content are copied through goPublic helpers rather than by reference, so
     ' editing the clone's lists leaves this segment's lists unchanged.
-    MapObject.Points = Ue.ClonePoints(Points)
-    MapObject.Segments = Ue.CloneMapObjects(Segments)
-    MapObject.Content = Ue.CloneContent(Content)
+    MapObject.Points = goPublic.ClonePoints(Points)
+    MapObject.Segments = goPublic.CloneMapObjects(Segments)
+    MapObject.Content = goPublic.CloneContent(Content)
     MapObject.mo_Expanded = mo_Expanded
     MapObject.mo_Tag = mo_Tag
     MapObject.mo_IsGhost = mo_IsGhost
@@ -143,24 +143,24 @@ Partial Public Class cSegment
     If Points.Count < 1 Then Exit Sub
     ' mo_ShowLabels is compared with localized strings, so it must hold text from the same
     ' language table that GetLanguageValue reads.
-    If mo_ShowLine = False And mo_ShowPoints = False And mo_ShowLabels = Ue.GetLanguageValue(1209, "", "", "", "", "", "", "") Then Exit Sub     'Nothing to be drawn
+    If mo_ShowLine = False And mo_ShowPoints = False And mo_ShowLabels = goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then Exit Sub     'Nothing to be drawn
     ' Skip the segment when its local bounds do not overlap the visible window X1..X2, Y1..Y2.
     If Bounds.LocalX_Min > X2 Then Exit Sub
     If Bounds.LocalX_Max < X1 Then Exit Sub
     If Bounds.LocalY_Min > Y2 Then Exit Sub
     If Bounds.LocalY_Max < Y1 Then Exit Sub
 
-    DirectionStyle = Ue.StringToDirectionStyle(mo_ShowDirection)
+    DirectionStyle = goPublic.StringToDirectionStyle(mo_ShowDirection)
 
     'Line
     LineColor = Color.FromArgb(255 - mo_LineTransparency, mo_LineColor.R, mo_LineColor.G, mo_LineColor.B)
     ' Transparency is turned into alpha, so a transparency of 55 gives alpha 200. A value outside
     ' 0 to 255 makes Color.FromArgb throw.
     Pen = New Pen(LineColor, mo_LineWidth)
-    Pen.DashStyle = Ue.StringToDashStyle(mo_LineStyle)
+    Pen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
     Pen.LineJoin = LineJoin.Bevel
     ' A custom end cap is drawn only at the end of each DrawLine or DrawLines call.
-    If DirectionStyle > 0 Then Pen.CustomEndCap = Ue.GetCustomLineCap(mo_LineCapSize)
+    If DirectionStyle > 0 Then Pen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
 
     'Arrays
     ReDim PointArray(Points.Count - 1)
@@ -175,7 +175,7 @@ Partial Public Class cSegment
       ' Example: LocalX 1500, X1 1000 and ZoomFactor 10 give 50 px. Y is measured down from Y2
       ' because screen Y grows downward.
       PointArray(i).X = CSng((Point.LocalX - X1) / ZoomFactor)
-      PointArray(i).Y = CSng((Y2 - Point.LocalY) / (ZoomFactor / Ue.MapScreen.ZoomCorrectionY))
+      PointArray(i).Y = CSng((Y2 - Point.LocalY) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY))
 
       ' Points with an image get a zero-size square so no point square shows behind them. They are
       ' collected here and their images are drawn after the squares.
@@ -193,9 +193,9 @@ Partial Public Class cSegment
         LabelArray(i).Height = mo_PointWidth
       End If
 
-      If mo_ShowLabels <> Ue.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+      If mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
         Select Case mo_ShowLabels
-          Case Ue.GetLanguageValue(1210, "", "", "", "", "", "", "")
+          Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
             If Point.Name <> "" Then
               TextSize = g.MeasureString(Point.Name, mo_LabelFont)
 
@@ -207,7 +207,7 @@ Partial Public Class cSegment
               PointRect(i).Height = TextSize.Height + 2
             End If
 
-          Case Ue.GetLanguageValue(1211, "", "", "", "", "", "", "")
+          Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
             If Point.Note <> "" Then
               TextSize = g.MeasureString(Point.Note, mo_LabelFont)
 
@@ -217,7 +217,7 @@ Partial Public Class cSegment
               PointRect(i).Height = TextSize.Height + 2
             End If
 
-          Case Ue.GetLanguageValue(1276, "", "", "", "", "", "", "")
+          Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
             If Point.DisplayXY <> "" Then
               TextSize = g.MeasureString(Point.DisplayXY, mo_LabelFont)
 
@@ -274,7 +274,7 @@ Partial Public Class cSegment
     PointList.Clear()
 
     'Draw labels
-    If mo_ShowLabels <> Ue.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+    If mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
       'Background
       FillColor = Color.FromArgb(255 - mo_LabelBackColorTransparency, mo_LabelBackColor.R, mo_LabelBackColor.G, mo_LabelBackColor.B)
       LabelBrush = New SolidBrush(FillColor)
@@ -293,11 +293,11 @@ Partial Public Class cSegment
         Point = DirectCast(Points.Item(i), cPoint)
 
         Select Case mo_ShowLabels
-          Case Ue.GetLanguageValue(1210, "", "", "", "", "", "", "")
+          Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
             If Point.Name <> "" Then g.DrawString(Point.Name, mo_LabelFont, LabelBrush, PointRect(i).X + 1, PointRect(i).Y + 1)
-          Case Ue.GetLanguageValue(1211, "", "", "", "", "", "", "")
+          Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
             If Point.Note <> "" Then g.DrawString(Point.Note, mo_LabelFont, LabelBrush, PointRect(i).X + 1, PointRect(i).Y + 1)
-          Case Ue.GetLanguageValue(1276, "", "", "", "", "", "", "")
+          Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
             If Point.DisplayXY <> "" Then g.DrawString(Point.DisplayXY, mo_LabelFont, LabelBrush, PointRect(i).X + 1, PointRect(i).Y + 1)
         End Select
       Next
@@ -322,7 +322,7 @@ Partial Public Class cSegment
     If mo_PointDefaultName <> "" Then
       ' Each counter slot (cPublic.mcParamPointsCount) in the prefix becomes the 1-based number of the new point. For example, "P@" with
       ' two existing points and the format "00" gives "P03".
-      Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Points.Count + 1).ToString(Ue.Settings.PointNameFormat), 1, -1, CompareMethod.Binary)
+      Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Points.Count + 1).ToString(goPublic.Settings.PointNameFormat), 1, -1, CompareMethod.Binary)
     Else
       Point.Name = ""
     End If
@@ -336,12 +336,12 @@ Partial Public Class cSegment
     Point.Bearing = -9999
     If Points.Count > 0 Then
       LastPoint = DirectCast(Points.Item(Points.Count - 1), cPoint)
-      Point.Distance = Ue.CalculateDistanceWgs(LastPoint.Longitude, LastPoint.Latitude, Point.Longitude, Point.Latitude)
+      Point.Distance = goPublic.CalculateDistanceWgs(LastPoint.Longitude, LastPoint.Latitude, Point.Longitude, Point.Latitude)
       ' Running total: a previous total of 1200 plus a leg of 300 gives 1500.
       Point.TotalDistance = LastPoint.TotalDistance + Point.Distance
       ' The bearing is stored on the previous point, as the direction from that point towards the
       ' new one.
-      LastPoint.Bearing = Ue.CalculateBearingWgs(LastPoint.Longitude, LastPoint.Latitude, Point.Longitude, Point.Latitude, True)
+      LastPoint.Bearing = goPublic.CalculateBearingWgs(LastPoint.Longitude, LastPoint.Latitude, Point.Longitude, Point.Latitude, True)
     End If
 
     'Prepare drawing
@@ -354,23 +354,23 @@ Partial Public Class cSegment
 
     ' The new leg is drawn straight onto the cached map image, so it shows up without a full
     ' redraw.
-    g = Graphics.FromImage(Ue.Img.Drawing)
-    g.SmoothingMode = CType(Ue.Settings.DrawingSmoothing, Drawing2D.SmoothingMode)
+    g = Graphics.FromImage(goPublic.Img.Drawing)
+    g.SmoothingMode = CType(goPublic.Settings.DrawingSmoothing, Drawing2D.SmoothingMode)
     g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
     'Draw line
     If mo_ShowLine = True And Points.Count > 0 Then
       ' LastPoint is only set when Points.Count > 0, and this branch uses the same condition. It
       ' has to run before Points.Add, otherwise LastPoint would be the new point itself.
-      Ue.MapScreenXYToPix(LastPoint.LocalX, LastPoint.LocalY, Xp1, Yp1)
-      Ue.MapScreenXYToPix(Point.LocalX, Point.LocalY, Xp2, Yp2)
+      goPublic.MapScreenXYToPix(LastPoint.LocalX, LastPoint.LocalY, Xp1, Yp1)
+      goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, Xp2, Yp2)
 
-      DirectionStyle = Ue.StringToDirectionStyle(mo_ShowDirection)
+      DirectionStyle = goPublic.StringToDirectionStyle(mo_ShowDirection)
       LineColor = Color.FromArgb(255 - mo_LineTransparency, mo_LineColor.R, mo_LineColor.G, mo_LineColor.B)
       Pen = New Pen(LineColor, mo_LineWidth)
-      Pen.DashStyle = Ue.StringToDashStyle(mo_LineStyle)
+      Pen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
       Pen.LineJoin = LineJoin.Bevel
-      If DirectionStyle > 0 Then Pen.CustomEndCap = Ue.GetCustomLineCap(mo_LineCapSize)
+      If DirectionStyle > 0 Then Pen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
 
       g.DrawLine(Pen, Xp1, Yp1, Xp2, Yp2)
       Pen.Dispose()
@@ -378,15 +378,15 @@ Partial Public Class cSegment
 
     'Draw point
     If mo_ShowPoints = True Then
-      Point.Draw(Ue.MapScreen.ZoomFactor, Ue.MapScreen.X1, Ue.MapScreen.Y1, Ue.MapScreen.X2, Ue.MapScreen.Y2, CInt(Ue.MapScreen.Xpix), CInt(Ue.MapScreen.Ypix), g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
+      Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
     End If
 
     'Prepare object bounds
     PrepareBounds(Point)
 
     ' Any added point marks the project as modified and no longer the default.
-    Ue.ProjectSaved = False     'Project is modified
-    Ue.ProjectDefault = False
+    goPublic.ProjectSaved = False     'Project is modified
+    goPublic.ProjectDefault = False
 
     'Add point to the segment
     ActiveMouseDown = Points.Add(Point)
@@ -395,8 +395,8 @@ Partial Public Class cSegment
     If FromMap = False Then
       ' Points added while dragging (FromMap True) skip the profile redraw and the history entry;
       ' the drag shows a realtime profile instead.
-      If mo_ProfileIndex <> -1 Then Ue.RedrawProfile(mo_ProfileIndex, True)
-      Ue.Edit.RecordHistory(Ue.GetLanguageValue(336, "", "", "", "", "", "", ""))
+      If mo_ProfileIndex <> -1 Then goPublic.RedrawProfile(mo_ProfileIndex, True)
+      goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(336, "", "", "", "", "", "", ""))
     End If
 
   End Function
@@ -437,7 +437,7 @@ Partial Public Class cSegment
       Redraw = True
       If Points.Count > 0 Then
         LastPoint = DirectCast(Points.Item(Points.Count - 1), cPoint)
-        Ue.MapScreenXYToPix(LastPoint.LocalX, LastPoint.LocalY, X1, Y1)
+        goPublic.MapScreenXYToPix(LastPoint.LocalX, LastPoint.LocalY, X1, Y1)
         ' While dragging, a new point is added only once the mouse is at least 5 px from the last
         ' point on the X or Y axis, which prevents dense duplicate points.
         If Math.Abs(X1 - MouseXpix) < 5 And Math.Abs(Y1 - MouseYpix) < 5 Then Redraw = False
@@ -449,7 +449,7 @@ Partial Public Class cSegment
 
         ' Altitude is looked up in the map's coordinate system before the point is built from the
         ' local mouse coordinates.
-        a = Ue.GetAltitude(Ue.MapScreen.CrdSysId, MouseLocalX, MouseLocalY, False, "")
+        a = goPublic.GetAltitude(goPublic.MapScreen.CrdSysId, MouseLocalX, MouseLocalY, False, "")
         NewPoint = New cPoint(MouseLocalX, MouseLocalY, a, True)
         LastIndex = ActiveMouseDown(NewPoint, True, False)
       End If
@@ -460,45 +460,45 @@ Partial Public Class cSegment
     If mo_ShowLine = True And Points.Count > 0 Then    'Draw line
       ' The mouse position is converted to longitude and latitude because the distance and bearing
       ' calls below work on those values.
-      Ue.WorldConverter.MathConvert(Ue.MapScreen.CrdSysId, 100, MouseLocalX, MouseLocalY, VLon, VLat)
+      goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, MouseLocalX, MouseLocalY, VLon, VLat)
 
       LastPoint = DirectCast(Points.Item(Points.Count - 1), cPoint)
-      Ue.MapScreenXYToPix(LastPoint.LocalX, LastPoint.LocalY, X1, Y1)
+      goPublic.MapScreenXYToPix(LastPoint.LocalX, LastPoint.LocalY, X1, Y1)
 
-      d = Ue.CalculateDistanceWgs(LastPoint.Longitude, LastPoint.Latitude, VLon, VLat)
+      d = goPublic.CalculateDistanceWgs(LastPoint.Longitude, LastPoint.Latitude, VLon, VLat)
       ' The total shown includes the leg still being drawn and does not change any stored point.
       Dt = LastPoint.TotalDistance + d
-      Nt = Ue.CalculateBearingWgs(LastPoint.Longitude, LastPoint.Latitude, VLon, VLat, True)
+      Nt = goPublic.CalculateBearingWgs(LastPoint.Longitude, LastPoint.Latitude, VLon, VLat, True)
 
-      DirectionStyle = Ue.StringToDirectionStyle(mo_ShowDirection)
+      DirectionStyle = goPublic.StringToDirectionStyle(mo_ShowDirection)
       ' The preview line is always solid black 1 px, whatever the segment's style. Only the arrow
       ' cap follows the direction setting.
       Pen = New Pen(Color.Black, 1)
       Pen.DashStyle = Drawing2D.DashStyle.Solid
       Pen.LineJoin = LineJoin.Bevel
-      If DirectionStyle > 0 Then Pen.CustomEndCap = Ue.GetCustomLineCap(mo_LineCapSize)
+      If DirectionStyle > 0 Then Pen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
       g.DrawLine(Pen, X1, Y1, MouseXpix, MouseYpix)
 
       'Draw text
-      Text = vbNewLine & Ue.ConvertDistanceToString(d, Ue.Settings.DisplayDistanceId) & _
-             vbNewLine & Ue.ConvertDistanceToString(Dt, Ue.Settings.DisplayDistanceId) & _
-             vbNewLine & Ue.ConvertBearingToString(Nt, 0)
+      Text = vbNewLine & goPublic.ConvertDistanceToString(d, goPublic.Settings.DisplayDistanceId) & _
+             vbNewLine & goPublic.ConvertDistanceToString(Dt, goPublic.Settings.DisplayDistanceId) & _
+             vbNewLine & goPublic.ConvertBearingToString(Nt, 0)
       ' The text starts with a newline, so the measured box includes an empty first row above the
       ' distance, total and bearing.
-      TextSize = g.MeasureString(Text, Ue.FontRegular)
+      TextSize = g.MeasureString(Text, goPublic.FontRegular)
       BackBrush = New SolidBrush(Color.White)
       ' The black box starts 1 px before the text and is 1 px larger, which gives the white text a
       ' border.
       g.FillRectangle(Brushes.Black, MouseXpix + 14, MouseYpix + 14, TextSize.Width + 1, TextSize.Height + 1)
-      g.DrawString(Text, Ue.FontRegular, BackBrush, MouseXpix + 15, MouseYpix + 15)
+      g.DrawString(Text, goPublic.FontRegular, BackBrush, MouseXpix + 15, MouseYpix + 15)
       BackBrush.Dispose()
 
       If mo_ProfileIndex <> -1 Then
         ' Altitude for the preview end point is looked up from longitude and latitude, not local
         ' coordinates.
-        a = Ue.GetAltitude(100, VLon, VLat, False, "")
+        a = goPublic.GetAltitude(100, VLon, VLat, False, "")
         NextPoint = New cPoint(VLon, VLat, a, False)
-        Ue.CreateRealTimeProfile(Me, LastPoint, NextPoint, d)
+        goPublic.CreateRealTimeProfile(Me, LastPoint, NextPoint, d)
       End If
     End If
   End Sub

@@ -28,6 +28,6 @@ Public Class cTileOSM
     Public Function ToDelimitedString() As String
         ' Each coordinate's local decimal mark is swapped for a dot so saved lines read the same
         ' under any culture, e.g. 12,5 becomes 12.5. Zoom is an integer, so it needs no swap.
-        Return Url & ";" & FileName & ";" & Zoom.ToString & ";" & X1.ToString.Replace(gClassLocales.DecimalSeparator, ".") & ";" & Y1.ToString.Replace(gClassLocales.DecimalSeparator, ".") & ";" & X2.ToString.Replace(gClassLocales.DecimalSeparator, ".") & ";" & Y2.ToString.Replace(gClassLocales.DecimalSeparator, ".")
+        Return Url & ";" & FileName & ";" & Zoom.ToString & ";" & X1.ToString.Replace(goPublic.DecimalSeparator, ".") & ";" & Y1.ToString.Replace(goPublic.DecimalSeparator, ".") & ";" & X2.ToString.Replace(goPublic.DecimalSeparator, ".") & ";" & Y2.ToString.Replace(goPublic.DecimalSeparator, ".")
     End Function
 End Class
