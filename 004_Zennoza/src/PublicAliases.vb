@@ -101,37 +101,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property Form1() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property KrnlWorld() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property Project() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property mapQuo() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property qApp() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property MyApp() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property psDatabase() As cPublic
         Get
             Return goPublic
         End Get
@@ -141,57 +111,12 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property MainFrame() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property AppEngine() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property LNG() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property od0() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property g_Mapsui() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property Language() As cPublic
         Get
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property oMain() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property outils() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property LanguageTable() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property GMap() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property Ktm2Main() As cPublic
         Get
             Return goPublic
         End Get
@@ -206,27 +131,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property PublicAPI() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property Common() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property PSGeneral() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property MainMap() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property RES() As cPublic
         Get
             Return goPublic
         End Get
@@ -1049,7 +954,7 @@ Partial Public Class frmMain
 End Class
 
 ' Callers reach goPublic through chains of names (Common.Globals.Tools, App.Zonal.Msg, App.Zonal.Script) and reach
-' the main form as goPublic.frmMain (Main.frmMain, PSGeneral.frmMain): each link returns the same instance.
+' the main form as goPublic.frmMain (Main.frmMain): each link returns the same instance.
 Partial Public Class cPublic
     Public ReadOnly Property Globals() As cPublic
         Get

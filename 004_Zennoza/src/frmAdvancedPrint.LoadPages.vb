@@ -21,16 +21,16 @@ Partial Public Class frmAdvancedPrint
         Try
             Layers = Xdoc.SelectNodes(CoordFormat.points)
         Catch ex As System.Exception
-            Ktm2Main.LogError(CStr(Ktm2Main.Script.method), CStr(Ktm2Main.Script.error), CoordFormat.error, CoordFormat.source, CoordFormat.readLayers, ex.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.method), CStr(goPublic.Script.error), CoordFormat.error, CoordFormat.source, CoordFormat.readLayers, ex.Message, "", False)
             Return False
         End Try
         If Layers Is Nothing Then Return True
         If Layers.Count < 1 Then Return True
         ' On a mismatch the user is warned and True is returned, so callers cannot tell this apart
         ' from a successful load.
-        If ContentCrdSysId <> Ktm2Main.MapScreen.CrdSysId Then
-            Dim msg As String = Ktm2Main.GetCoordSysName(QuoVersion.coordSystems & ContentCrdSysId.ToString & ConcatLangID & Ktm2Main.Settings.Language)
-            MessageBox.Show(Ktm2Main.GetLanguageValue(1694, msg, "", "", "", "", "", ""), CStr(Ktm2Main.Script.method + Ktm2Main.GetLanguageValue(1639, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        If ContentCrdSysId <> goPublic.MapScreen.CrdSysId Then
+            Dim msg As String = goPublic.GetCoordSysName(QuoVersion.coordSystems & ContentCrdSysId.ToString & ConcatLangID & goPublic.Settings.Language)
+            MessageBox.Show(goPublic.GetLanguageValue(1694, msg, "", "", "", "", "", ""), CStr(goPublic.Script.method + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return True
         End If
 
@@ -38,8 +38,8 @@ Partial Public Class frmAdvancedPrint
             For Each LayerItem As XmlNode In Layers
                 ' A missing attribute throws here. The handler below logs it and returns False.
                 Dim Title As String = LayerItem.Attributes(CoordFormat.positionType).Value
-                Dim AreaVisible As Boolean = Ktm2Main.ConvertToBoolean(LayerItem.Attributes(FileFormat.baseMap).Value, True)
-                Dim Area As New cArea(Title, CoordFormat.order, AreaVisible, True, True, True, False, Ktm2Main.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
+                Dim AreaVisible As Boolean = goPublic.ConvertToBoolean(LayerItem.Attributes(FileFormat.baseMap).Value, True)
+                Dim Area As New cArea(Title, CoordFormat.order, AreaVisible, True, True, True, False, goPublic.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
 
                 Dim Nodes As XmlNodeList = LayerItem.SelectNodes(CoordFormat.types)
                 For Each Subitem As XmlNode In Nodes
@@ -60,7 +60,7 @@ Partial Public Class frmAdvancedPrint
                 sketchDoc.MapObjects.Add(Area)
             Next
         Catch ex As System.Exception
-            Ktm2Main.LogError(CStr(Ktm2Main.Script.method), CStr(Ktm2Main.Script.error), CoordFormat.error, CoordFormat.source, CoordFormat.readAreas, ex.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.method), CStr(goPublic.Script.error), CoordFormat.error, CoordFormat.source, CoordFormat.readAreas, ex.Message, "", False)
             Return False
         End Try
         Return True

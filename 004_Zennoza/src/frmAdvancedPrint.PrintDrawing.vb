@@ -39,8 +39,8 @@ Partial Public Class frmAdvancedPrint
 
         Dim MapPixelSize As Double = -1
         Dim MapCenterZCoord As Double = -1
-        mpp = KrnlWorld.CalculateMetersPerPixel(PrintMapScale, _
-                                 KrnlWorld.MapScreen.CrdSysId, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
+        mpp = goPublic.CalculateMetersPerPixel(PrintMapScale, _
+                                 goPublic.MapScreen.CrdSysId, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                  CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), MapPixelSize, MapCenterZCoord)
 
         ' The base map canvas is m_ImageQualityScale times the print size, and the base maps get
@@ -48,15 +48,15 @@ Partial Public Class frmAdvancedPrint
         ' 2000x1600 bitmap.
         Dim MapBitmap As New Bitmap(CInt(PrintMapWidthPix * m_ImageQualityScale), CInt(PrintMapHeigthPix * m_ImageQualityScale), Imaging.PixelFormat.Format32bppPArgb)
         Dim MapGraphics As Graphics = Graphics.FromImage(MapBitmap)
-        MapGraphics.Clear(KrnlWorld.MapScreen.MapBackgroundColor)
-        MapGraphics.InterpolationMode = KrnlWorld.Settings.MapInterpolation
+        MapGraphics.Clear(goPublic.MapScreen.MapBackgroundColor)
+        MapGraphics.InterpolationMode = goPublic.Settings.MapInterpolation
 
         'BASE MAPS
         For Each Map As cMap In m_Maps
             If Map IsNot Nothing Then
                 ' VB's And does not short-circuit, so Map.Visible is read even for maps that are
                 ' not loaded.
-                If KrnlWorld.IsMapLoaded(Map.Key) And Map.Visible Then
+                If goPublic.IsMapLoaded(Map.Key) And Map.Visible Then
                     Map.DrawMap(LocaleGreek.GetString(37412), PrintMapScale / m_ImageQualityScale, _
                             LocalXmin, LocalYmin, LocalXmax, LocalYmax, CInt(PrintMapWidthPix * m_ImageQualityScale), CInt(PrintMapHeigthPix * m_ImageQualityScale), MapGraphics, True, False, False, 0)
                 End If
@@ -75,18 +75,18 @@ Partial Public Class frmAdvancedPrint
         If chkReliefShadingIntensity.Checked And numReliefShadingIntensity.Value > 0 Then
             ' The control value is divided by 10, so 15 gives an intensity of 1.5. A value of 0
             ' skips shading even when checked.
-            KrnlWorld.DrawShadedRelief(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
+            goPublic.DrawShadedRelief(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                    CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g, Convert.ToDouble(numReliefShadingIntensity.Value / 10))
         End If
 
         'BRIGHTNESS
         If chkMapBrightness.Checked Then
-            KrnlWorld.DrawBrightness(g, KrnlWorld.MapScreen.MapBrightness, PrintMapWidthPix, PrintMapHeigthPix)
+            goPublic.DrawBrightness(g, goPublic.MapScreen.MapBrightness, PrintMapWidthPix, PrintMapHeigthPix)
         End If
 
         'RULER
         If chkMapRuler.Checked Then
-            KrnlWorld.DrawRuler(PrintMapScale, KrnlWorld.MapScreen.CrdSysId, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
+            goPublic.DrawRuler(PrintMapScale, goPublic.MapScreen.CrdSysId, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                     CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g)
         End If
 
@@ -94,12 +94,12 @@ Partial Public Class frmAdvancedPrint
         If chkMapGrid.Checked Then
             ' Only these two coordinate system ids have a grid. With any other id nothing is drawn
             ' even when the grid is checked.
-            Select Case KrnlWorld.MapScreen.CrdSysId
+            Select Case goPublic.MapScreen.CrdSysId
                 Case 800
-                    KrnlWorld.DrawOSGrid(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
+                    goPublic.DrawOSGrid(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                         CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g)
                 Case 1000
-                    KrnlWorld.DrawOSiGrid(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
+                    goPublic.DrawOSiGrid(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                          CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g)
             End Select
         End If
@@ -107,12 +107,12 @@ Partial Public Class frmAdvancedPrint
         ' Drawing order matters: first non-animated layers and printable app groups with
         ' Layers1Smoothing, then animated ones with Layers2Smoothing so they lie above, and plugin
         ' drawing last.
-        g.SmoothingMode = KrnlWorld.Settings.Layers1Smoothing
+        g.SmoothingMode = goPublic.Settings.Layers1Smoothing
         Dim AppGroup As cGroup = Nothing
 
         'LAYERS...
-        For i As Integer = 0 To KrnlWorld.Groups.Count - 1 Step 1
-            AppGroup = KrnlWorld.Groups(i)
+        For i As Integer = 0 To goPublic.Groups.Count - 1 Step 1
+            AppGroup = goPublic.Groups(i)
             If Not AppGroup.Animated Then
                 AppGroup.Draw(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                        CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g)
@@ -120,8 +120,8 @@ Partial Public Class frmAdvancedPrint
         Next
 
         'APP GROUPS (layers with only depends on variables in process)
-        For i As Integer = 0 To KrnlWorld.AppGroups.Count - 1 Step 1
-            AppGroup = KrnlWorld.AppGroups(i)
+        For i As Integer = 0 To goPublic.AppGroups.Count - 1 Step 1
+            AppGroup = goPublic.AppGroups(i)
             ' App groups are printed only when AppGroupPrint is set. Animated and non-animated
             ' ones are split across the two passes like the layers.
             If AppGroup.AppGroupPrint And Not AppGroup.Animated Then
@@ -130,11 +130,11 @@ Partial Public Class frmAdvancedPrint
             End If
         Next
 
-        g.SmoothingMode = KrnlWorld.Settings.Layers2Smoothing
+        g.SmoothingMode = goPublic.Settings.Layers2Smoothing
 
         'HIGHTLIGHT LAYERS
-        For i As Integer = 0 To KrnlWorld.Groups.Count - 1 Step 1
-            AppGroup = KrnlWorld.Groups(i)
+        For i As Integer = 0 To goPublic.Groups.Count - 1 Step 1
+            AppGroup = goPublic.Groups(i)
             If AppGroup.Animated Then
                 AppGroup.Draw(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                        CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g)
@@ -142,8 +142,8 @@ Partial Public Class frmAdvancedPrint
         Next
 
         'HIGHLIGHT APP GROUPS
-        For i As Integer = 0 To KrnlWorld.AppGroups.Count - 1 Step 1
-            AppGroup = KrnlWorld.AppGroups(i)
+        For i As Integer = 0 To goPublic.AppGroups.Count - 1 Step 1
+            AppGroup = goPublic.AppGroups(i)
             If AppGroup.AppGroupPrint And AppGroup.Animated Then
                 AppGroup.Draw(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                        CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g)
@@ -151,10 +151,10 @@ Partial Public Class frmAdvancedPrint
         Next
 
         'QuoScript
-        g.SmoothingMode = KrnlWorld.Settings.PluginsSmoothing
+        g.SmoothingMode = goPublic.Settings.PluginsSmoothing
         frmMain.SendDrawMessage(PrintMapScale, LocalXmin, LocalYmin, LocalXmax, LocalYmax, _
                                          CInt(PrintMapWidthPix), CInt(PrintMapHeigthPix), g, _
-                                         KrnlWorld.MapScreen.ZoomCorrectionY, LocaleGreek.GetString(37412))
+                                         goPublic.MapScreen.ZoomCorrectionY, LocaleGreek.GetString(37412))
 
         'DRAW MAP OVERLAP
         If Not IsOverlapEnlargeMapImage And chkMapOverlapEnabled.Checked And Not chkMapOverlapBW.Checked Then
@@ -201,7 +201,7 @@ Partial Public Class frmAdvancedPrint
             ' MapBitmap is disposed right after SetImage, and from here on it refers to the bitmap
             ' that GetBitmap returns. Callers therefore never receive the bitmap created above on
             ' this path.
-            KrnlWorld.PTwix.SetImage(MapBitmap)
+            goPublic.PTwix.SetImage(MapBitmap)
             MapBitmap.Dispose()
             MapBitmap = Nothing
 
@@ -209,11 +209,11 @@ Partial Public Class frmAdvancedPrint
             ' inner right and bottom edge positions, not a width and height. The inversion that
             ' follows turns the selection into the overlap border, so only the border is turned
             ' gray.
-            KrnlWorld.PTwix.SelectRectangle(CInt(PrintMapOverlapLeftPix * m_ImageQualityScale), CInt(PrintMapOverlapTopPix * m_ImageQualityScale), CInt((PrintMapWidthPix - (PrintMapOverlapRightPix)) * m_ImageQualityScale), CInt((PrintMapHeigthPix - (PrintMapOverlapBottomPix)) * m_ImageQualityScale))
+            goPublic.PTwix.SelectRectangle(CInt(PrintMapOverlapLeftPix * m_ImageQualityScale), CInt(PrintMapOverlapTopPix * m_ImageQualityScale), CInt((PrintMapWidthPix - (PrintMapOverlapRightPix)) * m_ImageQualityScale), CInt((PrintMapHeigthPix - (PrintMapOverlapBottomPix)) * m_ImageQualityScale))
 
-            KrnlWorld.PTwix.SelectionInvert()
-            KrnlWorld.PTwix.Grayscale(PixTwix.TxGrayscaleMode.Average, True)
-            MapBitmap = KrnlWorld.PTwix.GetBitmap()
+            goPublic.PTwix.SelectionInvert()
+            goPublic.PTwix.Grayscale(PixTwix.TxGrayscaleMode.Average, True)
+            MapBitmap = goPublic.PTwix.GetBitmap()
 
             If DrawMapFrame Then
                 Dim mg As Graphics = Graphics.FromImage(MapBitmap)
@@ -240,7 +240,7 @@ Partial Public Class frmAdvancedPrint
         For MapIndex As Integer = m_Maps.Count - 1 To 0 Step -1
             Dim Map As cMap = CType(m_Maps(MapIndex), cMap)
             If Map IsNot Nothing Then
-                If KrnlWorld.IsMapLoaded(Map.Key) And Map.Visible Then
+                If goPublic.IsMapLoaded(Map.Key) And Map.Visible Then
                     If Map.GetCopyright(CopyrightText, CopyrightImage) Then
                         If CopyrightImage IsNot Nothing Then
                             Exit For
@@ -307,7 +307,7 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub PrintDrawTitleUpper(ByVal g As Graphics, ByVal PrintMapLeftPix As Single, ByVal PrintMapTopPix As Single, ByVal PrintMapWidthPix As Single, ByVal PrintMapHeightPix As Single)
         Dim Font As New Font(LocaleGreek.GetString(7944), 5, FontStyle.Regular)
-        Dim CaptionText As String = KrnlWorld.GetLanguageValue(1643, CStr(CallByName(KrnlWorld.Script, LocaleGreek.GetString(686), CallType.Get)), "", "", "", "", "", "")
+        Dim CaptionText As String = goPublic.GetLanguageValue(1643, CStr(CallByName(goPublic.Script, LocaleGreek.GetString(686), CallType.Get)), "", "", "", "", "", "")
         Dim Size As SizeF = g.MeasureString(CaptionText, Font)
         Dim Offset As Integer = 2
         ' The title sits above the map by its own height plus 2 and is centred on the map width. A
@@ -321,8 +321,8 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub PrintDrawTitleLower(ByVal g As Graphics, ByVal PrintMapLeftPix As Single, ByVal PrintMapTopPix As Single, ByVal PrintMapWidthPix As Single, ByVal PrintMapHeightPix As Single)
         Dim Font As New Font(LocaleGreek.GetString(7944), 5, FontStyle.Regular)
-        Dim CaptionText As String = KrnlWorld.GetLanguageValue(903, "", "", "", "", "", "", "") + numMapScale.Value.ToString(LocaleGreek.GetString(87092))
-        If chkMapRuler.Checked Then CaptionText &= LocaleGreek.GetString(6302) & KrnlWorld.GetLanguageValue(902, "", "", "", "", "", "", "") & KrnlWorld.MapScreen.MapRulerValue.ToString(LocaleGreek.GetString(34116)) & LocaleGreek.GetString(87110)
+        Dim CaptionText As String = goPublic.GetLanguageValue(903, "", "", "", "", "", "", "") + numMapScale.Value.ToString(LocaleGreek.GetString(87092))
+        If chkMapRuler.Checked Then CaptionText &= LocaleGreek.GetString(6302) & goPublic.GetLanguageValue(902, "", "", "", "", "", "", "") & goPublic.MapScreen.MapRulerValue.ToString(LocaleGreek.GetString(34116)) & LocaleGreek.GetString(87110)
         Dim Size As SizeF = g.MeasureString(CaptionText, Font)
         Dim Offset As Integer = 2
         ' The lower caption starts 2 units below the map frame. The ruler value is appended only
@@ -340,16 +340,16 @@ Partial Public Class frmAdvancedPrint
         Dim SYValue As String = ""
         ' Top corners use LocalYmax and bottom corners LocalYmin, because map Y grows upward while
         ' page Y grows downward.
-        KrnlWorld.WorldConverter.DisplayConvert(KrnlWorld.MapScreen.CrdSysId, KrnlWorld.MapScreen.DisplayCrdSysId, LocalXmin, LocalYmax, SXValue, SYValue)
+        goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, goPublic.MapScreen.DisplayCrdSysId, LocalXmin, LocalYmax, SXValue, SYValue)
         Dim TopLeftSValue As String = Trim(SXValue & LocaleGreek.GetString(33418) & SYValue)
 
-        KrnlWorld.WorldConverter.DisplayConvert(KrnlWorld.MapScreen.CrdSysId, KrnlWorld.MapScreen.DisplayCrdSysId, LocalXmax, LocalYmax, SXValue, SYValue)
+        goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, goPublic.MapScreen.DisplayCrdSysId, LocalXmax, LocalYmax, SXValue, SYValue)
         Dim TopRigthSValue As String = Trim(SXValue & LocaleGreek.GetString(33418) & SYValue)
 
-        KrnlWorld.WorldConverter.DisplayConvert(KrnlWorld.MapScreen.CrdSysId, KrnlWorld.MapScreen.DisplayCrdSysId, LocalXmin, LocalYmin, SXValue, SYValue)
+        goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, goPublic.MapScreen.DisplayCrdSysId, LocalXmin, LocalYmin, SXValue, SYValue)
         Dim BottomLeftSValue As String = Trim(SXValue & LocaleGreek.GetString(33418) & SYValue)
 
-        KrnlWorld.WorldConverter.DisplayConvert(KrnlWorld.MapScreen.CrdSysId, KrnlWorld.MapScreen.DisplayCrdSysId, LocalXmax, LocalYmin, SXValue, SYValue)
+        goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, goPublic.MapScreen.DisplayCrdSysId, LocalXmax, LocalYmin, SXValue, SYValue)
         Dim BottomRigthSValue As String = Trim(SXValue & LocaleGreek.GetString(33418) & SYValue)
 
         Dim Offset As Integer = 2
@@ -429,7 +429,7 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub PrintPageNumber(ByVal e As PrintPageEventArgs)
         Dim Font As New Font(LocaleGreek.GetString(87118), 8, FontStyle.Regular)
-        Dim NumberText As String = KrnlWorld.GetLanguageValue(1552, m_Column.ToString, m_Row.ToString, "", "", "", "", "")
+        Dim NumberText As String = goPublic.GetLanguageValue(1552, m_Column.ToString, m_Row.ToString, "", "", "", "", "")
         Dim Size As SizeF = e.Graphics.MeasureString(NumberText, Font)
         ' The page number is right- and bottom-aligned 50 units in from the page corner, using the
         ' column and row of the current sheet.
@@ -457,19 +457,19 @@ Partial Public Class frmAdvancedPrint
 
     Public Sub OpenPrintScript(ByVal Path As String)
 
-        KrnlWorld.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
 
-        KrnlWorld.SetInfoText(KrnlWorld.GetLanguageValue(1699, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1699, "", "", "", "", "", "", ""), False)
 
         ' A false return shows an error box. The wait cursor and info text are reset either way
         ' once it is dismissed.
         If Not LoadPrintScript(Path) Then
-            MessageBox.Show(KrnlWorld.GetLanguageValue(1692, "", "", "", "", "", "", ""), CStr(CallByName(KrnlWorld.Script, LocaleGreek.GetString(686), CallType.Get) + KrnlWorld.GetLanguageValue(1639, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(goPublic.GetLanguageValue(1692, "", "", "", "", "", "", ""), CStr(CallByName(goPublic.Script, LocaleGreek.GetString(686), CallType.Get) + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
 
-        KrnlWorld.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
 
-        KrnlWorld.SetMouseCursor(Cursors.Default)
+        goPublic.SetMouseCursor(Cursors.Default)
 
     End Sub
 

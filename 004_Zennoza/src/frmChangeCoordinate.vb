@@ -5,10 +5,10 @@ Public Class frmChangeCoordinate
 
     Private Sub frmChange_Coordinate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Me.Text = LanguageTable.GetLanguageValue(383)
-        btnOK.Text = LanguageTable.GetLanguageValue(384)
-        btnCancel.Text = LanguageTable.GetLanguageValue(374)
-        lbCrdSys.Text = LanguageTable.GetLanguageValue(232)
+        Me.Text = goPublic.GetLanguageValue(383)
+        btnOK.Text = goPublic.GetLanguageValue(384)
+        btnCancel.Text = goPublic.GetLanguageValue(374)
+        lbCrdSys.Text = goPublic.GetLanguageValue(232)
 
         Dim n, y As Integer
         y = 0
@@ -18,11 +18,11 @@ Public Class frmChangeCoordinate
         Dim i As Integer
         For i = 0 To frmMain.mnuDispCrdSys.MenuCommands.Count - 1
             If frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text <> "-" Then
-                If LanguageTable.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description, clsUnits.MeasurementSystem.METRIC) Then
+                If goPublic.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description, clsUnits.MeasurementSystem.METRIC) Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands.Item(i).Text, frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description))
                     ' n counts only the added items through y, so it is a position in the combo
                     ' list, not in the menu.
-                    If (frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description = LanguageTable.MapScreen.DisplayCrdSysId.ToString) Then
+                    If (frmMain.mnuDispCrdSys.MenuCommands.Item(i).Description = goPublic.MapScreen.DisplayCrdSysId.ToString) Then
                         n = y
                     End If
                     y += 1
@@ -36,7 +36,7 @@ Public Class frmChangeCoordinate
         cmbCrdSys.SelectedIndex = n
         DialogAns = Windows.Forms.DialogResult.Cancel
 
-        Call LanguageTable.PrepareFixedSizeFormAutoScroll(Me)
+        Call goPublic.PrepareFixedSizeFormAutoScroll(Me)
 
     End Sub
 
@@ -64,7 +64,7 @@ Public Class frmChangeCoordinate
         Dim crdname, crdelement As String
         crdname = ""
         crdelement = ""
-        Call LanguageTable.GetCoordSysName(LanguageTable.CoordSysNameKey(ItemData), crdname, crdelement)
+        Call goPublic.GetCoordSysName(goPublic.CoordSysNameKey(ItemData), crdname, crdelement)
         lbX.Text = crdname
         lbY.Text = crdelement
 
@@ -85,12 +85,12 @@ Public Class frmChangeCoordinate
         exampleY = ""
         exampleX2 = ""
         exampleY2 = ""
-        Call LanguageTable.GetCoordSysExample(ItemData, exampleX, exampleY, exampleX2, exampleY2)
+        Call goPublic.GetCoordSysExample(ItemData, exampleX, exampleY, exampleX2, exampleY2)
         lbFormatX.Text = exampleX
         lbFormatY.Text = exampleY
 
         ' Switching the system redraws the text boxes from the stored position.
-        LanguageTable.WorldConverter.DisplayConvert(100, ItemData, Longitude, Latitude, txtX.Text, txtY.Text)
+        goPublic.WorldConverter.DisplayConvert(100, ItemData, Longitude, Latitude, txtX.Text, txtY.Text)
 
     End Sub
 
@@ -106,14 +106,14 @@ Public Class frmChangeCoordinate
         Dim returnValue As String = ""
         ' Longitude and Latitude change only when validation passes; otherwise the dialog stays
         ' open with a warning.
-        If LanguageTable.ValidateCoordinates(ItemData, x, y, lbX.Text, lbY.Text, returnValue) Then
-            LanguageTable.WorldConverter.MathConvert(ItemData, 100, x, y, Longitude, Latitude)
+        If goPublic.ValidateCoordinates(ItemData, x, y, lbX.Text, lbY.Text, returnValue) Then
+            goPublic.WorldConverter.MathConvert(ItemData, 100, x, y, Longitude, Latitude)
             ' This must come before Close, because FormClosed copies DialogAns into DialogResult.
             DialogAns = Windows.Forms.DialogResult.OK
             Me.Cursor = Cursors.Default
             Me.Close()
         Else
-            MessageBox.Show(returnValue, LanguageTable.Script.Title + LanguageTable.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(returnValue, goPublic.Script.Title + goPublic.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
         Me.Cursor = Cursors.Default
     End Sub

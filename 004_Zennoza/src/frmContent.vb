@@ -7,9 +7,9 @@ Public Class frmContent
     'Inicializace
     Private Sub InitForm()
 
-        btnAdd.Tooltip = RES.GetLanguageValue(864, "", "", "", "", "", "", "")
-        btnRemove.Tooltip = RES.GetLanguageValue(865, "", "", "", "", "", "", "")
-        btnShow.Tooltip = RES.GetLanguageValue(866, "", "", "", "", "", "", "")
+        btnAdd.Tooltip = goPublic.GetLanguageValue(864, "", "", "", "", "", "", "")
+        btnRemove.Tooltip = goPublic.GetLanguageValue(865, "", "", "", "", "", "", "")
+        btnShow.Tooltip = goPublic.GetLanguageValue(866, "", "", "", "", "", "", "")
 
     End Sub
 
@@ -44,22 +44,22 @@ Public Class frmContent
     'Funkce tlacitek
     Private Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAdd.Click
         Dim dlg As New OpenFileDialog
-        dlg.Title = RES.GetLanguageValue(867, "", "", "", "", "", "", "")
-        dlg.Filter = RES.GetLanguageValue(868, "", "", "", "", "", "", "")
+        dlg.Title = goPublic.GetLanguageValue(867, "", "", "", "", "", "", "")
+        dlg.Filter = goPublic.GetLanguageValue(868, "", "", "", "", "", "", "")
         dlg.FilterIndex = 1
-        dlg.InitialDirectory = RES.Settings.LastFolderContent
-        dlg.RestoreDirectory = Not System.IO.Directory.Exists(RES.Settings.LastFolderContent)
-        If dlg.ShowDialog(RES.GetMainForm()) = Windows.Forms.DialogResult.OK Then
+        dlg.InitialDirectory = goPublic.Settings.LastFolderContent
+        dlg.RestoreDirectory = Not System.IO.Directory.Exists(goPublic.Settings.LastFolderContent)
+        If dlg.ShowDialog(goPublic.GetMainForm()) = Windows.Forms.DialogResult.OK Then
             ' The folder is remembered before the size check, so it is kept even when the file is
             ' declined.
-            RES.Settings.LastFolderContent = IO.Path.GetDirectoryName(dlg.FileName)
+            goPublic.Settings.LastFolderContent = IO.Path.GetDirectoryName(dlg.FileName)
             Me.Cursor = Cursors.WaitCursor
-            RES.RefreshWindows()
+            goPublic.RefreshWindows()
             Dim finfo As New IO.FileInfo(dlg.FileName)
             ' Files over 1000000 bytes need confirmation. No is the default button, and declining
             ' skips the add but still disposes the dialog and resets the cursor.
             If finfo.Length > 1000000 Then
-                Dim reslt As DialogResult = MessageBox.Show(RES.GetLanguageValue(1165, "", "", "", "", "", "", ""), RES.Script + RES.GetLanguageValue(1166, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
+                Dim reslt As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(1165, "", "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(1166, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
                 If reslt <> Windows.Forms.DialogResult.Yes Then GoTo ending
             End If
             Dim item As New cContent(dlg.FileName)
@@ -76,7 +76,7 @@ ending:
 
     Private Sub btnRemove_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemove.Click
         Dim item As cContent = Me.lstContent.SelectedItem
-        Dim result As DialogResult = MessageBox.Show(RES.GetLanguageValue(869, item.ToString, "", "", "", "", "", ""), RES.Script + RES.GetLanguageValue(870, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+        Dim result As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(869, item.ToString, "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(870, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If result <> Windows.Forms.DialogResult.Yes Then Exit Sub
 
         item.Dispose()
@@ -90,10 +90,10 @@ ending:
 
     Private Sub btnShow_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnShow.Click
         Me.Cursor = Cursors.WaitCursor
-        RES.SetInfoText(RES.GetLanguageValue(871, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(871, "", "", "", "", "", "", ""), False)
         Dim item As cContent = CType(Me.lstContent.SelectedItem, cContent)
-        If Not item.Show Then MessageBox.Show(RES.GetLanguageValue(872, "", "", "", "", "", "", ""), RES.Script + RES.GetLanguageValue(873, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Hand)
-        RES.SetInfoText("", True)
+        If Not item.Show Then MessageBox.Show(goPublic.GetLanguageValue(872, "", "", "", "", "", "", ""), goPublic.Script + goPublic.GetLanguageValue(873, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -118,7 +118,7 @@ ending:
         InitForm()
         ListContent(-1)
         ContentChanged = False
-        RES.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
 

@@ -81,7 +81,7 @@ Partial Public Class frmDatabase
                 If bDrawing Then
                     ' Text is drawn on the caller's graphics, 10 px right of and 5 px above the
                     ' cursor position.
-                    g.DrawString("", MainFrame.FontRegular, Brushes.Black, MouseInfo.OrgXpix + 10, MouseInfo.OrgYpix - 5)
+                    g.DrawString("", goPublic.FontRegular, Brushes.Black, MouseInfo.OrgXpix + 10, MouseInfo.OrgYpix - 5)
                 End If
             Case 3
         End Select
@@ -107,7 +107,7 @@ Partial Public Class frmDatabase
     End Sub
 
     Public Sub PrepareEdit()
-        MainFrame.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
 
     ''' <summary>
@@ -115,22 +115,22 @@ Partial Public Class frmDatabase
     ''' text, and info, save and print set only tooltips.
     ''' </summary>
     Private Sub changeLang()
-        btnNew.Text = MainFrame.getLanguageValue(963)
-        btnNew.Tooltip = MainFrame.getLanguageValue(963)
-        btnFind.Text = MainFrame.getLanguageValue(979)
-        btnFind.Tooltip = MainFrame.getLanguageValue(979)
-        btnGoto.Text = MainFrame.getLanguageValue(964)
-        btnGoto.Tooltip = MainFrame.getLanguageValue(964)
-        btnSearch.Text = MainFrame.getLanguageValue(965)
-        btnSearch.Tooltip = MainFrame.getLanguageValue(965)
+        btnNew.Text = goPublic.getLanguageValue(963)
+        btnNew.Tooltip = goPublic.getLanguageValue(963)
+        btnFind.Text = goPublic.getLanguageValue(979)
+        btnFind.Tooltip = goPublic.getLanguageValue(979)
+        btnGoto.Text = goPublic.getLanguageValue(964)
+        btnGoto.Tooltip = goPublic.getLanguageValue(964)
+        btnSearch.Text = goPublic.getLanguageValue(965)
+        btnSearch.Tooltip = goPublic.getLanguageValue(965)
 
 
-        btnExport.Text = MainFrame.getLanguageValue(13)
-        btnInfo.Tooltip = MainFrame.getLanguageValue(1164)
+        btnExport.Text = goPublic.getLanguageValue(13)
+        btnInfo.Tooltip = goPublic.getLanguageValue(1164)
 
-        btnSave.Tooltip = MainFrame.getLanguageValue(797)
-        btnPrintPreview.Tooltip = MainFrame.getLanguageValue(798)
-        btnPrint.Tooltip = MainFrame.getLanguageValue(799)
+        btnSave.Tooltip = goPublic.getLanguageValue(797)
+        btnPrintPreview.Tooltip = goPublic.getLanguageValue(798)
+        btnPrint.Tooltip = goPublic.getLanguageValue(799)
 
     End Sub
 
@@ -139,7 +139,7 @@ Partial Public Class frmDatabase
 
         ' Stored bounds are restored when found; otherwise only the position moves to 100,100 and
         ' the designer size is kept.
-        If MainFrame.Settings.LoadFormSettings(Me, iLeft, iTop, iWidth, iHeight) Then
+        If goPublic.Settings.LoadFormSettings(Me, iLeft, iTop, iWidth, iHeight) Then
             Me.Left = iLeft
             Me.Top = iTop
             Me.Width = iWidth
@@ -155,7 +155,7 @@ Partial Public Class frmDatabase
 
         ' Restoring depends on order: item 0 is the collapse flag and item 1 the splitter
         ' distance, the order SaveSettings adds them in.
-        If MainFrame.Settings.LoadFormSettingsEx(Me.Name, aSettings) = False Then Exit Sub
+        If goPublic.Settings.LoadFormSettingsEx(Me.Name, aSettings) = False Then Exit Sub
         aSetting = aSettings.Item(0)
         ' The stored text is converted back to a Boolean, so it must read as True or False.
         splitMain.Panel2Collapsed = aSetting.Value
@@ -168,7 +168,7 @@ Partial Public Class frmDatabase
 
     End Sub
     Private Sub SaveSettings()
-        MainFrame.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
 
         'save other settings
         Dim aSetting As New cSettings.sSetting
@@ -183,7 +183,7 @@ Partial Public Class frmDatabase
         aSetting.Value = splitMain.SplitterDistance.ToString
         aSettings.Add(aSetting)
 
-        MainFrame.Settings.SaveFormSettingsEx(Me.Name, aSettings)
+        goPublic.Settings.SaveFormSettingsEx(Me.Name, aSettings)
 
     End Sub
 

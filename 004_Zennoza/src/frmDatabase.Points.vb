@@ -48,7 +48,7 @@ Partial Public Class frmDatabase
 
     Private Sub PrepareHtmlTemplates()
         'get html template for everything, except data
-        Dim AvaiableStream As Stream = MyApp.GetEmbeddedResource("DatabaseRecord.htm")
+        Dim AvaiableStream As Stream = goPublic.GetEmbeddedResource("DatabaseRecord.htm")
         Dim AvaiableReader As New StreamReader(AvaiableStream)
         m_HtmlTemplate = AvaiableReader.ReadToEnd
         AvaiableReader.Close()
@@ -57,12 +57,12 @@ Partial Public Class frmDatabase
 
         ' PrepareHtmlData starts from a copy of m_HtmlTemplate, so these placeholders must be
         ' filled here, before any record is previewed.
-        m_HtmlTemplate = m_HtmlTemplate.Replace("USER_LANGUAGE", MyApp.Script.ProductName + " - " + Me.Text)
-        m_HtmlTemplate = m_HtmlTemplate.Replace("DATE_FILTER_TITLE", MyApp.GetLanguageValue(987, "", "", "", "", "", "", ""))
-        m_HtmlTemplate = m_HtmlTemplate.Replace("ATTRIBUTE_FILTER_TITLE", MyApp.GetLanguageValue(988, "", "", "", "", "", "", ""))
+        m_HtmlTemplate = m_HtmlTemplate.Replace("USER_LANGUAGE", goPublic.Script.ProductName + " - " + Me.Text)
+        m_HtmlTemplate = m_HtmlTemplate.Replace("DATE_FILTER_TITLE", goPublic.GetLanguageValue(987, "", "", "", "", "", "", ""))
+        m_HtmlTemplate = m_HtmlTemplate.Replace("ATTRIBUTE_FILTER_TITLE", goPublic.GetLanguageValue(988, "", "", "", "", "", "", ""))
 
         'get htmlRow template - one row of data
-        AvaiableStream = MyApp.GetEmbeddedResource("DatabaseRecordRow.htm")
+        AvaiableStream = goPublic.GetEmbeddedResource("DatabaseRecordRow.htm")
         AvaiableReader = New StreamReader(AvaiableStream)
         m_HtmlRowTemplate = AvaiableReader.ReadToEnd
         AvaiableReader.Close()
@@ -83,8 +83,8 @@ Partial Public Class frmDatabase
         Dim g As Graphics
         ' The marker is drawn straight onto the map image as a temporary mark; the redraw in the
         ' cancel branch wipes it.
-        g = Graphics.FromImage(MyApp.Img.Drawing)
-        g.SmoothingMode = MyApp.Settings.RealTimeSmoothing
+        g = Graphics.FromImage(goPublic.Img.Drawing)
+        g.SmoothingMode = goPublic.Settings.RealTimeSmoothing
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
         g.FillRectangle(Brushes.Red, DrawRectangle)
         g.DrawRectangle(Pens.Black, DrawRectangle)
@@ -95,10 +95,10 @@ Partial Public Class frmDatabase
         Dim Form As New frmNewRecord
         Form.Attributes = GetUserAttributes()
         Dim PointY, PointX As Double
-        If Form.ShowDialog(MyApp.GetMainForm) = DialogResult.OK Then
+        If Form.ShowDialog(goPublic.GetMainForm) = DialogResult.OK Then
 
             'CALCULATE POSITION OF SELECTED POINT, IF RECORD WAS SUCCESFULLY INSERTED INTO DATABASE
-            MyApp.WorldConverter.MathConvert(MyApp.MapScreen.CrdSysId, 100, MouseInfo.LocalX, MouseInfo.LocalY, PointY, PointX)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, MouseInfo.LocalX, MouseInfo.LocalY, PointY, PointX)
             ' The record is written only after the dialog returns OK; PointY and PointX are passed
             ' in the order MathConvert filled them.
             WriteToDatabase(Form.DateTime, PointY, PointX, Form.Attributes)
@@ -106,7 +106,7 @@ Partial Public Class frmDatabase
             'Display new rectangle
             AddPointToMap(PointY, PointX)
         Else
-            MyApp.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
 
         Form.Attributes.Clear()
@@ -142,7 +142,7 @@ Partial Public Class frmDatabase
         'DISPLAY FORM
         Dim Form As New frmNewRecord
         Form.SetEditMode(Attributes, GridData.SelectedRows(0).Cells("Date").Value)
-        If Form.ShowDialog(MyApp.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If Form.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             ' The Id is read from the row still selected after the dialog closes.
             Dim RecordId As Integer = GridData.SelectedRows(0).Cells("Id").Value
             'SAVE DATA TO DATABASE
@@ -162,13 +162,13 @@ Partial Public Class frmDatabase
     Private Sub DeletePoint()
         'DELETES ALREADY SELECTED RECORD FROM DATABASE
         Dim Res As DialogResult
-        Res = MessageBox.Show(MyApp.GetLanguageValue(980, "", "", "", "", "", "", ""), MyApp.Script.ProductName + MyApp.GetLanguageValue(981, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        Res = MessageBox.Show(goPublic.GetLanguageValue(980, "", "", "", "", "", "", ""), goPublic.Script.ProductName + goPublic.GetLanguageValue(981, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
         ' Any answer except Yes leaves the records untouched.
         If Res <> Windows.Forms.DialogResult.Yes Then Exit Sub
 
         frmMain.Cursor = Cursors.WaitCursor
-        MyApp.SetInfoText(MyApp.GetLanguageValue(982, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(982, "", "", "", "", "", "", ""), False)
 
         Dim NumOfErr As Integer = 0
         For i As Integer = 0 To GridData.SelectedRows.Count - 1
@@ -176,14 +176,14 @@ Partial Public Class frmDatabase
             ' failures.
             If DeleteFromDatabase(GridData.SelectedRows(i).Cells("Id").Value) = False Then NumOfErr += 1
         Next
-        If NumOfErr > 0 Then MessageBox.Show(MyApp.GetLanguageValue(983, "", "", "", "", "", "", ""), MyApp.Script.ProductName + MyApp.GetLanguageValue(981, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        If NumOfErr > 0 Then MessageBox.Show(goPublic.GetLanguageValue(983, "", "", "", "", "", "", ""), goPublic.Script.ProductName + goPublic.GetLanguageValue(981, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
         ' RedrawPoints rebuilds from GridData.Rows, so the grid must be reloaded first.
         PopulateDatabase(-1)
         RedrawPoints()
-        MyApp.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
-        MyApp.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -202,7 +202,7 @@ Partial Public Class frmDatabase
                 Attribute.NewValue = GridData.Rows(RecordIndex).Cells("Attribute" & Attribute.Id.ToString).Value
                 ' Integer attributes drop the decimal separator; with "," as separator, "1,234"
                 ' becomes "1234".
-                If Attribute.VarType = "Integer" Then Attribute.NewValue = Attribute.NewValue.Replace(MyApp.DecimalSeparator, "")
+                If Attribute.VarType = "Integer" Then Attribute.NewValue = Attribute.NewValue.Replace(goPublic.DecimalSeparator, "")
             Else
                 Attribute.NewValue = ""
             End If
@@ -218,16 +218,16 @@ Partial Public Class frmDatabase
         'GET COORDINATE STRING
         Dim XString As String = ""
         Dim YString As String = ""
-        MyApp.WorldConverter.DisplayConvert(100, MyApp.MapScreen.DisplayCrdSysId, X1, X2, XString, YString)
+        goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, X1, X2, XString, YString)
 
 
         'build report
         ReportData = m_HtmlTemplate
         ' An empty YString means the display format gives the whole coordinate in XString alone.
         If YString <> "" Then
-            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString.Replace(MyApp.DecimalSeparator, "") & ", " & YString.Replace(MyApp.DecimalSeparator, ""))
+            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString.Replace(goPublic.DecimalSeparator, "") & ", " & YString.Replace(goPublic.DecimalSeparator, ""))
         Else
-            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString.Replace(MyApp.DecimalSeparator, ""))
+            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString.Replace(goPublic.DecimalSeparator, ""))
         End If
 
         ReportData = ReportData.Replace("POINT_DATE", SelectedDate.ToString)
@@ -242,7 +242,7 @@ Partial Public Class frmDatabase
             ' would otherwise break that placeholder.
             OneAttributeRow = OneAttributeRow.Replace("COLOR_VALUE", ColorTranslator.ToHtml(Attribute.DisplayColor))
             OneAttributeRow = OneAttributeRow.Replace("CAPTION", Attribute.Name)
-            OneAttributeRow = OneAttributeRow.Replace("VALUE", MyApp.PrepareHtmlEmptyValue(Attribute.NewValue))
+            OneAttributeRow = OneAttributeRow.Replace("VALUE", goPublic.PrepareHtmlEmptyValue(Attribute.NewValue))
 
             AttributeData &= OneAttributeRow & vbCrLf
         Next
@@ -267,7 +267,7 @@ Partial Public Class frmDatabase
                 btnPrint.Enabled = False
             Case Else
                 'record selected
-                FileName = MyApp.TemporaryFolder() & Me.Name & ".htm"
+                FileName = goPublic.TemporaryFolder() & Me.Name & ".htm"
                 Dim tempSwD As System.IO.StreamWriter
                 ''checks, if temporary file for printing preview can be deleted
                 ''if it is used by anything, it won't be deleted - it must be deleted before starting of new project while checking of previous archives
@@ -300,7 +300,7 @@ Partial Public Class frmDatabase
         m_Group.AppGroupPrint = True
         ' Adding the group to AppGroups is what makes the points drawn on the map;
         ' RemoveDatabaseGroup takes it out again.
-        MyApp.AppGroups.Add(m_Group)
+        goPublic.AppGroups.Add(m_Group)
 
         m_Layer = New cLayer
         m_Group.Layers.Add(m_Layer)
@@ -312,14 +312,14 @@ Partial Public Class frmDatabase
 
     Private Sub RemoveDatabaseGroup()
         'REMOVES DB POINTS OFF MAP
-        MyApp.AppGroups.Remove(m_Group)
+        goPublic.AppGroups.Remove(m_Group)
         m_Wpts.Points.Clear()
         m_Layer.MapObjects.Clear()
         m_Group.Layers.Clear()
 
         ' The screen is not redrawn while the application is unloading.
-        If MyApp.UnloadingApplication = False Then
-            MyApp.RedrawScreen(False, True, True, False, True)
+        If goPublic.UnloadingApplication = False Then
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -328,7 +328,7 @@ Partial Public Class frmDatabase
         'RUNS WHEN LOADING DB FORM TO THE MEMORY OR AFTER ADD/DEL/EDIT.
 
         frmMain.Cursor = Cursors.WaitCursor
-        MyApp.SetInfoText(MyApp.GetLanguageValue(989, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(989, "", "", "", "", "", "", ""), False)
 
         ' Full rebuild from the grid rows, so the map always matches the loaded table.
         m_Wpts.Points.Clear()
@@ -341,7 +341,7 @@ Partial Public Class frmDatabase
         ' Bounds are recomputed once after all points are added.
         m_Wpts.PrepareBounds()
 
-        MyApp.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Sub
 

@@ -13,8 +13,8 @@ Partial Public Class frmDatabase
 #Region "Database part"
 
     Private Sub UpdateDatabase(ByVal Id As Integer, ByVal DateTime As DateTime, ByVal NewAttributes As ArrayList)
-        PSGeneral.frmMain.Cursor = Cursors.WaitCursor
-        psDatabase.SetInfoText(psDatabase.GetLanguageValue(986, "", "", "", "", "", "", ""), False)
+        goPublic.frmMain.Cursor = Cursors.WaitCursor
+        goPublic.SetInfoText(goPublic.GetLanguageValue(986, "", "", "", "", "", "", ""), False)
         Dim sqlCom As String = "UPDATE database SET ModifDate = ## WHERE Id = " & Id.ToString
         Dim sqlSegment As String = ""
         Dim A As cDbAttribute = Nothing
@@ -32,7 +32,7 @@ Partial Public Class frmDatabase
                         ' Val reads only "." as the decimal mark, so the local separator is
                         ' swapped before parsing and again after ToString. With "," as
                         ' separator, "3,5" becomes "3.5" and then 3.5.
-                        sqlSegment = sqlSegment & " = " & Val(A.NewValue.Replace(psDatabase.DecimalSeparator, ".")).ToString.Replace(psDatabase.DecimalSeparator, ".") & " AND NumValue"
+                        sqlSegment = sqlSegment & " = " & Val(A.NewValue.Replace(goPublic.DecimalSeparator, ".")).ToString.Replace(goPublic.DecimalSeparator, ".") & " AND NumValue"
                     Else
                         ' A blank numeric entry is matched as NULL rather than as zero.
                         sqlSegment = sqlSegment & " is NULL AND NumValue"
@@ -49,8 +49,8 @@ Partial Public Class frmDatabase
             cm.Dispose()
             Success = True
         Catch ex As Exception
-            psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "UpdateDatabase", "Database", ex.Message, "", False)
-            MessageBox.Show(psDatabase.GetLanguageValue(976, "", "", "", "", "", "", ""), psDatabase.Script.Name + psDatabase.GetLanguageValue(984, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "UpdateDatabase", "Database", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(976, "", "", "", "", "", "", ""), goPublic.Script.Name + goPublic.GetLanguageValue(984, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' The record view is refreshed only after the update ran, and attributes are reloaded
         ' only if new values were added.
@@ -62,8 +62,8 @@ Partial Public Class frmDatabase
         End If
         ' Reached on failure too, because the Catch does not rethrow, so the cursor and info
         ' text are always reset.
-        psDatabase.SetInfoText("", True)
-        PSGeneral.frmMain.Cursor = Cursors.Default
+        goPublic.SetInfoText("", True)
+        goPublic.frmMain.Cursor = Cursors.Default
     End Sub
 
     Private Function DeleteFromDatabase(ByVal id As Integer) As Boolean
@@ -75,7 +75,7 @@ Partial Public Class frmDatabase
             cm.Dispose()
             Return True
         Catch ex As Exception
-            psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "DeleteFromDatabase", "Database", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "DeleteFromDatabase", "Database", ex.Message, "", False)
             ' Failure is only logged here, with no message; the caller decides what to show.
             Return False
         End Try
@@ -109,8 +109,8 @@ Partial Public Class frmDatabase
             dr.Dispose()
             cm.Dispose()
         Catch ex As Exception
-            psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "LoadAttributes", "Database", ex.Message, "", False)
-            MessageBox.Show(psDatabase.GetLanguageValue(972, "", "", "", "", "", "", ""), psDatabase.Script.Name + psDatabase.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "LoadAttributes", "Database", ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(972, "", "", "", "", "", "", ""), goPublic.Script.Name + goPublic.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
         Return True
@@ -130,7 +130,7 @@ Partial Public Class frmDatabase
             dr.Dispose()
             cm.Dispose()
         Catch ex As Exception
-            psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "GetValues", "Database", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "GetValues", "Database", ex.Message, "", False)
             ' Nothing is returned both on failure and when no values exist, so callers must
             ' test for Nothing rather than for an empty list.
             Return Nothing
@@ -168,7 +168,7 @@ Partial Public Class frmDatabase
                 cm.Dispose()
                 NewAttributeCount = True
             Catch ex As Exception
-                psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "CheckAttributes", "Database", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "CheckAttributes", "Database", ex.Message, "", False)
                 ' A failed insert is logged and skipped; the rest still run.
                 Continue For
             End Try
@@ -193,7 +193,7 @@ Partial Public Class frmDatabase
             dr.Dispose()
             cm.Dispose()
         Catch ex As Exception
-            psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "AttributeValueExist", "Database", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "AttributeValueExist", "Database", ex.Message, "", False)
             Return True
         End Try
         Return exists
@@ -212,7 +212,7 @@ Partial Public Class frmDatabase
             dr.Dispose()
             cm.Dispose()
         Catch ex As Exception
-            psDatabase.LogError(psDatabase.Script.Name, psDatabase.Script.Version, "frmDatabase", "GetAttributeSortOrder", "Database", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmDatabase", "GetAttributeSortOrder", "Database", ex.Message, "", False)
         End Try
         ' Takes the first row in ascending Sort_Order and adds one, so stored orders 2 and 5
         ' give 3. With no rows or on error the result is 1.

@@ -39,9 +39,9 @@ Partial Public Class frmExplorer
         Try
             ' A False result is turned into an exception carrying err_mess, so both kinds of
             ' failure are logged and reported the same way.
-            If Not qes.GetGpxList(AppEngine.Script.Path, AppEngine.Script.User, deviceId, "1", err_mess, items) Then Throw New Exception(err_mess)
+            If Not qes.GetGpxList(goPublic.Script.Path, goPublic.Script.User, deviceId, "1", err_mess, items) Then Throw New Exception(err_mess)
         Catch ex As Exception
-            AppEngine.LogError(AppEngine.Script.ErrorHandler, AppEngine.Script.DeviceId, "MXMapMobile", ERROR_source, "", "Error during downloading GPX list", ex.Message, False)
+            goPublic.LogError(goPublic.Script.ErrorHandler, goPublic.Script.DeviceId, "MXMapMobile", ERROR_source, "", "Error during downloading GPX list", ex.Message, False)
             MessageBox.Show("Error during downloading GPX files from device " & deviceName, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ' The catch restores the cursor itself because it exits before the reset after the
             ' Try.
@@ -54,10 +54,10 @@ Partial Public Class frmExplorer
         Else
             Dim all_success As Boolean = True
             Dim success_files As Integer = 0, error_files As Integer = 0
-            Dim sUser As String = AppEngine.Script.UserName
+            Dim sUser As String = goPublic.Script.UserName
             Me.Cursor = Cursors.WaitCursor
             For Each file In items
-                Dim downloaded_file As String = AppEngine.DownloadFile(file.path)
+                Dim downloaded_file As String = goPublic.DownloadFile(file.path)
                 ' An empty path means the download failed. The file is counted as an error, stays
                 ' on the service, and the loop moves on.
                 If downloaded_file = "" Then
@@ -74,9 +74,9 @@ Partial Public Class frmExplorer
                     ' leaves the file on the device for a later import. If DeleteGpx throws, the
                     ' file is already in the folder but is still counted as an error.
                     IO.File.Move(downloaded_file, gpx_file2)
-                    qes.DeleteGpx(AppEngine.Script.Path, AppEngine.Script.User, AppEngine.Script.UserName, file.id)
+                    qes.DeleteGpx(goPublic.Script.Path, goPublic.Script.User, goPublic.Script.UserName, file.id)
                 Catch ex As Exception
-                    AppEngine.LogError(AppEngine.Script.ErrorHandler, AppEngine.Script.DeviceId, "MXMapMobile", ERROR_source, "File", "Error during download file " & downloaded_file & " to folder " & gpx_file2 & "", ex.Message, False)
+                    goPublic.LogError(goPublic.Script.ErrorHandler, goPublic.Script.DeviceId, "MXMapMobile", ERROR_source, "File", "Error during download file " & downloaded_file & " to folder " & gpx_file2 & "", ex.Message, False)
                     all_success = False
                     error_files += 1
                     Continue For
@@ -106,7 +106,7 @@ Partial Public Class frmExplorer
         Dim err_mess As String = ""
         Try
             ' The service gets both the file path and the file's bytes read from disk.
-            If Not qes.PushGpx(AppEngine.Script.Path, AppEngine.Script.User, deviceId, "1", tmpGPXFile, IO.File.ReadAllBytes(tmpGPXFile), err_mess) Then
+            If Not qes.PushGpx(goPublic.Script.Path, goPublic.Script.User, deviceId, "1", tmpGPXFile, IO.File.ReadAllBytes(tmpGPXFile), err_mess) Then
                 Throw New Exception(err_mess)
             End If
             MessageBox.Show("Export to device was successful", Text, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
@@ -117,7 +117,7 @@ Partial Public Class frmExplorer
             If Not ex.InnerException Is Nothing Then
                 inner_message = ex.InnerException.Message
             End If
-            AppEngine.LogError(AppEngine.Script.ErrorHandler, AppEngine.Script.DeviceId, "MXMapMobile", CurrentSourceFileName & ".btnExportMXMapMobileData_Click", "", ex.Message, inner_message, False)
+            goPublic.LogError(goPublic.Script.ErrorHandler, goPublic.Script.DeviceId, "MXMapMobile", CurrentSourceFileName & ".btnExportMXMapMobileData_Click", "", ex.Message, inner_message, False)
             MessageBox.Show("Error during export to device", Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
@@ -139,7 +139,7 @@ Partial Public Class frmExplorer
 
         ' The UTC timestamp keeps repeated exports from reusing the same temp file name.
         tmpGPXFile = tmpFolder & "\MAPXPLORE_export_" & DateTime.UtcNow.ToString("yyyyMMddhhmmsss") & ".gpx"
-        AppEngine.ConvertProjectObjectsToGpxFile(items, tmpGPXFile, False, True)
+        goPublic.ConvertProjectObjectsToGpxFile(items, tmpGPXFile, False, True)
         Return tmpGPXFile
     End Function
 

@@ -14,7 +14,7 @@ Partial Public Class frmExplorer
     ''' </summary>
     Private Sub btnProjectMoveUp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProjectMoveUp.Click, btnProjectMoveDown.Click
         If treeProject.SelectedNodes.Count < 1 Then
-            MessageBox.Show(mapQuo.GetLanguageValue(1197, "", "", "", "", "", "", ""), CStr(CallByName(mapQuo.Script, StringDecoder.Decode(1069552775 Xor 876777661 Xor 193103508), CallType.Get) + mapQuo.GetLanguageValue(92, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(1197, "", "", "", "", "", "", ""), CStr(CallByName(goPublic.Script, StringDecoder.Decode(1069552775 Xor 876777661 Xor 193103508), CallType.Get) + goPublic.GetLanguageValue(92, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
@@ -44,17 +44,17 @@ Partial Public Class frmExplorer
                 ' Both items are read before either slot is written. Writing first would overwrite
                 ' one item and lose it. For example, swapping 2 and 3 holds both references, then
                 ' stores item 3 at 2 and item 2 at 3.
-                oGroup1 = mapQuo.Groups.Item(lMoveIndex)
-                oGroup2 = mapQuo.Groups.Item(lDestinationIndex)
+                oGroup1 = goPublic.Groups.Item(lMoveIndex)
+                oGroup2 = goPublic.Groups.Item(lDestinationIndex)
 
-                mapQuo.Groups.Item(lMoveIndex) = oGroup2
-                mapQuo.Groups.Item(lDestinationIndex) = oGroup1
+                goPublic.Groups.Item(lMoveIndex) = oGroup2
+                goPublic.Groups.Item(lDestinationIndex) = oGroup1
 
                 ' The path copies the selected item's indices and puts lDestinationIndex in place
                 ' of the level that moved, so it points at the item's new position.
                 sPath = oObjectInfo.ObjectType & StringDecoder.Decode(1770562019 Xor 1770564971) & lDestinationIndex.ToString & StringDecoder.Decode(136078176 << 1 Xor 272157256) & oObjectInfo.LayerIndex.ToString & StringDecoder.Decode(-2080093026 Xor -2080096234) & oObjectInfo.MapObjectIndex.ToString & StringDecoder.Decode(-914698992 Xor -914701928) & oObjectInfo.SegmentIndex.ToString
             Case StringDecoder.Decode(-2132169803 Xor -2132154233)
-                Dim oGroup As cGroup = mapQuo.Groups.Item(oObjectInfo.GroupIndex)
+                Dim oGroup As cGroup = goPublic.Groups.Item(oObjectInfo.GroupIndex)
                 Dim oLayer1 As cLayer
                 Dim oLayer2 As cLayer
                 Select Case CallByName(sender, StringDecoder.Decode(737970249 Xor 737982965), CallType.Get)
@@ -74,7 +74,7 @@ Partial Public Class frmExplorer
 
                 sPath = oObjectInfo.ObjectType & StringDecoder.Decode(-1026805938 Xor -1026808890) & oObjectInfo.GroupIndex.ToString & StringDecoder.Decode(747371572 Xor 747368636) & lDestinationIndex.ToString & StringDecoder.Decode(592765766 Xor 592768974) & oObjectInfo.MapObjectIndex.ToString & StringDecoder.Decode(862776760 Xor 862773552) & oObjectInfo.SegmentIndex.ToString
             Case Else
-                Dim oGroup As cGroup = mapQuo.Groups.Item(oObjectInfo.GroupIndex)
+                Dim oGroup As cGroup = goPublic.Groups.Item(oObjectInfo.GroupIndex)
                 Dim oLayer As cLayer = oGroup.Layers.Item(oObjectInfo.LayerIndex)
                 If oObjectInfo.SegmentIndex = -1 Then
                     Dim oMapObject1 As cMapObject
@@ -125,11 +125,11 @@ Partial Public Class frmExplorer
         ' all of these changes.
         PopulateProject(sPath, True)
 
-        mapQuo.RedrawScreen(False, True, True, False, True)
-        mapQuo.ProjectSaved = False
-        mapQuo.ProjectDefault = False
+        goPublic.RedrawScreen(False, True, True, False, True)
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
 
-        mapQuo.Edit.RecordHistory(mapQuo.GetLanguageValue(1198, "", "", "", "", "", "", ""))
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1198, "", "", "", "", "", "", ""))
         Cursor = Cursors.Default
     End Sub
     ''' <summary>
@@ -139,12 +139,12 @@ Partial Public Class frmExplorer
     Private Sub btnProjectExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProjectExpand.Click
 
         Cursor.Current = Cursors.WaitCursor
-        mapQuo.SetInfoText(mapQuo.GetLanguageValue(1588, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1588, "", "", "", "", "", "", ""), False)
         Dim bExpand As Boolean = True
         Dim oGroup As cGroup
         Dim oLayer As cLayer
         Dim oMapObject As cMapObject
-        For Each oGroup In mapQuo.Groups
+        For Each oGroup In goPublic.Groups
             oGroup.Expanded = bExpand
             If Not oGroup.ProjectNode Is Nothing Then
                 oGroup.ProjectNode.Expanded = bExpand
@@ -175,10 +175,10 @@ Partial Public Class frmExplorer
         Next
         ' Expanding counts as a project change, so it marks the project unsaved and adds an undo
         ' entry.
-        mapQuo.ProjectSaved = False
-        mapQuo.ProjectDefault = False
-        mapQuo.Edit.RecordHistory(mapQuo.GetLanguageValue(1589, "", "", "", "", "", "", ""))
-        mapQuo.SetInfoText("", True)
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1589, "", "", "", "", "", "", ""))
+        goPublic.SetInfoText("", True)
         Cursor.Current = Cursors.Default
     End Sub
     ''' <summary>
@@ -188,12 +188,12 @@ Partial Public Class frmExplorer
     Private Sub btnProjectCollapse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProjectCollapse.Click
 
         Cursor.Current = Cursors.WaitCursor
-        mapQuo.SetInfoText(mapQuo.GetLanguageValue(1590, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1590, "", "", "", "", "", "", ""), False)
         Dim bExpand As Boolean = False
         Dim oGroup As cGroup
         Dim oLayer As cLayer
         Dim oMapObject As cMapObject
-        For Each oGroup In mapQuo.Groups
+        For Each oGroup In goPublic.Groups
             oGroup.Expanded = bExpand
             If Not oGroup.ProjectNode Is Nothing Then
                 oGroup.ProjectNode.Expanded = bExpand
@@ -220,14 +220,14 @@ Partial Public Class frmExplorer
                 Next
             Next
         Next
-        mapQuo.ProjectSaved = False
-        mapQuo.ProjectDefault = False
-        mapQuo.Edit.RecordHistory(mapQuo.GetLanguageValue(1591, "", "", "", "", "", "", ""))
-        mapQuo.SetInfoText("", True)
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1591, "", "", "", "", "", "", ""))
+        goPublic.SetInfoText("", True)
         Cursor.Current = Cursors.Default
     End Sub
     Private Sub btnShowProjectInfo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnShowProjectInfo.Click
-        mapQuo.ShowProjectInfo()
+        goPublic.ShowProjectInfo()
     End Sub
     Private Sub btnProjectTreeView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnProjectTreeView.Click
         btnProjectTreeView.Checked = Not btnProjectTreeView.Checked
@@ -263,15 +263,15 @@ Partial Public Class frmExplorer
         ' character skips the redraw. With category "Abc" and text "bc" the result is 2, so there
         ' is no redraw. A category that starts with the text returns 1, so it is redrawn. The
         ' project is marked changed and history is recorded in every case.
-        If InStr(e.ChangedItem.PropertyDescriptor.Category, mapQuo.GetLanguageValue(824, "", "", "", "", "", "", ""), CompareMethod.Text) > 1 Then
+        If InStr(e.ChangedItem.PropertyDescriptor.Category, goPublic.GetLanguageValue(824, "", "", "", "", "", "", ""), CompareMethod.Text) > 1 Then
             'do nothing
         Else
-            mapQuo.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
             RefreshContent()
         End If
-        mapQuo.ProjectSaved = False
-        mapQuo.ProjectDefault = False
-        mapQuo.Edit.RecordHistory(mapQuo.GetLanguageValue(335, e.ChangedItem.PropertyDescriptor.DisplayName, "", "", "", "", "", ""))
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(335, e.ChangedItem.PropertyDescriptor.DisplayName, "", "", "", "", "", ""))
     End Sub
 #End Region 'PropertyGrid
 #Region "Project Content Panel"
@@ -291,10 +291,10 @@ Partial Public Class frmExplorer
         mSuppressPointsSelection = True
         DataGridPoints.DataSource = Nothing
 
-        If mapQuo.SelectionProject.Count > 0 Then
-            Select Case mapQuo.SelectionProject(0).GetType.Name
+        If goPublic.SelectionProject.Count > 0 Then
+            Select Case goPublic.SelectionProject(0).GetType.Name
                 Case StringDecoder.Decode(1776671108 - 466463215 Xor 1310223543), StringDecoder.Decode(-1665364219 - -513011631 Xor -1152369274)
-                    Dim oMapObject As cMapObject = mapQuo.SelectionProject(0)
+                    Dim oMapObject As cMapObject = goPublic.SelectionProject(0)
                     If oMapObject.Points.Count > 0 Then
                         DataGridPoints.DataSource = oMapObject.Points
                     End If
@@ -311,11 +311,11 @@ Partial Public Class frmExplorer
         ' Each point's own Selected flag is reset before the list is emptied. Clearing the list
         ' alone would leave the points marked as selected.
         Dim oPoint As cPoint = Nothing
-        For i = 0 To mapQuo.SelectionPoints.Count - 1
-            oPoint = mapQuo.SelectionPoints(i)
+        For i = 0 To goPublic.SelectionPoints.Count - 1
+            oPoint = goPublic.SelectionPoints(i)
             oPoint.Selected = False
         Next
-        mapQuo.SelectionPoints.Clear()
+        goPublic.SelectionPoints.Clear()
 
         '--- apply selection to DataGridPoints
         If PointIndex > -1 And PointIndex < DataGridPoints.Rows.Count Then
@@ -340,7 +340,7 @@ Partial Public Class frmExplorer
         Dim sY As String = ""
         ' The X and Y header texts come from the display coordinate system and the current
         ' language. Call this again after either one changes.
-        mapQuo.GetCoordSysName(StringDecoder.Decode(-1995102117 Xor -1995111529) & mapQuo.MapScreen.DisplayCrdSysId.ToString & StringDecoder.Decode(-1665364219 - -513011631 Xor -1152355684) & mapQuo.Settings.Language, sX, sY)
+        goPublic.GetCoordSysName(StringDecoder.Decode(-1995102117 Xor -1995111529) & goPublic.MapScreen.DisplayCrdSysId.ToString & StringDecoder.Decode(-1665364219 - -513011631 Xor -1152355684) & goPublic.Settings.Language, sX, sY)
         Dim dCol As DataGridViewColumn = Nothing
         For i = 0 To DataGridPoints.Columns.Count - 1
             dCol = DataGridPoints.Columns(i)
@@ -382,17 +382,17 @@ Partial Public Class frmExplorer
     Private Sub DataGridPoints_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridPoints.CellDoubleClick
 
         If miUpdateExplorer Then Exit Sub
-        If mapQuo.SelectionProject.Count < 1 Then Exit Sub
+        If goPublic.SelectionProject.Count < 1 Then Exit Sub
 
         ' RowIndex -1 is the header row.
         If e.RowIndex < 0 Then Exit Sub
 
         Cursor = System.Windows.Forms.Cursors.WaitCursor
-        Dim oMapObject As cMapObject = mapQuo.SelectionProject(0)
+        Dim oMapObject As cMapObject = goPublic.SelectionProject(0)
         ' The row index is used directly as the point index. This holds because the grid is bound
         ' to this object's Points list.
         Dim oPoint As cPoint = oMapObject.Points(e.RowIndex)
-        mapQuo.CenterMap(mapQuo.MapScreen.CrdSysId, oPoint.LocalX, oPoint.LocalY, True)
+        goPublic.CenterMap(goPublic.MapScreen.CrdSysId, oPoint.LocalX, oPoint.LocalY, True)
         Cursor = System.Windows.Forms.Cursors.Default
     End Sub
     Private Sub DataGridPoints_ColumnDisplayIndexChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles DataGridPoints.ColumnDisplayIndexChanged

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Drop-down icon picker. The chosen icon is returned through ImageProperty, Form1.ImageBytes and
-''' Form1.ImagePropertyTag.
+''' Drop-down icon picker. The chosen icon is returned through ImageProperty, goPublic.ImageBytes and
+''' goPublic.ImagePropertyTag.
 ''' </summary>
 Public Class frmGpsIcons
 
@@ -21,7 +21,7 @@ Public Class frmGpsIcons
 
         ' Internal System Icons
         lstvIconsInternal.Items.Clear()
-        lstvIconsInternal.SmallImageList = Form1.QResources.GetIcons(16)
+        lstvIconsInternal.SmallImageList = goPublic.QResources.GetIcons(16)
         ' Image index i matches the key at position i, so each item shows its own icon.
         For i As Integer = 0 To lstvIconsInternal.SmallImageList.Images.Count - 1
             Dim sKey As String = lstvIconsInternal.SmallImageList.Images.Keys(i)
@@ -37,7 +37,7 @@ Public Class frmGpsIcons
         ' Custom Device icons
         lstvIconsCustom.BeginUpdate()
         lstvIconsCustom.Items.Clear()
-        lstvIconsCustom.SmallImageList = Form1.QResources.GetIcons(-1)
+        lstvIconsCustom.SmallImageList = goPublic.QResources.GetIcons(-1)
         For i As Integer = 0 To lstvIconsCustom.SmallImageList.Images.Count - 1
             Dim sKey As String = lstvIconsCustom.SmallImageList.Images.Keys(i)
             Dim lvi As New ListViewItem(IO.Path.GetFileNameWithoutExtension(sKey), i)
@@ -64,19 +64,19 @@ Public Class frmGpsIcons
     End Sub
 
     Private Sub frmIcons1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        tabInternal.Text = Form1.GetLanguageValue(1634)
-        tabCustom.Text = Form1.GetLanguageValue(1635)
+        tabInternal.Text = goPublic.GetLanguageValue(1634)
+        tabCustom.Text = goPublic.GetLanguageValue(1635)
 
-        btnBrowse.Text = Form1.GetLanguageValue(663)
-        btnClear.Text = Form1.GetLanguageValue(1331)
-        btnClose.Text = Form1.GetLanguageValue(215)
+        btnBrowse.Text = goPublic.GetLanguageValue(663)
+        btnClear.Text = goPublic.GetLanguageValue(1331)
+        btnClose.Text = goPublic.GetLanguageValue(215)
 
-        rbSmall.Text = Form1.GetLanguageValue(1384)
-        rbMedium.Text = Form1.GetLanguageValue(1385)
-        rbLarge.Text = Form1.GetLanguageValue(1386)
+        rbSmall.Text = goPublic.GetLanguageValue(1384)
+        rbMedium.Text = goPublic.GetLanguageValue(1385)
+        rbLarge.Text = goPublic.GetLanguageValue(1386)
 
         ' Only 16, 32 and 48 map to a size. Any other saved value falls back to small.
-        Select Case Form1.Settings.DefaultGpsIconSize
+        Select Case goPublic.Settings.DefaultGpsIconSize
             Case 16
                 rbSmall.Checked = True
             Case 32
@@ -89,7 +89,7 @@ Public Class frmGpsIcons
         ' A saved index outside the tab range throws, so the first tab is used instead. A change
         ' of SelectedIndex writes the index back to the settings.
         Try
-            tabMain.SelectedIndex = Form1.Settings.GpsIconsSelectedTabIndex
+            tabMain.SelectedIndex = goPublic.Settings.GpsIconsSelectedTabIndex
         Catch ex As Exception
             ' reset
             tabMain.SelectedIndex = 0
@@ -112,56 +112,56 @@ Public Class frmGpsIcons
     End Sub
 
     Private Sub tabMain_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabMain.SelectedIndexChanged
-        Form1.Settings.GpsIconsSelectedTabIndex = tabMain.SelectedIndex
+        goPublic.Settings.GpsIconsSelectedTabIndex = tabMain.SelectedIndex
     End Sub
 
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Dim ofd As New OpenFileDialog()
-        ofd.Title = Form1.GetLanguageValue(664)
-        ofd.Filter = Form1.GetLanguageValue(665)
+        ofd.Title = goPublic.GetLanguageValue(664)
+        ofd.Filter = goPublic.GetLanguageValue(665)
         ofd.FilterIndex = 1
-        ofd.InitialDirectory = Form1.Settings.LastFolderBrowseGpsIcon
+        ofd.InitialDirectory = goPublic.Settings.LastFolderBrowseGpsIcon
         ' RestoreDirectory is set only when the saved folder no longer exists.
-        ofd.RestoreDirectory = Not IO.Directory.Exists(Form1.Settings.LastFolderBrowseGpsIcon)
+        ofd.RestoreDirectory = Not IO.Directory.Exists(goPublic.Settings.LastFolderBrowseGpsIcon)
         If ofd.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-            Form1.Settings.LastFolderBrowseGpsIcon = IO.Path.GetDirectoryName(ofd.FileName)
+            goPublic.Settings.LastFolderBrowseGpsIcon = IO.Path.GetDirectoryName(ofd.FileName)
 
             Me.Cursor = Cursors.WaitCursor
 
             ' Both are cleared before reading, so a failed read or decode never leaves the
             ' previous icon's bytes or tag behind.
-            Form1.ImagePropertyTag = Nothing ' Since the browse button is here to load a NEW image with a NEW tag
-            Form1.ImageBytes = Nothing ' reset the image buffer
+            goPublic.ImagePropertyTag = Nothing ' Since the browse button is here to load a NEW image with a NEW tag
+            goPublic.ImageBytes = Nothing ' reset the image buffer
 
             Try
                 Dim fs As New IO.FileStream(ofd.FileName, IO.FileMode.Open, IO.FileAccess.Read)
                 ' CType throws for files longer than Integer.MaxValue bytes, which lands in the
                 ' Catch below and reports the error.
-                ReDim Form1.ImageBytes(CType(fs.Length, Integer))
-                fs.Read(Form1.ImageBytes, 0, Form1.ImageBytes.Length)
+                ReDim goPublic.ImageBytes(CType(fs.Length, Integer))
+                fs.Read(goPublic.ImageBytes, 0, goPublic.ImageBytes.Length)
 
                 fs.Close()
                 fs.Dispose()
                 fs = Nothing
             Catch ex As Exception
-                Form1.LogError(Form1.Script.TryingReadXml(), Form1.Script.FromFolder(), Nothing, q_UNDEFINED_INTEGER, q_FORM_GPS_ICONS, ex.Message, ofd.FileName, False)
+                goPublic.LogError(goPublic.Script.TryingReadXml(), goPublic.Script.FromFolder(), Nothing, q_UNDEFINED_INTEGER, q_FORM_GPS_ICONS, ex.Message, ofd.FileName, False)
 
-                MessageBox.Show(Form1.GetLanguageValue(666), Form1.Script.ErrorReadingIconsFolder() + Form1.GetLanguageValue(1332), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Form1.ImagePropertyTag = Nothing
-                Form1.ImageBytes = Nothing
+                MessageBox.Show(goPublic.GetLanguageValue(666), goPublic.Script.ErrorReadingIconsFolder() + goPublic.GetLanguageValue(1332), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.ImagePropertyTag = Nothing
+                goPublic.ImageBytes = Nothing
                 ' This skips decoding but still disposes the dialog and restores the cursor.
                 GoTo DISPOSE_EXIT
             End Try
 
             ' Nothing here means the bytes were not a readable image. Tag and bytes are then
             ' cleared so callers see no selection.
-            ImageProperty = Form1.ByteArrayToImageEx(Form1.ImageBytes)
+            ImageProperty = goPublic.ByteArrayToImageEx(goPublic.ImageBytes)
             If ImageProperty Is Nothing Then
-                MessageBox.Show(Form1.GetLanguageValue(666), Form1.Script.ErrorReadingIconsFolder() + Form1.GetLanguageValue(1332), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Form1.ImagePropertyTag = Nothing
-                Form1.ImageBytes = Nothing
+                MessageBox.Show(goPublic.GetLanguageValue(666), goPublic.Script.ErrorReadingIconsFolder() + goPublic.GetLanguageValue(1332), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.ImagePropertyTag = Nothing
+                goPublic.ImageBytes = Nothing
             Else
-                Form1.ImagePropertyTag = IO.Path.GetFileNameWithoutExtension(ofd.FileName)
+                goPublic.ImagePropertyTag = IO.Path.GetFileNameWithoutExtension(ofd.FileName)
                 lbImage.Image = ImageProperty
                 btnClear.Enabled = True
             End If
@@ -176,8 +176,8 @@ DISPOSE_EXIT:
             ' The label still refers to this image, so it is cleared in the same block.
             Me.ImageProperty.Dispose()
             Me.ImageProperty = Nothing
-            Form1.ImagePropertyTag = Nothing
-            Form1.ImageBytes = Nothing
+            goPublic.ImagePropertyTag = Nothing
+            goPublic.ImageBytes = Nothing
             lbImage.Image = Nothing
             btnClear.Enabled = False
         End If
@@ -194,13 +194,13 @@ DISPOSE_EXIT:
     ''' </summary>
     Private Sub rbSmall_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbSmall.Click, rbMedium.Click, rbLarge.Click
         If rbSmall.Checked Then
-            Form1.Settings.DefaultGpsIconSize = 16
+            goPublic.Settings.DefaultGpsIconSize = 16
         End If
         If rbMedium.Checked Then
-            Form1.Settings.DefaultGpsIconSize = 32
+            goPublic.Settings.DefaultGpsIconSize = 32
         End If
         If rbLarge.Checked Then
-            Form1.Settings.DefaultGpsIconSize = 48
+            goPublic.Settings.DefaultGpsIconSize = 48
         End If
         lstvIconsInternal_SelectedIndexChanged(sender, e)
     End Sub
@@ -223,16 +223,16 @@ DISPOSE_EXIT:
         If rbMedium.Checked Then nSize = 32
         If rbLarge.Checked Then nSize = 48
 
-        Form1.ImagePropertyTag = Nothing ' clear the tag
-        Form1.ImageBytes = Nothing ' reset the image buffer
-        ImageProperty = Form1.QResources.GetInternalIconFromKey(nSize, CType(lvi.Tag, String))
+        goPublic.ImagePropertyTag = Nothing ' clear the tag
+        goPublic.ImageBytes = Nothing ' reset the image buffer
+        ImageProperty = goPublic.QResources.GetInternalIconFromKey(nSize, CType(lvi.Tag, String))
 
         ' The icon is re-encoded as PNG so ImageBytes is filled the same way as for custom and
         ' browsed icons.
         If Not ImageProperty Is Nothing Then ' convert image to bytes
             Dim StreamImage As New IO.MemoryStream
             ImageProperty.Save(StreamImage, Drawing.Imaging.ImageFormat.Png)
-            Form1.ImageBytes = StreamImage.ToArray() ' convert back to bytes
+            goPublic.ImageBytes = StreamImage.ToArray() ' convert back to bytes
             StreamImage.Close()
             StreamImage.Dispose()
             StreamImage = Nothing
@@ -241,7 +241,7 @@ DISPOSE_EXIT:
 
         ' The tag is set only when an image was found. Otherwise tag and bytes stay Nothing.
         If Not ImageProperty Is Nothing Then
-            Form1.ImagePropertyTag = lvi.Text ' image tag
+            goPublic.ImagePropertyTag = lvi.Text ' image tag
             btnClear.Enabled = True
         End If
 
@@ -259,14 +259,14 @@ DISPOSE_EXIT:
 
         Dim lvi As ListViewItem = lstvIconsCustom.SelectedItems.Item(0)
 
-        Form1.ImagePropertyTag = Nothing ' clear the tag
-        Form1.ImageBytes = Nothing ' reset the image buffer
-        Form1.ImageBytes = Form1.QResources.GetCustomIconBytesFromKey(CType(lvi.Tag, String))
-        ImageProperty = Form1.ByteArrayToImageEx(Form1.ImageBytes)
+        goPublic.ImagePropertyTag = Nothing ' clear the tag
+        goPublic.ImageBytes = Nothing ' reset the image buffer
+        goPublic.ImageBytes = goPublic.QResources.GetCustomIconBytesFromKey(CType(lvi.Tag, String))
+        ImageProperty = goPublic.ByteArrayToImageEx(goPublic.ImageBytes)
         lbImage.Image = ImageProperty
 
         If Not ImageProperty Is Nothing Then
-            Form1.ImagePropertyTag = lvi.Text ' image tag
+            goPublic.ImagePropertyTag = lvi.Text ' image tag
             btnClear.Enabled = True
         End If
 

@@ -40,17 +40,17 @@ Public Class frmGpsImportExport
         ' texts      
         Select Case IEType
             Case THEMES.PublicAPI.GetLanguageValue(-1)
-                Me.Text = PublicAPI.GetLanguageValue(573, "", "", "", "", "", "", "")
+                Me.Text = goPublic.GetLanguageValue(573, "", "", "", "", "", "", "")
             Case THEMES.PublicAPI.GetLanguageValue(-1)
-                Me.Text = PublicAPI.GetLanguageValue(574, "", "", "", "", "", "", "")
+                Me.Text = goPublic.GetLanguageValue(574, "", "", "", "", "", "", "")
         End Select
-        btnFinish.Text = PublicAPI.GetLanguageValue(400, "", "", "", "", "", "", "")
-        btnCancel.Text = PublicAPI.GetLanguageValue(374, "", "", "", "", "", "", "")
-        lbGpsDeviceCap.Text = PublicAPI.GetLanguageValue(575, "", "", "", "", "", "", "")
-        lbPortCap.Text = PublicAPI.GetLanguageValue(576, "", "", "", "", "", "", "")
-        chkWpts.Text = PublicAPI.GetLanguageValue(577, "", "", "", "", "", "", "")
-        chkRoutes.Text = PublicAPI.GetLanguageValue(578, "", "", "", "", "", "", "")
-        chkTracks.Text = PublicAPI.GetLanguageValue(579, "", "", "", "", "", "", "")
+        btnFinish.Text = goPublic.GetLanguageValue(400, "", "", "", "", "", "", "")
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
+        lbGpsDeviceCap.Text = goPublic.GetLanguageValue(575, "", "", "", "", "", "", "")
+        lbPortCap.Text = goPublic.GetLanguageValue(576, "", "", "", "", "", "", "")
+        chkWpts.Text = goPublic.GetLanguageValue(577, "", "", "", "", "", "", "")
+        chkRoutes.Text = goPublic.GetLanguageValue(578, "", "", "", "", "", "", "")
+        chkTracks.Text = goPublic.GetLanguageValue(579, "", "", "", "", "", "", "")
     End Sub
 #End Region
 #Region "Start-up load methods"
@@ -61,8 +61,8 @@ Public Class frmGpsImportExport
         cmbGpsDevice.Items.Clear()
         ' A device is listed only if it can read (import) or write (export) at least one of
         ' routes, tracks or waypoints.
-        For Idx As Integer = 0 To Zennoza.PublicAPI.GpsDeviceTypes.Count - 1
-            GpsDevice = CType(Zennoza.PublicAPI.GpsDeviceTypes(Idx), cPublic.sImportExport)
+        For Idx As Integer = 0 To goPublic.GpsDeviceTypes.Count - 1
+            GpsDevice = CType(goPublic.GpsDeviceTypes(Idx), cPublic.sImportExport)
             Select Case IEType
                 Case THEMES.PublicAPI.GetLanguageValue(-1)
                     ' import only
@@ -96,7 +96,7 @@ Public Class frmGpsImportExport
         End If
     End Sub
     Private Sub LoadSettings()
-        Dim Path As String = PublicAPI.ApplicationDataFolder & "\gpsdata.dat"
+        Dim Path As String = goPublic.ApplicationDataFolder & "\gpsdata.dat"
         If IO.File.Exists(Path) Then
             Dim fs As IO.FileStream = Nothing
             ' create file stream and set file path
@@ -108,7 +108,7 @@ Public Class frmGpsImportExport
                 ' open xml file using deserializer and find the object through casting
                 GS = CType(xmlDS.Deserialize(fs), sGpsSettings)
             Catch ex As Exception
-                PublicAPI.LogError(PublicAPI.Script.CodeSource, PublicAPI.Script.Method, THEMES.PublicAPI.GetLanguageValue(576), THEMES.PublicAPI.GetLanguageValue(72), THEMES.PublicAPI.GetLanguageValue(-1), ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, THEMES.PublicAPI.GetLanguageValue(576), THEMES.PublicAPI.GetLanguageValue(72), THEMES.PublicAPI.GetLanguageValue(-1), ex.Message, "", False)
                 ' A file that cannot be read falls back to the same defaults as a missing file.
                 GoTo SetDefaults
             End Try
@@ -165,7 +165,7 @@ SetDefaults:
         GS.Tracks = chkTracks.Checked
         ' Delete-then-create means a failed write leaves no settings file, and the next load uses
         ' defaults.
-        Dim Path As String = PublicAPI.ApplicationDataFolder & "\gpsdata.dat"
+        Dim Path As String = goPublic.ApplicationDataFolder & "\gpsdata.dat"
         Try
             If IO.File.Exists(Path) Then
                 IO.File.Delete(Path)
@@ -182,7 +182,7 @@ SetDefaults:
             ' write xml file using serializer
             xmlSR.Serialize(fs, GS)
         Catch ex As Exception
-            PublicAPI.LogError(PublicAPI.Script.CodeSource, PublicAPI.Script.Method, THEMES.PublicAPI.GetLanguageValue(576), THEMES.PublicAPI.GetLanguageValue(73), THEMES.PublicAPI.GetLanguageValue(-1), ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, THEMES.PublicAPI.GetLanguageValue(576), THEMES.PublicAPI.GetLanguageValue(73), THEMES.PublicAPI.GetLanguageValue(-1), ex.Message, "", False)
         End Try
         Try
             fs.Close()
@@ -210,7 +210,7 @@ SetDefaults:
         ' Resetting here means a reused form instance never returns an earlier code.
         GpsBabelCode = ""
         '
-        Zennoza.PublicAPI.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
     ''' <summary>
     ''' Result is OK only after Finish. The close box keeps the Cancel set at load.
@@ -225,7 +225,7 @@ SetDefaults:
 #Region "Change gps type selection"
     Private Sub cmbGpsDevice_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbGpsDevice.SelectedIndexChanged
         Dim GpsDevice As cPublic.sImportExport
-        GpsDevice = CType(Zennoza.PublicAPI.GpsDeviceTypes(cmbGpsDevice.SelectedIndex), cPublic.sImportExport)
+        GpsDevice = CType(goPublic.GpsDeviceTypes(cmbGpsDevice.SelectedIndex), cPublic.sImportExport)
 
         ' display/hide serial port selection
         Select Case GpsDevice.FileType
@@ -242,9 +242,9 @@ SetDefaults:
                 chkWpts.Enabled = GpsDevice.WptR
                 ' button text preference
                 If GpsDevice.Code = THEMES.PublicAPI.GetLanguageValue(-1) Then
-                    btnFinish.Text = PublicAPI.GetLanguageValue(373, "", "", "", "", "", "", "")
+                    btnFinish.Text = goPublic.GetLanguageValue(373, "", "", "", "", "", "", "")
                 Else
-                    btnFinish.Text = PublicAPI.GetLanguageValue(400, "", "", "", "", "", "", "")
+                    btnFinish.Text = goPublic.GetLanguageValue(400, "", "", "", "", "", "", "")
                 End If
             Case THEMES.PublicAPI.GetLanguageValue(-1)
                 chkRoutes.Enabled = GpsDevice.RteW
@@ -286,7 +286,7 @@ SetDefaults:
 #Region "Win buttons"
     Private Sub btnFinish_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnFinish.Click
         Dim GpsDevice As cPublic.sImportExport
-        GpsDevice = CType(Zennoza.PublicAPI.GpsDeviceTypes(cmbGpsDevice.SelectedIndex), cPublic.sImportExport)
+        GpsDevice = CType(goPublic.GpsDeviceTypes(cmbGpsDevice.SelectedIndex), cPublic.sImportExport)
         ' convert current setting to gpsbabel settings
         Dim GpsDeviceCodeHub As String = GpsDevice.Code
         Dim GpsDevicePort As String = ""

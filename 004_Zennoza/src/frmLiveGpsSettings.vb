@@ -13,21 +13,21 @@ Public Class frmLiveGpsSettings
     Dim frmloading As Boolean = False
 
     Private Sub LoadLanguage()
-        Me.Text = LNG.GetLanguageValue(617)
-        btnOK.Text = LNG.GetLanguageValue(384)
-        btnCancel.Text = LNG.GetLanguageValue(374)
-        lbPortCap.Text = LNG.GetLanguageValue(576)
-        lbBaudRateCap.Text = LNG.GetLanguageValue(619)
-        chkGarminUsb.Text = LNG.GetLanguageValue(630)
-        rbTimeInterval.Text = LNG.GetLanguageValue(620)
-        rbDistanceInterval.Text = LNG.GetLanguageValue(621)
-        chkLocalDate.Text = LNG.GetLanguageValue(622)
-        rbCenterMap1.Text = LNG.GetLanguageValue(623)
-        rbCenterMap2.Text = LNG.GetLanguageValue(624)
-        rbCenterMap3.Text = LNG.GetLanguageValue(625)
-        gbComm.Text = LNG.GetLanguageValue(626)
-        gbData.Text = LNG.GetLanguageValue(627)
-        gbMap.Text = LNG.GetLanguageValue(628)
+        Me.Text = goPublic.GetLanguageValue(617)
+        btnOK.Text = goPublic.GetLanguageValue(384)
+        btnCancel.Text = goPublic.GetLanguageValue(374)
+        lbPortCap.Text = goPublic.GetLanguageValue(576)
+        lbBaudRateCap.Text = goPublic.GetLanguageValue(619)
+        chkGarminUsb.Text = goPublic.GetLanguageValue(630)
+        rbTimeInterval.Text = goPublic.GetLanguageValue(620)
+        rbDistanceInterval.Text = goPublic.GetLanguageValue(621)
+        chkLocalDate.Text = goPublic.GetLanguageValue(622)
+        rbCenterMap1.Text = goPublic.GetLanguageValue(623)
+        rbCenterMap2.Text = goPublic.GetLanguageValue(624)
+        rbCenterMap3.Text = goPublic.GetLanguageValue(625)
+        gbComm.Text = goPublic.GetLanguageValue(626)
+        gbData.Text = goPublic.GetLanguageValue(627)
+        gbMap.Text = goPublic.GetLanguageValue(628)
     End Sub
 
     Private Sub LoadPorts()
@@ -36,7 +36,7 @@ Public Class frmLiveGpsSettings
         cmbPort.Items.Clear()
 
         ' Entry 0 has ItemData 0 and is the fallback when the saved port is not in the list.
-        cmbPort.Items.Add(New cListItem(LNG.GetLanguageValue(618), 0))
+        cmbPort.Items.Add(New cListItem(goPublic.GetLanguageValue(618), 0))
         i = 0
 
         For k As Integer = 0 To resp.Length - 1
@@ -66,7 +66,7 @@ Public Class frmLiveGpsSettings
 
     Private Sub LoadBaudRates()
         cmbBaudRate.Items.Clear()
-        cmbBaudRate.Items.Add(New cListItem(LNG.GetLanguageValue(618), 0))
+        cmbBaudRate.Items.Add(New cListItem(goPublic.GetLanguageValue(618), 0))
         cmbBaudRate.Items.Add(New cListItem("1200", 1200))
         cmbBaudRate.Items.Add(New cListItem("2400", 2400))
         cmbBaudRate.Items.Add(New cListItem("4800", 4800))
@@ -138,7 +138,7 @@ Public Class frmLiveGpsSettings
 
         frmloading = False
 
-        LNG.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     Private Sub CloseForm(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed

@@ -24,8 +24,8 @@ Public Class frmMXMapMobileTransfer
         Dim i As Int32
         Dim l As cMap
 
-        For i = 0 To MainMap.LoadedMaps.Count - 1
-            l = MainMap.LoadedMaps.Item(i)
+        For i = 0 To goPublic.LoadedMaps.Count - 1
+            l = goPublic.LoadedMaps.Item(i)
             ' GetType Is compares exact types, so subclasses of these two map types are not
             ' listed.
             If l.GetType Is GetType(cMxRasterMap_v2) Or l.GetType Is GetType(cQuoMap) Then
@@ -46,7 +46,7 @@ Public Class frmMXMapMobileTransfer
                         n.Tooltip &= " " & Chr(10) & l.Subscription.ToString
                     Else
                         n.ForeColor = Color.Red
-                        n.Tooltip &= " " & Chr(10) & MainMap.GetLanguageValue(1160, "", "", "", "", "", "", "")
+                        n.Tooltip &= " " & Chr(10) & goPublic.GetLanguageValue(1160, "", "", "", "", "", "", "")
                     End If
                 End If
 
@@ -62,10 +62,10 @@ Public Class frmMXMapMobileTransfer
         Dim ret_boolean As Boolean = False
 
         Try
-            Dim l1_dev As String = MainMap.Script.UserName
+            Dim l1_dev As String = goPublic.Script.UserName
             ' Any error here is swallowed. ret_boolean then stays False, and every item stays in
             ' the left list.
-            ret_boolean = mSyncService.PullSyncFile(l1_dev, MainMap.Script.Password, Me.mDeviceId, l2_dev, l3)
+            ret_boolean = mSyncService.PullSyncFile(l1_dev, goPublic.Script.Password, Me.mDeviceId, l2_dev, l3)
         Catch ex As Exception
         End Try
 
@@ -118,7 +118,7 @@ Public Class frmMXMapMobileTransfer
         Dim AddMapToOnDeviceList As New List(Of Crownwood.DotNetMagic2005.Controls.Node)
         Dim RegionsOnDeviceList As New List(Of Crownwood.DotNetMagic2005.Controls.Node)
         For Each nm As Crownwood.DotNetMagic2005.Controls.Node In TreeMapsNotOnDevice.Nodes
-            Dim l_topm As cMap = MainMap.FindMap(nm.Key)
+            Dim l_topm As cMap = goPublic.FindMap(nm.Key)
             If l_topm Is Nothing Then Continue For
             ' A map without tile nodes is matched by its own key, and a map with tiles is matched
             ' by each tile key.
@@ -282,7 +282,7 @@ Public Class frmMXMapMobileTransfer
                             Dim iter As Int32 = 0
 
                             For Each n1 As Crownwood.DotNetMagic2005.Controls.Node In TreeMapsOnDevice.Nodes
-                                Dim l As cMap = MainMap.FindMap(n1.Key)
+                                Dim l As cMap = goPublic.FindMap(n1.Key)
                                 ' The map key must resolve to a loaded map. If it does not, the
                                 ' next call throws, and the whole push is reported as failed.
                                 Dim strList As ArrayList = l.GetMapHeaderFiles
@@ -329,7 +329,7 @@ Public Class frmMXMapMobileTransfer
                             Dim l4_dev As String = ""
                             ' The service returns its failure text in l4_dev, and that text
                             ' becomes the logged exception message.
-                            If Not mSyncService.PushSyncFile(MainMap.Script.UserName, MainMap.Script.Password, Me.mDeviceId, b1, l4_dev) Then
+                            If Not mSyncService.PushSyncFile(goPublic.Script.UserName, goPublic.Script.Password, Me.mDeviceId, b1, l4_dev) Then
                                 Throw New Exception(l4_dev)
                             End If
 
@@ -343,7 +343,7 @@ Public Class frmMXMapMobileTransfer
         Catch ex As Exception
             'Logging
             MessageBox.Show("Napaka pri sinhronizaciji.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            MainMap.LogError(MainMap.Script.UserId, MainMap.Script.ComputerId, "frmMXMapMobileTransfer", "btnSync_Click", 10, ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.UserId, goPublic.Script.ComputerId, "frmMXMapMobileTransfer", "btnSync_Click", 10, ex.Message, "", False)
         End Try
 
         ' Catch does not rethrow, so the cursor is reset after both success and failure.

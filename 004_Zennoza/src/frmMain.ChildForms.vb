@@ -103,7 +103,7 @@ Tag001:
         ''Creates a list of other applicable children that can do something to the map
         ''Provides a list of options for each child based upon the children built in menu
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        oMain.SetInfoText(oMain.GetLanguageValue(387), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(387), False)
 
         Dim aParentCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
         Dim aCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
@@ -111,7 +111,7 @@ Tag001:
 
 
         ' The popup is shared, so the entries from the previous right click are cleared first.
-        oMain.MapPopupMenu.MenuCommands.Clear()
+        goPublic.MapPopupMenu.MenuCommands.Clear()
 
 
         ' A single child puts its commands straight into the popup, while several children
@@ -120,7 +120,7 @@ Tag001:
             ''There is more than one child so need to create submenus
             For Each _Child In ActiveRightClickMenuChildren
                 aParentCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(_Child.GetDisplayName)
-                oMain.MapPopupMenu.MenuCommands.Add(aParentCommand)
+                goPublic.MapPopupMenu.MenuCommands.Add(aParentCommand)
 
                 ''Name of the child window
                 aCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(_Child.GetDisplayName)
@@ -160,11 +160,11 @@ Tag001:
 
             aCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(aChild.GetDisplayName)
             aCommand.Enabled = False
-            oMain.MapPopupMenu.MenuCommands.Add(aCommand)
+            goPublic.MapPopupMenu.MenuCommands.Add(aCommand)
 
             ''Add a dash
             aCommand = New Crownwood.DotNetMagic.Menus.MenuCommand("-")
-            oMain.MapPopupMenu.MenuCommands.Add(aCommand)
+            goPublic.MapPopupMenu.MenuCommands.Add(aCommand)
             ''Add commands specific to this child
 
             For Each _mc As cMenuCmdInfo In aChild.GetMenuCmds
@@ -182,15 +182,15 @@ Tag001:
                         AddHandler aCommand.Click, AddressOf OnChildClick
                 End Select
 
-                oMain.MapPopupMenu.MenuCommands.Add(aCommand)
+                goPublic.MapPopupMenu.MenuCommands.Add(aCommand)
             Next
 
         End If
-        oMain.SetInfoText("")
+        goPublic.SetInfoText("")
         System.Windows.Forms.Cursor.Current = Cursors.Default
         ' e.X and e.Y are relative to sender, so sender must be a control that can turn them
         ' into screen coordinates.
-        oMain.MapPopupMenu.TrackPopup(sender.PointToScreen(New Point(e.X, e.Y)))
+        goPublic.MapPopupMenu.TrackPopup(sender.PointToScreen(New Point(e.X, e.Y)))
     End Sub
 
     Private Sub OnChildClick(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -225,10 +225,10 @@ Tag001:
         ''Creates the list of maps currently loaded in Main
 
         Dim aCommand As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
-        For Each _mc As cMap In oMain.LoadedMaps
-            aCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(_mc.Name, AddressOf oMain.OnMainPopupMenuClick)
+        For Each _mc As cMap In goPublic.LoadedMaps
+            aCommand = New Crownwood.DotNetMagic.Menus.MenuCommand(_mc.Name, AddressOf goPublic.OnMainPopupMenuClick)
             ' Each entry carries BeginMapping as its action and the map key in Tag for
-            ' oMain.OnMainPopupMenuClick.
+            ' goPublic.OnMainPopupMenuClick.
             aCommand.Description = eMainPopupMenuCommandClick.BeginMapping
             aCommand.Tag = _mc.Key
             aMenu.MenuCommands.Add(aCommand)
@@ -351,8 +351,8 @@ Tag001:
 #Region "Startup Plugins"
     Private Sub LoadStartupPlugins()
         ''Opens the plugins listed in the settings
-        If oMain.Settings.StartupPlugins = "" Then Return
-        Dim aPlugins() As String = Split(oMain.Settings.StartupPlugins, "")
+        If goPublic.Settings.StartupPlugins = "" Then Return
+        Dim aPlugins() As String = Split(goPublic.Settings.StartupPlugins, "")
         If aPlugins Is Nothing Then Return
         If aPlugins.Length < 1 Then Return
         For Each aPlugin As String In aPlugins
@@ -364,12 +364,12 @@ Tag001:
                     Dim aPluginName As String = aParts(1)
                     Select Case aPluginType
                         Case ""
-                            Dim aPluginCommand As Crownwood.DotNetMagic.Menus.MenuCommand = oMain.FindMenuCommand(PluginsMenu, aPluginName)
+                            Dim aPluginCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(PluginsMenu, aPluginName)
                             ' A name not found in the menu is ignored. Otherwise the plugin
                             ' opens as if its menu entry had been clicked.
                             If aPluginCommand IsNot Nothing Then OnPluginsMenuClick(aPluginCommand, Nothing)
                         Case ""
-                            Dim aToolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = oMain.FindMenuCommand(ToolsMenu, aPluginName)
+                            Dim aToolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(ToolsMenu, aPluginName)
                             If aToolCommand IsNot Nothing Then OnToolsMenuClick(aToolCommand, Nothing)
                     End Select
                 End If

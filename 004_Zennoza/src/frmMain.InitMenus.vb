@@ -19,41 +19,41 @@ Partial Public Class frmMain
         Dim mnuCommand As MenuCommand = Nothing
         ' Cleared first so that a rebuild does not add duplicate entries.
         mnuView.MenuCommands.Clear()
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(26, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(26, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the MenuBar"
-        mnuCommand.Checked = qApp.Settings.ViewToolbar
+        mnuCommand.Checked = goPublic.Settings.ViewToolbar
         mnuView.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(27, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(27, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the StatusBar"
-        mnuCommand.Checked = qApp.Settings.ViewStatusBar
+        mnuCommand.Checked = goPublic.Settings.ViewStatusBar
         mnuView.MenuCommands.Add(mnuCommand)
 
         mnuView.MenuCommands.Add(New MenuCommand("-"))
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(389, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(389, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the mini toolbar"
         mnuView.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(679, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(679, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the top toolbar"
         mnuView.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(680, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(680, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the Quickbar for fast access"
         mnuView.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(681, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(681, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the QuickAction bar"
         mnuView.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(1473, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(1473, "", "", "", "", "", "", ""), AddressOf OnViewMenuClick)
         mnuCommand.Description = "Shows or hides the layer menu bar at top"
         mnuView.MenuCommands.Add(mnuCommand)
 
         mnuView.MenuCommands.Add(New MenuCommand("-"))
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(684, "", "", "", "", "", "", ""), Shortcut.F11, AddressOf OnViewMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(684, "", "", "", "", "", "", ""), Shortcut.F11, AddressOf OnViewMenuClick)
         mnuCommand.Description = "Switches to full screen view"
         mnuCommand.Image = imglMain.Images("FULLSCREEN.PNG")
         mnuView.MenuCommands.Add(mnuCommand)
@@ -76,7 +76,7 @@ Partial Public Class frmMain
                     sender.Checked = True
                 End If
                 mainBar.Visible = CType(sender.Checked, Boolean)
-                qApp.Settings.ViewToolbar = CType(sender.Checked, Boolean)
+                goPublic.Settings.ViewToolbar = CType(sender.Checked, Boolean)
 
             Case "Shows or hides the StatusBar" 'statusbar
                 If sender.Checked = True Then
@@ -85,7 +85,7 @@ Partial Public Class frmMain
                     sender.Checked = True
                 End If
                 sbarMain.Visible = CType(sender.Checked, Boolean)
-                qApp.Settings.ViewStatusBar = CType(sender.Checked, Boolean)
+                goPublic.Settings.ViewStatusBar = CType(sender.Checked, Boolean)
             Case "Switches to full screen view" 'fullscreen
                 Dim iMnu As MenuCommand = Nothing
                 ' mnuMain.Visible is the only record of the full screen state. The saved toolbar
@@ -97,36 +97,36 @@ Partial Public Class frmMain
                     sbarMain.Visible = False
                     ' Looked up by Description in mnuExplorer, so this string must stay equal to
                     ' the one set in m_InitWindowsMenu.
-                    iMnu = qApp.FindMenuCommand(mnuExplorer, "Closes the focused tool window")
+                    iMnu = goPublic.FindMenuCommand(mnuExplorer, "Closes the focused tool window")
                     ' Set before calling the window handler; the full redraw is done once at the
                     ' end of this method.
                     m_DontRedrawImmediately = True
                     Me.OnExplorerWindowClick(iMnu, Nothing)
                 Else
                     mnuMain.Visible = True
-                    mainBar.Visible = qApp.Settings.ViewToolbar
-                    sbarMain.Visible = qApp.Settings.ViewStatusBar
-                    iMnu = qApp.FindMenuCommand(mnuExplorer, "Makes the next tool window closable")
+                    mainBar.Visible = goPublic.Settings.ViewToolbar
+                    sbarMain.Visible = goPublic.Settings.ViewStatusBar
+                    iMnu = goPublic.FindMenuCommand(mnuExplorer, "Makes the next tool window closable")
                     m_DontRedrawImmediately = True
                     Me.OnExplorerWindowClick(iMnu, Nothing)
                 End If
-                qApp.RefreshWindows()
+                goPublic.RefreshWindows()
             Case Else
                 ' Unknown items only reset the cursor and skip the resize and redraw below.
                 Me.Cursor = Cursors.Default
                 Exit Sub
         End Select
 
-        qApp.MapScreen.Xpix = picMap.ClientSize.Width
-        qApp.MapScreen.Ypix = picMap.ClientSize.Height
+        goPublic.MapScreen.Xpix = picMap.ClientSize.Width
+        goPublic.MapScreen.Ypix = picMap.ClientSize.Height
         ' Keeps the map at least 1x1 pixel, e.g. a client area reported as 0x0 becomes 1x1 before
         ' the coordinates are computed.
-        If qApp.MapScreen.Xpix < 1 Then qApp.MapScreen.Xpix = 1
-        If qApp.MapScreen.Ypix < 1 Then qApp.MapScreen.Ypix = 1
-        qApp.CalculateMapScreenCoordinates()
+        If goPublic.MapScreen.Xpix < 1 Then goPublic.MapScreen.Xpix = 1
+        If goPublic.MapScreen.Ypix < 1 Then goPublic.MapScreen.Ypix = 1
+        goPublic.CalculateMapScreenCoordinates()
 
-        qApp.RedrawScreen(True, True, True, True, True)
-        qApp.RedrawLicensesOnMap()
+        goPublic.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawLicensesOnMap()
     End Sub
 
     Private Sub m_InitOptionsMenu()
@@ -135,19 +135,19 @@ Partial Public Class frmMain
 
         mnuOptions.MenuCommands.Clear()
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(1563, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(1563, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
         mnuCommand.Description = "Quo options"
         mnuOptions.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(597, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(597, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
         mnuCommand.Description = "QuoTrails options"
         mnuOptions.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(818, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(818, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
         mnuCommand.Description = "QuoSaves options"
         mnuOptions.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(203, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(203, "", "", "", "", "", "", ""), AddressOf OnOptionsMenuClick)
         mnuCommand.Description = "Map tile options"
         mnuOptions.MenuCommands.Add(mnuCommand)
 
@@ -256,24 +256,24 @@ Partial Public Class frmMain
 
         mnuExplorer.MenuCommands.Clear()
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(28, "", "", "", "", "", "", ""), Shortcut.F5, AddressOf OnExplorerWindowClick) 'Explorer
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(28, "", "", "", "", "", "", ""), Shortcut.F5, AddressOf OnExplorerWindowClick) 'Explorer
         mnuCommand.Description = "Shows or hides explorer tool window"
 
-        mnuCommand.Checked = qApp.Settings.FormExplorerVisible
+        mnuCommand.Checked = goPublic.Settings.FormExplorerVisible
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(1333, "", "", "", "", "", "", ""), Shortcut.F3, AddressOf OnExplorerWindowClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(1333, "", "", "", "", "", "", ""), Shortcut.F3, AddressOf OnExplorerWindowClick)
         mnuCommand.Description = "Shows or hides search form"
 
-        mnuCommand.Checked = qApp.Settings.FormSearchVisible
+        mnuCommand.Checked = goPublic.Settings.FormSearchVisible
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
         'add Google Earth button only if Script is running
-        If qApp.Script.getServerBool = True Then
-            mnuCommand = New MenuCommand(qApp.GetLanguageValue(1716, "", "", "", "", "", "", ""), AddressOf OnExplorerWindowClick) 'Google Earth
+        If goPublic.Script.getServerBool = True Then
+            mnuCommand = New MenuCommand(goPublic.GetLanguageValue(1716, "", "", "", "", "", "", ""), AddressOf OnExplorerWindowClick) 'Google Earth
             mnuCommand.Description = "Shows or hides the Google Earth tool"
 
-            mnuCommand.Checked = qApp.Settings.FormGoogleEarthVisible
+            mnuCommand.Checked = goPublic.Settings.FormGoogleEarthVisible
             mnuExplorer.MenuCommands.Add(mnuCommand)
         End If
 
@@ -287,28 +287,28 @@ Partial Public Class frmMain
         mnuCommand.Visible = False
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(31, "", "", "", "", "", "", ""), Shortcut.F9, AddressOf OnExplorerWindowClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(31, "", "", "", "", "", "", ""), Shortcut.F9, AddressOf OnExplorerWindowClick)
         ' OnViewMenuClick finds this item and the next one by their Description strings, so the
         ' texts must not change.
         mnuCommand.Description = "Makes the next tool window closable"
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(32, "", "", "", "", "", "", ""), Shortcut.F10, AddressOf OnExplorerWindowClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(32, "", "", "", "", "", "", ""), Shortcut.F10, AddressOf OnExplorerWindowClick)
         mnuCommand.Description = "Closes the focused tool window"
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
         mnuExplorer.MenuCommands.Add(New MenuCommand("-")) 'Separator
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(1631, "", "", "", "", "", "", ""), AddressOf OnExplorerWindowClick)
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(1631, "", "", "", "", "", "", ""), AddressOf OnExplorerWindowClick)
         ' An empty Description matches none of the description-based lookups.
         mnuCommand.Description = ""
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
         mnuExplorer.MenuCommands.Add(New MenuCommand("-")) 'Separator
 
-        mnuCommand = New MenuCommand(qApp.GetLanguageValue(33, "", "", "", "", "", "", ""), AddressOf OnExplorerWindowClick) 'Transparent
+        mnuCommand = New MenuCommand(goPublic.GetLanguageValue(33, "", "", "", "", "", "", ""), AddressOf OnExplorerWindowClick) 'Transparent
         mnuCommand.Description = "Set the focused tool window transparent"
-        mnuCommand.Checked = qApp.Settings.FormTransparencyEnabled
+        mnuCommand.Checked = goPublic.Settings.FormTransparencyEnabled
         mnuExplorer.MenuCommands.Add(mnuCommand)
 
     End Sub

@@ -20,7 +20,7 @@ Partial Public Class frmMain
             ByVal sender As System.Object, _
             ByVal e As System.EventArgs) Handles sbarMAG.Click
 
-        od0.MapScreen.UseMagnifier = Not od0.MapScreen.UseMagnifier
+        goPublic.MapScreen.UseMagnifier = Not goPublic.MapScreen.UseMagnifier
 
         ' Status bar shortcuts are rebuilt after the flip so they show the new state.
         SetStatusBarShortcuts()
@@ -33,7 +33,7 @@ Partial Public Class frmMain
             ByVal sender As System.Object, _
             ByVal e As System.EventArgs) Handles sbarPP.Click
 
-        od0.MapScreen.UseInPicture = Not od0.MapScreen.UseInPicture
+        goPublic.MapScreen.UseInPicture = Not goPublic.MapScreen.UseInPicture
 
         SetStatusBarShortcuts()
 
@@ -45,7 +45,7 @@ Partial Public Class frmMain
             ByVal sender As System.Object, _
             ByVal e As System.EventArgs) Handles sbarSMC.Click
 
-        od0.MapScreen.SyncMouseToColor = Not od0.MapScreen.SyncMouseToColor
+        goPublic.MapScreen.SyncMouseToColor = Not goPublic.MapScreen.SyncMouseToColor
 
         SetStatusBarShortcuts()
 
@@ -54,9 +54,9 @@ Partial Public Class frmMain
         ' The colour-sync window is shown or hidden to match the new flag. Turning the flag off
         ' also clears the active state and ends any colour pick in progress, so no pick outlives
         ' the option.
-        fSyncMouseToColor.Visible = od0.MapScreen.SyncMouseToColor
-        If Not od0.MapScreen.SyncMouseToColor Then
-            od0.SyncMouseToColorActive = False
+        fSyncMouseToColor.Visible = goPublic.MapScreen.SyncMouseToColor
+        If Not goPublic.MapScreen.SyncMouseToColor Then
+            goPublic.SyncMouseToColorActive = False
             fSyncMouseToColor.EndPickColorAction()
         End If
 
@@ -66,7 +66,7 @@ Partial Public Class frmMain
            ByVal sender As System.Object, _
            ByVal e As System.EventArgs) Handles sbarMR.Click
 
-        od0.MapScreen.MapRulerEnabled = Not od0.MapScreen.MapRulerEnabled
+        goPublic.MapScreen.MapRulerEnabled = Not goPublic.MapScreen.MapRulerEnabled
 
         SetStatusBarShortcuts()
 
@@ -74,7 +74,7 @@ Partial Public Class frmMain
 
         ' The ruler changes what is drawn, so the whole map is redrawn. The magnifier and
         ' picture-in-picture toggles do not redraw here.
-        od0.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawScreen(True, True, True, True, True)
 
     End Sub
 
@@ -82,14 +82,14 @@ Partial Public Class frmMain
            ByVal sender As System.Object, _
            ByVal e As System.EventArgs) Handles sbarRF.Click
 
-        od0.MapScreen.ReliefEnabled = Not od0.MapScreen.ReliefEnabled
+        goPublic.MapScreen.ReliefEnabled = Not goPublic.MapScreen.ReliefEnabled
 
         SetStatusBarShortcuts()
 
         fExplorer.propMapScreen.Refresh()
 
         ' Relief shading changes the map image, so a full redraw is needed.
-        od0.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawScreen(True, True, True, True, True)
 
     End Sub
 
@@ -97,14 +97,14 @@ Partial Public Class frmMain
            ByVal sender As System.Object, _
            ByVal e As System.EventArgs) Handles sbarOSG.Click
 
-        od0.MapScreen.OSGridEnabled = Not od0.MapScreen.OSGridEnabled
+        goPublic.MapScreen.OSGridEnabled = Not goPublic.MapScreen.OSGridEnabled
 
         SetStatusBarShortcuts()
 
         fExplorer.propMapScreen.Refresh()
 
         ' The grid overlay is part of the drawn map, so a full redraw is needed.
-        od0.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawScreen(True, True, True, True, True)
 
     End Sub
 

@@ -26,11 +26,11 @@ Partial Public Class frmMain
                 ChildFormShowHide(sender, fExplorer, False)
                 ' Checked is read after ChildFormShowHide, so the setting stores the state that
                 ' call leaves on the menu item.
-                g_Mapsui.Settings.FormExplorerVisible = sender.Checked
+                goPublic.Settings.FormExplorerVisible = sender.Checked
             Case eFormTypes.SearchForm
                 ChildFormShowHide(sender, fSearch, False)
-                g_Mapsui.Settings.FormSearchVisible = sender.Checked
-                If g_Mapsui.Settings.FormSearchVisible = True Then
+                goPublic.Settings.FormSearchVisible = sender.Checked
+                If goPublic.Settings.FormSearchVisible = True Then
                     Try
                         ' A failed focus is ignored; the search window stays shown.
                         fSearch.txtSearchName.Focus()
@@ -40,7 +40,7 @@ Partial Public Class frmMain
                 End If
             Case eFormTypes.GoogleMapsForm
                 ChildFormShowHide(sender, fGoogleMaps, False)
-                g_Mapsui.Settings.FormGoogleEarthVisible = sender.Checked
+                goPublic.Settings.FormGoogleEarthVisible = sender.Checked
             Case eFormTypes.MainForm
                 Dim mnuThis As MenuCommand = Nothing
                 Dim frmTemp As Object = Nothing
@@ -68,18 +68,18 @@ Partial Public Class frmMain
                             frmTemp.ttt_FormBringToFront()
                             ' Menu items are matched by label; with no match the item and the
                             ' visibility setting stay unchanged.
-                            mnuThis = g_Mapsui.FindMenuCommand(GetMainMenuMain, frmTemp.ttt_XLabel)
+                            mnuThis = goPublic.FindMenuCommand(GetMainMenuMain, frmTemp.ttt_XLabel)
                             If mnuThis Is Nothing = False Then
                                 mnuThis.Checked = True
                                 Select Case frmTemp.ttt_FormType
                                     Case eFormTypes.ExplorerForm
-                                        g_Mapsui.Settings.FormExplorerVisible = True
+                                        goPublic.Settings.FormExplorerVisible = True
                                     Case eFormTypes.SearchForm
-                                        g_Mapsui.Settings.FormSearchVisible = True
+                                        goPublic.Settings.FormSearchVisible = True
                                     Case eFormTypes.QBrowserForm
-                                        g_Mapsui.Settings.FormQBrowserVisible = True
+                                        goPublic.Settings.FormQBrowserVisible = True
                                     Case eFormTypes.GoogleMapsForm
-                                        g_Mapsui.Settings.FormGoogleEarthVisible = True
+                                        goPublic.Settings.FormGoogleEarthVisible = True
                                 End Select
                             End If
                         End If
@@ -101,18 +101,18 @@ Partial Public Class frmMain
                             frmTemp.VectorLayer = frmTemp.Text.ToString
                         End If
                         frmTemp.ttt_FormHide()
-                        mnuThis = g_Mapsui.FindMenuCommand(GetMainMenuMain, frmTemp.ttt_XLabel)
+                        mnuThis = goPublic.FindMenuCommand(GetMainMenuMain, frmTemp.ttt_XLabel)
                         If mnuThis Is Nothing = False Then
                             mnuThis.Checked = False
                             Select Case frmTemp.ttt_FormType
                                 Case eFormTypes.ExplorerForm
-                                    g_Mapsui.Settings.FormExplorerVisible = False
+                                    goPublic.Settings.FormExplorerVisible = False
                                 Case eFormTypes.SearchForm
-                                    g_Mapsui.Settings.FormSearchVisible = False
+                                    goPublic.Settings.FormSearchVisible = False
                                 Case eFormTypes.QBrowserForm
-                                    g_Mapsui.Settings.FormQBrowserVisible = False
+                                    goPublic.Settings.FormQBrowserVisible = False
                                 Case eFormTypes.GoogleMapsForm
-                                    g_Mapsui.Settings.FormGoogleEarthVisible = False
+                                    goPublic.Settings.FormGoogleEarthVisible = False
                             End Select
                         End If
                     End If
@@ -122,7 +122,7 @@ Partial Public Class frmMain
                 Me.PrepareLoadedFormsMenu()
             Case eFormTypes.ImageForm
                 ' Only Yes moves the windows; No leaves them where they are.
-                If MessageBox.Show(g_Mapsui.GetLanguageValue(1633, "", "", "", "", "", "", ""), g_Mapsui.Script.Title + g_Mapsui.GetLanguageValue(1632, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
+                If MessageBox.Show(goPublic.GetLanguageValue(1633, "", "", "", "", "", "", ""), goPublic.Script.Title + goPublic.GetLanguageValue(1632, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                     Dim frmTemp As Object = Nothing
                     For i As Integer = 0 To Me.OwnedForms.Length - 1
                         frmTemp = Me.OwnedForms(i)
@@ -139,7 +139,7 @@ Partial Public Class frmMain
                 Else
                     sender.Checked = True
                 End If
-                g_Mapsui.Settings.FormTransparencyEnabled = sender.Checked
+                goPublic.Settings.FormTransparencyEnabled = sender.Checked
                 Me.Focus()
                 ActiveFormChanged(Me)
         End Select
