@@ -18,7 +18,7 @@ Partial Public Class frmAdvancedPrint
     ''' </summary>
     Private Sub btnMovePagesLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMovePagesLeft.Click, btnMovePagesDown.Click, btnMovePagesRight.Click, btnMovePagesUp.Click, btnMovePagesRightDown.Click, btnMovePagesLeftDown.Click, btnMovePagesRightUp.Click, btnMovePagesLeftUp.Click
         If lstPages.SelectedItems.Count < 1 Then Exit Sub
-        GMap.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
         Dim LonOffset As Double
         Dim LatOffset As Double
         Dim LenLon As Double
@@ -84,8 +84,8 @@ Partial Public Class frmAdvancedPrint
             Page.PrepareBounds()
         Next
         ' Redraws once, after all selected pages have moved.
-        GMap.RedrawScreen(False, True, True, False, True)
-        GMap.SetMouseCursor(Cursors.Default)
+        goPublic.RedrawScreen(False, True, True, False, True)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 End Class
 

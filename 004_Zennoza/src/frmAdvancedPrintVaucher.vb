@@ -24,16 +24,16 @@ Public Class frmAdvancedPrintVaucher
     Private mModalResult As Windows.Forms.DialogResult = Windows.Forms.DialogResult.Cancel
 
     Private Sub oFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Text = GMap.GetLanguageValue(1638, "", "", "", "", "", "%1", "").Replace("%1", "").Trim
-        lbInfo1.Text = GMap.GetLanguageValue(1703, mSizeId, "", "", "", "", "", "")
-        lbInfo2.Text = GMap.GetLanguageValue(1704, mSizeId, "", "", "", "", "", "")
-        linkEShop.Text = GMap.GetLanguageValue(1705, "", "", "", "", "", "", "")
-        btnOK.Text = GMap.GetLanguageValue(384, "", "", "", "", "", "", "")
-        btnCancel.Text = GMap.GetLanguageValue(374, "", "", "", "", "", "", "")
-        linkEShop.Enabled = CBool(GMap.Script.EShopEnabled)
-        linkEShop.Visible = CBool(GMap.Script.EShopEnabled)
+        Me.Text = goPublic.GetLanguageValue(1638, "", "", "", "", "", "%1", "").Replace("%1", "").Trim
+        lbInfo1.Text = goPublic.GetLanguageValue(1703, mSizeId, "", "", "", "", "", "")
+        lbInfo2.Text = goPublic.GetLanguageValue(1704, mSizeId, "", "", "", "", "", "")
+        linkEShop.Text = goPublic.GetLanguageValue(1705, "", "", "", "", "", "", "")
+        btnOK.Text = goPublic.GetLanguageValue(384, "", "", "", "", "", "", "")
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
+        linkEShop.Enabled = CBool(goPublic.Script.EShopEnabled)
+        linkEShop.Visible = CBool(goPublic.Script.EShopEnabled)
 
-        GMap.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
 
         oFormResize(sender, e)
     End Sub
@@ -58,7 +58,7 @@ Public Class frmAdvancedPrintVaucher
         ' The dialog reports Cancel and closes before the shop purchase starts.
         mModalResult = Windows.Forms.DialogResult.Cancel
         Me.Close()
-        GMap.Script.PrintLayoutEShopBuy()
+        goPublic.Script.PrintLayoutEShopBuy()
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
