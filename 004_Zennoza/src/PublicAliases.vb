@@ -61,11 +61,6 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property MainForm() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property Main() As cPublic
         Get
             Return goPublic

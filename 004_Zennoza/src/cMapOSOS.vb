@@ -29,13 +29,13 @@ Public Class cMapOSOS
     Public Overrides Function Load() As Boolean
         LastError = Nothing
 
-        downloadPath = Quo.Settings.TempDownloadFolder & "\osos"
+        downloadPath = goPublic.Settings.TempDownloadFolder & "\osos"
 
         If Not System.IO.Directory.Exists(downloadPath) Then
             Try
                 System.IO.Directory.CreateDirectory(downloadPath)
             Catch ex As Exception
-                Quo.LogError(Quo.Script.GetFunctionName, Quo.Script.GetCodeLine, "", "", "", ex.Message, downloadPath, False)
+                goPublic.LogError(goPublic.Script.GetFunctionName, goPublic.Script.GetCodeLine, "", "", "", ex.Message, downloadPath, False)
                 LastError = ex
                 ' Without the cache folder the layer cannot store tiles, so loading fails and
                 ' LastError holds the cause.
@@ -44,7 +44,7 @@ Public Class cMapOSOS
         End If
 
         client = New Net.WebClient
-        Dim proxy As Net.WebProxy = Quo.GetProxy()
+        Dim proxy As Net.WebProxy = goPublic.GetProxy()
         ' The default proxy of WebClient is kept unless a proxy is configured.
         If Not proxy Is Nothing Then client.Proxy = proxy
 
@@ -55,13 +55,13 @@ Public Class cMapOSOS
 
         ' The user's smooth-pan setting is saved before it is turned off, so Unload can restore
         ' it.
-        prevSmoothPanSetting = Quo.MapScreen.SmoothPan
-        Quo.MapScreen.SmoothPan = False
-        Quo.SetSmoothPanEnabled = False
+        prevSmoothPanSetting = goPublic.MapScreen.SmoothPan
+        goPublic.MapScreen.SmoothPan = False
+        goPublic.SetSmoothPanEnabled = False
 
 
         ' The property grid is not refreshed while the application is still loading.
-        If Not Quo.LoadingApplication And My.Forms.frmMain.fExplorer IsNot Nothing Then My.Forms.frmMain.fExplorer.propMapScreen.Refresh()
+        If Not goPublic.LoadingApplication And My.Forms.frmMain.fExplorer IsNot Nothing Then My.Forms.frmMain.fExplorer.propMapScreen.Refresh()
 
         Return True
     End Function
@@ -74,10 +74,10 @@ Public Class cMapOSOS
         client = Nothing
 
         ' Re-enables the smooth-pan option and restores the value saved in Load.
-        Quo.SetSmoothPanEnabled = True
-        Quo.MapScreen.SmoothPan = prevSmoothPanSetting
+        goPublic.SetSmoothPanEnabled = True
+        goPublic.MapScreen.SmoothPan = prevSmoothPanSetting
 
-        If Not Quo.UnloadingApplication And My.Forms.frmMain.fExplorer IsNot Nothing Then My.Forms.frmMain.fExplorer.propMapScreen.Refresh()
+        If Not goPublic.UnloadingApplication And My.Forms.frmMain.fExplorer IsNot Nothing Then My.Forms.frmMain.fExplorer.propMapScreen.Refresh()
 
         Return True
 
@@ -90,7 +90,7 @@ Public Class cMapOSOS
                                       ) As Boolean
 
 
-        Quo.DrawingMap = True
+        goPublic.DrawingMap = True
 
         LastError = Nothing
 
@@ -99,7 +99,7 @@ Public Class cMapOSOS
         ' matrix is cleared so tiles draw unchanged.
         Select Case mOpacity
             Case 0
-                Quo.DrawingMap = False
+                goPublic.DrawingMap = False
                 Return False
             Case 1
                 attr.ClearColorMatrix()
@@ -152,12 +152,12 @@ Public Class cMapOSOS
                     TileImage = GetTileFromFile(downloadPath, t.FileName, True)
                     If TileImage Is Nothing And Not mOfflineMode Then
                         ' The status text is not shown when drawing for WMS.
-                        If Source <> "WMS" Then Quo.SetInfoText(Quo.GetLanguageValue(1578, "", "", "", "", "", "", ""), False)
+                        If Source <> "WMS" Then goPublic.SetInfoText(goPublic.GetLanguageValue(1578, "", "", "", "", "", "", ""), False)
                         TileImage = GetTileFromWeb(downloadPath, t.Url, t.FileName)
                         ' A tile fetched from the web for this source makes the main form refresh
                         ' after the tile is drawn.
                         If Source = "MAPVIEWBOTTOMLEFT" Then ReDrawNeeded = True
-                        If Source <> "WMS" Then Quo.SetInfoText("", True)
+                        If Source <> "WMS" Then goPublic.SetInfoText("", True)
                     End If
                 End If
 
@@ -173,11 +173,11 @@ Public Class cMapOSOS
                     ' upper-right and lower-left corners. With ZoomFactor 10 and X1 = 350000, a
                     ' tile starting at 351000 lands at x = 100.
                     Dim X11 As Single = (t.X1 - X1) / ZoomFactor
-                    Dim Y11 As Single = (Y2 - t.Y2) / (ZoomFactor / Quo.MapScreen.ZoomCorrectionY)
+                    Dim Y11 As Single = (Y2 - t.Y2) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
                     Dim X12 As Single = (t.X2 - X1) / ZoomFactor
-                    Dim Y12 As Single = (Y2 - t.Y2) / (ZoomFactor / Quo.MapScreen.ZoomCorrectionY)
+                    Dim Y12 As Single = (Y2 - t.Y2) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
                     Dim X13 As Single = (t.X1 - X1) / ZoomFactor
-                    Dim Y13 As Single = (Y2 - t.Y1) / (ZoomFactor / Quo.MapScreen.ZoomCorrectionY)
+                    Dim Y13 As Single = (Y2 - t.Y1) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
                     Dim MapPoints(2) As PointF
                     MapPoints(0) = New PointF(X11, Y11)
@@ -201,7 +201,7 @@ Public Class cMapOSOS
 
         Next
 
-        Quo.DrawingMap = False
+        goPublic.DrawingMap = False
 
         Return True
 
@@ -252,7 +252,7 @@ Public Class cMapOSOS
         Get
             ' Snaps the screen zoom to the lower bound of its band, using the same bands as
             ' GetZoom.
-            Return MapIntervalTo10m(Quo.MapScreen.ZoomFactor)
+            Return MapIntervalTo10m(goPublic.MapScreen.ZoomFactor)
         End Get
     End Property
 
@@ -274,9 +274,9 @@ Public Class cMapOSOS
             Dim MapNode As Node = My.Forms.frmMain.fExplorer.treeMaps.GetNodeFromKey(Key)
             If MapNode IsNot Nothing Then
                 ' The suppress flag is set only while the tree node is updated to match mVisible.
-                Quo.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 MapNode.Checked = value
-                Quo.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
 
         End Set
@@ -377,23 +377,23 @@ Public Class cMapOSOS
     Public Sub AddTileToBuffer(ByVal tUrl As String, ByVal tFileName As String, ByVal tZoom As Integer, ByVal tX1 As Double, ByVal tY1 As Double, ByVal tX2 As Double, ByVal tY2 As Double, ByVal tTileImage As Bitmap)
 
         Dim t As cTileOSOS
-        For Each t In Quo.TileBufferOSOS
+        For Each t In goPublic.TileBufferOSOS
             ' A tile already buffered under the same file name is not added twice.
             If t.FileName = tFileName Then Return
         Next
 
         ' The buffer is first-in, first-out. When it is full, the oldest tile at index 0 is
         ' disposed and removed, one per add.
-        If Quo.TileBufferOSOS.Count >= Quo.Settings.MapBuffer Then
-            t = Quo.TileBufferOSOS(0)
+        If goPublic.TileBufferOSOS.Count >= goPublic.Settings.MapBuffer Then
+            t = goPublic.TileBufferOSOS(0)
             t.Dispose()
             t = Nothing
-            Quo.TileBufferOSOS.RemoveAt(0)
+            goPublic.TileBufferOSOS.RemoveAt(0)
         End If
 
         t = New cTileOSOS(tUrl, tFileName, tZoom, tX1, tY1, tX2, tY2)
         t.TileImage = tTileImage.Clone
-        Quo.TileBufferOSOS.Add(t)
+        goPublic.TileBufferOSOS.Add(t)
 
     End Sub
 
@@ -401,7 +401,7 @@ Public Class cMapOSOS
     Public Function GetTileFromBuffer(ByVal FileName As String) As Bitmap
 
         Dim t As cTileOSOS
-        For Each t In Quo.TileBufferOSOS
+        For Each t In goPublic.TileBufferOSOS
             If t.FileName = FileName Then
                 ' Returns a clone so the caller can dispose it without affecting the buffered
                 ' tile.
@@ -449,7 +449,7 @@ Public Class cMapOSOS
 
 
             Catch ex As Exception
-                Quo.LogError(Quo.Script.GetFunctionName, Quo.Script.GetCodeLine, "", "", "", ex.Message, TileFileName, False)
+                goPublic.LogError(goPublic.Script.GetFunctionName, goPublic.Script.GetCodeLine, "", "", "", ex.Message, TileFileName, False)
 
                 Return Nothing
 
@@ -475,8 +475,8 @@ Public Class cMapOSOS
 
         Catch ex As Exception
             ' Both the URL and the target path are logged. The method returns Nothing on failure.
-            Quo.LogError(Quo.Script.GetFunctionName, Quo.Script.GetCodeLine, "", "", "", ex.Message, Url, False)
-            Quo.LogError(Quo.Script.GetFunctionName, Quo.Script.GetCodeLine, "", "", "", ex.Message, TileFileName, False)
+            goPublic.LogError(goPublic.Script.GetFunctionName, goPublic.Script.GetCodeLine, "", "", "", ex.Message, Url, False)
+            goPublic.LogError(goPublic.Script.GetFunctionName, goPublic.Script.GetCodeLine, "", "", "", ex.Message, TileFileName, False)
             pI = Nothing
 
         End Try

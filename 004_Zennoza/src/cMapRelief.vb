@@ -8,7 +8,7 @@ Imports System.ComponentModel
 Imports Crownwood.DotNetMagic2005.Controls
 
 ''' <summary>
-''' Relief layer drawn through Quo.DrawShadedRelief. It has no tiles, so tile, label and path
+''' Relief layer drawn through goPublic.DrawShadedRelief. It has no tiles, so tile, label and path
 ''' members do nothing or return empty values.
 ''' </summary>
 Public Class cMapRelief
@@ -24,22 +24,22 @@ Public Class cMapRelief
         LastError = Nothing
         ' Saves the current smooth-pan setting so Unload can restore it. If Unload runs without a
         ' prior Load, it restores the field default, False.
-        SmoothPanState = Quo.MapScreen.SmoothPan
-        Quo.MapScreen.SmoothPan = False
+        SmoothPanState = goPublic.MapScreen.SmoothPan
+        goPublic.MapScreen.SmoothPan = False
         ' Unload switches this back on, so the two calls must stay paired.
-        Quo.SetSmoothPanEnabled = False
+        goPublic.SetSmoothPanEnabled = False
         ' Skipped while the application is still loading or before the explorer form exists.
-        If Quo.LoadingApplication = False And frmMain.fExplorer Is Nothing = False Then
+        If goPublic.LoadingApplication = False And frmMain.fExplorer Is Nothing = False Then
             frmMain.fExplorer.propMapScreen.Refresh()
         End If
         Return True
     End Function
 
     Public Overrides Function Unload() As Boolean
-        Quo.SetSmoothPanEnabled = True
-        Quo.MapScreen.SmoothPan = SmoothPanState
+        goPublic.SetSmoothPanEnabled = True
+        goPublic.MapScreen.SmoothPan = SmoothPanState
         ' Skipped during application shutdown, when the explorer may be closing.
-        If Quo.UnloadingApplication = False And frmMain.fExplorer Is Nothing = False Then
+        If goPublic.UnloadingApplication = False And frmMain.fExplorer Is Nothing = False Then
             frmMain.fExplorer.propMapScreen.Refresh()
         End If
         Return True
@@ -57,12 +57,12 @@ Public Class cMapRelief
                              Optional ByVal UseTileBuffer As Boolean = True,
                              Optional ByVal IgnoreEscapeKey As Boolean = False,
                              Optional ByRef DrawnTilesCount As Integer = 0) As Boolean
-        Quo.DrawingMap = True
+        goPublic.DrawingMap = True
         LastError = Nothing
         ' Intensity is scaled down tenfold, e.g. 7 becomes 0.7. VB "/" always divides as floating
         ' point. Source and the optional flags are not used.
-        Quo.DrawShadedRelief(ZoomFactor, X1, Y1, X2, Y2, Xpix, Ypix, g, Quo.MapScreen.ReliefShadingIntensity / 10)
-        Quo.DrawingMap = False
+        goPublic.DrawShadedRelief(ZoomFactor, X1, Y1, X2, Y2, Xpix, Ypix, g, goPublic.MapScreen.ReliefShadingIntensity / 10)
+        goPublic.DrawingMap = False
         ' Always reports success, and DrawnTilesCount is left as passed in.
         Return True
     End Function
@@ -83,21 +83,21 @@ Public Class cMapRelief
     <Browsable(False)>
     Public Overrides ReadOnly Property Xc() As Double
         Get
-            Return Quo.DefaultEmptyValue
+            Return goPublic.DefaultEmptyValue
         End Get
     End Property
 
     <Browsable(False)>
     Public Overrides ReadOnly Property Yc() As Double
         Get
-            Return Quo.DefaultEmptyValue
+            Return goPublic.DefaultEmptyValue
         End Get
     End Property
 
     <Browsable(False)>
     Public Overrides ReadOnly Property ZoomFactor() As Double
         Get
-            Return Quo.MapScreen.ZoomFactor
+            Return goPublic.MapScreen.ZoomFactor
         End Get
     End Property
 
@@ -114,9 +114,9 @@ Public Class cMapRelief
             mVisible = value
             Dim tnode As Node = frmMain.fExplorer.treeMaps.GetNodeFromKey(Key)
             If tnode Is Nothing = False Then
-                Quo.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 tnode.Checked = value
-                Quo.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property

@@ -107,12 +107,12 @@ Partial Public Class cPublic
             ' only added when the pane was already showing.
             If frmMain.fGoogleMaps.Visible Then
                Dim xx, yy, lat, lon As Double
-               xx = m2.X * Quo.MapScreen.ZoomFactor + Quo.MapScreen.X1
+               xx = m2.X * goPublic.MapScreen.ZoomFactor + goPublic.MapScreen.X1
                ' Pixel rows grow downward, so row 0 maps to Y2; e.g. Y2=1000, Y=10, ZoomFactor=2,
                ' ZoomCorrectionY=1 gives 980.
-               yy = Quo.MapScreen.Y2 - m2.Y * (Quo.MapScreen.ZoomFactor / Quo.MapScreen.ZoomCorrectionY)
+               yy = goPublic.MapScreen.Y2 - m2.Y * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
                lat = 0 : lon = 0
-               Quo.WorldConverter.MathConvert(Quo.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, xx, yy, lon, lat)
+               goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, xx, yy, lon, lat)
                s.Add("SetMarker(" & lat.ToString & ", " & lon.ToString & ")")
             End If
             ' Awaiting keeps the wait cursor and info text until the scripts are handed over.

@@ -3,7 +3,7 @@ Option Explicit On
 
 ''' <summary>
 ''' Fixed names and texts that cMapObject, cMapObjectTools, frmJumpToCoordinate and frmQuickDistance read
-''' from the one cPublic instance (gen., g., Quo., d.) and that no other file declares.
+''' from the one cPublic instance (goPublic., g.) and that no other file declares.
 ''' </summary>
 Partial Public Class cPublic
 

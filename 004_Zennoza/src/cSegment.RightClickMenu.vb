@@ -19,7 +19,7 @@ Partial Public Class cSegment
         ' With several project objects listed and the menu not opened from the map, this
         ' object's items go into a submenu named after it. Otherwise they go straight into the
         ' popup. Both are reached through a late-bound MenuCommands property.
-        If Quo.MenuProjectObjects.Count > 1 AndAlso Not FromMap Then
+        If goPublic.MenuProjectObjects.Count > 1 AndAlso Not FromMap Then
 
             ParentMenu = New MenuCommand(MO_Name)
             PopupMenu.MenuCommands.Add(ParentMenu)
@@ -28,30 +28,30 @@ Partial Public Class cSegment
         End If
 
         ' Disabled so it acts as a title naming the object rather than as a command.
-        c = New MenuCommand(Quo.GetLanguageValue(533) & vbTab & MO_Name & """", AddressOf OnRightClickMenuClick)           'Object properties
+        c = New MenuCommand(goPublic.GetLanguageValue(533) & vbTab & MO_Name & """", AddressOf OnRightClickMenuClick)           'Object properties
         c.Enabled = False
         ParentMenu.MenuCommands.Add(c)
 
         c = New MenuCommand(vbTab)           'Divider
         ParentMenu.MenuCommands.Add(c)
 
-        c = New MenuCommand(Quo.GetLanguageValue(538), AddressOf OnRightClickMenuClick)              'träffa
+        c = New MenuCommand(goPublic.GetLanguageValue(538), AddressOf OnRightClickMenuClick)              'träffa
         c.Description = MenuItemDescription(538)
         ParentMenu.MenuCommands.Add(c)
 
-        c = New MenuCommand(Quo.GetLanguageValue(539), AddressOf OnRightClickMenuClick)           'Vägbeskrivning
+        c = New MenuCommand(goPublic.GetLanguageValue(539), AddressOf OnRightClickMenuClick)           'Vägbeskrivning
         c.Description = MenuItemDescription(539)
         ParentMenu.MenuCommands.Add(c)
 
         ' The item text is filled with the display name looked up for the runtime type, so
         ' derived classes show their own name.
-        c = New MenuCommand(Quo.GetLanguageValue(1300, Quo.MapObjectTools.GetMapObjectName(Me.GetType().Name)), AddressOf OnRightClickMenuClick)
+        c = New MenuCommand(goPublic.GetLanguageValue(1300, goPublic.MapObjectTools.GetMapObjectName(Me.GetType().Name)), AddressOf OnRightClickMenuClick)
         c.Description = MenuItemDescription(1300)
         ParentMenu.MenuCommands.Add(c)
 
         If FromMap Then
 
-            c = New MenuCommand(Quo.GetLanguageValue(540), AddressOf OnRightClickMenuClick)                           'Stödpunkt
+            c = New MenuCommand(goPublic.GetLanguageValue(540), AddressOf OnRightClickMenuClick)                           'Stödpunkt
             c.Description = MenuItemDescription(540)
             ParentMenu.MenuCommands.Add(c)
 
@@ -59,23 +59,23 @@ Partial Public Class cSegment
             ' itself) are excluded. For example, with 5 points only indices 1 to 3 get this
             ' item.
             If mo_PointOnPositionIndex > 0 And mo_PointOnPositionIndex < Points.Count - 1 Then          ' Point
-                c = New MenuCommand(Quo.GetLanguageValue(541), AddressOf OnRightClickMenuClick)                       'ta bort stödpunkt
+                c = New MenuCommand(goPublic.GetLanguageValue(541), AddressOf OnRightClickMenuClick)                       'ta bort stödpunkt
                 c.Description = MenuItemDescription(541)
                 ParentMenu.MenuCommands.Add(c)
             End If
 
-            c = New MenuCommand(Quo.GetLanguageValue(542), AddressOf OnRightClickMenuClick)                       'Separera
+            c = New MenuCommand(goPublic.GetLanguageValue(542), AddressOf OnRightClickMenuClick)                       'Separera
             c.Description = MenuItemDescription(542)
             ParentMenu.MenuCommands.Add(c)
 
             If mo_PointOnPositionIndex = -1 Then        ' On segment
 
-                c = New MenuCommand(Quo.GetLanguageValue(1554), AddressOf OnRightClickMenuClick)
+                c = New MenuCommand(goPublic.GetLanguageValue(1554), AddressOf OnRightClickMenuClick)
                 c.Description = MenuItemDescription(1554)
                 ' The click position is captured now and carried in Tag. The handler then gets
                 ' the spot that was right-clicked, not wherever the mouse is when the item is
                 ' chosen.
-                Dim p As New cPoint(Quo.MouseInfo.LocalX, Quo.MouseInfo.LocalY, Quo.MouseInfo.Altitude, True)
+                Dim p As New cPoint(goPublic.MouseInfo.LocalX, goPublic.MouseInfo.LocalY, goPublic.MouseInfo.Altitude, True)
                 c.Tag = p
                 ParentMenu.MenuCommands.Add(c)
 
@@ -86,7 +86,7 @@ Partial Public Class cSegment
             ' This branch is reached only when the menu did not come from the map, and only
             ' segments with points offer it.
             If Points.Count > 0 Then
-                c = New MenuCommand(Quo.GetLanguageValue(388), AddressOf OnRightClickMenuClick)         'Redigera stödpunkter
+                c = New MenuCommand(goPublic.GetLanguageValue(388), AddressOf OnRightClickMenuClick)         'Redigera stödpunkter
                 c.Description = MenuItemDescription(388)
                 ParentMenu.MenuCommands.Add(c)
             End If
@@ -95,49 +95,49 @@ Partial Public Class cSegment
 
         ' This item becomes the parent of the colour choices below, which are added to
         ' c.MenuCommands. c must keep pointing at it until the convert submenu reassigns it.
-        c = New MenuCommand(Quo.GetLanguageValue(659), AddressOf OnRightClickMenuClick)
+        c = New MenuCommand(goPublic.GetLanguageValue(659), AddressOf OnRightClickMenuClick)
         c.Description = MenuItemDescription(659)
         ParentMenu.MenuCommands.Add(c)
 
         SubItem = Nothing
 
-        SubItem = New MenuCommand(Quo.GetLanguageValue(54), AddressOf OnRightClickMenuClick)           'Använd definierad färg
+        SubItem = New MenuCommand(goPublic.GetLanguageValue(54), AddressOf OnRightClickMenuClick)           'Använd definierad färg
         SubItem.Description = MenuItemDescription(54)
         c.MenuCommands.Add(SubItem)
 
-        SubItem = New MenuCommand(Quo.GetLanguageValue(55), AddressOf OnRightClickMenuClick)           'Ändra definierad färg
+        SubItem = New MenuCommand(goPublic.GetLanguageValue(55), AddressOf OnRightClickMenuClick)           'Ändra definierad färg
         SubItem.Description = MenuItemDescription(55)
         ' Changing the defined colour needs MapObjectProperties. Without it the item is still
         ' listed but greyed out.
-        If Quo.MapObjectProperties Is Nothing Then SubItem.Enabled = False
+        If goPublic.MapObjectProperties Is Nothing Then SubItem.Enabled = False
         c.MenuCommands.Add(SubItem)
 
         SubItem = New MenuCommand(vbTab)           'Divider
         c.MenuCommands.Add(SubItem)
 
-        SubItem = New MenuCommand(Quo.GetLanguageValue(672), AddressOf OnRightClickMenuClick)         'Redigera eget område
+        SubItem = New MenuCommand(goPublic.GetLanguageValue(672), AddressOf OnRightClickMenuClick)         'Redigera eget område
         SubItem.Description = MenuItemDescription(672)
         c.MenuCommands.Add(SubItem)
 
         If Points.Count > 0 Then
 
             ' Convert to submenu
-            c = Quo.MapObjectTools.PrepareConvertToMenu(Me)
+            c = goPublic.MapObjectTools.PrepareConvertToMenu(Me)
             ParentMenu.MenuCommands.Add(c)
 
         End If
 
         ' Zoom
-        c = New MenuCommand(Quo.GetLanguageValue(861), AddressOf OnRightClickMenuClick)
+        c = New MenuCommand(goPublic.GetLanguageValue(861), AddressOf OnRightClickMenuClick)
         c.Description = MenuItemDescription(861)
         ParentMenu.MenuCommands.Add(c)
 
-        c = New MenuCommand(Quo.GetLanguageValue(734), AddressOf OnRightClickMenuClick)
+        c = New MenuCommand(goPublic.GetLanguageValue(734), AddressOf OnRightClickMenuClick)
         c.Description = MenuItemDescription(734)
         ParentMenu.MenuCommands.Add(c)
 
         'Länk...
-        c = New MenuCommand(Quo.GetLanguageValue(114), AddressOf OnRightClickMenuClick)           'Länk
+        c = New MenuCommand(goPublic.GetLanguageValue(114), AddressOf OnRightClickMenuClick)           'Länk
         c.Description = MenuItemDescription(114)
         ParentMenu.MenuCommands.Add(c)
 
@@ -145,18 +145,18 @@ Partial Public Class cSegment
         If mo_ProfileIndex = -1 Then
             ' A profile index of -1 picks 819, any other value 821, so exactly one preview
             ' item is shown.
-            c = New MenuCommand(Quo.GetLanguageValue(819), AddressOf OnRightClickMenuClick)
+            c = New MenuCommand(goPublic.GetLanguageValue(819), AddressOf OnRightClickMenuClick)
             c.Description = MenuItemDescription(819)
             ParentMenu.MenuCommands.Add(c)
         Else
-            c = New MenuCommand(Quo.GetLanguageValue(821), AddressOf OnRightClickMenuClick)
+            c = New MenuCommand(goPublic.GetLanguageValue(821), AddressOf OnRightClickMenuClick)
             c.Description = MenuItemDescription(821)
             ParentMenu.MenuCommands.Add(c)
         End If
 
         If Points.Count > 0 Then
 
-            c = New MenuCommand(Quo.GetLanguageValue(1730), AddressOf OnRightClickMenuClick)         'Visa del
+            c = New MenuCommand(goPublic.GetLanguageValue(1730), AddressOf OnRightClickMenuClick)         'Visa del
             c.Description = MenuItemDescription(1730)
             ParentMenu.MenuCommands.Add(c)
 
@@ -164,16 +164,16 @@ Partial Public Class cSegment
 
 
         'S-läge
-        If Quo.Script.Enabled = True And Points.Count > 0 Then
+        If goPublic.Script.Enabled = True And Points.Count > 0 Then
 
-            c = New MenuCommand(Quo.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
+            c = New MenuCommand(goPublic.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
             c.Description = MenuItemDescription(1410)
             ParentMenu.MenuCommands.Add(c)
         End If
 
         'URL - only add if string is not empty
-        If Quo.IsUrlValid(MO_Note) Then
-            c = New MenuCommand(Quo.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
+        If goPublic.IsUrlValid(MO_Note) Then
+            c = New MenuCommand(goPublic.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
             c.Description = MenuItemDescription(1462)
             ParentMenu.MenuCommands.Add(c)
         End If
@@ -190,7 +190,7 @@ Partial Public Class cSegment
             ParentMenu.MenuCommands.Add(c)
 
             'ändra namn på hörn
-            c = New MenuCommand(Quo.GetLanguageValue(139) & vbTab & p.Name & """", AddressOf OnRightClickMenuClick)
+            c = New MenuCommand(goPublic.GetLanguageValue(139) & vbTab & p.Name & """", AddressOf OnRightClickMenuClick)
             ' Disabled title line naming the clicked vertex.
             c.Enabled = False
             ParentMenu.MenuCommands.Add(c)
@@ -205,19 +205,19 @@ Partial Public Class cSegment
                 ' A single-point segment gets no removal item.
                 Select Case mo_PointOnPositionIndex
                     Case 0
-                        c = New MenuCommand(Quo.GetLanguageValue(289), AddressOf OnRightClickMenuClick)                     'Ta bort startpunkt
+                        c = New MenuCommand(goPublic.GetLanguageValue(289), AddressOf OnRightClickMenuClick)                     'Ta bort startpunkt
                         c.Description = MenuItemDescription(289)
                         ParentMenu.MenuCommands.Add(c)
                     Case Points.Count - 1
-                        c = New MenuCommand(Quo.GetLanguageValue(290), AddressOf OnRightClickMenuClick)                          'Ta bort slutpunkt
+                        c = New MenuCommand(goPublic.GetLanguageValue(290), AddressOf OnRightClickMenuClick)                          'Ta bort slutpunkt
                         c.Description = MenuItemDescription(290)
                         ParentMenu.MenuCommands.Add(c)
 
                     Case Else
-                        c = New MenuCommand(Quo.GetLanguageValue(290), AddressOf OnRightClickMenuClick)                          'Ta bort slutpunkt
+                        c = New MenuCommand(goPublic.GetLanguageValue(290), AddressOf OnRightClickMenuClick)                          'Ta bort slutpunkt
                         c.Description = MenuItemDescription(290)
                         ParentMenu.MenuCommands.Add(c)
-                        c = New MenuCommand(Quo.GetLanguageValue(289), AddressOf OnRightClickMenuClick)                     'Ta bort startpunkt
+                        c = New MenuCommand(goPublic.GetLanguageValue(289), AddressOf OnRightClickMenuClick)                     'Ta bort startpunkt
                         c.Description = MenuItemDescription(289)
                         ParentMenu.MenuCommands.Add(c)
                 End Select
@@ -226,40 +226,40 @@ Partial Public Class cSegment
             End If
 
             'dela
-            c = New MenuCommand(Quo.GetLanguageValue(291), AddressOf OnRightClickMenuClick)       'Separera
+            c = New MenuCommand(goPublic.GetLanguageValue(291), AddressOf OnRightClickMenuClick)       'Separera
             c.Description = MenuItemDescription(291)
             ParentMenu.MenuCommands.Add(c)
 
             'låst
-            c = New MenuCommand(Quo.GetLanguageValue(531), AddressOf OnRightClickMenuClick)       'Lås
+            c = New MenuCommand(goPublic.GetLanguageValue(531), AddressOf OnRightClickMenuClick)       'Lås
             c.Description = MenuItemDescription(531)
             ParentMenu.MenuCommands.Add(c)
 
             'Position
-            c = New MenuCommand(Quo.GetLanguageValue(1273), AddressOf OnRightClickMenuClick)       'Justera positionen för segmentet
+            c = New MenuCommand(goPublic.GetLanguageValue(1273), AddressOf OnRightClickMenuClick)       'Justera positionen för segmentet
             c.Description = MenuItemDescription(1273)
             ParentMenu.MenuCommands.Add(c)
 
             'Höjdprofil
-            c = New MenuCommand(Quo.GetLanguageValue(383), AddressOf OnRightClickMenuClick)
+            c = New MenuCommand(goPublic.GetLanguageValue(383), AddressOf OnRightClickMenuClick)
             c.Description = MenuItemDescription(383)
             ParentMenu.MenuCommands.Add(c)
 
-            c = New MenuCommand(Quo.GetLanguageValue(874), AddressOf OnRightClickMenuClick)
+            c = New MenuCommand(goPublic.GetLanguageValue(874), AddressOf OnRightClickMenuClick)
             c.Description = MenuItemDescription(874)
             ParentMenu.MenuCommands.Add(c)
 
             'S-läge
-            If Quo.Script.Enabled = True Then
+            If goPublic.Script.Enabled = True Then
 
-                c = New MenuCommand(Quo.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
+                c = New MenuCommand(goPublic.GetLanguageValue(1410), AddressOf OnRightClickMenuClick)           'S-läge i segmentant
                 c.Description = MenuItemDescription(1410, True)
                 ParentMenu.MenuCommands.Add(c)
             End If
 
             'URL - only add if string is not empty
-            If Quo.IsUrlValid(p.Url) Then
-                c = New MenuCommand(Quo.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
+            If goPublic.IsUrlValid(p.Url) Then
+                c = New MenuCommand(goPublic.GetLanguageValue(1462), AddressOf OnRightClickMenuClick)
                 c.Description = MenuItemDescription(1462, True)
                 ParentMenu.MenuCommands.Add(c)
             End If

@@ -195,7 +195,7 @@ Partial Public Class frmAdvancedPrint
         xtw.WriteEndElement()
 
         xtw.WriteStartElement("TitlePageFont")
-        xtw.WriteString(Quo.FontToString(txtTitlePage.Font))
+        xtw.WriteString(goPublic.FontToString(txtTitlePage.Font))
         xtw.WriteEndElement()
 
         xtw.WriteStartElement("TitlePageText")

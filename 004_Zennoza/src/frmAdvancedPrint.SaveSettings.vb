@@ -32,8 +32,8 @@ Partial Public Class frmAdvancedPrint
     ''' never learns that the save failed.
     ''' </summary>
     Private Sub SaveSettings()
-        Quo.Settings.SaveFormSettings(Me)
-        Dim fileName As String = Quo.ApplicationDataFolder & "PrintSettings.xml"
+        goPublic.Settings.SaveFormSettings(Me)
+        Dim fileName As String = goPublic.ApplicationDataFolder & "PrintSettings.xml"
         Try
             ' FileMode.Create empties an existing file before anything is written. If an error
             ' occurs partway through, the file can be left empty or cut short. FileShare.Read lets
@@ -187,7 +187,7 @@ Partial Public Class frmAdvancedPrint
             xmlWriter.WriteString(chkTitlePageEnabled.Checked.ToString)
             xmlWriter.WriteEndElement()
             xmlWriter.WriteStartElement("TitlePageFont")
-            xmlWriter.WriteString(Quo.FontToString(txtTitlePage.Font))
+            xmlWriter.WriteString(goPublic.FontToString(txtTitlePage.Font))
             xmlWriter.WriteEndElement()
             xmlWriter.WriteStartElement("TitlePageText")
             ' Each CRLF pair becomes "|" so the text is stored on one line. A "|" that the user

@@ -39,15 +39,15 @@ Public Class frmDatabaseProject
         Return False
     End Function
     Public Sub PrepareEdit()
-        Quo.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
     Private Sub SetLanguage()
-        chkVisible.Text = Quo.GetLanguageValue(1321, "", "", "", "", "", "", "")
-        btnShowInGoogleEarth.Text = Quo.GetLanguageValue(1410, "", "", "", "", "", "", "")
+        chkVisible.Text = goPublic.GetLanguageValue(1321, "", "", "", "", "", "", "")
+        btnShowInGoogleEarth.Text = goPublic.GetLanguageValue(1410, "", "", "", "", "", "", "")
     End Sub
     Private Sub LoadSettings()
         Dim [Left] As Integer, Top As Integer, Width As Integer, Height As Integer
-        If Quo.Settings.LoadFormSettings(Me, [Left], Top, Width, Height) = True Then
+        If goPublic.Settings.LoadFormSettings(Me, [Left], Top, Width, Height) = True Then
             ' Only the position is restored because the window has a fixed size; the loaded width
             ' and height are ignored.
             Me.Left = [Left] : Me.Top = Top
@@ -57,19 +57,19 @@ Public Class frmDatabaseProject
         End If
     End Sub
     Private Sub SaveSettings()
-        Quo.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
     End Sub
     Public Function InitDatabaseProject() As Boolean
         frmMain.Cursor = Cursors.WaitCursor
-        Quo.SetInfoText(Quo.GetLanguageValue(973, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(973, "", "", "", "", "", "", ""), False)
         ' Show Databases ====================================================================================================================================
         Dim ok As Boolean = True
         ' Me.Tag must hold the database key before this runs; Load, FormClosed and the Google
         ' Earth button look the database and its menu entry up by the same key.
-        Dim d As cDatabase = Quo.GetDatabaseFromKey(Me.Tag)
+        Dim d As cDatabase = goPublic.GetDatabaseFromKey(Me.Tag)
         If d Is Nothing Then
-            Quo.LogError(Quo.Script.QuoScriptClass, Quo.Script.ScriptName, "frmDatabaseProject", "InitQuoDatabase", "Error", "Database not found", Me.Tag, False)
-            MessageBox.Show(Quo.GetLanguageValue(966, Me.Text, "", "", "", "", "", ""), Quo.Script.QuoScriptClass + Quo.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(goPublic.Script.QuoScriptClass, goPublic.Script.ScriptName, "frmDatabaseProject", "InitQuoDatabase", "Error", "Database not found", Me.Tag, False)
+            MessageBox.Show(goPublic.GetLanguageValue(966, Me.Text, "", "", "", "", "", ""), goPublic.Script.QuoScriptClass + goPublic.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             ok = False
         Else
             Me.Name = d.Key.ToLower
@@ -79,39 +79,39 @@ Public Class frmDatabaseProject
             ' The button shows only when the database has a KML link and the script enables Google
             ' Earth; either missing hides it.
             If d.GoogleEarthKmlUrl <> "" Then
-                btnShowInGoogleEarth.Enabled = Quo.Script.GoogleEarthEnabled
-                btnShowInGoogleEarth.Visible = Quo.Script.GoogleEarthEnabled
+                btnShowInGoogleEarth.Enabled = goPublic.Script.GoogleEarthEnabled
+                btnShowInGoogleEarth.Visible = goPublic.Script.GoogleEarthEnabled
             Else
                 btnShowInGoogleEarth.Enabled = False
                 btnShowInGoogleEarth.Visible = False
             End If
-            Dim sFile As String = Quo.Settings.DataFolder + "\" + d.File
-            AppGroups = Quo.FileToProject(sFile, d.ProjectBuild)
+            Dim sFile As String = goPublic.Settings.DataFolder + "\" + d.File
+            AppGroups = goPublic.FileToProject(sFile, d.ProjectBuild)
             If AppGroups Is Nothing Then
-                Quo.LogError(Quo.Script.QuoScriptClass, Quo.Script.ScriptName, "frmDatabaseProject", "InitQuoDatabase", "FileToProject", "Project file could not be loaded", Me.Tag, False)
-                MessageBox.Show(Quo.GetLanguageValue(966, Me.Text, "", "", "", "", "", ""), Quo.Script.QuoScriptClass + Quo.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.LogError(goPublic.Script.QuoScriptClass, goPublic.Script.ScriptName, "frmDatabaseProject", "InitQuoDatabase", "FileToProject", "Project file could not be loaded", Me.Tag, False)
+                MessageBox.Show(goPublic.GetLanguageValue(966, Me.Text, "", "", "", "", "", ""), goPublic.Script.QuoScriptClass + goPublic.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ok = False
             Else
                 ' A project file that loads but has no groups is reported as a failure, like a
                 ' missing file, and InitDatabaseProject returns False.
                 If AppGroups.Count < 1 Then
-                    Quo.LogError(Quo.Script.QuoScriptClass, Quo.Script.ScriptName, "frmDatabaseProject", "InitQuoDatabase", "AppGroups", "Project file has no groups", Me.Tag, False)
-                    MessageBox.Show(Quo.GetLanguageValue(966, Me.Text, "", "", "", "", "", ""), Quo.Script.QuoScriptClass + Quo.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    goPublic.LogError(goPublic.Script.QuoScriptClass, goPublic.Script.ScriptName, "frmDatabaseProject", "InitQuoDatabase", "AppGroups", "Project file has no groups", Me.Tag, False)
+                    MessageBox.Show(goPublic.GetLanguageValue(966, Me.Text, "", "", "", "", "", ""), goPublic.Script.QuoScriptClass + goPublic.GetLanguageValue(967, Me.Text, "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ok = False
                 Else
-                    ' The groups are added to the shared Quo.AppGroups list and taken out again in
+                    ' The groups are added to the shared goPublic.AppGroups list and taken out again in
                     ' FormClosed by instance, so this list must keep the same objects for the life
                     ' of the form.
                     For Each g As cGroup In AppGroups
                         ' Add it to the application arraylist
                         g.Animated = False : g.AppGroupPrint = True
-                        Quo.AppGroups.Add(g)
+                        goPublic.AppGroups.Add(g)
                     Next
                 End If
             End If
         End If
         ' The info text and cursor are reset on every path, including each failure branch.
-        Quo.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
         Return ok
     End Function
@@ -121,14 +121,14 @@ Public Class frmDatabaseProject
         SetLanguage()
         LoadSettings()
         ' Redraw ======================
-        If Not Quo.LoadingApplication Then
-            Quo.RedrawScreen(False, True, True, False, True)
+        If Not goPublic.LoadingApplication Then
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
         ' Set menu checked
         frmMain.AddToLoadedForms(Me)
-        Dim mi As Crownwood.DotNetMagic.Menus.MenuCommand = Quo.FindMenuCommand(frmMain.GetDatabaseMenu(), Me.Tag)
+        Dim mi As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetDatabaseMenu(), Me.Tag)
         If mi IsNot Nothing Then mi.Checked = True
-        Quo.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     Private Sub QuoDatabaseProject_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
@@ -136,14 +136,14 @@ Public Class frmDatabaseProject
         ' closing then removes nothing.
         If AppGroups IsNot Nothing Then
             For Each g As cGroup In AppGroups
-                Quo.AppGroups.Remove(g)
+                goPublic.AppGroups.Remove(g)
             Next
         End If
         SaveSettings()
         ' No redraw while the whole application is unloading.
-        If Not Quo.UnloadingApplication Then Quo.RedrawScreen(False, True, True, False, True)
+        If Not goPublic.UnloadingApplication Then goPublic.RedrawScreen(False, True, True, False, True)
         frmMain.RemoveFromLoadedForms(Me.Tag)
-        Dim mi As Crownwood.DotNetMagic.Menus.MenuCommand = Quo.FindMenuCommand(frmMain.GetDatabaseMenu(), Me.Tag)
+        Dim mi As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetDatabaseMenu(), Me.Tag)
         If mi IsNot Nothing Then mi.Checked = False
     End Sub
 
@@ -154,7 +154,7 @@ Public Class frmDatabaseProject
             For Each g As cGroup In AppGroups
                 g.Visible = chkVisible.Checked
             Next
-            Quo.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
     End Sub
 
@@ -164,21 +164,21 @@ Public Class frmDatabaseProject
             ' A failure to open the link is only logged, and the cursor is reset either way.
             System.Diagnostics.Process.Start(lbUrl.Text)
         Catch ex As Exception
-            Quo.LogError(Quo.Script.QuoScriptClass, Quo.Script.ScriptName, "frmDatabaseProject", "lbUrl_LinkClicked", "Error", ex.Message, lbUrl.Text, False)
+            goPublic.LogError(goPublic.Script.QuoScriptClass, goPublic.Script.ScriptName, "frmDatabaseProject", "lbUrl_LinkClicked", "Error", ex.Message, lbUrl.Text, False)
         End Try
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Async Sub btnShowInGoogleEarth_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowInGoogleEarth.Click
-        Quo.SetMouseCursor(Cursors.WaitCursor)
-        Dim d As cDatabase = Quo.GetDatabaseFromKey(Me.Tag)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
+        Dim d As cDatabase = goPublic.GetDatabaseFromKey(Me.Tag)
         If d IsNot Nothing Then
             Dim arr As ArrayList = New ArrayList
             arr.Add("<?xml version=""1.0"" encoding=""utf-8""?>")
             arr.Add("<kml xmlns=""http://www.opengis.net/kml/2.2"">")
             arr.Add("<NetworkLink>")
             ' Underscores in the language text become spaces, so "a_b" is shown as "a b".
-            arr.Add("	<name>" + Quo.GetLanguageValue(1415, "", "", "", "", "", "", "").Replace("_", " ") + " Databases</name>")
+            arr.Add("	<name>" + goPublic.GetLanguageValue(1415, "", "", "", "", "", "", "").Replace("_", " ") + " Databases</name>")
             arr.Add("	<Link>")
             arr.Add("		<href>" + d.GoogleEarthKmlUrl + "</href>")
             arr.Add("	</Link>")
@@ -186,8 +186,8 @@ Public Class frmDatabaseProject
             arr.Add("</kml>")
             ' The wait cursor stays until the KML has been handed to Google Earth; with no
             ' database found nothing is sent.
-            Await Quo.ShowInGoogleEarth(arr)
+            Await goPublic.ShowInGoogleEarth(arr)
         End If
-        Quo.SetMouseCursor(Cursors.Default)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 End Class

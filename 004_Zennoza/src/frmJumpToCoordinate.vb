@@ -1,10 +1,10 @@
 Public Class frmJumpToCoordinate
 
     Private Sub frmJumpToCoordinate_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Me.Text = Quo.GetLanguageValue(571)
-        Me.btnOK.Text = Quo.GetLanguageValue(384)
-        Me.btnCancel.Text = Quo.GetLanguageValue(374)
-        Me.lbCrdSys.Text = Quo.GetLanguageValue(232)
+        Me.Text = goPublic.GetLanguageValue(571)
+        Me.btnOK.Text = goPublic.GetLanguageValue(384)
+        Me.btnCancel.Text = goPublic.GetLanguageValue(374)
+        Me.lbCrdSys.Text = goPublic.GetLanguageValue(232)
 
         'build combo with coordinate systems
         Dim i As Integer
@@ -14,10 +14,10 @@ Public Class frmJumpToCoordinate
         cmbCrdSys.Items.Clear()
         For scnt = 0 To Zennoza.frmMain.mnuDispCrdSys.MenuCommands.Count - 1
             If frmMain.mnuDispCrdSys.MenuCommands(scnt).Text <> "-" Then
-                If Quo.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands(scnt).Description, False) = True Then
+                If goPublic.GetCoordSysUse(frmMain.mnuDispCrdSys.MenuCommands(scnt).Description, False) = True Then
                     cmbCrdSys.Items.Add(New cListItem(frmMain.mnuDispCrdSys.MenuCommands(scnt).Text, frmMain.mnuDispCrdSys.MenuCommands(scnt).Description))
 
-                    If frmMain.mnuDispCrdSys.MenuCommands(scnt).Description = Quo.MapScreen.DisplayCrdSysId.ToString Then
+                    If frmMain.mnuDispCrdSys.MenuCommands(scnt).Description = goPublic.MapScreen.DisplayCrdSysId.ToString Then
                         ' i counts only added items, so j is a combo index, not a menu index. For
                         ' example, with a "^" entry at menu 1, a display system at menu 3 is combo
                         ' index 2.
@@ -32,7 +32,7 @@ Public Class frmJumpToCoordinate
         ' system is not listed, the first entry is chosen.
         cmbCrdSys.SelectedIndex = j
         'make sure full scalling reduction is displayed
-        Quo.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     ''' <summary>
@@ -52,7 +52,7 @@ Public Class frmJumpToCoordinate
         i = Val(CType(cmbCrdSys.SelectedItem, cListItem).ItemData)
         xplanation = ""
         yplanation = ""
-        Call Quo.GetCoordSysName(Quo.CoordSysNameKey(i), xplanation, yplanation)
+        Call goPublic.GetCoordSysName(goPublic.CoordSysNameKey(i), xplanation, yplanation)
         lbX.Text = xplanation
         lbY.Text = yplanation
 
@@ -77,7 +77,7 @@ Public Class frmJumpToCoordinate
         fypl = ""
         fx = ""
         fy = ""
-        Call Quo.GetCoordSysExample(i, fxpl, fypl, fx, fy)
+        Call goPublic.GetCoordSysExample(i, fxpl, fypl, fx, fy)
 
         lbFormatX.Text = fxpl
         lbFormatY.Text = fypl
@@ -97,16 +97,16 @@ Public Class frmJumpToCoordinate
         y = Trim(txtY.Text)
         Dim se_err As String
         se_err = ""
-        If Quo.ValidateCoordinates(i, x, y, lbX.Text, lbY.Text, se_err) = True Then
+        If goPublic.ValidateCoordinates(i, x, y, lbX.Text, lbY.Text, se_err) = True Then
             Dim c As Double
             Dim n As Double
             ' Input is always converted to SIRAD_Gauss_Kruger, the system CenterMap is given.
-            Quo.WorldConverter.MathConvert(i, Quo.KoordinatniIndexi.SIRAD_Gauss_Kruger, x, y, c, n)
-            Quo.CenterMap(Quo.KoordinatniIndexi.SIRAD_Gauss_Kruger, c, n, True)
+            goPublic.WorldConverter.MathConvert(i, goPublic.KoordinatniIndexi.SIRAD_Gauss_Kruger, x, y, c, n)
+            goPublic.CenterMap(goPublic.KoordinatniIndexi.SIRAD_Gauss_Kruger, c, n, True)
             Me.Cursor = Cursors.Default
             Me.Close()
         Else
-            MessageBox.Show(se_err, Quo.Script.Title + Quo.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(se_err, goPublic.Script.Title + goPublic.GetLanguageValue(1090, Me.Text), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
         ' Resets the cursor after the warning path too.
         Me.Cursor = Cursors.Default

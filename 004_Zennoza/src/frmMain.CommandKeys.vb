@@ -138,8 +138,8 @@ Partial Public Class frmMain
                 Case Keys.F2
                     ' Renames the selected tree node only when the explorer is active and its tree
                     ' is the control being edited; otherwise F2 does nothing.
-                    If MainForm.ActiveForm Is fExplorer Then
-                        If MainForm.Edit.EditControl.Name = mGeog.tvText Then
+                    If goPublic.ActiveForm Is fExplorer Then
+                        If goPublic.Edit.EditControl.Name = mGeog.tvText Then
                             If (fExplorer.treeProject.SelectedNode IsNot Nothing) Then
                                 fExplorer.treeProject.SelectedNode.BeginEdit()
                             End If
@@ -151,7 +151,7 @@ Partial Public Class frmMain
                     MenuBarFunctions(aMenu, Nothing)
 
                 Case Keys.F4
-                    MainForm.ShowJumpToCoordinateForm()
+                    goPublic.ShowJumpToCoordinateForm()
 
                 Case Keys.F5
                     aMenu = FindMenuCommand(MenuFunctionPopOut, MenuConst.MnuWindowExplorer)
@@ -171,7 +171,7 @@ Partial Public Class frmMain
 
                 Case Keys.F12
                     ' Skipped while the application is locked.
-                    If Not MainForm.ApplicationLocked() Then
+                    If Not goPublic.ApplicationLocked() Then
                         aMenu = FindMenuCommand(MenuEditPopOut, MenuConst.MnuFileSave)
                         MenuBarEditMapObjects(aMenu, Nothing)
                     End If
@@ -181,23 +181,23 @@ Partial Public Class frmMain
         End If
 
         ' Check whether the primary form is the active form and process key accordingly
-        If MainForm.ActiveForm.Name = Me.Name Then
+        If goPublic.ActiveForm.Name = Me.Name Then
 
             ' Step in screen pixels. Ctrl+Left at (100, 50) moves the pointer to (99, 50).
             Dim CursorStep As Integer = 1
 
             Select Case KeyData
                 Case Keys.Left
-                    MainForm.MoveMap(mGeog.MoveMapDirection.mdLeft)
+                    goPublic.MoveMap(mGeog.MoveMapDirection.mdLeft)
 
                 Case Keys.Right
-                    MainForm.MoveMap(mGeog.MoveMapDirection.mdRight)
+                    goPublic.MoveMap(mGeog.MoveMapDirection.mdRight)
 
                 Case Keys.Up
-                    MainForm.MoveMap(mGeog.MoveMapDirection.mdUp)
+                    goPublic.MoveMap(mGeog.MoveMapDirection.mdUp)
 
                 Case Keys.Down
-                    MainForm.MoveMap(mGeog.MoveMapDirection.mdDown)
+                    goPublic.MoveMap(mGeog.MoveMapDirection.mdDown)
 
                 ' Oemplus is the main-keyboard plus/equals key. The numeric keypad plus and minus
                 ' keys are not mapped here.

@@ -32,9 +32,9 @@ Partial Public Class frmMain
             'clear previously created map menu items
             mnuMaps.MenuCommands.Clear()
 
-            For i As Integer = 0 To Quo.Maps.Count - 1
+            For i As Integer = 0 To goPublic.Maps.Count - 1
 
-                m = Quo.Maps(i)
+                m = goPublic.Maps(i)
 
                 mc = mnuMaps
 
@@ -76,7 +76,7 @@ Partial Public Class frmMain
 
         Catch ex As Exception
 
-            Quo.LogError(Quo.Script.ErrorMessage, Quo.Script.ErrorSource, "frmMain", "CreateMapsMenu", "Maps menu", ex.Message, "", True)
+            goPublic.LogError(goPublic.Script.ErrorMessage, goPublic.Script.ErrorSource, "frmMain", "CreateMapsMenu", "Maps menu", ex.Message, "", True)
 
         End Try
 
@@ -95,15 +95,15 @@ Partial Public Class frmMain
         ' or unload leaves the item as it was.
         If s.Checked = False Then
 
-            Quo.SetInfoText(Quo.GetLanguageValue(166, "", "", "", "", "", "", ""), False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(166, "", "", "", "", "", "", ""), False)
 
-            Dim ErrCode As Integer = Quo.LoadMap(mapKey, True, False, False, False)
+            Dim ErrCode As Integer = goPublic.LoadMap(mapKey, True, False, False, False)
 
             Select Case ErrCode
                 Case 1 'Map Loaded Successfully
 
-                    If Quo.CommonFunctionsEnabled = True Then
-                        Quo.ShowExplorerForm()
+                    If goPublic.CommonFunctionsEnabled = True Then
+                        goPublic.ShowExplorerForm()
                     End If
 
                     ' fExplorer is used whether or not the explorer was shown above, so it must
@@ -113,10 +113,10 @@ Partial Public Class frmMain
                     fExplorer.PopulateMiniMapsMenu()
 
                     'Load MiniMap
-                    If Quo.Settings.MiniMapKey = MiniMapKey_Auto Then
+                    If goPublic.Settings.MiniMapKey = MiniMapKey_Auto Then
                         ' FindMap must return a map for a key that just loaded, or the next line
                         ' fails.
-                        Dim m As cMap = Quo.FindMap(mapKey)
+                        Dim m As cMap = goPublic.FindMap(mapKey)
 
                         If m.HasMiniMap = True Then
                             fExplorer.LoadMiniMap(mapKey)
@@ -124,24 +124,24 @@ Partial Public Class frmMain
                         End If
                     End If
 
-                    Quo.RedrawScreen(True, True, True, True, True)
+                    goPublic.RedrawScreen(True, True, True, True, True)
 
                     s.Checked = True
 
                 Case 0 'Map Not Loaded
 
                 Case -1 'Input Map does not exist?
-                    MessageBox.Show(Quo.GetLanguageValue(103, "", "", "", "", "", "", ""), Quo.Script.ErrorMessage + Quo.GetLanguageValue(101, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(goPublic.GetLanguageValue(103, "", "", "", "", "", "", ""), goPublic.Script.ErrorMessage + goPublic.GetLanguageValue(101, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End Select
 
-            Quo.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
 
         Else
 
-            Quo.SetInfoText(Quo.GetLanguageValue(167, "", "", "", "", "", "", ""), False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(167, "", "", "", "", "", "", ""), False)
 
-            Dim ErrCode As Integer = Quo.UnloadMap(mapKey, True, False)
+            Dim ErrCode As Integer = goPublic.UnloadMap(mapKey, True, False)
 
             Select Case ErrCode
                 Case 1
@@ -149,16 +149,16 @@ Partial Public Class frmMain
                     fExplorer.PopulateLoadedMaps("", True)
                     fExplorer.PopulateMiniMapsMenu()
 
-                    Quo.RedrawScreen(True, True, True, True, True)
+                    goPublic.RedrawScreen(True, True, True, True, True)
 
                     s.Checked = False
 
                 Case -1 'Could not unload
-                    MessageBox.Show(Quo.GetLanguageValue(104, "", "", "", "", "", "", ""), Quo.Script.ErrorMessage + Quo.GetLanguageValue(105, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(goPublic.GetLanguageValue(104, "", "", "", "", "", "", ""), goPublic.Script.ErrorMessage + goPublic.GetLanguageValue(105, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End Select
 
-            Quo.SetInfoText("", True)
+            goPublic.SetInfoText("", True)
 
         End If
 
@@ -179,8 +179,8 @@ Partial Public Class frmMain
 
         Dim db As cDatabase = Nothing
 
-        For i As Integer = 0 To Quo.Databases.Count - 1
-            db = CType(Quo.Databases.Item(i), cDatabase)
+        For i As Integer = 0 To goPublic.Databases.Count - 1
+            db = CType(goPublic.Databases.Item(i), cDatabase)
             dbMenuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(db.Name, AddressOf Me.ClickDbItem)
             dbMenuItem.Description = db.Key
             dbMenuItem.Tag = db.Key
@@ -202,7 +202,7 @@ Partial Public Class frmMain
 
         Me.Cursor = Cursors.WaitCursor
 
-        Dim db As cDatabase = Quo.GetDatabaseFromKey(s.Description)
+        Dim db As cDatabase = goPublic.GetDatabaseFromKey(s.Description)
         ' Other DbType values open nothing.
         Select Case db.DbType
             Case MySettings.Database_Project
@@ -278,7 +278,7 @@ Partial Public Class frmMain
         For i As Integer = 100 To 102
             CrdSysx = i.ToString
 
-            CrdSys = Quo.GetCoordSysName(SysCmd_Geo + CrdSysx + "." + Quo.Settings.Language, Ref1, Ref2)
+            CrdSys = goPublic.GetCoordSysName(SysCmd_Geo + CrdSysx + "." + goPublic.Settings.Language, Ref1, Ref2)
             mc = mnuDispCrdSys.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand(CrdSys, AddressOf Me.ClickDisplayCrdSys))
             mc.Description = i.ToString
 
@@ -288,18 +288,18 @@ Partial Public Class frmMain
         mc = mnuDispCrdSys.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand(SysCmd_Wgs84))
         ' 200 is the default projected system and is always present.
         CrdSysx = CStr(200)
-        CrdSys = Quo.GetCoordSysName(SysCmd_Proj + CrdSysx + "." + Quo.Settings.Language, Ref1, Ref2)
+        CrdSys = goPublic.GetCoordSysName(SysCmd_Proj + CrdSysx + "." + goPublic.Settings.Language, Ref1, Ref2)
         mc = mnuDispCrdSys.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand(CrdSys, AddressOf Me.ClickDisplayCrdSys))
         mc.Description = CrdSysx
 
-        If Quo.LoadedMaps.Count > 0 Then
+        If goPublic.LoadedMaps.Count > 0 Then
 
             ' True means the map header has not been added yet. It is added once, and only if at
             ' least one new id follows.
             Dim AddedHeader As Boolean = True
 
             ' Only the first loaded map's supported systems are offered.
-            Dim m As cMap = Quo.LoadedMaps(0)
+            Dim m As cMap = goPublic.LoadedMaps(0)
 
             'Add coord sys of the maps
             For i As Integer = 0 To m.SuppCrdSysId.Count - 1
@@ -324,12 +324,12 @@ Partial Public Class frmMain
                         mc = mnuDispCrdSys.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand(MySettings.MenuHeader_MapCrdSys))
                     End If
 
-                    CrdSys = Quo.GetCoordSysName(SysCmd_Proj + CrdSysx + "." + Quo.Settings.Language, Ref1, Ref2)
+                    CrdSys = goPublic.GetCoordSysName(SysCmd_Proj + CrdSysx + "." + goPublic.Settings.Language, Ref1, Ref2)
                     mc = mnuDispCrdSys.MenuCommands.Add(New Crownwood.DotNetMagic.Menus.MenuCommand(CrdSys, AddressOf Me.ClickDisplayCrdSys))
                     mc.Description = CrdSysx
                     ' A hidden item stays in the list, so ClickDisplayCrdSys2 can still select it
                     ' by id.
-                    mc.Visible = Quo.GetCoordSysUse(CrdSysx, CoordSys_Visible)
+                    mc.Visible = goPublic.GetCoordSysUse(CrdSysx, CoordSys_Visible)
                 End If
 
             Next i
@@ -339,16 +339,16 @@ Partial Public Class frmMain
         ' If the current display system is not in the rebuilt menu, for example because the map
         ' that supplied it was unloaded, fall back to 100, which is always added above. The result
         ' of the second call is not checked.
-        If ClickDisplayCrdSys2(Quo.MapScreen.DisplayCrdSysId, RedrawScr) = False Then
+        If ClickDisplayCrdSys2(goPublic.MapScreen.DisplayCrdSysId, RedrawScr) = False Then
             'Selected coordinate system not found
-            Quo.MapScreen.DisplayCrdSysId = 100
+            goPublic.MapScreen.DisplayCrdSysId = 100
 
-            ClickDisplayCrdSys2(Quo.MapScreen.DisplayCrdSysId, RedrawScr)
+            ClickDisplayCrdSys2(goPublic.MapScreen.DisplayCrdSysId, RedrawScr)
 
         End If
 
         'Update with new menus which correspond to maps
-        mc = Quo.FindMenuCommand(mnuStatusDispCrdSys, MySettings.MenuCommand_DisplayCoordSystem)
+        mc = goPublic.FindMenuCommand(mnuStatusDispCrdSys, MySettings.MenuCommand_DisplayCoordSystem)
         mc.MenuCommands.Clear()
 
         For i As Integer = 0 To mnuDispCrdSys.MenuCommands.Count - 1
@@ -369,12 +369,12 @@ Partial Public Class frmMain
         Next i
 
         ' The id comes from the item's Description, e.g. "101" gives 101.
-        Quo.MapScreen.DisplayCrdSysId = CInt(Val(s.Description))
+        goPublic.MapScreen.DisplayCrdSysId = CInt(Val(s.Description))
 
-        If ClickDisplayCrdSys2(Quo.MapScreen.DisplayCrdSysId, True) = False Then
+        If ClickDisplayCrdSys2(goPublic.MapScreen.DisplayCrdSysId, True) = False Then
             'Selected coordinate system not found
-            Quo.MapScreen.DisplayCrdSysId = 100
-            ClickDisplayCrdSys2(Quo.MapScreen.DisplayCrdSysId, True)
+            goPublic.MapScreen.DisplayCrdSysId = 100
+            ClickDisplayCrdSys2(goPublic.MapScreen.DisplayCrdSysId, True)
 
         End If
 
@@ -387,7 +387,7 @@ Partial Public Class frmMain
     Private Function ClickDisplayCrdSys2(ByVal CrdSysId As Integer, ByVal RedrawScr As Boolean) As Boolean  'Display Coordinate System
 
         Me.Cursor = Cursors.WaitCursor
-        Quo.SetInfoText(Quo.GetLanguageValue(269, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(269, "", "", "", "", "", "", ""), False)
 
         Dim ClickDisplayCrdSys2Ret As Boolean
 
@@ -401,14 +401,14 @@ Partial Public Class frmMain
             If Val(mnuDispCrdSys.MenuCommands(i).Description) = CrdSysId Then
                 mnuDispCrdSys.MenuCommands(i).Checked = True
 
-                Quo.GetCoordSysName(SysCmd_Proj + mnuDispCrdSys.MenuCommands(i).Description + "." + Quo.Settings.Language, Ref1, Ref2)
+                goPublic.GetCoordSysName(SysCmd_Proj + mnuDispCrdSys.MenuCommands(i).Description + "." + goPublic.Settings.Language, Ref1, Ref2)
 
                 ' Ref1 and Ref2, as left by GetCoordSysName, become the tooltips of the X and Y
                 ' status panels.
                 ToolTipX.SetToolTip(sbarX, Ref1)
                 ToolTipX.SetToolTip(sbarY, Ref2)
 
-                Quo.DisplayCrdSysChanged(RedrawScr)
+                goPublic.DisplayCrdSysChanged(RedrawScr)
                 ClickDisplayCrdSys2Ret = True
                 Exit For
 
@@ -416,7 +416,7 @@ Partial Public Class frmMain
 
         Next i
 
-        Quo.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
         Return ClickDisplayCrdSys2Ret

@@ -20,31 +20,31 @@ Partial Public Class frmMain
   ''' </summary>
   Private Sub FormMain_Shown(ByVal sender As Object, _
                              ByVal e As System.EventArgs) Handles Me.Shown
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Enter...")
-    Me.mainBar.Visible = Quo.Settings.ViewToolbar
-    Me.sbarMain.Visible = Quo.Settings.ViewStatusBar
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Enter...")
+    Me.mainBar.Visible = goPublic.Settings.ViewToolbar
+    Me.sbarMain.Visible = goPublic.Settings.ViewStatusBar
     ' update some user interface items
     Me.SetFormLayout(Nothing, Nothing)
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Progress...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Progress...")
     ' The form becomes visible again only in the LoadingApplication branch further down.
     Me.Visible = False
     SplashForm.Show()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash form shown...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash form shown...")
     SplashForm.lbInfo.Text = _
       "Welcome to Quo…" ' not translated
     SplashForm.lbInfo.Refresh()
     ' load GIS templates
-    Quo.Script.PrepareGisTemplates()
+    goPublic.Script.PrepareGisTemplates()
     SplashForm.Refresh()
     SplashForm.Refresh()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash GISTemplates set...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash GISTemplates set...")
     ' set main form text and icon (they may have been changed by script)
-    Me.Text = CStr(Quo.Script.ApplicationTitle)
-    Me.Icon = CType(Quo.Script.ApplicationIcon, Icon)
+    Me.Text = CStr(goPublic.Script.ApplicationTitle)
+    Me.Icon = CType(goPublic.Script.ApplicationIcon, Icon)
     ' prepare screens
     PrepareScreens()
     SplashForm.Refresh()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash prepare screens...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash prepare screens...")
     SplashForm.lbInfo.Text = "Installing Quo…" ' not translated
     SplashForm.lbInfo.Refresh()
     SplashForm.Refresh()
@@ -96,19 +96,19 @@ Partial Public Class frmMain
     ' create popup menus for display menu
     CreateDisplayMenus()
     SplashForm.Refresh()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash popups created...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash popups created...")
     ' set selections
-    Quo.SelectionProject = New ArrayList
-    Quo.SelectionProject.Clear()
-    Quo.SelectionPoints = New ArrayList
-    Quo.SelectionPoints.Clear()
+    goPublic.SelectionProject = New ArrayList
+    goPublic.SelectionProject.Clear()
+    goPublic.SelectionPoints = New ArrayList
+    goPublic.SelectionPoints.Clear()
     ' set font
-    Quo.FontRegular = New Font(fExplorer.treeMaps.Font.Name, fExplorer.treeMaps.Font.Size, FontStyle.Regular, fExplorer.treeMaps.Font.Unit)
-    Quo.FontBold = New Font(fExplorer.treeMaps.Font.Name, fExplorer.treeMaps.Font.Size, FontStyle.Bold, fExplorer.treeMaps.Font.Unit)
+    goPublic.FontRegular = New Font(fExplorer.treeMaps.Font.Name, fExplorer.treeMaps.Font.Size, FontStyle.Regular, fExplorer.treeMaps.Font.Unit)
+    goPublic.FontBold = New Font(fExplorer.treeMaps.Font.Name, fExplorer.treeMaps.Font.Size, FontStyle.Bold, fExplorer.treeMaps.Font.Unit)
     ' prepare global progress control
-    Quo.Progress = New ProgressBar
-    Quo.Progress.Dock = DockStyle.Fill
-    sbarProgress.Controls.Add(Quo.Progress)
+    goPublic.Progress = New ProgressBar
+    goPublic.Progress.Dock = DockStyle.Fill
+    sbarProgress.Controls.Add(goPublic.Progress)
     pnlMapScale.Dock = DockStyle.Fill
     sbarMapScale.Controls.Add(pnlMapScale)
     ' init magnifier images
@@ -116,35 +116,35 @@ Partial Public Class frmMain
     ' init in-picture images
     picInPictureBitmap = New Bitmap(picInPicture.ClientSize.Width, picInPicture.ClientSize.Height, Imaging.PixelFormat.Format32bppPArgb)
     ' Set map screens background color
-    picMap.BackColor = Quo.MapScreen.MapBackgroundColor
+    picMap.BackColor = goPublic.MapScreen.MapBackgroundColor
     ' disable undo and redo commands
-    Quo.Edit.EnableUndoRedo(False, False)
+    goPublic.Edit.EnableUndoRedo(False, False)
     ' disable edit functions in menu
-    Quo.Edit.EnableEdit(False, False, False, False)
+    goPublic.Edit.EnableEdit(False, False, False, False)
     ' create map popup menu
-    Quo.MapPopupMenu = New PopupMenu()
-    Quo.MapPopupMenu.Style = Crownwood.DotNetMagic.Common.VisualStyle.IDE2005
+    goPublic.MapPopupMenu = New PopupMenu()
+    goPublic.MapPopupMenu.Style = Crownwood.DotNetMagic.Common.VisualStyle.IDE2005
     ' set mouse cursor
     SetMapScreenMouseCursor()
     ' prepare move action lists
-    Quo.MoveActionMapObjects = New ArrayList()
-    Quo.MoveActionMapObjects.Clear()
-    Quo.DetectableMapObjects = New ArrayList()
-    Quo.DetectableMapObjects.Clear()
+    goPublic.MoveActionMapObjects = New ArrayList()
+    goPublic.MoveActionMapObjects.Clear()
+    goPublic.DetectableMapObjects = New ArrayList()
+    goPublic.DetectableMapObjects.Clear()
     ' load recent files
-    Quo.LoadRecentFiles()
+    goPublic.LoadRecentFiles()
     ' prepare import/export file types
-    Quo.PrepareImportExportFileTypes()
+    goPublic.PrepareImportExportFileTypes()
     ' prepare language values
-    Quo.NoneValue = Quo.GetLanguageValue(459, "", "", "", "", "", "", "") ' None
+    goPublic.NoneValue = goPublic.GetLanguageValue(459, "", "", "", "", "", "", "") ' None
     ' intialize main menu
     cMainMenu.Initialize()
     ' intialize side menu
     cSideMenu.Initialize()
     ' set custom map symbols
-    Quo.QResources.PrepareCustomIcons(Quo.Settings.DataFolder & "Custom_Icons.bmp")
+    goPublic.QResources.PrepareCustomIcons(goPublic.Settings.DataFolder & "Custom_Icons.bmp")
     ' Init GeoMag 70 XP WMM backend
-    Quo.InitGeoMag70()
+    goPublic.InitGeoMag70()
     ' set mouse over help for bars
     btnWpts.Tag = "btnWpts"
     btnRoute.Tag = "btnRoute"
@@ -155,82 +155,82 @@ Partial Public Class frmMain
     btnMoveUp.Tag = "btnMoveUp"
     btnMoveDown.Tag = "btnMoveDown"
     ' set toolbar button attributes
-    btnGoogleEarth.Visible = Quo.Script.GoogleEarthSupported()
-    btnGoogleEarth.Enabled = Quo.Script.GoogleEarthSupported()
-    btnEShop.Visible = Quo.Script.eShopSupported()
-    btnEShop.Enabled = Quo.Script.eShopSupported()
+    btnGoogleEarth.Visible = goPublic.Script.GoogleEarthSupported()
+    btnGoogleEarth.Enabled = goPublic.Script.GoogleEarthSupported()
+    btnEShop.Visible = goPublic.Script.eShopSupported()
+    btnEShop.Enabled = goPublic.Script.eShopSupported()
     btnTileShop.Visible = True
     btnTileShop.Enabled = True
-    btnMyQuo.Visible = Quo.Script.MyQuoOnlineSupported()
-    btnMyQuo.Enabled = Quo.Script.MyQuoOnlineSupported()
+    btnMyQuo.Visible = goPublic.Script.MyQuoOnlineSupported()
+    btnMyQuo.Enabled = goPublic.Script.MyQuoOnlineSupported()
     SetStatusBarShortcuts()
     SplashForm.Refresh()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before loading project...")
-    SplashForm.lbInfo.Text = Quo.GetLanguageValue(299, "", "", "", "", "", "", "") ' Loading map…
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before loading project...")
+    SplashForm.lbInfo.Text = goPublic.GetLanguageValue(299, "", "", "", "", "", "", "") ' Loading map…
     SplashForm.lbInfo.Refresh()
     ' load loaded maps
-    Quo.MapScreen.LoadLoadedMaps()
+    goPublic.MapScreen.LoadLoadedMaps()
     ' load mini map
-    fExplorer.LoadMiniMap(Quo.Settings.MiniMapKey)
-    fExplorer.CheckMiniMapMenu(Quo.Settings.MiniMapKey, True)
+    fExplorer.LoadMiniMap(goPublic.Settings.MiniMapKey)
+    fExplorer.CheckMiniMapMenu(goPublic.Settings.MiniMapKey, True)
     ' create display coordinates sys menu
     CreateDisplayCrdSysMenu(False)
     SplashForm.Refresh()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before loading startup project...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before loading startup project...")
     ' open startup map or last map
-    Dim startupProject As String = Quo.GetStartupProjectFile()
+    Dim startupProject As String = goPublic.GetStartupProjectFile()
     If startupProject <> "" Then
       ' open selected startup project
-      SplashForm.lbInfo.Text = Quo.GetLanguageValue(256, Path.GetFileName(startupProject), "", "", "", "", "", "") ' Opening "name"…
+      SplashForm.lbInfo.Text = goPublic.GetLanguageValue(256, Path.GetFileName(startupProject), "", "", "", "", "", "") ' Opening "name"…
       SplashForm.lbInfo.Refresh()
-      Quo.OpenProject(startupProject, False, False)
-    ElseIf Quo.Settings.OpenLastProjectAtStartup And File.Exists(Quo.Settings.LastProjectAtStartup) Then
+      goPublic.OpenProject(startupProject, False, False)
+    ElseIf goPublic.Settings.OpenLastProjectAtStartup And File.Exists(goPublic.Settings.LastProjectAtStartup) Then
       ' open last maps
-      SplashForm.lbInfo.Text = Quo.GetLanguageValue(256, Path.GetFileName(Quo.Settings.LastProjectAtStartup), "", "", "", "", "", "") ' Opening "name"…
+      SplashForm.lbInfo.Text = goPublic.GetLanguageValue(256, Path.GetFileName(goPublic.Settings.LastProjectAtStartup), "", "", "", "", "", "") ' Opening "name"…
       SplashForm.lbInfo.Refresh()
-      Quo.OpenProject(Quo.Settings.LastProjectAtStartup, False, False)
+      goPublic.OpenProject(goPublic.Settings.LastProjectAtStartup, False, False)
     Else
-      SplashForm.lbInfo.Text = Quo.GetLanguageValue(308, "", "", "", "", "", "", "") ' Preparing new map…
+      SplashForm.lbInfo.Text = goPublic.GetLanguageValue(308, "", "", "", "", "", "", "") ' Preparing new map…
       SplashForm.lbInfo.Refresh()
-      Quo.PrepareNew(False, False)
+      goPublic.PrepareNew(False, False)
     End If
     SplashForm.Refresh()
     ' done
-    SplashForm.lbInfo.Text = Quo.GetLanguageValue(320, "", "", "", "", "", "", "") ' Quo is ready…
+    SplashForm.lbInfo.Text = goPublic.GetLanguageValue(320, "", "", "", "", "", "", "") ' Quo is ready…
     SplashForm.lbInfo.Refresh()
     SplashForm.Refresh()
     ' This runs after the project is opened or prepared, so the loading steps are not left in the
     ' edit history.
-    Quo.Edit.ClearHistory()
+    goPublic.Edit.ClearHistory()
     SplashForm.Refresh()
     ' load dockable child forms
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before loading static child forms...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before loading static child forms...")
     LoadStaticChildForms()
     ' enable/disable project tree checkboxes
-    If Quo.Settings.ProjectTreeCheckboxes Then
+    If goPublic.Settings.ProjectTreeCheckboxes Then
       fExplorer.treeProject.CheckStates = Crownwood.DotNetMagic2005.Controls.CheckStates.TwoStateCheck
     Else
       fExplorer.treeProject.CheckStates = Crownwood.DotNetMagic2005.Controls.CheckStates.None
     End If
-    If Quo.Settings.GoogleEarthStartAtStartup Then
+    If goPublic.Settings.GoogleEarthStartAtStartup Then
       ' run Google Earth instance
       Task.Run(AddressOf RunGoogleEarth4).Wait()
     End If
     SplashForm.Refresh()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before loading translations...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before loading translations...")
     ' load translations
     LoadLocalizations()
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before removing splash form...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before removing splash form...")
     ' Only the first pass through startup removes the splash and shows the form. SplashForm is set
     ' to Nothing here, while the code above uses it without a check.
-    If Quo.LoadingApplication = True Then
-      Quo.LoadingApplication = False
+    If goPublic.LoadingApplication = True Then
+      goPublic.LoadingApplication = False
       ' The window state is recorded before the first full redraw.
-      Quo.MapScreen.FormState = _
+      goPublic.MapScreen.FormState = _
         Me.WindowState
-      SplashForm.lbInfo.Text = Quo.GetLanguageValue(165, "", "", "", "", "", "", "")
+      SplashForm.lbInfo.Text = goPublic.GetLanguageValue(165, "", "", "", "", "", "", "")
       SplashForm.lbInfo.Refresh()
-      Quo.RedrawScreen(True, True, True, True, True)
+      goPublic.RedrawScreen(True, True, True, True, True)
       ' remove loading screen
       SplashForm.Close()
       SplashForm.Dispose()
@@ -238,7 +238,7 @@ Partial Public Class frmMain
       Me.Visible = True
       picMap.Focus()
     End If
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before detecting the automatic activation file...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before detecting the automatic activation file...")
     ' check for automatic activation file
     Quo.AutomaticActivationActive = False
     If ReadAutoActFile("", "", "") Then
@@ -246,7 +246,7 @@ Partial Public Class frmMain
       AutomaticUpdatesTimer.Enabled = True
     End If
     ' check if a data update is present on the CD
-    If Quo.DebugMode Then Quo.WriteDebugLog("frmMain.Shown: Splash before installing data from CD...")
+    If goPublic.DebugMode Then goPublic.WriteDebugLog("frmMain.Shown: Splash before installing data from CD...")
 #If Not SIMULATOR Then
     ' update activation data only if the virtual account is not used
     If Not Quo.AutomaticActivationActive Then
@@ -269,9 +269,9 @@ Partial Public Class frmMain
       End If
     End If
 #End If
-    If Quo.DebugMode Then
-      Quo.WriteDebugLog("frmMain.Shown: Splash process complete...")
-      Quo.WriteDebugLog("frmMain.Shown: Splash before showing welcome screen...")
+    If goPublic.DebugMode Then
+      goPublic.WriteDebugLog("frmMain.Shown: Splash process complete...")
+      goPublic.WriteDebugLog("frmMain.Shown: Splash before showing welcome screen...")
     End If
     ' The welcome screen is skipped while an install is pending or automatic activation is active.
     If Not Quo.AutomaticActivationActive And _
@@ -280,13 +280,13 @@ Partial Public Class frmMain
        Quo.Settings.ShowWelcomeScreenAtStartup Then
       ' display welcome screen
       Dim localMapsMenuCommand As Crownwood.DotNetMagic.Menus.MenuCommand = _
-          Quo.FindMenuCommand(mnuMain, "mnuHelpWelcome")
+          goPublic.FindMenuCommand(mnuMain, "mnuHelpWelcome")
       ' The same click handler is called twice with different menu commands, so what it shows
       ' depends on the sender. The flag is set before each call.
       WelcomeScreenCreated = True
       mnuHelpWelcome_Click(localMapsMenuCommand, Nothing)
-      Quo.Script.ShowHomeScreen()
-      localMapsMenuCommand = Quo.FindMenuCommand(mnuMain, "mnuHelpWhatsNew")
+      goPublic.Script.ShowHomeScreen()
+      localMapsMenuCommand = goPublic.FindMenuCommand(mnuMain, "mnuHelpWhatsNew")
       WelcomeScreenCreated = True
       mnuHelpWelcome_Click(localMapsMenuCommand, Nothing)
     End If

@@ -32,16 +32,16 @@ Partial Public Class frmMain
 
     ''' <summary>The toolbar's shop buttons open the script's shops.</summary>
     Private Sub btnEShop_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnEShop.Click
-        Quo.Script.RunEShop()
+        goPublic.Script.RunEShop()
     End Sub
 
     Private Sub btnTileShop_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnTileShop.Click
-        Quo.Script.RunTileShop()
+        goPublic.Script.RunTileShop()
     End Sub
 
     ''' <summary>The toolbar's My-Quo button runs the Help menu's My-Quo command (AboutToolsMenuClick).</summary>
     Private Sub btnMyQuo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnMyQuo.Click
-        ExecuteMenuCommand(Quo.FindMenuCommand(AboutToolsMenu, "Select MyQuo"), e)
+        ExecuteMenuCommand(goPublic.FindMenuCommand(AboutToolsMenu, "Select MyQuo"), e)
     End Sub
 
     Private mShownRaised As Boolean

@@ -50,22 +50,22 @@ Public Class frmMobileToolbar
     Public Sub PrepareEdit()
 
         ' Forza l'edit di un solo ogetto ...
-        Quo.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
 
     End Sub
 
     Private Sub DisplayTexts()
 
-        Me.Text = Quo.GetLanguageValue(943)
-        btnExport.Text = Quo.GetLanguageValue(944)
-        btnExport.Tooltip = Quo.GetLanguageValue(944)
+        Me.Text = goPublic.GetLanguageValue(943)
+        btnExport.Text = goPublic.GetLanguageValue(944)
+        btnExport.Tooltip = goPublic.GetLanguageValue(944)
 
-        btnAddTile.Tooltip = Quo.GetLanguageValue(945)
-        btnRemoveTile.Tooltip = Quo.GetLanguageValue(946)
-        btnRenameTile.Tooltip = Quo.GetLanguageValue(956)
-        btnCancel.Text = Quo.GetLanguageValue(374)
-        btnCancel.Tooltip = Quo.GetLanguageValue(374)
-        chkMoveAll.Text = Quo.GetLanguageValue(1320)
+        btnAddTile.Tooltip = goPublic.GetLanguageValue(945)
+        btnRemoveTile.Tooltip = goPublic.GetLanguageValue(946)
+        btnRenameTile.Tooltip = goPublic.GetLanguageValue(956)
+        btnCancel.Text = goPublic.GetLanguageValue(374)
+        btnCancel.Tooltip = goPublic.GetLanguageValue(374)
+        chkMoveAll.Text = goPublic.GetLanguageValue(1320)
 
     End Sub
 
@@ -113,7 +113,7 @@ Public Class frmMobileToolbar
         ' The centre is the midpoint of the bounds: longitudes 10 and 12 give 11.
         Dim longit_center As Double = (myarea.Bounds.Longitude_Min + myarea.Bounds.Longitude_Max) / 2
         Dim latit_center As Double = (myarea.Bounds.Latitude_Min + myarea.Bounds.Latitude_Max) / 2
-        Quo.CenterMap(MapProjections.Projection_WGS84, longit_center, latit_center, True)
+        goPublic.CenterMap(MapProjections.Projection_WGS84, longit_center, latit_center, True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -128,44 +128,44 @@ Public Class frmMobileToolbar
         Dim myarea As cArea = lstTiles.SelectedItem
         Dim longit_center As Double = (myarea.Bounds.Longitude_Min + myarea.Bounds.Longitude_Max) / 2
         Dim latit_center As Double = (myarea.Bounds.Latitude_Min + myarea.Bounds.Latitude_Max) / 2
-        Quo.DrawCross(MapProjections.Projection_WGS84, longit_center, latit_center)
+        goPublic.DrawCross(MapProjections.Projection_WGS84, longit_center, latit_center)
     End Sub
 
     Private Sub btnAddTile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddTile.Click
         frmMain.Cursor = Cursors.WaitCursor
-        Quo.SetInfoText(Quo.GetLanguageValue(949))
+        goPublic.SetInfoText(goPublic.GetLanguageValue(949))
         Dim newIndex As Integer = MobileDocument.AddTile()
         DisplayTiles(newIndex)
-        Quo.SetInfoText("")
+        goPublic.SetInfoText("")
         frmMain.Cursor = Cursors.Default
     End Sub
 
     Private Sub btnRemoveTile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveTile.Click
 
         If lstTiles.SelectedIndex < 0 Then
-            MessageBox.Show(Quo.GetLanguageValue(951), Quo.Script + Quo.GetLanguageValue(952), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(951), goPublic.Script + goPublic.GetLanguageValue(952), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
         ' At least one tile must remain, so the list never empties through removal.
         If lstTiles.Items.Count < 2 Then
-            MessageBox.Show(Quo.GetLanguageValue(953), Quo.Script + Quo.GetLanguageValue(952), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(953), goPublic.Script + goPublic.GetLanguageValue(952), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
-        Dim risp As System.Windows.Forms.DialogResult = MessageBox.Show(Quo.GetLanguageValue(954, lstTiles.SelectedItem.ToString()), Quo.Script + Quo.GetLanguageValue(952), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+        Dim risp As System.Windows.Forms.DialogResult = MessageBox.Show(goPublic.GetLanguageValue(954, lstTiles.SelectedItem.ToString()), goPublic.Script + goPublic.GetLanguageValue(952), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If (risp <> DialogResult.Yes) Then
             Exit Sub
         End If
 
         frmMain.Cursor = Cursors.WaitCursor
-        Quo.SetInfoText(Quo.GetLanguageValue(950))
+        goPublic.SetInfoText(goPublic.GetLanguageValue(950))
         MobileDocument.RemoveTile(lstTiles.SelectedIndex)
         ' The argument is read before DisplayTiles clears the list, so it is the removed item's
         ' old index minus one. Removing item 3 selects item 2; removing item 0 passes -1, which
         ' selects the first item.
         DisplayTiles(lstTiles.SelectedIndex - 1)
-        Quo.SetInfoText("")
+        goPublic.SetInfoText("")
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -173,12 +173,12 @@ Public Class frmMobileToolbar
     Private Sub btnRenameTile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRenameTile.Click
 
         If lstTiles.SelectedIndex < 0 Then
-            MessageBox.Show(Quo.GetLanguageValue(951), Quo.Script + Quo.GetLanguageValue(1077), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(goPublic.GetLanguageValue(951), goPublic.Script + goPublic.GetLanguageValue(1077), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
         Dim tname As String = MobileDocument.GetTileName(lstTiles.SelectedIndex)
-        Dim nName As String = InputBox(Quo.GetLanguageValue(1078), Quo.Script + Quo.GetLanguageValue(1077), tname)
+        Dim nName As String = InputBox(goPublic.GetLanguageValue(1078), goPublic.Script + goPublic.GetLanguageValue(1077), tname)
         ' InputBox returns "" on Cancel, so an empty name leaves the tile unchanged.
         If nName = "" Then
             Exit Sub
@@ -202,7 +202,7 @@ Public Class frmMobileToolbar
         ' Imposta modo mobile !
         chkMoveAll.Checked = True
         ' Reset to False in FormClosed.
-        Quo.MobileActive = True
+        goPublic.MobileActive = True
     End Sub
 
     ''' <summary>
@@ -213,7 +213,7 @@ Public Class frmMobileToolbar
         MobileDocument.Dispose(True)
 
         ' Imposta modo mobile !
-        Quo.MobileActive = False
+        goPublic.MobileActive = False
     End Sub
 
     Private Sub chkMoveAll_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkMoveAll.CheckedChanged
@@ -229,7 +229,7 @@ Public Class frmMobileToolbar
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        Dim result As System.Windows.Forms.DialogResult = MessageBox.Show(Quo.GetLanguageValue(940), Quo.Script + Quo.GetLanguageValue(941), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+        Dim result As System.Windows.Forms.DialogResult = MessageBox.Show(goPublic.GetLanguageValue(940), goPublic.Script + goPublic.GetLanguageValue(941), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
         If result = Windows.Forms.DialogResult.Yes Then
             Me.Close()
         End If

@@ -17,7 +17,7 @@ Partial Public Class frmPreferences
         ' Clearing first keeps a reload from adding the same nodes twice.
         treeStartup.Nodes.Clear()
         'Add node for markers and calculators
-        Dim objNodeMarkersCalculators As New Node(Quo.GetLanguageValue(39, "", "", "", "", "", "", ""))
+        Dim objNodeMarkersCalculators As New Node(goPublic.GetLanguageValue(39, "", "", "", "", "", "", ""))
         treeStartup.Nodes.Add(objNodeMarkersCalculators)
         'Add all markers and calculators
         For Each objMarkerCalculator As MenuCommand In My.Forms.frmMain.MenuMarkersCalculators.MenuCommands
@@ -29,21 +29,21 @@ Partial Public Class frmPreferences
                 objNode.Tag = "+" & objMarkerCalculator.Description
                 objNode.CheckStates = NodeCheckStates.TwoStateCheck
                 ' The node starts checked when its tag already appears in the saved startup list.
-                If Quo.Settings.StartupPlugins.IndexOf(objNode.Tag) > -1 Then objNode.Checked = True
+                If goPublic.Settings.StartupPlugins.IndexOf(objNode.Tag) > -1 Then objNode.Checked = True
                 objNodeMarkersCalculators.Nodes.Add(objNode)
             End If
         Next objMarkerCalculator
         'Add node for databases
-        Dim objNodeDatabases As New Node(Quo.GetLanguageValue(962, "", "", "", "", "", "", ""))
+        Dim objNodeDatabases As New Node(goPublic.GetLanguageValue(962, "", "", "", "", "", "", ""))
         treeStartup.Nodes.Add(objNodeDatabases)
         'Add all databases
-        For Each objDatabase As cDatabase In Quo.Databases
+        For Each objDatabase As cDatabase In goPublic.Databases
             objNode = New Node(objDatabase.Name)
             objNode.Tag = "$" & objDatabase.Key
             objNode.CheckStates = NodeCheckStates.TwoStateCheck
             ' This uses the same rule as for markers, but with the "$" tag built from the database
             ' key.
-            If Quo.Settings.StartupPlugins.IndexOf(objNode.Tag) > -1 Then objNode.Checked = True
+            If goPublic.Settings.StartupPlugins.IndexOf(objNode.Tag) > -1 Then objNode.Checked = True
             ' Only databases that are not activated get a colour. Blue means the subscription
             ' exists and is valid; red means it is invalid or missing.
             If objDatabase.Activated = False Then
@@ -60,7 +60,7 @@ Partial Public Class frmPreferences
                     objNode.ForeColor = Color.Red
                     ' With no subscription, the tooltip shows message 1400 filled with the
                     ' database name.
-                    objNode.Tooltip = Quo.GetLanguageValue(1400, objDatabase.Name, "", "", "", "", "", "")
+                    objNode.Tooltip = goPublic.GetLanguageValue(1400, objDatabase.Name, "", "", "", "", "", "")
                 End If
             End If
             objNodeDatabases.Nodes.Add(objNode)
@@ -70,17 +70,17 @@ Partial Public Class frmPreferences
     End Sub
 
     Private Function GetTooltipTextForTrackBar(intPer As Integer) As String
-        Dim sTemp As String = intPer.ToString & "% - " & Quo.GetLanguageValue(704, "", "", "", "", "", "", "") & ""
+        Dim sTemp As String = intPer.ToString & "% - " & goPublic.GetLanguageValue(704, "", "", "", "", "", "", "") & ""
         Select Case intPer
-            Case 10 To 50 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 51 To 100 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 101 To 200 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 201 To 300 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 301 To 400 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 401 To 500 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 501 To 600 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 601 To 700 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
-            Case 701 To 800 : sTemp &= Chr(10) & Quo.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 10 To 50 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 51 To 100 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 101 To 200 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 201 To 300 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 301 To 400 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 401 To 500 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 501 To 600 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 601 To 700 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
+            Case 701 To 800 : sTemp &= Chr(10) & goPublic.GetLanguageValue(705, "", "", "", "", "", "", "")
         End Select
         Return sTemp
     End Function
@@ -120,68 +120,68 @@ Partial Public Class frmPreferences
         LoadListeners()
         ' The setting is stored as an opacity fraction, but the control shows percent
         ' transparency. For example, 0.85 becomes 100 - 85 = 15.
-        numWindowTransparency.Value = CDec(100 - Quo.Settings.FormTransparencyValue * 100)
-        numMonitorWidth.Value = Quo.Settings.MonitorWidthInMillimeters
-        numGradeConsideredAsLevel.Value = Quo.Settings.GradeConsideredAsLevel
+        numWindowTransparency.Value = CDec(100 - goPublic.Settings.FormTransparencyValue * 100)
+        numMonitorWidth.Value = goPublic.Settings.MonitorWidthInMillimeters
+        numGradeConsideredAsLevel.Value = goPublic.Settings.GradeConsideredAsLevel
         ' The Tag keeps the grade as it was when the dialog opened.
-        numGradeConsideredAsLevel.Tag = Quo.Settings.GradeConsideredAsLevel
-        numSimplifyTolerance.Value = Quo.Settings.SimplifyTolerance
-        chkShowTooltipOnMap.Checked = Quo.Settings.ShowTooltipOnMap
-        chkAutoSortLoadedMaps.Checked = Quo.Settings.AutoSortLoadedMaps
-        chkAutoSetZoomLevelOnMapLoad.Checked = Quo.Settings.AutoSetZoomLevelOnMapLoad
-        chkLockMoveToPointsOnly.Checked = Quo.Settings.LockMoveToPointsOnly
-        chkOpenLastProjectAtStartup.Checked = Quo.Settings.OpenLastProjectAtStartup
-        chkDisplayNegativeBearing.Checked = Quo.Settings.DisplayNegativeBearing
-        chkProjectTreeCheckboxes.Checked = Quo.Settings.ProjectTreeCheckboxes
-        chkCheckForQuoDVD.Checked = Quo.Settings.CheckForQuoDvdOnStart
-        chkShowNoteInTooltipOnMap.Checked = Quo.Settings.ShowNoteInTooltipOnMap
-        chkAutoRenamePointsAfterEdit.Checked = Quo.Settings.AutoRenamePointsAfterEdit
-        chkShowNewWaypointWindow.Checked = Quo.Settings.ShowNewWaypointWindow
-        chkCreateProjectBakFile.Checked = Quo.Settings.CreateProjectBakFileAfterOpen
-        chkDeleteProjectsBakFiles.Checked = Quo.Settings.DeleteProjectsBakFilesOnExit
+        numGradeConsideredAsLevel.Tag = goPublic.Settings.GradeConsideredAsLevel
+        numSimplifyTolerance.Value = goPublic.Settings.SimplifyTolerance
+        chkShowTooltipOnMap.Checked = goPublic.Settings.ShowTooltipOnMap
+        chkAutoSortLoadedMaps.Checked = goPublic.Settings.AutoSortLoadedMaps
+        chkAutoSetZoomLevelOnMapLoad.Checked = goPublic.Settings.AutoSetZoomLevelOnMapLoad
+        chkLockMoveToPointsOnly.Checked = goPublic.Settings.LockMoveToPointsOnly
+        chkOpenLastProjectAtStartup.Checked = goPublic.Settings.OpenLastProjectAtStartup
+        chkDisplayNegativeBearing.Checked = goPublic.Settings.DisplayNegativeBearing
+        chkProjectTreeCheckboxes.Checked = goPublic.Settings.ProjectTreeCheckboxes
+        chkCheckForQuoDVD.Checked = goPublic.Settings.CheckForQuoDvdOnStart
+        chkShowNoteInTooltipOnMap.Checked = goPublic.Settings.ShowNoteInTooltipOnMap
+        chkAutoRenamePointsAfterEdit.Checked = goPublic.Settings.AutoRenamePointsAfterEdit
+        chkShowNewWaypointWindow.Checked = goPublic.Settings.ShowNewWaypointWindow
+        chkCreateProjectBakFile.Checked = goPublic.Settings.CreateProjectBakFileAfterOpen
+        chkDeleteProjectsBakFiles.Checked = goPublic.Settings.DeleteProjectsBakFilesOnExit
         ' Deleting backups only applies when backups are created. The handler for
         ' chkCreateProjectBakFile keeps this in step afterwards.
         chkDeleteProjectsBakFiles.Enabled = chkCreateProjectBakFile.Checked
-        chkDrawGradeConsideredAsLevelOnProfile.Checked = Quo.Settings.DrawGradeConsideredAsLevelOnProfile
+        chkDrawGradeConsideredAsLevelOnProfile.Checked = goPublic.Settings.DrawGradeConsideredAsLevelOnProfile
         ' The Tag keeps the flag as it was when the dialog opened.
-        chkDrawGradeConsideredAsLevelOnProfile.Tag = Quo.Settings.DrawGradeConsideredAsLevelOnProfile
+        chkDrawGradeConsideredAsLevelOnProfile.Tag = goPublic.Settings.DrawGradeConsideredAsLevelOnProfile
         LoadMessagesTree()
-        trkMapBuffer.Value = Quo.Settings.MapBuffer
-        LoadSmoothing(Me.cmbSmoothingMO, Quo.Settings.Layers1Smoothing)
-        LoadSmoothing(Me.cmbSmoothingRTO, Quo.Settings.DrawingSmoothing)
-        LoadSmoothing(Me.cmbSmoothingP, Quo.Settings.PluginsSmoothing)
+        trkMapBuffer.Value = goPublic.Settings.MapBuffer
+        LoadSmoothing(Me.cmbSmoothingMO, goPublic.Settings.Layers1Smoothing)
+        LoadSmoothing(Me.cmbSmoothingRTO, goPublic.Settings.DrawingSmoothing)
+        LoadSmoothing(Me.cmbSmoothingP, goPublic.Settings.PluginsSmoothing)
         'Directories
-        If Quo.Settings.Quo1xMapsFolder <> "" Then
-            lbQuo1xMapsFolder.Text = Quo.Settings.Quo1xMapsFolder
+        If goPublic.Settings.Quo1xMapsFolder <> "" Then
+            lbQuo1xMapsFolder.Text = goPublic.Settings.Quo1xMapsFolder
         Else
-            lbQuo1xMapsFolder.Text = Quo.GetLanguageValue(1073, "", "", "", "", "", "", "")
+            lbQuo1xMapsFolder.Text = goPublic.GetLanguageValue(1073, "", "", "", "", "", "", "")
         End If
-        chkUseQuo1xMaps.Checked = Quo.Settings.UseQuo1xMaps
-        lbMapsFolder.Text = Quo.Settings.MapsFolder
-        lbDataFolder.Text = Quo.Settings.DataFolder
-        lbPluginsFolder.Text = Quo.Settings.PluginsFolder
+        chkUseQuo1xMaps.Checked = goPublic.Settings.UseQuo1xMaps
+        lbMapsFolder.Text = goPublic.Settings.MapsFolder
+        lbDataFolder.Text = goPublic.Settings.DataFolder
+        lbPluginsFolder.Text = goPublic.Settings.PluginsFolder
         ' The Quo 1.x maps group is shown and usable only when Script.IsDVD is true.
-        gbQuo1xMaps.Enabled = Quo.Script.IsDVD
-        gbQuo1xMaps.Visible = Quo.Script.IsDVD
-        ' While Quo.RedirectEnabled is set, none of the folder groups can be changed.
-        gbMapsFolder.Enabled = Not Quo.RedirectEnabled
-        gbDataFolder.Enabled = Not Quo.RedirectEnabled
-        gbPluginsFolder.Enabled = Not Quo.RedirectEnabled
-        gbTempDownloadFolder.Enabled = Not Quo.RedirectEnabled
+        gbQuo1xMaps.Enabled = goPublic.Script.IsDVD
+        gbQuo1xMaps.Visible = goPublic.Script.IsDVD
+        ' While goPublic.RedirectEnabled is set, none of the folder groups can be changed.
+        gbMapsFolder.Enabled = Not goPublic.RedirectEnabled
+        gbDataFolder.Enabled = Not goPublic.RedirectEnabled
+        gbPluginsFolder.Enabled = Not goPublic.RedirectEnabled
+        gbTempDownloadFolder.Enabled = Not goPublic.RedirectEnabled
         'Proxy
-        chkUseProxyServer.Checked = Quo.Settings.ProxyEnabled
-        txtProxyAddress.Text = Quo.Settings.ProxyAddress
-        txtProxyPort.Text = Quo.Settings.ProxyPort.ToString
-        txtProxyUsername.Text = Quo.Settings.ProxyUsername
-        txtProxyPassword.Text = Quo.Settings.ProxyPassword
-        txtProxyDomain.Text = Quo.Settings.ProxyDomain
-        lbTempDownloadFolder.Text = Quo.Settings.TempDownloadFolder
-        chkGoogleEarthStartAtStartup.Checked = Quo.Settings.GoogleEarthStartAtStartup
+        chkUseProxyServer.Checked = goPublic.Settings.ProxyEnabled
+        txtProxyAddress.Text = goPublic.Settings.ProxyAddress
+        txtProxyPort.Text = goPublic.Settings.ProxyPort.ToString
+        txtProxyUsername.Text = goPublic.Settings.ProxyUsername
+        txtProxyPassword.Text = goPublic.Settings.ProxyPassword
+        txtProxyDomain.Text = goPublic.Settings.ProxyDomain
+        lbTempDownloadFolder.Text = goPublic.Settings.TempDownloadFolder
+        chkGoogleEarthStartAtStartup.Checked = goPublic.Settings.GoogleEarthStartAtStartup
         LoadStartupPlugins()
         ' bLoading is cleared only after every control holds its saved value. From here on, user
         ' edits are written straight to the settings.
         bLoading = False
-        Quo.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
         __OnLoad(sender, e)
         ' The main form's cursor goes back to the default once the dialog has finished loading.
         My.Forms.frmMain.Cursor = Cursors.Default
@@ -190,7 +190,7 @@ Partial Public Class frmPreferences
     Private Sub frmPreferences_Closed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' The restart runs only after the form has closed, and only if bReloadQuo was set while it
         ' was open. Load resets it to False.
-        If bReloadQuo = True Then Quo.Restart()
+        If bReloadQuo = True Then goPublic.Restart()
     End Sub
 
     Private Sub frmPreferences_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
@@ -202,8 +202,8 @@ Partial Public Class frmPreferences
         If bLoading = True Then Return
         ' The change is applied at once and the profile is redrawn, without waiting for the dialog
         ' to close.
-        Quo.Settings.GradeConsideredAsLevel = numGradeConsideredAsLevel.Value
-        Quo.RedrawProfile(True)
+        goPublic.Settings.GradeConsideredAsLevel = numGradeConsideredAsLevel.Value
+        goPublic.RedrawProfile(True)
     End Sub
 
     Private Sub chkCreateProjectBakFile_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkCreateProjectBakFile.CheckedChanged
@@ -214,8 +214,8 @@ Partial Public Class frmPreferences
 
     Private Sub chkDrawGradeConsideredAsLevelOnProfile_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkDrawGradeConsideredAsLevelOnProfile.CheckedChanged
         If bLoading = True Then Return
-        Quo.Settings.DrawGradeConsideredAsLevelOnProfile = chkDrawGradeConsideredAsLevelOnProfile.Checked
-        Quo.RedrawProfile(True)
+        goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = chkDrawGradeConsideredAsLevelOnProfile.Checked
+        goPublic.RedrawProfile(True)
     End Sub
 #End Region
 
@@ -232,14 +232,14 @@ Partial Public Class frmPreferences
 
     Private Sub btnClearMapBuffer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnClearMapBuffer.Click
         ' Yes is the default button, so pressing Enter clears the tile cache.
-        Dim decision As DialogResult = MessageBox.Show(Quo.GetLanguageValue(1713, "", "", "", "", "", "", ""), Quo.Script.GetLogo + Quo.GetLanguageValue(1714, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+        Dim decision As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(1713, "", "", "", "", "", "", ""), goPublic.Script.GetLogo + goPublic.GetLanguageValue(1714, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If decision = Windows.Forms.DialogResult.Yes Then
             'Show wait cursor
-            Quo.SetMouseCursor(Cursors.WaitCursor)
+            goPublic.SetMouseCursor(Cursors.WaitCursor)
             'Clear maps cache
-            Quo.ResetTileBuffers()
+            goPublic.ResetTileBuffers()
             'Show default cursor
-            Quo.SetMouseCursor(Cursors.Default)
+            goPublic.SetMouseCursor(Cursors.Default)
         End If
     End Sub
 #End Region
@@ -248,7 +248,7 @@ Partial Public Class frmPreferences
     'Directories
     Private Sub btnBrowseQuo1xMapsFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseQuo1xMapsFolder.Click
         Dim objOrtsuchen As New System.Windows.Forms.FolderBrowserDialog
-        objOrtsuchen.Description = Quo.GetLanguageValue(1072, "", "", "", "", "", "", "")
+        objOrtsuchen.Description = goPublic.GetLanguageValue(1072, "", "", "", "", "", "", "")
         objOrtsuchen.RootFolder = Environment.SpecialFolder.Desktop
         ' Browsing starts from whatever the label shows. When no folder is saved, that is the text
         ' of message 1073.
@@ -256,7 +256,7 @@ Partial Public Class frmPreferences
         ' Without the new-folder button, only an existing folder can be chosen.
         objOrtsuchen.ShowNewFolderButton = False
         ' The main form is the owner. Cancel leaves the label unchanged.
-        If objOrtsuchen.ShowDialog(Quo.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If objOrtsuchen.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             lbQuo1xMapsFolder.Text = objOrtsuchen.SelectedPath
         End If
         ' The dialog is disposed whether or not a folder was chosen.
@@ -265,11 +265,11 @@ Partial Public Class frmPreferences
 
     Private Sub btnBrowseMapsFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseMapsFolder.Click
         Dim objOrtsuchen As New System.Windows.Forms.FolderBrowserDialog
-        objOrtsuchen.Description = Quo.GetLanguageValue(996, "", "", "", "", "", "", "")
+        objOrtsuchen.Description = goPublic.GetLanguageValue(996, "", "", "", "", "", "", "")
         objOrtsuchen.RootFolder = Environment.SpecialFolder.Desktop
         objOrtsuchen.SelectedPath = lbMapsFolder.Text
         objOrtsuchen.ShowNewFolderButton = False
-        If objOrtsuchen.ShowDialog(Quo.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If objOrtsuchen.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             lbMapsFolder.Text = objOrtsuchen.SelectedPath
         End If
         objOrtsuchen.Dispose()
@@ -277,11 +277,11 @@ Partial Public Class frmPreferences
 
     Private Sub btnBrowseDataFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseDataFolder.Click
         Dim objOrtsuchen As New System.Windows.Forms.FolderBrowserDialog
-        objOrtsuchen.Description = Quo.GetLanguageValue(997, "", "", "", "", "", "", "")
+        objOrtsuchen.Description = goPublic.GetLanguageValue(997, "", "", "", "", "", "", "")
         objOrtsuchen.RootFolder = Environment.SpecialFolder.Desktop
         objOrtsuchen.SelectedPath = lbDataFolder.Text
         objOrtsuchen.ShowNewFolderButton = False
-        If objOrtsuchen.ShowDialog(Quo.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If objOrtsuchen.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             lbDataFolder.Text = objOrtsuchen.SelectedPath
         End If
         objOrtsuchen.Dispose()
@@ -289,11 +289,11 @@ Partial Public Class frmPreferences
 
     Private Sub btnBrowsePluginsFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowsePluginsFolder.Click
         Dim objOrtsuchen As New System.Windows.Forms.FolderBrowserDialog
-        objOrtsuchen.Description = Quo.GetLanguageValue(1569, "", "", "", "", "", "", "")
+        objOrtsuchen.Description = goPublic.GetLanguageValue(1569, "", "", "", "", "", "", "")
         objOrtsuchen.RootFolder = Environment.SpecialFolder.Desktop
         objOrtsuchen.SelectedPath = lbPluginsFolder.Text
         objOrtsuchen.ShowNewFolderButton = False
-        If objOrtsuchen.ShowDialog(Quo.GetMainForm) = Windows.Forms.DialogResult.OK Then
+        If objOrtsuchen.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
             lbPluginsFolder.Text = objOrtsuchen.SelectedPath
         End If
         objOrtsuchen.Dispose()

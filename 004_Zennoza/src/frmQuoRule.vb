@@ -11,16 +11,16 @@ Public Class frmQuoRule
     End Sub
 
     Private Sub translate()
-        Me.Text = MainForm.GetLanguageValue(804, "", "", "", "", "", "", "")
-        Me.btnRecalculate.Text = MainForm.GetLanguageValue(805, "", "", "", "", "", "", "")
-        Me.lbInfo1.Text = MainForm.GetLanguageValue(806, "", "", "", "", "", "", "")
-        Me.lbInfo2.Text = MainForm.GetLanguageValue(807, "", "", "", "", "", "", "")
-        Me.lbInfo3.Text = MainForm.GetLanguageValue(808, "", "", "", "", "", "", "")
-        Me.btnOpen.Text = MainForm.GetLanguageValue(809, "", "", "", "", "", "", "")
-        Me.btnSave.Text = MainForm.GetLanguageValue(810, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(804, "", "", "", "", "", "", "")
+        Me.btnRecalculate.Text = goPublic.GetLanguageValue(805, "", "", "", "", "", "", "")
+        Me.lbInfo1.Text = goPublic.GetLanguageValue(806, "", "", "", "", "", "", "")
+        Me.lbInfo2.Text = goPublic.GetLanguageValue(807, "", "", "", "", "", "", "")
+        Me.lbInfo3.Text = goPublic.GetLanguageValue(808, "", "", "", "", "", "", "")
+        Me.btnOpen.Text = goPublic.GetLanguageValue(809, "", "", "", "", "", "", "")
+        Me.btnSave.Text = goPublic.GetLanguageValue(810, "", "", "", "", "", "", "")
 
-        Me.btnOK.Text = MainForm.GetLanguageValue(384, "", "", "", "", "", "", "")
-        Me.btnCancel.Text = MainForm.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Me.btnOK.Text = goPublic.GetLanguageValue(384, "", "", "", "", "", "", "")
+        Me.btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
 
     End Sub
 
@@ -75,7 +75,7 @@ Public Class frmQuoRule
                             valueR = Math.Round(value, 1)
                             ' The text always uses "." so that Val reads it back the same whatever
                             ' the locale's decimal separator is.
-                            gridQuo.Cell(x, 1).Text = Replace(valueR.ToString, MainForm.DecimalSeparator, ".")
+                            gridQuo.Cell(x, 1).Text = Replace(valueR.ToString, goPublic.DecimalSeparator, ".")
                             Me.gridQuo.Cell(x, 1).ForeColor = Color.Gray
 
                             Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
@@ -91,7 +91,7 @@ Public Class frmQuoRule
                 Else
                     ' Holds the last anchor value for now. It is overwritten if a used row turns
                     ' up further out, and kept if none does.
-                    Me.gridQuo.Cell(ln, 1).Text = Replace(valA.ToString, MainForm.DecimalSeparator, ".")
+                    Me.gridQuo.Cell(ln, 1).Text = Replace(valA.ToString, goPublic.DecimalSeparator, ".")
                     Me.gridQuo.Cell(ln, 1).ForeColor = Color.Gray
                     Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
                     QUOm.SlopeLimit = False
@@ -126,7 +126,7 @@ Public Class frmQuoRule
                             cnt = cnt + 1
                             value = (valA - cnt * slope)
                             valueR = Math.Round(value, 1)
-                            gridQuo.Cell(x, 1).Text = Replace(valueR.ToString, MainForm.DecimalSeparator, ".")
+                            gridQuo.Cell(x, 1).Text = Replace(valueR.ToString, goPublic.DecimalSeparator, ".")
                             Me.gridQuo.Cell(x, 1).ForeColor = Color.Gray
 
                             Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
@@ -140,7 +140,7 @@ Public Class frmQuoRule
 
                     End If
                 Else
-                    Me.gridQuo.Cell(ln, 1).Text = Replace(valA.ToString, MainForm.DecimalSeparator, ".")
+                    Me.gridQuo.Cell(ln, 1).Text = Replace(valA.ToString, goPublic.DecimalSeparator, ".")
                     Me.gridQuo.Cell(ln, 1).ForeColor = Color.Gray
                     Dim QUOm As New QuoModules.QuoRule.QuoRuleValue
                     QUOm.SlopeLimit = False
@@ -219,7 +219,7 @@ Public Class frmQuoRule
 
         For a As Integer = 0 To QuoModules.QuoRule.QuoRuleArray.Count - 1
             x = CType(QuoModules.QuoRule.QuoRuleArray(a), QuoModules.QuoRule.QuoRuleValue)
-            Me.gridQuo.Cell(a + 1, 1).Text = Replace(x.Velocity.ToString, MainForm.DecimalSeparator, ".")
+            Me.gridQuo.Cell(a + 1, 1).Text = Replace(x.Velocity.ToString, goPublic.DecimalSeparator, ".")
             If x.SlopeLimit Then
                 gridQuo.Cell(a + 1, 1).ForeColor = Color.Black
 
@@ -256,7 +256,7 @@ Public Class frmQuoRule
         If Me.hlopec = True Then Return
         If Me.noRecalc = True Then Return
         Dim txt As String = ""
-        txt = Trim(Replace(Me.gridQuo.Cell(b.Row, b.Col).Text, MainForm.DecimalSeparator, "."))
+        txt = Trim(Replace(Me.gridQuo.Cell(b.Row, b.Col).Text, goPublic.DecimalSeparator, "."))
 
         Dim foreignPresent As Boolean = False
         Dim countDecimalSep As Integer = 0
@@ -284,7 +284,7 @@ Public Class frmQuoRule
 
             If foreignPresent = True Or countDecimalSep > 1 Or (numberPresent = False) Or (Val(txt) < 0.1) Or (Val(txt) > 200) Then
 
-                MessageBox.Show(MainForm.GetLanguageValue(802, "", "", "", "", "", "", ""), MainForm.Script.Name + MainForm.GetLanguageValue(803, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(goPublic.GetLanguageValue(802, "", "", "", "", "", "", ""), goPublic.Script.Name + goPublic.GetLanguageValue(803, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txt = ""
 
             End If
@@ -343,7 +343,7 @@ Public Class frmQuoRule
         ' Snapshot of the rules as they were when the dialog opened, used by FormClosed to undo
         ' the edits.
         listClone = CType(QuoModules.QuoRule.QuoRuleArray.Clone, ArrayList)
-        MainForm.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
 
     End Sub
 
@@ -373,19 +373,19 @@ Public Class frmQuoRule
 
     Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         Dim opf As New OpenFileDialog
-        opf.Title = MainForm.GetLanguageValue(811, "", "", "", "", "", "", "")
-        opf.Filter = MainForm.GetLanguageValue(812, "", "", "", "", "", "", "")
-        opf.InitialDirectory = MainForm.Settings.LastFolderQuoRule
+        opf.Title = goPublic.GetLanguageValue(811, "", "", "", "", "", "", "")
+        opf.Filter = goPublic.GetLanguageValue(812, "", "", "", "", "", "", "")
+        opf.InitialDirectory = goPublic.Settings.LastFolderQuoRule
         ' If the remembered folder no longer exists, the dialog restores the previous current
         ' directory when it closes.
-        opf.RestoreDirectory = Not IO.Directory.Exists(MainForm.Settings.LastFolderQuoRule)
+        opf.RestoreDirectory = Not IO.Directory.Exists(goPublic.Settings.LastFolderQuoRule)
 
-        If opf.ShowDialog(MainForm.GetMainForm()) = DialogResult.OK Then
+        If opf.ShowDialog(goPublic.GetMainForm()) = DialogResult.OK Then
 
-            MainForm.Settings.LastFolderQuoRule = IO.Path.GetDirectoryName(opf.FileName)
+            goPublic.Settings.LastFolderQuoRule = IO.Path.GetDirectoryName(opf.FileName)
 
             Me.Cursor = Cursors.WaitCursor
-            MainForm.RefreshWindows()
+            goPublic.RefreshWindows()
             Me.Refresh()
 
             Dim lista As New ArrayList
@@ -410,16 +410,16 @@ Public Class frmQuoRule
     Private Sub btnSave_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles btnSave.Click
 
         Dim osf As New SaveFileDialog
-        osf.Title = MainForm.GetLanguageValue(813, "", "", "", "", "", "", "")
-        osf.Filter = MainForm.GetLanguageValue(812, "", "", "", "", "", "", "")
-        osf.InitialDirectory = MainForm.Settings.LastFolderQuoRule
-        osf.RestoreDirectory = Not IO.Directory.Exists(MainForm.Settings.LastFolderQuoRule)
-        If osf.ShowDialog(MainForm.GetMainForm()) = DialogResult.OK Then
+        osf.Title = goPublic.GetLanguageValue(813, "", "", "", "", "", "", "")
+        osf.Filter = goPublic.GetLanguageValue(812, "", "", "", "", "", "", "")
+        osf.InitialDirectory = goPublic.Settings.LastFolderQuoRule
+        osf.RestoreDirectory = Not IO.Directory.Exists(goPublic.Settings.LastFolderQuoRule)
+        If osf.ShowDialog(goPublic.GetMainForm()) = DialogResult.OK Then
 
-            MainForm.Settings.LastFolderQuoRule = IO.Path.GetDirectoryName(osf.FileName)
+            goPublic.Settings.LastFolderQuoRule = IO.Path.GetDirectoryName(osf.FileName)
 
             Me.Cursor = Cursors.WaitCursor
-            MainForm.RefreshWindows()
+            goPublic.RefreshWindows()
             Me.Refresh()
 
             ' Fills the gaps first, so the file gets a value in all 181 rows.

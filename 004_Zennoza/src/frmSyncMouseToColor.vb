@@ -86,7 +86,7 @@ Public Class frmSyncMouseToColor
         ' setting min 200 while max is still 0 would store the range 0..200 before max is set.
         InitializationDone = True
 
-        With Quo.MapScreen
+        With goPublic.MapScreen
 
             ' An unknown or unset type falls back to hue range.
             Select Case .SyncType
@@ -111,7 +111,7 @@ Public Class frmSyncMouseToColor
         RefreshPreview()
 
         ' Prevent Screen-Jumping
-        Quo.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
 
     End Sub
 
@@ -121,8 +121,8 @@ Public Class frmSyncMouseToColor
 
         ' Sync and any pending pick are switched off on closing, so the map does not stay in pick
         ' mode once the form is gone.
-        Quo.MapScreen.SyncMouseToColor = False
-        Quo.SyncMouseToColorActive = False
+        goPublic.MapScreen.SyncMouseToColor = False
+        goPublic.SyncMouseToColorActive = False
 
         EndPickColorAction()
 
@@ -134,7 +134,7 @@ Public Class frmSyncMouseToColor
 
     Private Sub frmSyncMouseToColor_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
         ' Settings are saved on Disposed, after the closing handlers have run.
-        Quo.Settings.SaveFormSettings(Me)
+        goPublic.Settings.SaveFormSettings(Me)
     End Sub
 
     ' Change Settings
@@ -148,11 +148,11 @@ Public Class frmSyncMouseToColor
         ' The stored range is always ordered min <= max, even if the controls are not. Min 300 and
         ' max 20 are stored as 20..300. The controls keep what the user typed.
         If h1 <= h2 Then
-            Quo.MapScreen.SyncHueMin = h1
-            Quo.MapScreen.SyncHueMax = h2
+            goPublic.MapScreen.SyncHueMin = h1
+            goPublic.MapScreen.SyncHueMax = h2
         Else
-            Quo.MapScreen.SyncHueMin = h2
-            Quo.MapScreen.SyncHueMax = h1
+            goPublic.MapScreen.SyncHueMin = h2
+            goPublic.MapScreen.SyncHueMax = h1
         End If
 
         RefreshPreview()
@@ -163,9 +163,9 @@ Public Class frmSyncMouseToColor
 
         If InitializationDone Then Exit Sub
 
-        If rbHue.Checked Then Quo.MapScreen.SyncType = 1
-        If rbBlack.Checked Then Quo.MapScreen.SyncType = 2
-        If rbWhite.Checked Then Quo.MapScreen.SyncType = 3
+        If rbHue.Checked Then goPublic.MapScreen.SyncType = 1
+        If rbBlack.Checked Then goPublic.MapScreen.SyncType = 2
+        If rbWhite.Checked Then goPublic.MapScreen.SyncType = 3
 
     End Sub
 
@@ -175,8 +175,8 @@ Public Class frmSyncMouseToColor
 
         Me.Cursor = Cursors.WaitCursor
 
-        Dim h1 As Single = Quo.MapScreen.SyncHueMin
-        Dim h2 As Single = Quo.MapScreen.SyncHueMax
+        Dim h1 As Single = goPublic.MapScreen.SyncHueMin
+        Dim h2 As Single = goPublic.MapScreen.SyncHueMax
         Dim s As Single = 1
         Dim l As Single = 0.5
 
@@ -201,7 +201,7 @@ Public Class frmSyncMouseToColor
             ' = 92, column 46 gets hue 60.
             ColorX = h1 + (h2 - h1) * (x / Width)
 
-            Dim pnColor As New Pen(Quo.ColorFromAhsb(255, ColorX, s, l), 1)
+            Dim pnColor As New Pen(goPublic.ColorFromAhsb(255, ColorX, s, l), 1)
             gColor.DrawLine(pnColor, x, 0, x, Height)
             pnColor.Dispose()
 
@@ -220,8 +220,8 @@ Public Class frmSyncMouseToColor
 
         btnPickColor.Enabled = False
         ' Button text 254 shows while picking. EndPickColorAction restores 253.
-        btnPickColor.Text = Quo.GetLanguageValue(254, "", "", "", "", "", "", "")
-        Quo.PickColorFromMap = True
+        btnPickColor.Text = goPublic.GetLanguageValue(254, "", "", "", "", "", "", "")
+        goPublic.PickColorFromMap = True
         frmMain.SetMapScreenMouseCursor()
 
     End Sub
@@ -251,8 +251,8 @@ Public Class frmSyncMouseToColor
     End Sub
 
     Public Sub EndPickColorAction()
-        Quo.PickColorFromMap = False
-        btnPickColor.Text = Quo.GetLanguageValue(253, "", "", "", "", "", "", "")
+        goPublic.PickColorFromMap = False
+        btnPickColor.Text = goPublic.GetLanguageValue(253, "", "", "", "", "", "", "")
         btnPickColor.Enabled = True
         lbColor.BackColor = Color.Transparent
         frmMain.SetMapScreenMouseCursor()
