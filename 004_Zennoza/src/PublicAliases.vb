@@ -76,37 +76,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property Core() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property _MyFrmMain() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property Program() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property App() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property Project() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property Functions() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property Language() As cPublic
         Get
             Return goPublic
         End Get
@@ -116,17 +86,7 @@ Public Module modPublicAliases
             Return goPublic
         End Get
     End Property
-    Public ReadOnly Property General() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
     Public ReadOnly Property QuoControllers() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-    Public ReadOnly Property Common() As cPublic
         Get
             Return goPublic
         End Get
@@ -948,8 +908,8 @@ Partial Public Class frmMain
     End Property
 End Class
 
-' Callers reach goPublic through chains of names (Common.Globals.Tools, App.Zonal.Msg, App.Zonal.Script) and reach
-' the main form as goPublic.frmMain (Main.frmMain): each link returns the same instance.
+' Callers reach goPublic through chains of names (goPublic.Globals.Tools, goPublic.Zonal.Msg, goPublic.Zonal.Script) and reach
+' the main form as goPublic.frmMain: each link returns the same instance.
 Partial Public Class cPublic
     Public ReadOnly Property Globals() As cPublic
         Get

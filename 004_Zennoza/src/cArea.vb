@@ -9,9 +9,9 @@ Partial Public Class cArea
         mo_SplitActionText = ""
         mo_Flag = False
 
-        mo_TreeImageBytes = Common.GetEmbeddedResourceBytes("")
-        mo_Name = Common.GetLanguageValue(458, "", "", "", "", "", "", "")
-        mo_TreeImage = Common.ByteArrayToImage(mo_TreeImageBytes)
+        mo_TreeImageBytes = goPublic.GetEmbeddedResourceBytes("")
+        mo_Name = goPublic.GetLanguageValue(458, "", "", "", "", "", "", "")
+        mo_TreeImage = goPublic.ByteArrayToImage(mo_TreeImageBytes)
 
         mo_LineColor = Color.Green
 
@@ -66,9 +66,9 @@ Partial Public Class cArea
 
         Dim area As New cArea()
 
-        area.Points = Common.ClonePoints(Points)
-        area.Segments = Common.CloneMapObjects(Segments)
-        area.Content = Common.CloneContent(Content)
+        area.Points = goPublic.ClonePoints(Points)
+        area.Segments = goPublic.CloneMapObjects(Segments)
+        area.Content = goPublic.CloneContent(Content)
 
         area.mo_Expanded = mo_Expanded
         area.mo_Tag = mo_Tag
@@ -157,7 +157,7 @@ Partial Public Class cArea
 
         ' Skips the whole draw when nothing would be visible: no line, no points, label mode 1209,
         ' no fill style, and fill transparency 255, which gives alpha 0.
-        If (Not mo_ShowLine) And (Not mo_ShowPoints) And (mo_ShowLabels = Common.GetLanguageValue(1209, "", "", "", "", "", "", "")) And (mo_FillStyle = Common.NoneValue) And (mo_FillTransparency > 254) Then Exit Sub
+        If (Not mo_ShowLine) And (Not mo_ShowPoints) And (mo_ShowLabels = goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "")) And (mo_FillStyle = goPublic.NoneValue) And (mo_FillTransparency > 254) Then Exit Sub
 
         ' Bounding-box culling against the view; the area is skipped only when it lies wholly
         ' outside.
@@ -182,7 +182,7 @@ Partial Public Class cArea
             ' Local to pixel with Y flipped, because screen Y grows downward. With LocalX 1500, X1
             ' 1000 and ZoomFactor 2, X is 250 px.
             points1(i).X = CSng((currPoint.LocalX - X1) / ZoomFactor)
-            points1(i).Y = CSng((Y2 - currPoint.LocalY) / (ZoomFactor / Common.MapScreen.ZoomCorrectionY))
+            points1(i).Y = CSng((Y2 - currPoint.LocalY) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY))
 
             ' Points with their own image get a zero-size marker rectangle and are drawn later by
             ' their own Draw, so no square covers the image.
@@ -202,11 +202,11 @@ Partial Public Class cArea
                 pointsImage(i).Height = mo_PointWidth
             End If
 
-            If mo_ShowLabels <> Common.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+            If mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
 
                 Select Case mo_ShowLabels
 
-                    Case Common.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
 
                         If currPoint.Name <> "" Then
 
@@ -221,7 +221,7 @@ Partial Public Class cArea
                             labels(i).Height = labelSize.Height + 2
                         End If
 
-                    Case Common.GetLanguageValue(1211, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
 
                         If currPoint.Note <> "" Then
 
@@ -233,7 +233,7 @@ Partial Public Class cArea
                             labels(i).Height = labelSize.Height + 2
                         End If
 
-                    Case Common.GetLanguageValue(1276, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
 
                         If currPoint.DisplayXY <> "" Then
 
@@ -260,7 +260,7 @@ Partial Public Class cArea
 
                 Dim linePen As New Pen(drawColor, mo_LineWidth)
 
-                linePen.DashStyle = Common.StringToDashStyle(mo_LineStyle)
+                linePen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
                 linePen.LineJoin = System.Drawing.Drawing2D.LineJoin.Bevel
 
                 g.DrawLines(linePen, points1)
@@ -278,13 +278,13 @@ Partial Public Class cArea
 
                 ' An empty style and the none value both mean a solid fill. Any other style is a
                 ' hatch with the style colour in front and the fill colour behind.
-                Case "", Common.NoneValue
+                Case "", goPublic.NoneValue
 
                     fillBrush = New SolidBrush(drawColor)
 
                 Case Else
 
-                    fillBrush = New Drawing2D.HatchBrush(Common.StringToHatchStyle(mo_FillStyle), mo_FillStyleColor, drawColor)
+                    fillBrush = New Drawing2D.HatchBrush(goPublic.StringToHatchStyle(mo_FillStyle), mo_FillStyleColor, drawColor)
             End Select
 
             g.FillPolygon(fillBrush, points1)
@@ -297,7 +297,7 @@ Partial Public Class cArea
 
                 Dim linePen As New Pen(drawColor, mo_LineWidth)
 
-                linePen.DashStyle = Common.StringToDashStyle(mo_LineStyle)
+                linePen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
                 linePen.LineJoin = System.Drawing.Drawing2D.LineJoin.Bevel
 
                 ' DrawPolygon closes the ring back to the first point, unlike DrawLines in the
@@ -336,7 +336,7 @@ Partial Public Class cArea
 
         ' Boxes are filled for every point before any text is drawn, so no box covers a
         ' neighbour's text.
-        If mo_ShowLabels <> Common.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
+        If mo_ShowLabels <> goPublic.GetLanguageValue(1209, "", "", "", "", "", "", "") Then
 
             drawColor = Color.FromArgb(255 - mo_LabelBackColorTransparency, mo_LabelBackColor.R, mo_LabelBackColor.G, mo_LabelBackColor.B)
 
@@ -357,15 +357,15 @@ Partial Public Class cArea
 
                 Select Case mo_ShowLabels
 
-                    Case Common.GetLanguageValue(1210, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1210, "", "", "", "", "", "", "")
 
                         If currPoint.Name <> "" Then g.DrawString(currPoint.Name, mo_LabelFont, textBrush, labels(i).X + 1, labels(i).Y + 1)
 
-                    Case Common.GetLanguageValue(1211, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1211, "", "", "", "", "", "", "")
 
                         If currPoint.Note <> "" Then g.DrawString(currPoint.Note, mo_LabelFont, textBrush, labels(i).X + 1, labels(i).Y + 1)
 
-                    Case Common.GetLanguageValue(1276, "", "", "", "", "", "", "")
+                    Case goPublic.GetLanguageValue(1276, "", "", "", "", "", "", "")
 
                         If currPoint.DisplayXY <> "" Then g.DrawString(currPoint.DisplayXY, mo_LabelFont, textBrush, labels(i).X + 1, labels(i).Y + 1)
                 End Select
@@ -379,7 +379,7 @@ Partial Public Class cArea
             ' The name sits at the centre of the bounding box, which can lie outside a concave
             ' area. It is then shifted by half the text size to centre the text.
             Dim x As Single = CSng(((Bounds.LocalX_Min + Bounds.LocalX_Max) / 2.0 - X1) / ZoomFactor)
-            Dim y As Single = CSng((Y2 - (Bounds.LocalY_Min + Bounds.LocalY_Max) / 2.0) / (ZoomFactor / Common.MapScreen.ZoomCorrectionY))
+            Dim y As Single = CSng((Y2 - (Bounds.LocalY_Min + Bounds.LocalY_Max) / 2.0) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY))
             Dim nameSize As SizeF = g.MeasureString(mo_Name, mo_LabelFont)
 
             x -= nameSize.Width / 2
@@ -420,7 +420,7 @@ Partial Public Class cArea
         ' format "00", the name is "P03".
         If mo_PointDefaultName <> "" Then
             'Prepare point name
-            Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Me.Points.Count + 1).ToString(Common.Settings.PointNameFormat))
+            Point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, (Me.Points.Count + 1).ToString(goPublic.Settings.PointNameFormat))
         Else
             Point.Name = ""
         End If
@@ -437,15 +437,15 @@ Partial Public Class cArea
 
             pointPrev = DirectCast(Points.Item(Points.Count - 1), cPoint)
 
-            Point.Distance = Common.CalculateDistanceWgs(pointPrev.Longitude, pointPrev.Latitude, Point.Longitude, Point.Latitude)
+            Point.Distance = goPublic.CalculateDistanceWgs(pointPrev.Longitude, pointPrev.Latitude, Point.Longitude, Point.Latitude)
             ' Running total along the path; a previous total of 120 plus a 30 step gives 150.
             Point.TotalDistance = pointPrev.TotalDistance + Point.Distance
-            pointPrev.Bearing = Common.CalculateBearingWgs(pointPrev.Longitude, pointPrev.Latitude, Point.Longitude, Point.Latitude, True)
+            pointPrev.Bearing = goPublic.CalculateBearingWgs(pointPrev.Longitude, pointPrev.Latitude, Point.Longitude, Point.Latitude, True)
         End If
 
-        Dim g As Graphics = Graphics.FromImage(Common.Img.Drawing)
+        Dim g As Graphics = Graphics.FromImage(goPublic.Img.Drawing)
 
-        g.SmoothingMode = CType(Common.Settings.DrawingSmoothing, Drawing2D.SmoothingMode)
+        g.SmoothingMode = CType(goPublic.Settings.DrawingSmoothing, Drawing2D.SmoothingMode)
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
         Dim index As Integer
@@ -456,13 +456,13 @@ Partial Public Class cArea
 
         If mo_ShowLine And Points.Count > 0 Then
 
-            Common.MapScreenXYToPix(pointPrev.LocalX, pointPrev.LocalY, x1, y1)
-            Common.MapScreenXYToPix(Point.LocalX, Point.LocalY, x2, y2)
+            goPublic.MapScreenXYToPix(pointPrev.LocalX, pointPrev.LocalY, x1, y1)
+            goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, x2, y2)
 
             Dim lineColor As Color = Color.FromArgb(255 - mo_LineTransparency, mo_LineColor.R, mo_LineColor.G, mo_LineColor.B)
             Dim linePen As New Pen(lineColor, mo_LineWidth)
 
-            linePen.DashStyle = Common.StringToDashStyle(mo_LineStyle)
+            linePen.DashStyle = goPublic.StringToDashStyle(mo_LineStyle)
             linePen.LineJoin = System.Drawing.Drawing2D.LineJoin.Bevel
 
             g.DrawLine(linePen, x1, y1, x2, y2)
@@ -471,19 +471,19 @@ Partial Public Class cArea
         End If
 
         If mo_ShowPoints Then
-            Point.Draw(Common.MapScreen.ZoomFactor, Common.MapScreen.X1, Common.MapScreen.Y1, Common.MapScreen.X2, Common.MapScreen.Y2, CInt(Common.MapScreen.Xpix), CInt(Common.MapScreen.Ypix), g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
+            Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
         End If
 
         ' Bounds take in the new point before it joins the list. Draw relies on those bounds for
         ' culling and the centred name.
         PrepareBounds(Point)
 
-        Common.ProjectSaved = False
-        Common.ProjectDefault = False
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
 
         index = Me.Points.Add(Point)
         ' History is recorded after the add.
-        Common.Edit.RecordHistory(Common.GetLanguageValue(336, "", "", "", "", "", "", ""))
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(336, "", "", "", "", "", "", ""))
 
         Return index
 
@@ -506,15 +506,15 @@ Partial Public Class cArea
 
             ' x and y come out of the conversion and go to the WGS helpers in the longitude,
             ' latitude positions.
-            Common.WorldConverter.MathConvert(Common.MapScreen.CrdSysId, 100, MouseLocalX, MouseLocalY, x, y)
+            goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, 100, MouseLocalX, MouseLocalY, x, y)
 
             pointPrevious = DirectCast(Points.Item(Points.Count - 1), cPoint)
 
-            Common.MapScreenXYToPix(pointPrevious.LocalX, pointPrevious.LocalY, x1, y1)
+            goPublic.MapScreenXYToPix(pointPrevious.LocalX, pointPrevious.LocalY, x1, y1)
 
-            Dim distance As Double = Common.CalculateDistanceWgs(pointPrevious.Longitude, pointPrevious.Latitude, x, y)
+            Dim distance As Double = goPublic.CalculateDistanceWgs(pointPrevious.Longitude, pointPrevious.Latitude, x, y)
             Dim distanceSum As Double = pointPrevious.TotalDistance + distance
-            Dim bearing As Double = Common.CalculateBearingWgs(pointPrevious.Longitude, pointPrevious.Latitude, x, y, True)
+            Dim bearing As Double = goPublic.CalculateBearingWgs(pointPrevious.Longitude, pointPrevious.Latitude, x, y, True)
 
             Dim linePen As New Pen(Color.Black, 1)
 
@@ -523,15 +523,15 @@ Partial Public Class cArea
 
             g.DrawLine(linePen, x1, y1, MouseXpix, MouseYpix)
 
-            Dim s As String = " " & Common.ConvertDistanceToString(distance, Common.Settings.DisplayDistanceId) & "   " & Common.ConvertDistanceToString(distanceSum, Common.Settings.DisplayDistanceId) & "   " & Common.ConvertBearingToString(bearing, 0)
-            Dim textSize As SizeF = g.MeasureString(s, Common.FontRegular)
+            Dim s As String = " " & goPublic.ConvertDistanceToString(distance, goPublic.Settings.DisplayDistanceId) & "   " & goPublic.ConvertDistanceToString(distanceSum, goPublic.Settings.DisplayDistanceId) & "   " & goPublic.ConvertBearingToString(bearing, 0)
+            Dim textSize As SizeF = g.MeasureString(s, goPublic.FontRegular)
 
             Dim textBrush As New SolidBrush(Color.White)
 
             ' The box starts 14 px from the cursor and the text at 15 px, keeping a 1 px margin
             ' inside the black box.
             g.FillRectangle(Brushes.Black, CSng(MouseXpix + 14), CSng(MouseYpix + 14), textSize.Width + 1, textSize.Height + 1)
-            g.DrawString(s, Common.FontRegular, textBrush, CSng(MouseXpix + 15), CSng(MouseYpix + 15))
+            g.DrawString(s, goPublic.FontRegular, textBrush, CSng(MouseXpix + 15), CSng(MouseYpix + 15))
 
             textBrush.Dispose()
         End If

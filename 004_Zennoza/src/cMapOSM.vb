@@ -31,14 +31,14 @@ Public Class cMapOSM
         LastError = Nothing
 
         'Controllo che esista la cartella temporanea
-        TempPath = Common.Settings.TempDownloadFolder & GC_OSM_Subfolder
+        TempPath = goPublic.Settings.TempDownloadFolder & GC_OSM_Subfolder
         ' Without the folder, every later cache read and download would fail, so Load stops here
         ' with LastError set.
         If Not IO.Directory.Exists(TempPath) Then
             Try
                 Call IO.Directory.CreateDirectory(TempPath)
             Catch ex As Exception
-                Common.LogError(Common.Script.CurrentFunction, Common.Script.CurrentName, LNG_FOLDER_NOT_CREATED, LNG_ERROR_CREATING_TEMP_FOLDER, "", ex.Message, TempPath, False)
+                goPublic.LogError(goPublic.Script.CurrentFunction, goPublic.Script.CurrentName, LNG_FOLDER_NOT_CREATED, LNG_ERROR_CREATING_TEMP_FOLDER, "", ex.Message, TempPath, False)
                 LastError = ex
                 Return False
             End Try
@@ -46,16 +46,16 @@ Public Class cMapOSM
 
         'Inizializzo
         WC = New Net.WebClient
-        Dim _WProxy As Net.WebProxy = Common.GetProxy
+        Dim _WProxy As Net.WebProxy = goPublic.GetProxy
         If _WProxy IsNot Nothing Then WC.Proxy = _WProxy
         attr = New Imaging.ImageAttributes
         attr.SetWrapMode(Drawing2D.WrapMode.TileFlipXY)
         ' The current SmoothPan is saved before it is forced off, so that Unload can restore it.
         ' Reversing these two lines would always restore False.
-        ForceSmoothPanValue = Common.MapScreen.SmoothPan
-        Common.MapScreen.SmoothPan = False
-        Common.SetSmoothPanEnabled = False
-        If Common.LoadingApplication = False And frmMain.fExplorer IsNot Nothing Then
+        ForceSmoothPanValue = goPublic.MapScreen.SmoothPan
+        goPublic.MapScreen.SmoothPan = False
+        goPublic.SetSmoothPanEnabled = False
+        If goPublic.LoadingApplication = False And frmMain.fExplorer IsNot Nothing Then
             Call frmMain.fExplorer.propMapScreen.Refresh()
         End If
         Return True
@@ -64,9 +64,9 @@ Public Class cMapOSM
         Call attr.Dispose()
         If WC IsNot Nothing Then Call WC.Dispose()
         WC = Nothing
-        Common.SetSmoothPanEnabled = True
-        Common.MapScreen.SmoothPan = ForceSmoothPanValue
-        If Common.UnloadingApplication = False And frmMain.fExplorer IsNot Nothing Then
+        goPublic.SetSmoothPanEnabled = True
+        goPublic.MapScreen.SmoothPan = ForceSmoothPanValue
+        If goPublic.UnloadingApplication = False And frmMain.fExplorer IsNot Nothing Then
             Call frmMain.fExplorer.propMapScreen.Refresh()
         End If
         Return True
@@ -76,12 +76,12 @@ Public Class cMapOSM
 #Region "Public methods"
     Public Overloads Overrides Function DrawMap(ByVal Source As String, ByVal ZoomFactor As Double, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal Xpix As Integer, ByVal Ypix As Integer, ByVal g As Graphics, Optional ByVal OverrideForceZoom As Boolean = False, Optional ByVal UseTileBuffer As Boolean = True, Optional ByVal IgnoreEscapeKey As Boolean = False, Optional ByRef DrawnTilesCount As Integer = 0) As Boolean
         'Inizializzo
-        Common.DrawingMap = True
+        goPublic.DrawingMap = True
         LastError = Nothing
         ' DrawingMap must be reset on every exit. At zero opacity nothing is drawn and False is
         ' returned.
         If mOpacity = 0 Then
-            Common.DrawingMap = False
+            goPublic.DrawingMap = False
             Return False
         ElseIf mOpacity = 1 Then
             attr.ClearColorMatrix()
@@ -127,7 +127,7 @@ Public Class cMapOSM
                         ' starts nor when it ends.
                         If Source <> LNG_FROM_BUFFER_ONLY Then
                             'Mostro la scritta "Scarico su Web >>>"
-                            Call Common.SetInfoText(Common.GetLanguageValue(1578, "Downloading from Web..."), False)
+                            Call goPublic.SetInfoText(goPublic.GetLanguageValue(1578, "Downloading from Web..."), False)
                         End If
                         'Ancora non presente, vado a scaricarmi da web nella cartella Temp
                         '****************************************************************************
@@ -139,7 +139,7 @@ Public Class cMapOSM
                         End If
                         If Source <> LNG_FROM_BUFFER_ONLY Then
                             'Tolgo la scritta
-                            Call Common.SetInfoText("", True)
+                            Call goPublic.SetInfoText("", True)
                         End If
                     End If
 
@@ -150,14 +150,14 @@ Public Class cMapOSM
                     End If
                     'Disegno il Tassello mappa
                     Dim Param1 As Single = (SingleTile.X1 - X1) / ZoomFactor
-                    Dim Param2 As Single = (Y2 - SingleTile.Y2) / (ZoomFactor / Common.MapScreen.ZoomCorrectionY)
+                    Dim Param2 As Single = (Y2 - SingleTile.Y2) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
                     Dim Param3 As Single = (SingleTile.X2 - X1) / ZoomFactor
                     ' The top edge is horizontal, so this equals Param2.
-                    Dim Param4 As Single = (Y2 - SingleTile.Y2) / (ZoomFactor / Common.MapScreen.ZoomCorrectionY)
+                    Dim Param4 As Single = (Y2 - SingleTile.Y2) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
                     Dim Param5 As Single = (SingleTile.X1 - X1) / ZoomFactor
-                    Dim Param6 As Single = (Y2 - SingleTile.Y1) / (ZoomFactor / Common.MapScreen.ZoomCorrectionY)
+                    Dim Param6 As Single = (Y2 - SingleTile.Y1) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
                     Dim TileCorners() As Drawing.PointF = {New PointF(Param1, Param2), New PointF(Param3, Param4), New PointF(Param5, Param6)}
                     'Disegno il tassello 
@@ -176,7 +176,7 @@ Public Class cMapOSM
             End If
         Next
 
-        Common.DrawingMap = False
+        goPublic.DrawingMap = False
         Return True
     End Function
     Public Overloads Overrides Function GetCopyright(ByRef MapSource As String, ByRef cImage As Image) As Boolean
@@ -190,17 +190,17 @@ Public Class cMapOSM
 
     <Browsable(False)> Public Overrides ReadOnly Property Xc As Double
         Get
-            Return Common.DefaultEmptyValue
+            Return goPublic.DefaultEmptyValue
         End Get
     End Property
     <Browsable(False)> Public Overrides ReadOnly Property Yc As Double
         Get
-            Return Common.DefaultEmptyValue
+            Return goPublic.DefaultEmptyValue
         End Get
     End Property
     <Browsable(False)> Public Overrides ReadOnly Property ZoomFactor As Double
         Get
-            Return GetOsmzoomFactor(Common.MapScreen.ZoomFactor)
+            Return GetOsmzoomFactor(goPublic.MapScreen.ZoomFactor)
         End Get
     End Property
 
@@ -222,9 +222,9 @@ Public Class cMapOSM
             If Not MapNode Is Nothing Then
                 ' The flag is raised only around this programmatic check change, so code reacting
                 ' to the tree check can tell it did not come from the user.
-                Common.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 MapNode.Checked = value
-                Common.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property
@@ -323,29 +323,29 @@ Public Class cMapOSM
     Public Sub AddTileToBuffer(ByVal tUrl As String, ByVal tFileName As String, ByVal tZoom As Integer, ByVal tX1 As Double, ByVal tY1 As Double, ByVal tX2 As Double, ByVal tY2 As Double, ByVal tTileImage As Bitmap)
         ' Duplicates are skipped by file name, so a tile drawn repeatedly never takes more than
         ' one slot.
-        For Each cTile As cTileOSM In Common.TileBufferOSM
+        For Each cTile As cTileOSM In goPublic.TileBufferOSM
             If cTile.FileName = tFileName Then
                 Return 'Già presente
             End If
         Next
         ' When the buffer is full, the oldest entry at index 0 is disposed and removed before the
         ' new one is added. This makes eviction first in, first out.
-        If Not Common.TileBufferOSM.Count < Common.Settings.MapBuffer Then
-            Dim cTile As cTileOSM = Common.TileBufferOSM.Item(0)
+        If Not goPublic.TileBufferOSM.Count < goPublic.Settings.MapBuffer Then
+            Dim cTile As cTileOSM = goPublic.TileBufferOSM.Item(0)
             Call cTile.Dispose()
             cTile = Nothing
-            Call Common.TileBufferOSM.RemoveAt(0)
+            Call goPublic.TileBufferOSM.RemoveAt(0)
         End If
 
         Dim NewTile As New cTileOSM(tUrl, tFileName, tZoom, tX1, tY1, tX2, tY2)
         ' The buffer stores its own clone, because DrawMap disposes the bitmap it drew right after
         ' drawing.
         NewTile.TileImage = CType(tTileImage.Clone, Bitmap)
-        Call Common.TileBufferOSM.Add(NewTile)
+        Call goPublic.TileBufferOSM.Add(NewTile)
 
     End Sub
     Public Function GetTileFromBuffer(ByVal FileName As String) As Bitmap
-        For Each cTile As cTileOSM In Common.TileBufferOSM
+        For Each cTile As cTileOSM In goPublic.TileBufferOSM
             If cTile.FileName = FileName Then
                 ' A clone is returned for the same reason: the caller disposes what it gets, and
                 ' the buffered copy must survive.
@@ -386,7 +386,7 @@ Public Class cMapOSM
                 cImage = Nothing
                 Return _gif
             Catch ex As Exception
-                Common.LogError(Common.Script.CurrentFunction, Common.Script.CurrentName, LNG_FILE_CORRUPTED, LNG_NOT_POSSIBLE_TO_OPEN_THIS_FILE, "", ex.Message, cImageFile, False)
+                goPublic.LogError(goPublic.Script.CurrentFunction, goPublic.Script.CurrentName, LNG_FILE_CORRUPTED, LNG_NOT_POSSIBLE_TO_OPEN_THIS_FILE, "", ex.Message, cImageFile, False)
                 Return Nothing
             End Try
         Else
@@ -403,7 +403,7 @@ Public Class cMapOSM
         Catch ex As Exception
             ' A failed download is logged and yields Nothing, and DrawMap then simply leaves that
             ' tile undrawn.
-            Common.LogError(Common.Script.CurrentFunction, Common.Script.CurrentName, LNG_CANT_DOWNLOAD_FILE_FROM_WEB, LNG_CHECK_INTERNET_CONNECTION, "", ex.Message, Url & " -> " & cImageFile, False)
+            goPublic.LogError(goPublic.Script.CurrentFunction, goPublic.Script.CurrentName, LNG_CANT_DOWNLOAD_FILE_FROM_WEB, LNG_CHECK_INTERNET_CONNECTION, "", ex.Message, Url & " -> " & cImageFile, False)
         End Try
         Return Nothing
     End Function

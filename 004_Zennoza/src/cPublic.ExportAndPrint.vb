@@ -202,7 +202,7 @@ ExitFunction:
                 Exit Sub
             End If
 
-            Main.frmMain.Cursor = Cursors.WaitCursor
+            goPublic.frmMain.Cursor = Cursors.WaitCursor
             SetInfoText(GetLanguageValue(670, "", "", "", "", "", "", ""), False)
 
             'nastavit dokument quoh
@@ -218,7 +218,7 @@ ExitFunction:
                 MobileDocument = Nothing
                 MessageBox.Show(GetLanguageValue(1377, "", "", "", "", "", "", ""), Script.xtQuoConnect + GetLanguageValue(941, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 SetInfoText("", True)
-                Main.frmMain.Cursor = Cursors.Default
+                goPublic.frmMain.Cursor = Cursors.Default
                 Exit Sub
             End If
 
@@ -227,7 +227,7 @@ ExitFunction:
             Dim FrmMobile As New frmPrepareMobile
             FrmMobile.MobileDocument = MobileDocument
             SetInfoText("", True)
-            Main.frmMain.Cursor = Cursors.Default
+            goPublic.frmMain.Cursor = Cursors.Default
 
             If FrmMobile.ShowDialog(GetMainForm()) = System.Windows.Forms.DialogResult.OK Then
                 RefreshWindows()
@@ -237,7 +237,7 @@ ExitFunction:
                 MobileToolbar = New frmMobileToolbar
                 MobileToolbar.Tag = "MobileToolbar"
                 MobileToolbar.MobileDocument = MobileDocument
-                MobileToolbar.Show(Main.frmMain)
+                MobileToolbar.Show(goPublic.frmMain)
             Else
                 MobileDocument.Dispose(False)
             End If
@@ -267,14 +267,14 @@ ExitFunction:
         frmPrint.PrintToFile = False
         frmPrint.UseEXDialog = True
         If frmPrint.ShowDialog(GetMainForm) = System.Windows.Forms.DialogResult.OK Then
-            Main.frmMain.Cursor = Cursors.WaitCursor
+            goPublic.frmMain.Cursor = Cursors.WaitCursor
             RefreshWindows()
             ' The counter restarts at 1 for each print job, and PrintPage raises it once per page.
             ' HasMorePages is never set, so each job prints one page.
             PrintViewAreaCounter = 1
             'tisk
             PrintViewAreaDoc.Print()
-            Main.frmMain.Cursor = Cursors.Default
+            goPublic.frmMain.Cursor = Cursors.Default
         End If
         frmPrint.Dispose()
         PrintViewAreaDoc.Dispose()
@@ -328,7 +328,7 @@ ExitFunction:
             Dim CopyrightImage As Image = Nothing
             For i As Integer = LoadedMaps.Count - 1 To 0 Step -1 'popredi
                 Map = LoadedMaps.Item(i)
-                Node = Main.frmMain.fExplorer.treeMaps.GetNodeFromKey(Map.Key)
+                Node = goPublic.frmMain.fExplorer.treeMaps.GetNodeFromKey(Map.Key)
                 If Node IsNot Nothing Then
                     If Node.NodeFont Is FontBold Then
                         If Map.GetCopyright(copyright, CopyrightImage) Then
@@ -363,7 +363,7 @@ ExitFunction:
                 Exit Sub
             End If
 
-            Main.frmMain.Cursor = Cursors.WaitCursor
+            goPublic.frmMain.Cursor = Cursors.WaitCursor
             SetInfoText(GetLanguageValue(670, "", "", "", "", "", "", ""), False)
 
             'nastavit dokument tisku
@@ -378,7 +378,7 @@ ExitFunction:
             Dim FrmPrint As New frmPreparePrint
             FrmPrint.PrintDocument = PrintDocument
             SetInfoText("", True)
-            Main.frmMain.Cursor = Cursors.Default
+            goPublic.frmMain.Cursor = Cursors.Default
 
             If FrmPrint.ShowDialog(GetMainForm()) = System.Windows.Forms.DialogResult.OK Then
                 RefreshWindows()
@@ -388,7 +388,7 @@ ExitFunction:
                 PrintToolbar = New frmPrintToolbar
                 PrintToolbar.Tag = "PrintToolbar"
                 PrintToolbar.PrintDocument = PrintDocument
-                PrintToolbar.Show(Main.frmMain)
+                PrintToolbar.Show(goPublic.frmMain)
             Else
                 PrintDocument.Dispose(False)
             End If

@@ -13,14 +13,14 @@ Partial Public Class cSegment
         mo_PointOnPositionIndex = -1
 
         'Test if in rectangle
-        If LocalX < Bounds.LocalX_Min - SensitivePixels * Main.MapScreen.ZoomFactor Then Return False
+        If LocalX < Bounds.LocalX_Min - SensitivePixels * goPublic.MapScreen.ZoomFactor Then Return False
         ' SensitivePixels is in screen pixels; multiplying by ZoomFactor turns it into local units
         ' for this bounding box reject.
-        If LocalX > Bounds.LocalX_Max + SensitivePixels * Main.MapScreen.ZoomFactor Then Return False
+        If LocalX > Bounds.LocalX_Max + SensitivePixels * goPublic.MapScreen.ZoomFactor Then Return False
         ' The Y margin is also divided by ZoomCorrectionY, so vertical tolerance may differ from
         ' horizontal in local units.
-        If LocalY < Bounds.LocalY_Min - SensitivePixels * (Main.MapScreen.ZoomFactor / Main.MapScreen.ZoomCorrectionY) Then Return False
-        If LocalY > Bounds.LocalY_Max + SensitivePixels * (Main.MapScreen.ZoomFactor / Main.MapScreen.ZoomCorrectionY) Then Return False
+        If LocalY < Bounds.LocalY_Min - SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY) Then Return False
+        If LocalY > Bounds.LocalY_Max + SensitivePixels * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY) Then Return False
 
 
         ' Points are tested before lines, so a point hit takes priority and the first matching
@@ -51,7 +51,7 @@ Partial Public Class cSegment
 
             ' The line test runs in screen pixels, so the distance compares directly with half the
             ' line width plus SensitivePixels.
-            Main.MapScreenXYToPix(LocalX, LocalY, P1, P2)
+            goPublic.MapScreenXYToPix(LocalX, LocalY, P1, P2)
 
             ' Consecutive pairs are tested, so a segment with fewer than two points can never be
             ' hit by its line.
@@ -59,10 +59,10 @@ Partial Public Class cSegment
                 Point1 = Points.Item(i - 1)
                 Point2 = Points.Item(i)
 
-                Main.MapScreenXYToPix(Point1.LocalX, Point1.LocalY, LocalX1, LocalY1)
-                Main.MapScreenXYToPix(Point2.LocalX, Point2.LocalY, LocalX2, LocalY2)
+                goPublic.MapScreenXYToPix(Point1.LocalX, Point1.LocalY, LocalX1, LocalY1)
+                goPublic.MapScreenXYToPix(Point2.LocalX, Point2.LocalY, LocalX2, LocalY2)
 
-                Distance = Main.DistanceFromPointToLine(P1, P2, LocalX1, LocalY1, LocalX2, LocalY2, LocalXdummy, LocalYdummy)
+                Distance = goPublic.DistanceFromPointToLine(P1, P2, LocalX1, LocalY1, LocalX2, LocalY2, LocalXdummy, LocalYdummy)
 
                 ' A negative distance counts as no hit.
                 If (Distance >= 0 And Distance <= mo_LineWidth / 2 + SensitivePixels) Then
@@ -96,7 +96,7 @@ Partial Public Class cSegment
             Result = mo_Name & ": " & Point.DisplayTotalDistance & " / " & mo_PointOnPosition.Name & ": " & mo_PointOnPosition.DisplayTotalDistance & ""
 
 
-            If Main.Settings.ShowNoteInTooltipOnMap And mo_PointOnPosition.Note <> "" Then
+            If goPublic.Settings.ShowNoteInTooltipOnMap And mo_PointOnPosition.Note <> "" Then
                 Result = Result & vbCrLf & mo_PointOnPosition.Note
             End If
 
@@ -108,14 +108,14 @@ Partial Public Class cSegment
 
             For i = 0 To Points.Count - 1
                 Point = Points(i)
-                Main.MapScreenXYToPix(Point.LocalX, Point.LocalY, PU(i).X, PU(i).Y)
+                goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, PU(i).X, PU(i).Y)
             Next
 
 
-            Dim PenColor As Color = Main.Settings.MapObjectNormalMarkColor
+            Dim PenColor As Color = goPublic.Settings.MapObjectNormalMarkColor
             ' The mark pen is MapObjectMarkPixels wider than the line so the highlight shows
             ' around it; the bevel join avoids long spikes at sharp turns.
-            Dim MarkPen As New Pen(PenColor, mo_LineWidth + Main.Settings.MapObjectMarkPixels)
+            Dim MarkPen As New Pen(PenColor, mo_LineWidth + goPublic.Settings.MapObjectMarkPixels)
             MarkPen.LineJoin = Drawing2D.LineJoin.Bevel
 
             If mo_ShowCurve Then
@@ -130,7 +130,7 @@ Partial Public Class cSegment
             Point = CType(Points(Points.Count - 1), cPoint)
             Result = mo_Name & ": " & Point.DisplayTotalDistance & ""
 
-            If Main.Settings.ShowNoteInTooltipOnMap And mo_Note <> "" Then
+            If goPublic.Settings.ShowNoteInTooltipOnMap And mo_Note <> "" Then
                 Result = Result & vbCrLf & mo_Note
             End If
 
@@ -151,7 +151,7 @@ Partial Public Class cSegment
         ' Ghost objects can be moved even when moving is locked to points.
         If mo_IsGhost Then Return True
 
-        If Not Main.Settings.LockMoveToPointsOnly Then
+        If Not goPublic.Settings.LockMoveToPointsOnly Then
             Return True
         Else
             ' With the lock on, only a drag that started on a point is allowed.
@@ -198,26 +198,26 @@ Partial Public Class cSegment
                 Dim Point2 As cPoint = Nothing
 
                 Dim ScreenX, ScreenY, ScreenX1, ScreenY1, ScreenX2, ScreenY2 As Integer
-                Main.MapScreenXYToPix(MouseLocalX, MouseLocalY, ScreenX, ScreenY)
+                goPublic.MapScreenXYToPix(MouseLocalX, MouseLocalY, ScreenX, ScreenY)
 
                 Select Case mo_MoveActionPointIndex
 
                     Case 0
                         Point = CType(Points.Item(1), cPoint)
-                        Main.MapScreenXYToPix(Point.LocalX, Point.LocalY, ScreenX1, ScreenY1)
+                        goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, ScreenX1, ScreenY1)
                         g.DrawLine(Pen, ScreenX, ScreenY, ScreenX1, ScreenY1)
 
                     Case Points.Count - 1
                         Point = CType(Points.Item(Points.Count - 2), cPoint)
-                        Main.MapScreenXYToPix(Point.LocalX, Point.LocalY, ScreenX1, ScreenY1)
+                        goPublic.MapScreenXYToPix(Point.LocalX, Point.LocalY, ScreenX1, ScreenY1)
                         g.DrawLine(Pen, ScreenX, ScreenY, ScreenX1, ScreenY1)
 
                     Case Else
 
                         Point1 = CType(Points.Item(mo_MoveActionPointIndex - 1), cPoint)
                         Point2 = CType(Points.Item(mo_MoveActionPointIndex + 1), cPoint)
-                        Main.MapScreenXYToPix(Point1.LocalX, Point1.LocalY, ScreenX1, ScreenY1)
-                        Main.MapScreenXYToPix(Point2.LocalX, Point2.LocalY, ScreenX2, ScreenY2)
+                        goPublic.MapScreenXYToPix(Point1.LocalX, Point1.LocalY, ScreenX1, ScreenY1)
+                        goPublic.MapScreenXYToPix(Point2.LocalX, Point2.LocalY, ScreenX2, ScreenY2)
                         g.DrawLine(Pen, ScreenX, ScreenY, ScreenX1, ScreenY1)
                         g.DrawLine(Pen, ScreenX, ScreenY, ScreenX2, ScreenY2)
 
@@ -243,7 +243,7 @@ Partial Public Class cSegment
                 MoveLocalX = Point.LocalX + XDiff
                 MoveLocalY = Point.LocalY + YDiff
 
-                Main.MapScreenXYToPix(MoveLocalX, MoveLocalY, PU(i).X, PU(i).Y)
+                goPublic.MapScreenXYToPix(MoveLocalX, MoveLocalY, PU(i).X, PU(i).Y)
 
             Next
 
@@ -297,7 +297,7 @@ Partial Public Class cSegment
         AfterEdit(False)
 
         ' An index of -1 means no profile is linked.
-        If Not mo_ProfileIndex = -1 Then Main.RecreateProfilePoints(mo_ProfileIndex)
+        If Not mo_ProfileIndex = -1 Then goPublic.RecreateProfilePoints(mo_ProfileIndex)
 
 
     End Sub
@@ -312,15 +312,15 @@ Partial Public Class cSegment
 
         frmMain.Cursor = Cursors.WaitCursor
 
-        Main.SetInfoText(Main.GetLanguageValue(Constants.Translations.Splitting_Track, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(Constants.Translations.Splitting_Track, "", "", "", "", "", "", ""), False)
 
-        Dim Name1 As String = Name & " " & Main.GetLanguageValue(Constants.Translations.Part_Name, "", "", "", "", "", "", "") & " 1"
-        Dim Name2 As String = Name & " " & Main.GetLanguageValue(Constants.Translations.Part_Name, "", "", "", "", "", "", "") & " 2"
+        Dim Name1 As String = Name & " " & goPublic.GetLanguageValue(Constants.Translations.Part_Name, "", "", "", "", "", "", "") & " 1"
+        Dim Name2 As String = Name & " " & goPublic.GetLanguageValue(Constants.Translations.Part_Name, "", "", "", "", "", "", "") & " 2"
 
         ' The split point goes into both halves. Example: 5 points split at index 2 give points 0
         ' to 2 and points 2 to 4.
-        Dim Points1 As ArrayList = Main.ClonePoints(Points.GetRange(0, PointIndex + 1))
-        Dim Points2 As ArrayList = Main.ClonePoints(Points.GetRange(PointIndex, Points.Count - PointIndex))
+        Dim Points1 As ArrayList = goPublic.ClonePoints(Points.GetRange(0, PointIndex + 1))
+        Dim Points2 As ArrayList = goPublic.ClonePoints(Points.GetRange(PointIndex, Points.Count - PointIndex))
 
         Name = Name1
         Points.Clear()
@@ -337,17 +337,17 @@ Partial Public Class cSegment
         Dim Info As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(ProjectNode.Key)
         ' Indexes from the explorer locate the owning track, so the new segment lands directly
         ' after this one.
-        Dim Group As cGroup = CType(Main.Groups.Item(Info.GroupIndex), cGroup)
+        Dim Group As cGroup = CType(goPublic.Groups.Item(Info.GroupIndex), cGroup)
         Dim Layer As cLayer = CType(Group.Layers.Item(Info.LayerIndex), cLayer)
         Dim Track As cTrack = CType(Layer.MapObjects.Item(Info.MapObjectIndex), cTrack)
         Track.Segments.Insert(Info.SegmentIndex + 1, Segment)
 
         frmMain.fExplorer.PopulateProject(ProjectNode.Key, True)
-        Main.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
         ' History is recorded after both halves exist, so the split is one undo step.
-        Main.Edit.RecordHistory(Main.GetLanguageValue(Constants.Translations.Split_Track, "", "", "", "", "", "", ""))
-        Main.SetInfoText("", True)
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(Constants.Translations.Split_Track, "", "", "", "", "", "", ""))
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
     End Sub

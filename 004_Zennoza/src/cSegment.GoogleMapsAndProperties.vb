@@ -71,7 +71,7 @@ Partial Public Class cSegment
         ' The segment only supplies the commands; running them and the success result are left to
         ' Project.
         Dim commands As ArrayList = GetGoogleMapsScripts()
-        Return Project.ExecuteGoogleMapsScripts(commands)
+        Return goPublic.ExecuteGoogleMapsScripts(commands)
     End Function
 
     ''' <summary>
@@ -118,7 +118,7 @@ Public Property Name() As String
             End If
             ' A ProfileIndex of -1 means the segment has no profile shown, so there is nothing to
             ' refresh.
-            If mo_ProfileIndex <> -1 Then Project.DisplayActiveProfile()
+            If mo_ProfileIndex <> -1 Then goPublic.DisplayActiveProfile()
         End Set
     End Property
 
@@ -167,10 +167,10 @@ Public Property Name() As String
             If mo_TreeImage IsNot Nothing Then
                 ' The tag is set only when an image is given; clearing the image leaves no tag to
                 ' set.
-                mo_TreeImage.Tag = Project.ImagePropertyTag
+                mo_TreeImage.Tag = goPublic.ImagePropertyTag
             End If
-            ' The stored bytes come from Project.ImageBytes, not from the value passed in.
-            mo_TreeImageBytes = Project.ImageBytes
+            ' The stored bytes come from goPublic.ImageBytes, not from the value passed in.
+            mo_TreeImageBytes = goPublic.ImageBytes
             If ProjectNode IsNot Nothing Then
                 ' The tree node icon follows the new image, including Nothing.
                 ProjectNode.Image = value
@@ -203,7 +203,7 @@ Public Property Name() As String
                 i += 1
                 ' Each counter slot (cPublic.mcParamPointsCount) in the pattern becomes the index formatted with PointNameFormat. For
                 ' example, "P@" with format "000" gives "P001", "P002".
-                l_point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, i.ToString(Project.Settings.PointNameFormat))
+                l_point.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, i.ToString(goPublic.Settings.PointNameFormat))
             Next
             ' The explorer is refreshed so the new point names appear there at once.
             frmMain.fExplorer.RefreshContent()
@@ -233,9 +233,9 @@ Public Property Name() As String
                 ' Setting Checked on a tree node raises the tree's AfterCheck event. The flag is
                 ' set around this write so that event can be told apart from a user click, and it
                 ' is cleared right after.
-                Project.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 ProjectNode.Checked = value
-                Project.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property
@@ -777,7 +777,7 @@ Public Property Name() As String
             ' Only this property passes True to RedrawProfile. The other profile styles pass
             ' False.
             If mo_ProfileIndex <> -1 Then
-                Project.RedrawProfile(ProfileIndex, True)
+                goPublic.RedrawProfile(ProfileIndex, True)
             End If
         End Set
     End Property
@@ -805,7 +805,7 @@ Public Property Name() As String
             If mo_ProfileLineWidth < 1 Then mo_ProfileLineWidth = 1
             If mo_ProfileLineWidth > 50 Then mo_ProfileLineWidth = 50
             If mo_ProfileIndex <> -1 Then
-                Project.RedrawProfile(ProfileIndex, False)
+                goPublic.RedrawProfile(ProfileIndex, False)
             End If
         End Set
     End Property
@@ -829,7 +829,7 @@ Public Property Name() As String
             End If
             mo_ProfileLineColor = value
             If mo_ProfileIndex <> -1 Then
-                Project.RedrawProfile(ProfileIndex, False)
+                goPublic.RedrawProfile(ProfileIndex, False)
             End If
         End Set
     End Property
@@ -853,7 +853,7 @@ Public Property Name() As String
             End If
             mo_ProfileFillColor = value
             If mo_ProfileIndex <> -1 Then
-                Project.RedrawProfile(ProfileIndex, False)
+                goPublic.RedrawProfile(ProfileIndex, False)
             End If
         End Set
     End Property
@@ -880,7 +880,7 @@ Public Property Name() As String
             If mo_ProfileFillTransparency < 0 Then mo_ProfileFillTransparency = 0
             If mo_ProfileFillTransparency > 255 Then mo_ProfileFillTransparency = 255
             If mo_ProfileIndex <> -1 Then
-                Project.RedrawProfile(ProfileIndex, False)
+                goPublic.RedrawProfile(ProfileIndex, False)
             End If
         End Set
     End Property

@@ -13,29 +13,29 @@ Public Class frm3DViewSettings
     Private m_Result As DialogResult = DialogResult.Cancel
 
     Private Sub UpdateControlsLanguage()
-        Text = Functions.GetLanguageValue(395, "", "", "", "", "", "", "")
-        btnOK.Text = Functions.GetLanguageValue(384, "", "", "", "", "", "", "")
-        btnCancel.Text = Functions.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Text = goPublic.GetLanguageValue(395, "", "", "", "", "", "", "")
+        btnOK.Text = goPublic.GetLanguageValue(384, "", "", "", "", "", "", "")
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
 
-        gb3DView.Text = Functions.GetLanguageValue(203, "", "", "", "", "", "", "")
-        lbViewAreaCap.Text = Functions.GetLanguageValue(585, "", "", "", "", "", "", "")
-        lbBgndClrCap.Text = Functions.GetLanguageValue(725, "", "", "", "", "", "", "")
-        chkLockAlt.Text = Functions.GetLanguageValue(957, "", "", "", "", "", "", "")
-        chkDrawOnMap.Text = Functions.GetLanguageValue(1207, "", "", "", "", "", "", "")
-
-
-        gbLights.Text = Functions.GetLanguageValue(958, "", "", "", "", "", "", "")
-        chkLights.Text = Functions.GetLanguageValue(958, "", "", "", "", "", "", "")
-        rbLightsInView.Text = Functions.GetLanguageValue(959, "", "", "", "", "", "", "")
-        rbLightsFromDirection.Text = Functions.GetLanguageValue(960, "", "", "", "", "", "", "")
+        gb3DView.Text = goPublic.GetLanguageValue(203, "", "", "", "", "", "", "")
+        lbViewAreaCap.Text = goPublic.GetLanguageValue(585, "", "", "", "", "", "", "")
+        lbBgndClrCap.Text = goPublic.GetLanguageValue(725, "", "", "", "", "", "", "")
+        chkLockAlt.Text = goPublic.GetLanguageValue(957, "", "", "", "", "", "", "")
+        chkDrawOnMap.Text = goPublic.GetLanguageValue(1207, "", "", "", "", "", "", "")
 
 
-        gbAltStretch.Text = Functions.GetLanguageValue(961, "", "", "", "", "", "", "")
+        gbLights.Text = goPublic.GetLanguageValue(958, "", "", "", "", "", "", "")
+        chkLights.Text = goPublic.GetLanguageValue(958, "", "", "", "", "", "", "")
+        rbLightsInView.Text = goPublic.GetLanguageValue(959, "", "", "", "", "", "", "")
+        rbLightsFromDirection.Text = goPublic.GetLanguageValue(960, "", "", "", "", "", "", "")
 
-        gbStartupPosition.Text = Functions.GetLanguageValue(1173, "", "", "", "", "", "", "")
-        rbStartupPositionCenter.Text = Functions.GetLanguageValue(1174, "", "", "", "", "", "", "")
-        rbStartupPositionEdge.Text = Functions.GetLanguageValue(1175, "", "", "", "", "", "", "")
-        rbStartupPositionAir.Text = Functions.GetLanguageValue(1176, "", "", "", "", "", "", "")
+
+        gbAltStretch.Text = goPublic.GetLanguageValue(961, "", "", "", "", "", "", "")
+
+        gbStartupPosition.Text = goPublic.GetLanguageValue(1173, "", "", "", "", "", "", "")
+        rbStartupPositionCenter.Text = goPublic.GetLanguageValue(1174, "", "", "", "", "", "", "")
+        rbStartupPositionEdge.Text = goPublic.GetLanguageValue(1175, "", "", "", "", "", "", "")
+        rbStartupPositionAir.Text = goPublic.GetLanguageValue(1176, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub frm3DViewSettings_Load(sender As Object, e As EventArgs) Handles Me.Load
@@ -71,7 +71,7 @@ Public Class frm3DViewSettings
 
         picLight.Refresh()
 
-        Functions.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
 
     Private Sub frm3DViewSettings_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
@@ -88,7 +88,7 @@ Public Class frm3DViewSettings
         ColorDialog1.FullOpen = True
         ColorDialog1.ShowHelp = False
 
-        If ColorDialog1.ShowDialog(Functions.GetMainForm()) = Windows.Forms.DialogResult.OK Then
+        If ColorDialog1.ShowDialog(goPublic.GetMainForm()) = Windows.Forms.DialogResult.OK Then
             lbBgndClr.BackColor = ColorDialog1.Color
         End If
 

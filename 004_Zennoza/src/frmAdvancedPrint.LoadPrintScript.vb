@@ -24,7 +24,7 @@ Partial Public Class frmAdvancedPrint
             If version <> "1" Then
                 binReader.Close()
                 fsread.Close()
-                App.LogError(CStr(App.Script.Name), CStr(App.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Check Version", "Wrong print script version", version, False)
+                goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Check Version", "Wrong print script version", version, False)
                 Return False
             End If
 
@@ -41,15 +41,15 @@ Partial Public Class frmAdvancedPrint
             fsread = Nothing
 
         Catch ex As Exception
-            App.LogError(CStr(App.Script.Name), CStr(App.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Read Print Script", ex.Message, Path, False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Read Print Script", ex.Message, Path, False)
             Return False
         End Try
 
         Dim memOutput As New IO.MemoryStream
 
         ' The stored bytes must be a zip archive protected with the password SavePrintScript sets.
-        If Not App.Zip.UncompressFromByteArrayToStream(memFile, "Print_Settings", memOutput) Then
-            App.LogError(CStr(App.Script.Name), CStr(App.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Uncompress Print Script", App.Zip.LastError.Message, "", False)
+        If Not goPublic.Zip.UncompressFromByteArrayToStream(memFile, "Print_Settings", memOutput) Then
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Uncompress Print Script", goPublic.Zip.LastError.Message, "", False)
             Return False
         End If
 
@@ -62,7 +62,7 @@ Partial Public Class frmAdvancedPrint
             Doc.XmlResolver = Nothing
             Doc.Load(memOutput)
         Catch ex As Exception
-            App.LogError(CStr(App.Script.Name), CStr(App.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Load XML", ex.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.FileName), "frmAdvancedPrint", "LoadPrintScript", "Load XML", ex.Message, "", False)
             Return False
         End Try
 
@@ -117,7 +117,7 @@ Partial Public Class frmAdvancedPrint
 
         sTmp = ReadStringValueFromXml(Doc, "TitlePageFont")
         ' An empty value keeps the current font. The same applies to the texts below.
-        If sTmp <> "" Then txtTitlePage.Font = App.StringToFont(sTmp)
+        If sTmp <> "" Then txtTitlePage.Font = goPublic.StringToFont(sTmp)
 
         sTmp = ReadStringValueFromXml(Doc, "TitlePageText")
         ' SavePrintScript stores each line break as " <br> "; the box gets CRLF back.
@@ -178,7 +178,7 @@ Partial Public Class frmAdvancedPrint
         ClearProperties()
         RefreshPreview(Nothing)
 
-        App.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
         Return True
 

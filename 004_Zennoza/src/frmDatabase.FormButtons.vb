@@ -29,25 +29,25 @@ Partial Public Class frmDatabase
     '
     Private Sub CreateNewGroupLayerWithTracks()
         frmMain.Cursor = Cursors.WaitCursor
-        project.SetInfoText(project.GetLanguageValue(1037), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(1037), False)
         ' The progress range is 0 to count - 1, matching the loop index. With no selected rows,
         ' the loop never runs but the group, layer and empty waypoint object are still added.
-        project.SetProgressBar(0, GridData.SelectedRows.Count - 1, 0, False)
+        goPublic.SetProgressBar(0, GridData.SelectedRows.Count - 1, 0, False)
 
         'ADD GROUP
         Dim group As New cGroup
         ' The number is taken before Add, so with two groups present the new one is numbered 3.
-        group.Name = project.GetLanguageValue(145) & " " & (project.Groups.Count + 1).ToString
-        Dim index As Integer = project.Groups.Add(group)
+        group.Name = goPublic.GetLanguageValue(145) & " " & (goPublic.Groups.Count + 1).ToString
+        Dim index As Integer = goPublic.Groups.Add(group)
 
         'ADD LAYER
         Dim layer As New cLayer
-        layer.Name = project.GetLanguageValue(158) & " " & (group.Layers.Count + 1).ToString
+        layer.Name = goPublic.GetLanguageValue(158) & " " & (group.Layers.Count + 1).ToString
         Dim layerIndex As Integer = group.Layers.Add(layer)
 
         'ADD WAYPOINTS
         Dim newMapObjectGps As New cWpts
-        newMapObjectGps.Name = Me.Text & " " & project.GetLanguageValue(897)
+        newMapObjectGps.Name = Me.Text & " " & goPublic.GetLanguageValue(897)
         Dim mapObjectIndex As Integer = layer.MapObjects.Add(newMapObjectGps)
 
         Dim newPoint As cPoint = Nothing
@@ -56,12 +56,12 @@ Partial Public Class frmDatabase
 
         ' One path serves every record, so each pass deletes and rewrites the same file; after the
         ' loop the file on disk holds only the last record's header.
-        Dim path As String = project.TemporaryFolder & Me.Text & ".txt"
+        Dim path As String = goPublic.TemporaryFolder & Me.Text & ".txt"
         For di As Integer = 0 To GridData.SelectedRows.Count - 1
             lon = CDbl(GridData.SelectedRows(di).Cells("LON").Value)
             lat = CDbl(GridData.SelectedRows(di).Cells("LAT").Value)
 
-            alt = project.GetAltitude(100, lon, lat, False)
+            alt = goPublic.GetAltitude(100, lon, lat, False)
             newPoint = New cPoint(lon, lat, alt, False)
             newPoint.Name = CStr(GridData.SelectedRows(di).Cells("ID").Value)
 
@@ -86,22 +86,22 @@ Partial Public Class frmDatabase
             newMapObjectGps.PrepareBounds(newPoint)
 
 
-            project.Progress.Value = di
+            goPublic.Progress.Value = di
         Next
 
         ' The explorer node key joins the indexes returned by each Add. Group 2, layer 0 and
         ' object 0 give "I0_2_0_0".
         frmMain.fExplorer.PopulateProject("I0_" & index.ToString & "_" & layerIndex.ToString & "_" & mapObjectIndex.ToString & "", True)
 
-        project.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
         ' Marks the project as changed and records history only after all points are added.
-        project.ProjectSaved = False
-        project.ProjectDefault = False
-        project.Edit.RecordHistory(project.GetLanguageValue(1036, Me.Text))
+        goPublic.ProjectSaved = False
+        goPublic.ProjectDefault = False
+        goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1036, Me.Text))
 
-        project.SetInfoText("", True)
-        project.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
         frmMain.Cursor = Cursors.Default
 
     End Sub
@@ -112,31 +112,31 @@ Partial Public Class frmDatabase
     '
     Private Sub ExportToFile()
         Dim dlgSave As New SaveFileDialog
-        dlgSave.Title = project.GetLanguageValue(1030)
-        dlgSave.Filter = project.GetLanguageValue(1039)
+        dlgSave.Title = goPublic.GetLanguageValue(1030)
+        dlgSave.Filter = goPublic.GetLanguageValue(1039)
         dlgSave.FilterIndex = 1
         dlgSave.RestoreDirectory = True
         dlgSave.OverwritePrompt = True
 
-        If dlgSave.ShowDialog(project.GetMainForm) = DialogResult.OK Then
-            project.RefreshWindows()
+        If dlgSave.ShowDialog(goPublic.GetMainForm) = DialogResult.OK Then
+            goPublic.RefreshWindows()
             frmMain.Cursor = Cursors.WaitCursor
-            project.SetInfoText(project.GetLanguageValue(1038), False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1038), False)
 
-            project.SetProgressBar(0, GridData.SelectedRows.Count - 1, 0, False)
+            goPublic.SetProgressBar(0, GridData.SelectedRows.Count - 1, 0, False)
 
             Dim coordName, sec As String
             coordName = ""
             sec = ""
             ' The key is "T", the display coordinate system id, "_" and the language setting. Id 5
             ' gives "T5_" followed by the language.
-            project.GetCoordSysName("T" & project.MapScreen.DisplayCrdSysId.ToString & "_" & project.Settings.Language, coordName, sec)
+            goPublic.GetCoordSysName("T" & goPublic.MapScreen.DisplayCrdSysId.ToString & "_" & goPublic.Settings.Language, coordName, sec)
             Dim s As String = ""
 
             Dim writer As New System.IO.StreamWriter(dlgSave.FileName, False)
             ' Header columns are written in mList order, the same order the row loop reads the
             ' ATTRID_ cells.
-            s = coordName & "  " & sec & "  " & project.GetLanguageValue(970) & "  "
+            s = coordName & "  " & sec & "  " & goPublic.GetLanguageValue(970) & "  "
 
             Dim attribute As cDbAttribute = Nothing
             For n As Integer = 0 To mList.Count - 1
@@ -159,7 +159,7 @@ Partial Public Class frmDatabase
 
                 ' Converts to the display coordinate system so exported coordinates match what the
                 ' map shows.
-                project.WorldConverter.DisplayConvert(100, project.MapScreen.DisplayCrdSysId, lon, lat, strMap1, strMap2)
+                goPublic.WorldConverter.DisplayConvert(100, goPublic.MapScreen.DisplayCrdSysId, lon, lat, strMap1, strMap2)
                 s = strMap1 & ", " & strMap2 & "   " & dtDate.ToString & " "
                 For k As Integer = 0 To mList.Count - 1
                     attribute = CType(mList(k), cDbAttribute)
@@ -174,7 +174,7 @@ Partial Public Class frmDatabase
 
                 writer.WriteLine(s)
 
-                project.Progress.Value = n
+                goPublic.Progress.Value = n
 
             Next
 
@@ -183,8 +183,8 @@ Partial Public Class frmDatabase
             writer.Close()
             writer.Dispose()
 
-            project.SetInfoText("", True)
-            project.SetProgressBar(0, 0, 0, True)
+            goPublic.SetInfoText("", True)
+            goPublic.SetProgressBar(0, 0, 0, True)
             frmMain.Cursor = Cursors.Default
         End If
 
@@ -216,13 +216,13 @@ Partial Public Class frmDatabase
         ' Runs the selection handler once so widgets match the initial selection.
         GridData_SelectionChanged(sender, e)
 
-        If project.LoadingApplication = False Then
-            project.RedrawScreen(False, True, True, False, True)
+        If goPublic.LoadingApplication = False Then
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
 
         frmMain.AddToLoadedForms(Me)
 
-        Dim tMenu As DotNetMagic.Menus.MenuCommand = project.FindMenuCommand(frmMain.GetWindowsMenu, CType(Me.Tag, String))
+        Dim tMenu As DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetWindowsMenu, CType(Me.Tag, String))
         If tMenu IsNot Nothing Then
             tMenu.Checked = True
         End If
@@ -252,7 +252,7 @@ Partial Public Class frmDatabase
 
         frmMain.RemoveFromLoadedForms(CType(Me.Tag, String))
 
-        Dim tMenu As DotNetMagic.Menus.MenuCommand = project.FindMenuCommand(frmMain.GetWindowsMenu, CType(Me.Tag, String))
+        Dim tMenu As DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(frmMain.GetWindowsMenu, CType(Me.Tag, String))
         If tMenu IsNot Nothing Then
             tMenu.Checked = False
         End If
@@ -265,7 +265,7 @@ Partial Public Class frmDatabase
     '
     Private Sub btnNew_PushedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.PushedChanged
         bSearch = btnNew.Pushed
-        sbarNew.Text = project.GetLanguageValue(1034) & " " & bSearch.ToString
+        sbarNew.Text = goPublic.GetLanguageValue(1034) & " " & bSearch.ToString
         sbarNew.Refresh()
     End Sub
 
@@ -284,7 +284,7 @@ Partial Public Class frmDatabase
             sLastSQL = "-1"
             PopulateDatabase(-1)
             UpdateWidgets()
-            project.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
         frmMain.Cursor = Cursors.Default
 
@@ -306,8 +306,8 @@ Partial Public Class frmDatabase
         Dim dlg As New frmDatabaseSearch
         dlg.ConnDb = conn
         dlg.Attributes = GetAttributeList()
-        If dlg.ShowDialog(project.GetMainForm) = Windows.Forms.DialogResult.OK Then
-            project.RefreshWindows()
+        If dlg.ShowDialog(goPublic.GetMainForm) = Windows.Forms.DialogResult.OK Then
+            goPublic.RefreshWindows()
 
             bSearchActive = True
             ' The dialog's SQL is stored together with bSearchActive True before repopulating.
@@ -316,7 +316,7 @@ Partial Public Class frmDatabase
             UpdateWidgets()
 
  
-            project.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
 
         End If
         dlg.Dispose()
@@ -332,12 +332,12 @@ Partial Public Class frmDatabase
 
         Dim mCmd As DotNetMagic.Menus.MenuCommand = Nothing
 
-        mCmd = New DotNetMagic.Menus.MenuCommand(project.GetLanguageValue(1029), AddressOf ExportCommands)
+        mCmd = New DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1029), AddressOf ExportCommands)
         ' ExportCommands uses the Tag to tell the two menu entries apart.
         mCmd.Tag = "track"
         pMenu.MenuCommands.Add(mCmd)
 
-        mCmd = New DotNetMagic.Menus.MenuCommand(project.GetLanguageValue(1030), AddressOf ExportCommands)
+        mCmd = New DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1030), AddressOf ExportCommands)
         mCmd.Tag = "file"
         pMenu.MenuCommands.Add(mCmd)
 

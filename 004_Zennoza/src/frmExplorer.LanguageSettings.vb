@@ -8,101 +8,101 @@ Partial Public Class frmExplorer
     ''' and tooltip normally use the same id.
     ''' </summary>
     Private Sub LoadLanguage()
-        Me.Text = Core.GetLanguageValue(57, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(57, "", "", "", "", "", "", "")
 
         ' kategorije
-        tabProject.Title = Core.GetLanguageValue(71, "", "", "", "", "", "", "") ' project
-        tabLoadedMaps.Title = Core.GetLanguageValue(72, "", "", "", "", "", "", "") ' loaded maps
-        tabMiniMaps.Title = Core.GetLanguageValue(73, "", "", "", "", "", "", "") ' minimaps
-        tabToolbox.Title = Core.GetLanguageValue(74, "", "", "", "", "", "", "") ' toolbox
-        tabHistory.Title = Core.GetLanguageValue(922, "", "", "", "", "", "", "") ' history
+        tabProject.Title = goPublic.GetLanguageValue(71, "", "", "", "", "", "", "") ' project
+        tabLoadedMaps.Title = goPublic.GetLanguageValue(72, "", "", "", "", "", "", "") ' loaded maps
+        tabMiniMaps.Title = goPublic.GetLanguageValue(73, "", "", "", "", "", "", "") ' minimaps
+        tabToolbox.Title = goPublic.GetLanguageValue(74, "", "", "", "", "", "", "") ' toolbox
+        tabHistory.Title = goPublic.GetLanguageValue(922, "", "", "", "", "", "", "") ' history
 
-        btnProjectNewGroup.Text = Core.GetLanguageValue(87, "", "", "", "", "", "", "") ' nova grupa
-        btnProjectNewGroup.Tooltip = Core.GetLanguageValue(87, "", "", "", "", "", "", "")
-        btnProjectNewLayer.Text = Core.GetLanguageValue(88, "", "", "", "", "", "", "") ' nova layer
-        btnProjectNewLayer.Tooltip = Core.GetLanguageValue(88, "", "", "", "", "", "", "")
-        btnProjectSearch.Text = Core.GetLanguageValue(1186, "", "", "", "", "", "", "")
-        btnProjectSearch.Tooltip = Core.GetLanguageValue(1186, "", "", "", "", "", "", "")
+        btnProjectNewGroup.Text = goPublic.GetLanguageValue(87, "", "", "", "", "", "", "") ' nova grupa
+        btnProjectNewGroup.Tooltip = goPublic.GetLanguageValue(87, "", "", "", "", "", "", "")
+        btnProjectNewLayer.Text = goPublic.GetLanguageValue(88, "", "", "", "", "", "", "") ' nova layer
+        btnProjectNewLayer.Tooltip = goPublic.GetLanguageValue(88, "", "", "", "", "", "", "")
+        btnProjectSearch.Text = goPublic.GetLanguageValue(1186, "", "", "", "", "", "", "")
+        btnProjectSearch.Tooltip = goPublic.GetLanguageValue(1186, "", "", "", "", "", "", "")
         ' Ids 154 and 155 are shared by the move up/down buttons of the project, loaded maps and
         ' user maps panels.
-        btnProjectMoveUp.Text = Core.GetLanguageValue(154, "", "", "", "", "", "", "")
-        btnProjectMoveUp.Tooltip = Core.GetLanguageValue(154, "", "", "", "", "", "", "")
-        btnProjectMoveDown.Text = Core.GetLanguageValue(155, "", "", "", "", "", "", "")
-        btnProjectMoveDown.Tooltip = Core.GetLanguageValue(155, "", "", "", "", "", "", "")
-        btnShowProjectInfo.Text = Core.GetLanguageValue(1567, "", "", "", "", "", "", "") ' project info about project
-        btnShowProjectInfo.Tooltip = Core.GetLanguageValue(1567, "", "", "", "", "", "", "")
+        btnProjectMoveUp.Text = goPublic.GetLanguageValue(154, "", "", "", "", "", "", "")
+        btnProjectMoveUp.Tooltip = goPublic.GetLanguageValue(154, "", "", "", "", "", "", "")
+        btnProjectMoveDown.Text = goPublic.GetLanguageValue(155, "", "", "", "", "", "", "")
+        btnProjectMoveDown.Tooltip = goPublic.GetLanguageValue(155, "", "", "", "", "", "", "")
+        btnShowProjectInfo.Text = goPublic.GetLanguageValue(1567, "", "", "", "", "", "", "") ' project info about project
+        btnShowProjectInfo.Tooltip = goPublic.GetLanguageValue(1567, "", "", "", "", "", "", "")
 
-        btnProjectTreeView.Text = Core.GetLanguageValue(50, "", "", "", "", "", "", "") ' stablo pregled
-        btnProjectTreeView.Tooltip = Core.GetLanguageValue(50, "", "", "", "", "", "", "")
-        btnProjectContent.Text = Core.GetLanguageValue(76, "", "", "", "", "", "", "") ' sadržaj mape
-        btnProjectContent.Tooltip = Core.GetLanguageValue(76, "", "", "", "", "", "", "")
+        btnProjectTreeView.Text = goPublic.GetLanguageValue(50, "", "", "", "", "", "", "") ' stablo pregled
+        btnProjectTreeView.Tooltip = goPublic.GetLanguageValue(50, "", "", "", "", "", "", "")
+        btnProjectContent.Text = goPublic.GetLanguageValue(76, "", "", "", "", "", "", "") ' sadržaj mape
+        btnProjectContent.Tooltip = goPublic.GetLanguageValue(76, "", "", "", "", "", "", "")
         ' Id 1162 also captions the file content label under the project tree.
-        btnProjectFileContent.Text = Core.GetLanguageValue(1162, "", "", "", "", "", "", "") ' file content
-        btnProjectFileContent.Tooltip = Core.GetLanguageValue(1162, "", "", "", "", "", "", "")
-        btnProjectProperties.Text = Core.GetLanguageValue(77, "", "", "", "", "", "", "") ' svojstva
-        btnProjectProperties.Tooltip = Core.GetLanguageValue(77, "", "", "", "", "", "", "")
+        btnProjectFileContent.Text = goPublic.GetLanguageValue(1162, "", "", "", "", "", "", "") ' file content
+        btnProjectFileContent.Tooltip = goPublic.GetLanguageValue(1162, "", "", "", "", "", "", "")
+        btnProjectProperties.Text = goPublic.GetLanguageValue(77, "", "", "", "", "", "", "") ' svojstva
+        btnProjectProperties.Tooltip = goPublic.GetLanguageValue(77, "", "", "", "", "", "", "")
         ' Expand and collapse get only a caption, not a tooltip.
-        btnProjectExpand.Text = Core.GetLanguageValue(1586, "", "", "", "", "", "", "")
-        btnProjectCollapse.Text = Core.GetLanguageValue(1587, "", "", "", "", "", "", "")
+        btnProjectExpand.Text = goPublic.GetLanguageValue(1586, "", "", "", "", "", "", "")
+        btnProjectCollapse.Text = goPublic.GetLanguageValue(1587, "", "", "", "", "", "", "")
 
         ' lista datoteke dole
-        lbFileContent.Text = Core.GetLanguageValue(1162, "", "", "", "", "", "", "")
+        lbFileContent.Text = goPublic.GetLanguageValue(1162, "", "", "", "", "", "", "")
 
         ' učitane mape
-        btnLMapsOpen.Text = Core.GetLanguageValue(1282, "", "", "", "", "", "", "") ' ubaci mapu
-        btnLMapsOpen.Tooltip = Core.GetLanguageValue(1282, "", "", "", "", "", "", "")
-        btnLMapsSave.Text = Core.GetLanguageValue(1283, "", "", "", "", "", "", "") ' snimi mapu
-        btnLMapsSave.Tooltip = Core.GetLanguageValue(1283, "", "", "", "", "", "", "")
+        btnLMapsOpen.Text = goPublic.GetLanguageValue(1282, "", "", "", "", "", "", "") ' ubaci mapu
+        btnLMapsOpen.Tooltip = goPublic.GetLanguageValue(1282, "", "", "", "", "", "", "")
+        btnLMapsSave.Text = goPublic.GetLanguageValue(1283, "", "", "", "", "", "", "") ' snimi mapu
+        btnLMapsSave.Tooltip = goPublic.GetLanguageValue(1283, "", "", "", "", "", "", "")
         ' Unlike the other buttons, the transfer button takes its tooltip from a separate id
         ' (1603), not from its caption id.
-        btnLMapsTransferMaps.Text = Core.GetLanguageValue(1602, "", "", "", "", "", "", "") 'upload maps to qwms
-        btnLMapsTransferMaps.Tooltip = Core.GetLanguageValue(1603, "", "", "", "", "", "", "")
-        btnLMapsCenterMap.Text = Core.GetLanguageValue(79, "", "", "", "", "", "", "") ' prikaži cijelu mapu
-        btnLMapsCenterMap.Tooltip = Core.GetLanguageValue(79, "", "", "", "", "", "", "")
-        btnLMapsOriginalZoom.Text = Core.GetLanguageValue(80, "", "", "", "", "", "", "") ' originalni zoom
-        btnLMapsOriginalZoom.Tooltip = Core.GetLanguageValue(80, "", "", "", "", "", "", "")
-        btnLMapsUnload.Text = Core.GetLanguageValue(78, "", "", "", "", "", "", "") ' makni mapu
-        btnLMapsUnload.Tooltip = Core.GetLanguageValue(78, "", "", "", "", "", "", "")
-        btnLMapsMoveUp.Text = Core.GetLanguageValue(154, "", "", "", "", "", "", "") ' pomakni mapu gore
-        btnLMapsMoveUp.Tooltip = Core.GetLanguageValue(154, "", "", "", "", "", "", "")
-        btnLMapsMoveDown.Text = Core.GetLanguageValue(155, "", "", "", "", "", "", "") ' pomakni dolje
-        btnLMapsMoveDown.Tooltip = Core.GetLanguageValue(155, "", "", "", "", "", "", "")
-        btnLMapsMapLegend.Text = Core.GetLanguageValue(1279, "", "", "", "", "", "", "") ' izrauj legendu
-        btnLMapsMapLegend.Tooltip = Core.GetLanguageValue(1279, "", "", "", "", "", "", "")
-        btnLMapsUMaps.Text = Core.GetLanguageValue(1122, "", "", "", "", "", "", "") ' pregled kartografske baze
-        btnLMapsUMaps.Tooltip = Core.GetLanguageValue(1122, "", "", "", "", "", "", "")
+        btnLMapsTransferMaps.Text = goPublic.GetLanguageValue(1602, "", "", "", "", "", "", "") 'upload maps to qwms
+        btnLMapsTransferMaps.Tooltip = goPublic.GetLanguageValue(1603, "", "", "", "", "", "", "")
+        btnLMapsCenterMap.Text = goPublic.GetLanguageValue(79, "", "", "", "", "", "", "") ' prikaži cijelu mapu
+        btnLMapsCenterMap.Tooltip = goPublic.GetLanguageValue(79, "", "", "", "", "", "", "")
+        btnLMapsOriginalZoom.Text = goPublic.GetLanguageValue(80, "", "", "", "", "", "", "") ' originalni zoom
+        btnLMapsOriginalZoom.Tooltip = goPublic.GetLanguageValue(80, "", "", "", "", "", "", "")
+        btnLMapsUnload.Text = goPublic.GetLanguageValue(78, "", "", "", "", "", "", "") ' makni mapu
+        btnLMapsUnload.Tooltip = goPublic.GetLanguageValue(78, "", "", "", "", "", "", "")
+        btnLMapsMoveUp.Text = goPublic.GetLanguageValue(154, "", "", "", "", "", "", "") ' pomakni mapu gore
+        btnLMapsMoveUp.Tooltip = goPublic.GetLanguageValue(154, "", "", "", "", "", "", "")
+        btnLMapsMoveDown.Text = goPublic.GetLanguageValue(155, "", "", "", "", "", "", "") ' pomakni dolje
+        btnLMapsMoveDown.Tooltip = goPublic.GetLanguageValue(155, "", "", "", "", "", "", "")
+        btnLMapsMapLegend.Text = goPublic.GetLanguageValue(1279, "", "", "", "", "", "", "") ' izrauj legendu
+        btnLMapsMapLegend.Tooltip = goPublic.GetLanguageValue(1279, "", "", "", "", "", "", "")
+        btnLMapsUMaps.Text = goPublic.GetLanguageValue(1122, "", "", "", "", "", "", "") ' pregled kartografske baze
+        btnLMapsUMaps.Tooltip = goPublic.GetLanguageValue(1122, "", "", "", "", "", "", "")
         ' Id 77 is shared with the project properties button.
-        btnLMapsProperties.Text = Core.GetLanguageValue(77, "", "", "", "", "", "", "") ' svojstva
-        btnLMapsProperties.Tooltip = Core.GetLanguageValue(77, "", "", "", "", "", "", "")
+        btnLMapsProperties.Text = goPublic.GetLanguageValue(77, "", "", "", "", "", "", "") ' svojstva
+        btnLMapsProperties.Tooltip = goPublic.GetLanguageValue(77, "", "", "", "", "", "", "")
 
         ' pregled mapa
-        btnUserMapsImport.Text = Core.GetLanguageValue(1108, "", "", "", "", "", "", "")
-        btnUserMapsImport.Tooltip = Core.GetLanguageValue(1108, "", "", "", "", "", "", "") ' 1108 Pridruži mapu
-        btnUserMapsCenter.Text = Core.GetLanguageValue(1123, "", "", "", "", "", "", "")
-        btnUserMapsCenter.Tooltip = Core.GetLanguageValue(1123, "", "", "", "", "", "", "") ' 1123 Centriraj mapu
-        btnUserMapsUnload.Text = Core.GetLanguageValue(1124, "", "", "", "", "", "", "")
-        btnUserMapsUnload.Tooltip = Core.GetLanguageValue(1124, "", "", "", "", "", "", "") ' 1124 Makni mapu
-        btnCalibrationTool.Text = Core.GetLanguageValue(1228, "", "", "", "", "", "", "")
-        btnCalibrationTool.Tooltip = Core.GetLanguageValue(1228, "", "", "", "", "", "", "") ' 1228 Kalibriraj mapu
-        btnLMapsDrawMapsTilesAreas.Text = Core.GetLanguageValue(1444, "", "", "", "", "", "", "") ' Nacrtaj područje LMap (tuš) na PRM
-        btnLMapsDrawMapsTilesAreas.Tooltip = Core.GetLanguageValue(1444, "", "", "", "", "", "", "")
-        btnUserMapsMoveUp.Text = Core.GetLanguageValue(154, "", "", "", "", "", "", "") ' pomakni gore
-        btnUserMapsMoveUp.Tooltip = Core.GetLanguageValue(154, "", "", "", "", "", "", "")
-        btnUserMapsMoveDown.Text = Core.GetLanguageValue(155, "", "", "", "", "", "", "") ' pomakni dolje
-        btnUserMapsMoveDown.Tooltip = Core.GetLanguageValue(155, "", "", "", "", "", "", "")
+        btnUserMapsImport.Text = goPublic.GetLanguageValue(1108, "", "", "", "", "", "", "")
+        btnUserMapsImport.Tooltip = goPublic.GetLanguageValue(1108, "", "", "", "", "", "", "") ' 1108 Pridruži mapu
+        btnUserMapsCenter.Text = goPublic.GetLanguageValue(1123, "", "", "", "", "", "", "")
+        btnUserMapsCenter.Tooltip = goPublic.GetLanguageValue(1123, "", "", "", "", "", "", "") ' 1123 Centriraj mapu
+        btnUserMapsUnload.Text = goPublic.GetLanguageValue(1124, "", "", "", "", "", "", "")
+        btnUserMapsUnload.Tooltip = goPublic.GetLanguageValue(1124, "", "", "", "", "", "", "") ' 1124 Makni mapu
+        btnCalibrationTool.Text = goPublic.GetLanguageValue(1228, "", "", "", "", "", "", "")
+        btnCalibrationTool.Tooltip = goPublic.GetLanguageValue(1228, "", "", "", "", "", "", "") ' 1228 Kalibriraj mapu
+        btnLMapsDrawMapsTilesAreas.Text = goPublic.GetLanguageValue(1444, "", "", "", "", "", "", "") ' Nacrtaj područje LMap (tuš) na PRM
+        btnLMapsDrawMapsTilesAreas.Tooltip = goPublic.GetLanguageValue(1444, "", "", "", "", "", "", "")
+        btnUserMapsMoveUp.Text = goPublic.GetLanguageValue(154, "", "", "", "", "", "", "") ' pomakni gore
+        btnUserMapsMoveUp.Tooltip = goPublic.GetLanguageValue(154, "", "", "", "", "", "", "")
+        btnUserMapsMoveDown.Text = goPublic.GetLanguageValue(155, "", "", "", "", "", "", "") ' pomakni dolje
+        btnUserMapsMoveDown.Tooltip = goPublic.GetLanguageValue(155, "", "", "", "", "", "", "")
 
-        Me.btnUserMaps.Text = Core.GetLanguageValue(81, "", "", "", "", "", "", "")
-        Me.btnResFiles.Text = Core.GetLanguageValue(82, "", "", "", "", "", "", "") ' resource files
+        Me.btnUserMaps.Text = goPublic.GetLanguageValue(81, "", "", "", "", "", "", "")
+        Me.btnResFiles.Text = goPublic.GetLanguageValue(82, "", "", "", "", "", "", "") ' resource files
 
         ' povijest
-        btnUndo.Text = Core.GetLanguageValue(51, "", "", "", "", "", "", "") ' poništi
-        btnUndo.Tooltip = Core.GetLanguageValue(51, "", "", "", "", "", "", "")
-        btnRedo.Text = Core.GetLanguageValue(52, "", "", "", "", "", "", "") ' ponovi
-        btnRedo.Tooltip = Core.GetLanguageValue(52, "", "", "", "", "", "", "")
-        btnClear.Text = Core.GetLanguageValue(326, "", "", "", "", "", "", "") ' očisti
-        btnClear.Tooltip = Core.GetLanguageValue(326, "", "", "", "", "", "", "")
-        btnHistoryOnOff.Text = Core.GetLanguageValue(366, "", "", "", "", "", "", "") ' uključi/isključi
-        btnHistoryOnOff.Tooltip = Core.GetLanguageValue(366, "", "", "", "", "", "", "")
+        btnUndo.Text = goPublic.GetLanguageValue(51, "", "", "", "", "", "", "") ' poništi
+        btnUndo.Tooltip = goPublic.GetLanguageValue(51, "", "", "", "", "", "", "")
+        btnRedo.Text = goPublic.GetLanguageValue(52, "", "", "", "", "", "", "") ' ponovi
+        btnRedo.Tooltip = goPublic.GetLanguageValue(52, "", "", "", "", "", "", "")
+        btnClear.Text = goPublic.GetLanguageValue(326, "", "", "", "", "", "", "") ' očisti
+        btnClear.Tooltip = goPublic.GetLanguageValue(326, "", "", "", "", "", "", "")
+        btnHistoryOnOff.Text = goPublic.GetLanguageValue(366, "", "", "", "", "", "", "") ' uključi/isključi
+        btnHistoryOnOff.Tooltip = goPublic.GetLanguageValue(366, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub LoadSettingsEx()
@@ -111,7 +111,7 @@ Partial Public Class frmExplorer
 
         ' When no saved settings exist the method returns here, so the button states and file list
         ' visibility below are not synced and keep their designer values.
-        If Not Core.Settings.LoadFormSettingsEx(Me.Name, als) Then Return
+        If Not goPublic.Settings.LoadFormSettingsEx(Me.Name, als) Then Return
 
         ' Entries are read by position, not by name. Index 0 to 12 must follow the order
         ' SaveSettingsEx adds them in. If any step throws, the remaining entries are skipped, but
@@ -181,7 +181,7 @@ Partial Public Class frmExplorer
             End If
 
         Catch ex As Exception
-            Core.LogError(CStr(Core.Script.Name), CStr(Core.Script.Version), "frmExplorer", "LoadSettingsEx", "", ex.Message, "", False)
+            goPublic.LogError(CStr(goPublic.Script.Name), CStr(goPublic.Script.Version), "frmExplorer", "LoadSettingsEx", "", ex.Message, "", False)
         End Try
 
         ' The toggle buttons are set from the panels' actual state after the restore. They
@@ -249,7 +249,7 @@ Partial Public Class frmExplorer
         sSet.Value = scLMapsMain.SplitterDistance.ToString
         als.Add(sSet)
 
-        Core.Settings.SaveFormSettingsEx(Me.Name, als)
+        goPublic.Settings.SaveFormSettingsEx(Me.Name, als)
     End Sub
 
 

@@ -40,24 +40,24 @@ Partial Public Class frmExplorer
         If Not Visible Then Exit Sub
         If Not tabMiniMaps.Selected Then Exit Sub
 
-        If Project.Settings.MiniMapKey = KeyTypes.None Then Exit Sub
+        If goPublic.Settings.MiniMapKey = KeyTypes.None Then Exit Sub
 
         ' Dragging is switched off before the centre is moved.
-        Project.DragMapActive = False
+        goPublic.DragMapActive = False
 
         Dim x As Double
         Dim y As Double
 
         InvertCoordinate(e.X, e.Y, x, y)
 
-        Project.MapScreen.Xc = x
-        Project.MapScreen.Yc = y
+        goPublic.MapScreen.Xc = x
+        goPublic.MapScreen.Yc = y
 
         ' X1..Y2 are recalculated from the new centre before the redraw, so the view box matches
         ' the click.
-        Project.CalculateMapScreenCoordinates()
+        goPublic.CalculateMapScreenCoordinates()
 
-        Project.RedrawScreen(True, True, True, True, True)
+        goPublic.RedrawScreen(True, True, True, True, True)
 
     End Sub
 
@@ -68,14 +68,14 @@ Partial Public Class frmExplorer
 
         ' With no mini-map chosen, the box fills the tab in the control colour and nothing is
         ' drawn.
-        If Project.Settings.MiniMapKey = KeyTypes.None Then
+        If goPublic.Settings.MiniMapKey = KeyTypes.None Then
 
             picMiniMap.Dock = DockStyle.Fill
             picMiniMap.BackColor = Color.FromKnownColor(KnownColor.Control)
 
         Else
 
-            If Not Project.Settings.MiniMapStretch Then
+            If Not goPublic.Settings.MiniMapStretch Then
 
                 picMiniMap.Dock = DockStyle.None
                 picMiniMap.BackColor = Color.White
@@ -120,7 +120,7 @@ Partial Public Class frmExplorer
 
             e.Graphics.Clear(Color.FromKnownColor(KnownColor.Window))
 
-            If Project.Settings.MiniMapKey = KeyTypes.None Then Exit Sub
+            If goPublic.Settings.MiniMapKey = KeyTypes.None Then Exit Sub
             If mMiniMap.bmp Is Nothing Then Exit Sub
 
             e.Graphics.DrawImage(mMiniMap.bmp, 0, 0, picMiniMap.ClientSize.Width, picMiniMap.ClientSize.Height)
@@ -133,9 +133,9 @@ Partial Public Class frmExplorer
             Dim ycc As Single
 
             ' Convert all coordinates to minimap screen
-            ConvertCoordinate(Project.MapScreen.X1, Project.MapScreen.Y1, xul, yul)
-            ConvertCoordinate(Project.MapScreen.X2, Project.MapScreen.Y2, xlr, ylr)
-            ConvertCoordinate(Project.MapScreen.Xc, Project.MapScreen.Yc, xcc, ycc)
+            ConvertCoordinate(goPublic.MapScreen.X1, goPublic.MapScreen.Y1, xul, yul)
+            ConvertCoordinate(goPublic.MapScreen.X2, goPublic.MapScreen.Y2, xlr, ylr)
+            ConvertCoordinate(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, xcc, ycc)
 
             ' Compute screen width and height
             Dim sw As Single = Math.Abs(xul - xlr)
@@ -193,11 +193,11 @@ Partial Public Class frmExplorer
 
             Case "MapBackgroundColor"
                 ' Only the background colour changes, so no redraw is needed.
-                frmMain.picMap.BackColor = Project.MapScreen.MapBackgroundColor
+                frmMain.picMap.BackColor = goPublic.MapScreen.MapBackgroundColor
 
             Case "SpatialFilterWindowSize", "MapBrightness"
 
-                Project.RedrawScreen(True, True, True, True, True)
+                goPublic.RedrawScreen(True, True, True, True, True)
 
             Case "MouseCursor"
 
@@ -205,10 +205,10 @@ Partial Public Class frmExplorer
 
             Case "SyncMouseToColor"
 
-                frmMain.fSyncMouseToColor.Visible = Project.MapScreen.SyncMouseToColor
+                frmMain.fSyncMouseToColor.Visible = goPublic.MapScreen.SyncMouseToColor
                 ' Turning syncing off also ends any colour pick in progress.
-                If Not Project.MapScreen.SyncMouseToColor Then
-                    Project.SyncMouseToColorActive = False
+                If Not goPublic.MapScreen.SyncMouseToColor Then
+                    goPublic.SyncMouseToColorActive = False
                     frmMain.fSyncMouseToColor.EndPickColorAction()
                 End If
 
@@ -217,7 +217,7 @@ Partial Public Class frmExplorer
                     "ItemVertexSize",
                     "SelectionSize"
 
-                Project.RedrawScreen(True, True, True, True, True)
+                goPublic.RedrawScreen(True, True, True, True, True)
 
             Case "TrackBackNumPoints",
                     "TrackBackColorMode",
@@ -232,7 +232,7 @@ Partial Public Class frmExplorer
                     "CurrentPointMarkerSize"
 
                 ' These settings use a smaller redraw than the group above.
-                Project.RedrawScreen(True, False, False, False, True)
+                goPublic.RedrawScreen(True, False, False, False, True)
 
         End Select
 
@@ -242,52 +242,52 @@ Partial Public Class frmExplorer
     End Sub
 
     Private Sub btnUndo_Click(sender As Object, e As EventArgs) Handles btnUndo.Click
-        Project.Edit.Action(EditActions.Undo)
+        goPublic.Edit.Action(EditActions.Undo)
     End Sub
 
     Private Sub btnRedo_Click(sender As Object, e As EventArgs) Handles btnRedo.Click
-        Project.Edit.Action(EditActions.Redo)
+        goPublic.Edit.Action(EditActions.Redo)
     End Sub
 
     Private Sub btnClear_Click(sender As Object, e As EventArgs) Handles btnClear.Click
         Dim r As DialogResult
         ' Clearing the history defaults to Yes.
-        r = MessageBox.Show(Project.GetLanguageValue(324, "", "", "", "", "", "", ""), Project.Script.EOL + Project.GetLanguageValue(325, "", "", "", "", "", "", ""), _
+        r = MessageBox.Show(goPublic.GetLanguageValue(324, "", "", "", "", "", "", ""), goPublic.Script.EOL + goPublic.GetLanguageValue(325, "", "", "", "", "", "", ""), _
                             MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If r <> DialogResult.Yes Then Exit Sub
-        Project.Edit.ClearHistory()
+        goPublic.Edit.ClearHistory()
     End Sub
 
     Private Sub btnHistoryOnOff_Click(sender As Object, e As EventArgs) Handles btnHistoryOnOff.Click
         ' Only switching history off asks for confirmation, with No as the default.
-        If Project.Settings.ProjectHistoryEnabled Then
-            Dim msg As DialogResult = MessageBox.Show(Project.GetLanguageValue(367, "", "", "", "", "", "", ""), _
-                                                      Project.Script.EOL + Project.GetLanguageValue(368, "", "", "", "", "", "", ""), _
+        If goPublic.Settings.ProjectHistoryEnabled Then
+            Dim msg As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(367, "", "", "", "", "", "", ""), _
+                                                      goPublic.Script.EOL + goPublic.GetLanguageValue(368, "", "", "", "", "", "", ""), _
                                                       MessageBoxButtons.YesNo, _
                                                       MessageBoxIcon.Question, _
                                                       MessageBoxDefaultButton.Button2)
             If msg <> DialogResult.Yes Then Exit Sub
-            Project.Settings.ProjectHistoryEnabled = False
-            btnHistoryOnOff.Image = Project.ImageCancel
-            Project.Edit.EnableUndoRedo(False, False)
+            goPublic.Settings.ProjectHistoryEnabled = False
+            btnHistoryOnOff.Image = goPublic.ImageCancel
+            goPublic.Edit.EnableUndoRedo(False, False)
             btnClear.Enabled = False
             Me.Refresh()
         Else
-            Project.Settings.ProjectHistoryEnabled = True
-            btnHistoryOnOff.Image = Project.ImageOK
+            goPublic.Settings.ProjectHistoryEnabled = True
+            btnHistoryOnOff.Image = goPublic.ImageOK
         End If
-        lstHistory.Enabled = Project.Settings.ProjectHistoryEnabled
+        lstHistory.Enabled = goPublic.Settings.ProjectHistoryEnabled
         ' Both switching off and switching on clear the existing history.
-        Project.Edit.ClearHistory()
+        goPublic.Edit.ClearHistory()
     End Sub
 
     Private Sub lstHistory_DoubleClick(sender As Object, e As EventArgs) Handles lstHistory.DoubleClick
         ' SelectedIndex is -1 when no entry is selected.
         If lstHistory.SelectedIndex < 0 Then Exit Sub
         frmMain.Cursor = Cursors.WaitCursor
-        Project.SetInfoText(Project.GetLanguageValue(319, "", "", "", "", "", "", ""), False)
-        Project.Edit.GetHistory(lstHistory.SelectedIndex)
-        Project.SetInfoText("", True)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(319, "", "", "", "", "", "", ""), False)
+        goPublic.Edit.GetHistory(lstHistory.SelectedIndex)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
     End Sub
 

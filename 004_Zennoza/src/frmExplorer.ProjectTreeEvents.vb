@@ -32,10 +32,10 @@ Partial Class frmExplorer
             If Not o Is Nothing Then o.Expanded = False
 
             ' Set the project saved flag
-            Main.ProjectSaved = False
+            goPublic.ProjectSaved = False
 
             ' Set the project default name flag
-            Main.ProjectDefault = False
+            goPublic.ProjectDefault = False
 
         End With
     End Sub
@@ -50,10 +50,10 @@ Partial Class frmExplorer
             If Not o Is Nothing Then o.Expanded = True
 
             ' Set the project saved flag
-            Main.ProjectSaved = False
+            goPublic.ProjectSaved = False
 
             ' Set the project default name flag
-            Main.ProjectDefault = False
+            goPublic.ProjectDefault = False
 
         End With
     End Sub
@@ -78,7 +78,7 @@ Partial Class frmExplorer
 
             ' The map is centred on the object's first point; an object without points is ignored.
             If MpO.Points.Count > 0 Then P = MpO.Points(0)
-            If Not P Is Nothing Then Main.CenterMap(100, P.Longitude, P.Latitude, True)
+            If Not P Is Nothing Then goPublic.CenterMap(100, P.Longitude, P.Latitude, True)
 
         End With
     End Sub
@@ -89,7 +89,7 @@ Partial Class frmExplorer
             If e.Button = System.Windows.Forms.MouseButtons.Right Then
 
                 ' Uses the project selection, so the menu acts on what is selected in this tree.
-                Main.CreateMapObjectsRightClickMenu(Main.SelectionProject, False, sender, e)
+                goPublic.CreateMapObjectsRightClickMenu(goPublic.SelectionProject, False, sender, e)
 
             End If
 
@@ -104,7 +104,7 @@ Partial Class frmExplorer
                 Exit Sub
             End If
 
-            If Main.SelectionProject.Count < 1 Then
+            If goPublic.SelectionProject.Count < 1 Then
                 e.Effect = DragDropEffects.None
                 Exit Sub
             End If
@@ -118,15 +118,15 @@ Partial Class frmExplorer
 
             ' Only the first selected item decides the source node and kind; the rest of the
             ' selection is assumed to match it.
-            Select Case Main.SelectionProject(0).GetType.Name
+            Select Case goPublic.SelectionProject(0).GetType.Name
                 Case "cGroup"
-                    GpO = Main.SelectionProject(0)
+                    GpO = goPublic.SelectionProject(0)
                     SourceNode = GpO.ProjectNode
                 Case "cLayer"
-                    LyO = Main.SelectionProject(0)
+                    LyO = goPublic.SelectionProject(0)
                     SourceNode = LyO.ProjectNode
                 Case Else
-                    MpO = Main.SelectionProject(0)
+                    MpO = goPublic.SelectionProject(0)
                     SourceNode = MpO.ProjectNode
             End Select
 
@@ -185,16 +185,16 @@ Partial Class frmExplorer
         With Me
 
             Me.Cursor = Cursors.WaitCursor
-            Main.SetInfoText(Main.GetLanguageValue(632, "", "", "", "", "", "", ""), False)
-            Main.MapObjectTools.DeactiveActiveMapObject(False, False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(632, "", "", "", "", "", "", ""), False)
+            goPublic.MapObjectTools.DeactiveActiveMapObject(False, False)
 
             If Node Is Nothing Then
                 e.Effect = DragDropEffects.None
 
-            ElseIf Main.SelectionProject Is Nothing Then
+            ElseIf goPublic.SelectionProject Is Nothing Then
                 e.Effect = DragDropEffects.None
 
-            ElseIf Main.SelectionProject.Count < 1 Then
+            ElseIf goPublic.SelectionProject.Count < 1 Then
                 e.Effect = DragDropEffects.None
 
             Else
@@ -209,11 +209,11 @@ Partial Class frmExplorer
                     Dim Clon As ArrayList = Nothing
                     ' The first selected item decides which clone routine handles the whole
                     ' selection.
-                    Select Case Main.SelectionProject(0).GetType.Name
-                        Case "cGroup" : Clon = Main.CloneGroups(Main.SelectionProject)
-                        Case "cLayer" : Clon = Main.CloneLayers(Main.SelectionProject)
-                        Case "cPoint" : Clon = Main.ClonePoints(Main.SelectionProject)
-                        Case Else : Clon = Main.CloneMapObjects(Main.SelectionProject)
+                    Select Case goPublic.SelectionProject(0).GetType.Name
+                        Case "cGroup" : Clon = goPublic.CloneGroups(goPublic.SelectionProject)
+                        Case "cLayer" : Clon = goPublic.CloneLayers(goPublic.SelectionProject)
+                        Case "cPoint" : Clon = goPublic.ClonePoints(goPublic.SelectionProject)
+                        Case Else : Clon = goPublic.CloneMapObjects(goPublic.SelectionProject)
                     End Select
 
                     ' Delete clipboard
@@ -305,16 +305,16 @@ Partial Class frmExplorer
                     ' Refresh project & map
                     PopulateProject(Node.Key, False)
                     treeProject_AfterSelect(Nothing, Nothing)
-                    Main.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
 
                     ' Set the project saved flag
-                    Main.ProjectSaved = False
+                    goPublic.ProjectSaved = False
 
                     ' Set the project default name flag
-                    Main.ProjectDefault = False
+                    goPublic.ProjectDefault = False
 
                     ' Record event into history
-                    Main.Edit.RecordHistory(Main.GetLanguageValue(633, "", "", "", "", "", "", ""))
+                    goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(633, "", "", "", "", "", "", ""))
 
                 End If
 
@@ -324,7 +324,7 @@ Partial Class frmExplorer
 
         ' Runs on every path, so the busy text and wait cursor set at the start are always
         ' cleared.
-        Main.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -333,7 +333,7 @@ Partial Class frmExplorer
         With Me
 
             Dim MapObjectIndex As Integer = 0
-            Dim GpO As cGroup = Main.MapObjectTools.CreateGroup(MapObjectIndex, 0)
+            Dim GpO As cGroup = goPublic.MapObjectTools.CreateGroup(MapObjectIndex, 0)
 
         End With
     End Sub
@@ -345,13 +345,13 @@ Partial Class frmExplorer
             Dim NI As sObjectInfo = Nothing
             ' With a single group, the new layer goes there without needing a selection.
             ' Otherwise, the group comes from the selected node.
-            If Main.Groups.Count = 1 Then
+            If goPublic.Groups.Count = 1 Then
                 NI.GroupIndex = 0
             Else
 
                 If treeProject.SelectedNode Is Nothing Then
 
-                    MessageBox.Show(Main.GetLanguageValue(182, "", "", "", "", "", "", ""), Main.Script.ProgramName + Main.GetLanguageValue(183, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(goPublic.GetLanguageValue(182, "", "", "", "", "", "", ""), goPublic.Script.ProgramName + goPublic.GetLanguageValue(183, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Sub
 
                 Else
@@ -363,15 +363,15 @@ Partial Class frmExplorer
             End If
 
             ' Make sure the layer is allowed in this position
-            Dim GpO As cGroup = Main.Groups(NI.GroupIndex)
+            Dim GpO As cGroup = goPublic.Groups(NI.GroupIndex)
 
             If GpO.Copyright > 0 Then
-                MessageBox.Show(Main.GetLanguageValue(300, "", "", "", "", "", "", ""), Main.Script.ProgramName + Main.GetLanguageValue(183, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(goPublic.GetLanguageValue(300, "", "", "", "", "", "", ""), goPublic.Script.ProgramName + goPublic.GetLanguageValue(183, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
 
             Dim MapObjectIndex As Integer
-            Dim LyO As cLayer = Main.MapObjectTools.CreateLayer(NI.GroupIndex, MapObjectIndex, 0)
+            Dim LyO As cLayer = goPublic.MapObjectTools.CreateLayer(NI.GroupIndex, MapObjectIndex, 0)
 
         End With
     End Sub
@@ -382,7 +382,7 @@ Partial Class frmExplorer
             Dim i As New frmProjectSearch
 
             ' The dialog opens only when PrepareSearch succeeds.
-            If i.PrepareSearch Then i.ShowDialog(Main.GetMainForm)
+            If i.PrepareSearch Then i.ShowDialog(goPublic.GetMainForm)
 
             ' ShowDialog does not dispose the form, so it is disposed here on both paths.
             i.Dispose()

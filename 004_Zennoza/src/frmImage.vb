@@ -13,9 +13,9 @@ Public Class frmImage
     End Sub
 
     Private Sub frmImage_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        btnBrowse.Text = App.GetLanguageValue(663, "", "", "", "", "", "", "")
-        btnClear.Text = App.GetLanguageValue(1331, "", "", "", "", "", "", "")
-        btnClose.Text = App.GetLanguageValue(215, "", "", "", "", "", "", "")
+        btnBrowse.Text = goPublic.GetLanguageValue(663, "", "", "", "", "", "", "")
+        btnClear.Text = goPublic.GetLanguageValue(1331, "", "", "", "", "", "", "")
+        btnClose.Text = goPublic.GetLanguageValue(215, "", "", "", "", "", "", "")
         If (ImageProperty IsNot Nothing) Then
             lbImage.Image = ImageProperty
             btnClear.Enabled = True
@@ -33,46 +33,46 @@ Public Class frmImage
     Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Dim dlg As New OpenFileDialog
 
-        dlg.Title = App.GetLanguageValue(664, "", "", "", "", "", "", "")
-        dlg.Filter = App.GetLanguageValue(665, "", "", "", "", "", "", "")
+        dlg.Title = goPublic.GetLanguageValue(664, "", "", "", "", "", "", "")
+        dlg.Filter = goPublic.GetLanguageValue(665, "", "", "", "", "", "", "")
         dlg.FilterIndex = 1
-        dlg.InitialDirectory = App.Settings.LastFolderBrowseImage
-        dlg.RestoreDirectory = Not Directory.Exists(App.Settings.LastFolderBrowseImage)
+        dlg.InitialDirectory = goPublic.Settings.LastFolderBrowseImage
+        dlg.RestoreDirectory = Not Directory.Exists(goPublic.Settings.LastFolderBrowseImage)
 
         If (dlg.ShowDialog(Me) = DialogResult.OK) Then
-            App.Settings.LastFolderBrowseImage = Path.GetDirectoryName(dlg.FileName)
+            goPublic.Settings.LastFolderBrowseImage = Path.GetDirectoryName(dlg.FileName)
             Me.Cursor = Cursors.WaitCursor
             ' Cleared before reading so a failed load never leaves bytes or a name from an earlier
             ' pick.
-            App.ImagePropertyTag = Nothing
-            App.ImageBytes = Nothing
+            goPublic.ImagePropertyTag = Nothing
+            goPublic.ImageBytes = Nothing
             Dim fs As FileStream = Nothing
             Try
                 fs = New FileStream(dlg.FileName, FileMode.Open, FileAccess.Read)
                 ' A file longer than Int32.MaxValue fails CInt inside the Try and takes the error
                 ' path.
-                ReDim App.ImageBytes(CInt(fs.Length) - 1)
-                fs.Read(App.ImageBytes, 0, App.ImageBytes.Length)
+                ReDim goPublic.ImageBytes(CInt(fs.Length) - 1)
+                fs.Read(goPublic.ImageBytes, 0, goPublic.ImageBytes.Length)
                 fs.Close()
                 fs.Dispose()
                 fs = Nothing
             Catch ex As Exception
-                App.LogError(App.Script.MSG, App.Script.GetModuleAndProcAndLine, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.FullName, "(Browse)", "", ex.Message, dlg.FileName, False)
-                MessageBox.Show(App.GetLanguageValue(666, "", "", "", "", "", "", ""), App.Script.MSG + App.GetLanguageValue(1332, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                App.ImagePropertyTag = Nothing
-                App.ImageBytes = Nothing
+                goPublic.LogError(goPublic.Script.MSG, goPublic.Script.GetModuleAndProcAndLine, System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.FullName, "(Browse)", "", ex.Message, dlg.FileName, False)
+                MessageBox.Show(goPublic.GetLanguageValue(666, "", "", "", "", "", "", ""), goPublic.Script.MSG + goPublic.GetLanguageValue(1332, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.ImagePropertyTag = Nothing
+                goPublic.ImageBytes = Nothing
                 ' Skips decoding but still disposes the dialog and restores the cursor.
                 GoTo Finish
             End Try
-            ImageProperty = App.ByteArrayToImageEx(App.ImageBytes)
+            ImageProperty = goPublic.ByteArrayToImageEx(goPublic.ImageBytes)
             ' Nothing counts as an undecodable file and gets the same message as a read failure.
             If (ImageProperty Is Nothing) Then
-                MessageBox.Show(App.GetLanguageValue(666, "", "", "", "", "", "", ""), App.Script.MSG + App.GetLanguageValue(1332, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                App.ImagePropertyTag = Nothing
-                App.ImageBytes = Nothing
+                MessageBox.Show(goPublic.GetLanguageValue(666, "", "", "", "", "", "", ""), goPublic.Script.MSG + goPublic.GetLanguageValue(1332, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.ImagePropertyTag = Nothing
+                goPublic.ImageBytes = Nothing
             Else
                 ' Only the file name is kept, not its folder.
-                App.ImagePropertyTag = Path.GetFileName(dlg.FileName)
+                goPublic.ImagePropertyTag = Path.GetFileName(dlg.FileName)
                 lbImage.Image = ImageProperty
                 btnClear.Enabled = True
             End If
@@ -88,8 +88,8 @@ Finish:
             ' ImageProperty.
             ImageProperty.Dispose()
             ImageProperty = Nothing
-            App.ImagePropertyTag = Nothing
-            App.ImageBytes = Nothing
+            goPublic.ImagePropertyTag = Nothing
+            goPublic.ImageBytes = Nothing
             lbImage.Image = Nothing
             btnClear.Enabled = False
         End If

@@ -40,7 +40,7 @@ Partial Public Class frmMain
                     PluginAssembly = System.Reflection.Assembly.LoadFrom(PluginArray(idx).AssemblyPath)
                     PluginFormType = PluginAssembly.GetType(assemblyString, False, True)
                     PluginForm = Activator.CreateInstance(PluginFormType)
-                    Dim Wrapper As New cWrapper(Main)
+                    Dim Wrapper As New cWrapper(goPublic)
                     PluginArray(idx).Instance = PluginForm
                     ' Both calls are late-bound, so the plugin type must expose a settable Wrapper
                     ' property and a Run method. A missing member throws and ends in the Catch.
@@ -64,7 +64,7 @@ Partial Public Class frmMain
             ' Reflection and late-bound calls wrap exceptions thrown inside the plugin, so the
             ' inner message names the plugin's own error.
             Dim ErrMsg As String = If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ex.Message)
-            Main.LogError(Main.Script.Name, Main.Script.Version, "frmMain", "LoadPlugin", "Error", ErrMsg, "", False)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmMain", "LoadPlugin", "Error", ErrMsg, "", False)
             MessageBox.Show("Plugin " & Key & " not loaded successfully.", "Error", System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             Return False
         End Try
@@ -100,7 +100,7 @@ Partial Public Class frmMain
                     ' With throwOnError True, a missing frm1 type throws here and goes to the
                     ' Catch instead of returning Nothing.
                     PluginFormType = PluginAssembly.GetType(assemblyString, True, True)
-                    Dim Wrapper As New cWrapper(Main)
+                    Dim Wrapper As New cWrapper(goPublic)
                     PluginForm = Activator.CreateInstance(PluginFormType)
                     PluginArray(idx).Instance = PluginForm
                     CallByName(PluginForm, "Wrapper", CallType.Set, Wrapper)
@@ -122,7 +122,7 @@ Partial Public Class frmMain
             ' Only exceptions carrying an inner exception are logged and shown. Others return
             ' False without a message.
             If ex.InnerException IsNot Nothing Then
-                Main.LogError(Main.Script.Name, Main.Script.Version, "frmMain", "LoadPluginWithFocus", "Error", ex.InnerException.Message, "", False)
+                goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmMain", "LoadPluginWithFocus", "Error", ex.InnerException.Message, "", False)
                 MessageBox.Show("Plugin " & PluginKey & " not loaded successfully.", "Error", System.Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             End If
             Return False
@@ -179,17 +179,17 @@ Partial Public Class frmMain
     End Function
     Public Sub ActiveFormChanged(ByVal sender As System.Windows.Forms.Form)
 
-        Main.ActiveForm = sender
-        Main.ActiveForm.Activate()
+        goPublic.ActiveForm = sender
+        goPublic.ActiveForm.Activate()
 
         Try
 
-            If Main.Settings.FormTransparencyEnabled Then
+            If goPublic.Settings.FormTransparencyEnabled Then
 
                 For idx = 0 To OwnedForms.Length - 1
                     ' Modal forms keep their current opacity.
                     If OwnedForms(idx).Modal Then Continue For
-                    OwnedForms(idx).Opacity = Main.Settings.FormTransparencyValue
+                    OwnedForms(idx).Opacity = goPublic.Settings.FormTransparencyValue
                 Next
 
             Else
@@ -205,7 +205,7 @@ Partial Public Class frmMain
             sender.Opacity = 1
 
         Catch ex As Exception
-            Main.LogError(Main.Script.Name, Main.Script.Version, "frmMain", "ChangeActiveMainForm", "Error", ex.Message, "", True)
+            goPublic.LogError(goPublic.Script.Name, goPublic.Script.Version, "frmMain", "ChangeActiveMainForm", "Error", ex.Message, "", True)
         End Try
 
     End Sub
@@ -224,20 +224,20 @@ Partial Public Class frmMain
 
         ' The window menu entry is found by form Name, but the visibility setting to clear is
         ' chosen by Tag.
-        c = Main.FindMenuCommand(mnuItemMain_Window, CStr(sender.Name))
+        c = goPublic.FindMenuCommand(mnuItemMain_Window, CStr(sender.Name))
         If (c IsNot Nothing) Then
 
             c.Checked = False
 
             Select Case sender.Tag
                 Case "Explorer"
-                    Main.Settings.FormExplorerVisible = False
+                    goPublic.Settings.FormExplorerVisible = False
                 Case "Search"
-                    Main.Settings.FormSearchVisible = False
+                    goPublic.Settings.FormSearchVisible = False
                 Case "QBrowser"
-                    Main.Settings.FormQBrowserVisible = False
+                    goPublic.Settings.FormQBrowserVisible = False
                 Case "Earth"
-                    Main.Settings.FormGoogleEarthVisible = False
+                    goPublic.Settings.FormGoogleEarthVisible = False
             End Select
 
         End If

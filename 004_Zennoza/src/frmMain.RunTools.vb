@@ -21,7 +21,7 @@ Partial Public Class frmMain
 
         ' This one id finds the toolbar command, the loaded-forms command and the open window.
         Dim commandId As String = "Map tile options"
-        Dim toolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = General.FindMenuCommand(ToolsBarMenu(), commandId)
+        Dim toolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(ToolsBarMenu(), commandId)
 
         If toolCommand Is Nothing Then
             LogError(CStr(Script.Name), CStr(Script.FileName), "cmdToolsBar.Enm.Tool3DView", "cmdToolsBar", "Enm.Tool3DView", "Ribbon command not found", "", False)
@@ -33,7 +33,7 @@ Partial Public Class frmMain
             cmdCheckedBarItem_Click(toolCommand, Nothing)
         End If
 
-        Dim loadedCommand As Crownwood.DotNetMagic.Menus.MenuCommand = General.FindMenuCommand(LoadedFormsMenu(), commandId)
+        Dim loadedCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(LoadedFormsMenu(), commandId)
 
         If loadedCommand Is Nothing Then
             LogError(CStr(Script.Name), CStr(Script.FileName), "cmdLoadedForms.Enm.Form3DView", "cmdToolsBar", "Enm.Form3DView", "Loaded forms command not found", "", False)
@@ -68,7 +68,7 @@ Partial Public Class frmMain
     Public Function RunQuickDistanceTool() As Boolean
 
         Dim commandId As String = "Quo options"
-        Dim toolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = General.FindMenuCommand(ToolsBarMenu(), commandId)
+        Dim toolCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(ToolsBarMenu(), commandId)
 
         If toolCommand Is Nothing Then
             LogError(CStr(Script.Name), CStr(Script.FileName), "cmdToolsBar.Enm.ToolQuickDistance", "cmdToolsBar", "Enm.ToolQuickDistance", "Ribbon command not found", "", False)
@@ -79,7 +79,7 @@ Partial Public Class frmMain
             cmdCheckedBarItem_Click(toolCommand, Nothing)
         End If
 
-        Dim loadedCommand As Crownwood.DotNetMagic.Menus.MenuCommand = General.FindMenuCommand(LoadedFormsMenu(), commandId)
+        Dim loadedCommand As Crownwood.DotNetMagic.Menus.MenuCommand = goPublic.FindMenuCommand(LoadedFormsMenu(), commandId)
 
         If loadedCommand Is Nothing Then
             LogError(CStr(Script.Name), CStr(Script.FileName), "cmdLoadedForms.Enm.frmQuickDistance", "cmdToolsBar", "Enm.frmQuickDistance", "Loaded forms command not found", "", False)

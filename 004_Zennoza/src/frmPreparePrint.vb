@@ -47,36 +47,36 @@ Public Class frmPreparePrint
 
     Private Sub Language()
 
-        Me.Text = Program.GetLanguageValue(882, "", "", "", "", "", "", "")
-        Me.btnNext.Text = Program.GetLanguageValue(373, "", "", "", "", "", "", "")
-        Me.btnCancel.Text = Program.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(882, "", "", "", "", "", "", "")
+        Me.btnNext.Text = goPublic.GetLanguageValue(373, "", "", "", "", "", "", "")
+        Me.btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
 
-        Me.gbPrinter.Text = Program.GetLanguageValue(883, "", "", "", "", "", "", "")
-        Me.btnChange.Text = Program.GetLanguageValue(884, "", "", "", "", "", "", "")
+        Me.gbPrinter.Text = goPublic.GetLanguageValue(883, "", "", "", "", "", "", "")
+        Me.btnChange.Text = goPublic.GetLanguageValue(884, "", "", "", "", "", "", "")
 
-        Me.gbMap.Text = Program.GetLanguageValue(888, "", "", "", "", "", "", "")
-        Me.gbScale.Text = Program.GetLanguageValue(889, "", "", "", "", "", "", "")
-        Me.gbPageSettings.Text = Program.GetLanguageValue(885, "", "", "", "", "", "", "")
-        Me.rbPortrait.Text = Program.GetLanguageValue(886, "", "", "", "", "", "", "")
-        Me.rbLandscape.Text = Program.GetLanguageValue(887, "", "", "", "", "", "", "")
+        Me.gbMap.Text = goPublic.GetLanguageValue(888, "", "", "", "", "", "", "")
+        Me.gbScale.Text = goPublic.GetLanguageValue(889, "", "", "", "", "", "", "")
+        Me.gbPageSettings.Text = goPublic.GetLanguageValue(885, "", "", "", "", "", "", "")
+        Me.rbPortrait.Text = goPublic.GetLanguageValue(886, "", "", "", "", "", "", "")
+        Me.rbLandscape.Text = goPublic.GetLanguageValue(887, "", "", "", "", "", "", "")
 
-        Me.gbPrintOpt.Text = Program.GetLanguageValue(891, "", "", "", "", "", "", "")
-        Me.chkPrintToEdge.Text = Program.GetLanguageValue(892, "", "", "", "", "", "", "")
-        Me.chkPunchMarks.Text = Program.GetLanguageValue(893, "", "", "", "", "", "", "")
-        Me.chkCornerCrds.Text = Program.GetLanguageValue(894, "", "", "", "", "", "", "")
-        Me.chkPrintTitlePage.Text = Program.GetLanguageValue(1314, "", "", "", "", "", "", "")
-        Me.chkMapSharpenLevel.Text = Program.GetLanguageValue(1382, "", "", "", "", "", "", "")
-        Me.chkReliefShadingIntensity.Text = Program.GetLanguageValue(1531, "", "", "", "", "", "", "")
+        Me.gbPrintOpt.Text = goPublic.GetLanguageValue(891, "", "", "", "", "", "", "")
+        Me.chkPrintToEdge.Text = goPublic.GetLanguageValue(892, "", "", "", "", "", "", "")
+        Me.chkPunchMarks.Text = goPublic.GetLanguageValue(893, "", "", "", "", "", "", "")
+        Me.chkCornerCrds.Text = goPublic.GetLanguageValue(894, "", "", "", "", "", "", "")
+        Me.chkPrintTitlePage.Text = goPublic.GetLanguageValue(1314, "", "", "", "", "", "", "")
+        Me.chkMapSharpenLevel.Text = goPublic.GetLanguageValue(1382, "", "", "", "", "", "", "")
+        Me.chkReliefShadingIntensity.Text = goPublic.GetLanguageValue(1531, "", "", "", "", "", "", "")
 
-        Me.gbProject.Text = Program.GetLanguageValue(895, "", "", "", "", "", "", "")
-        Me.rbEmpty.Text = Program.GetLanguageValue(896, "", "", "", "", "", "", "")
-        Me.rbSelection.Text = Program.GetLanguageValue(897, "", "", "", "", "", "", "")
-        Me.gbHeaderFooter.Text = Program.GetLanguageValue(1315, "", "", "", "", "", "", "")
-        Me.lbHeaderCap.Text = Program.GetLanguageValue(1316, "", "", "", "", "", "", "")
-        Me.lbFooterCap.Text = Program.GetLanguageValue(1317, "", "", "", "", "", "", "")
-        Me.gbTitlePage.Text = Program.GetLanguageValue(1323, "", "", "", "", "", "", "")
-        Me.btnSelectFont.Text = Program.GetLanguageValue(1318, "", "", "", "", "", "", "")
-        Me.chkPagesFromBounds.Text = Program.GetLanguageValue(1409, "", "", "", "", "", "", "")
+        Me.gbProject.Text = goPublic.GetLanguageValue(895, "", "", "", "", "", "", "")
+        Me.rbEmpty.Text = goPublic.GetLanguageValue(896, "", "", "", "", "", "", "")
+        Me.rbSelection.Text = goPublic.GetLanguageValue(897, "", "", "", "", "", "", "")
+        Me.gbHeaderFooter.Text = goPublic.GetLanguageValue(1315, "", "", "", "", "", "", "")
+        Me.lbHeaderCap.Text = goPublic.GetLanguageValue(1316, "", "", "", "", "", "", "")
+        Me.lbFooterCap.Text = goPublic.GetLanguageValue(1317, "", "", "", "", "", "", "")
+        Me.gbTitlePage.Text = goPublic.GetLanguageValue(1323, "", "", "", "", "", "", "")
+        Me.btnSelectFont.Text = goPublic.GetLanguageValue(1318, "", "", "", "", "", "", "")
+        Me.chkPagesFromBounds.Text = goPublic.GetLanguageValue(1409, "", "", "", "", "", "", "")
 
     End Sub
 
@@ -93,9 +93,9 @@ Public Class frmPreparePrint
         Dim Map As cMap = Nothing
         Dim Checked As Boolean = False
 
-        For i As Integer = 0 To Program.LoadedMaps.Count - 1
+        For i As Integer = 0 To goPublic.LoadedMaps.Count - 1
 
-            Map = Program.LoadedMaps.Item(i)
+            Map = goPublic.LoadedMaps.Item(i)
             Checked = False
             ' MapKey is the ";"-terminated list from GetMapKey, so each key is matched together
             ' with its trailing ";". With no settings file MapKey stays Nothing and no map is
@@ -152,7 +152,7 @@ Public Class frmPreparePrint
     Private Sub LoadSettings()
 
         'If settings file exists Load it
-        Dim FileName As String = Program.ApplicationDataFolder() & "\Print.xml"
+        Dim FileName As String = goPublic.ApplicationDataFolder() & "\Print.xml"
 
         If System.IO.File.Exists(FileName) Then
             Dim fs As System.IO.FileStream = Nothing
@@ -161,7 +161,7 @@ Public Class frmPreparePrint
                 Dim ser As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(frmPreparePrint.sPreparePrintSettings))
                 Me.Settings = ser.Deserialize(fs)
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Read settings failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Read settings failed", ex.Message, "", False)
                 If fs IsNot Nothing Then fs.Close()
                 ' If reading the file fails, nothing is applied and the controls keep their
                 ' designer defaults.
@@ -176,7 +176,7 @@ Public Class frmPreparePrint
             ' One Try covers these fields, so a failure here skips the rest of this block. The
             ' later fields have their own Try blocks so one bad value does not block the others.
             Try
-                If Program.IsPrinterValid(Me.Settings.PrinterName) Then
+                If goPublic.IsPrinterValid(Me.Settings.PrinterName) Then
                     Me.PrintDocument.PrintDoc.PrinterSettings.PrinterName = Me.Settings.PrinterName
                 End If
 
@@ -206,20 +206,20 @@ Public Class frmPreparePrint
                     Me.txtTitlePage.Text = ""
                 End If
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Load from settings failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Load from settings failed", ex.Message, "", False)
             End Try
             Try
                 ' Throws if the font name is missing, and the designer font is then kept.
                 Dim Style As FontStyle = Me.Settings.TitlePageFontStyle
                 Me.txtTitlePage.Font = New Drawing.Font(Me.Settings.TitlePageFontName, Me.Settings.TitlePageFontSize, Style)
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "LoadTitlePageFont", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "LoadTitlePageFont", ex.Message, "", False)
             End Try
 
             Try
                 Me.chkMapSharpenLevel.Checked = Me.Settings.MapSharpenLevelEnabled
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Load map sharpen level failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Load map sharpen level failed", ex.Message, "", False)
             End Try
 
             Try
@@ -227,26 +227,26 @@ Public Class frmPreparePrint
                 ' is kept.
                 Me.numMapSharpenLevel.Value = Me.Settings.MapSharpenLevelValue
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Load map sharpen level value failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Load map sharpen level value failed", ex.Message, "", False)
             End Try
 
             Try
                 chkPagesFromBounds.Checked = Me.Settings.PagesFromBounds
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Load pages from bounds failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Load pages from bounds failed", ex.Message, "", False)
             End Try
 
             Try
                 Me.chkReliefShadingIntensity.Checked = Me.Settings.ReliefShadingIntensityEnabled
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Load relief shading intensity failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Load relief shading intensity failed", ex.Message, "", False)
             End Try
 
             Try
                 ' Allowed range is 1 to 10, with the same fallback as the sharpen level.
                 Me.numReliefShadingIntensity.Value = Me.Settings.ReliefShadingIntensityValue
             Catch ex As Exception
-                Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "LoadSettings", "Load relief shading intensity value failed", ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "LoadSettings", "Load relief shading intensity value failed", ex.Message, "", False)
             End Try
 
         End If
@@ -276,7 +276,7 @@ Public Class frmPreparePrint
         Me.Settings.ReliefShadingIntensityEnabled = Me.chkReliefShadingIntensity.Checked
         Me.Settings.ReliefShadingIntensityValue = Me.numReliefShadingIntensity.Value
 
-        Dim FileName As String = Program.ApplicationDataFolder() & "\Print.xml"
+        Dim FileName As String = goPublic.ApplicationDataFolder() & "\Print.xml"
 
         ' FileMode.Create below also overwrites an existing file, so a failed delete does not stop
         ' the save.
@@ -292,7 +292,7 @@ Public Class frmPreparePrint
             Dim ser As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(sPreparePrintSettings))
             ser.Serialize(fs, Me.Settings)
         Catch ex As Exception
-            Program.LogError(Program.Script.Context, Program.Script.Name, "frmPreparePrint", "SaveSettings", "Save to settings failed", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Context, goPublic.Script.Name, "frmPreparePrint", "SaveSettings", "Save to settings failed", ex.Message, "", False)
         End Try
 
         ' If the stream could not be created, fs is Nothing and the exception from Close is caught
@@ -331,7 +331,7 @@ Public Class frmPreparePrint
         LoadMaps()
         ' Runs after LoadSettings, so the selection state always decides the Project options.
         LoadPNKs()
-        Program.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
         PrintPrepare_Resize(sender, e)
     End Sub
     Private Sub PrintPrepare_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
@@ -361,8 +361,8 @@ Public Class frmPreparePrint
         PrintDialog.PrintToFile = False
         PrintDialog.UseEXDialog = False
 
-        If PrintDialog.ShowDialog(Program.GetMainForm) = System.Windows.Forms.DialogResult.OK Then
-            Program.RefreshWindows()
+        If PrintDialog.ShowDialog(goPublic.GetMainForm) = System.Windows.Forms.DialogResult.OK Then
+            goPublic.RefreshWindows()
             ' PrinterDetails then shows the chosen printer name and orientation.
             Me.PrintDocument.PrintDoc = PrintDialog.Document
             PrinterDetails()
@@ -409,8 +409,8 @@ Public Class frmPreparePrint
         fd.ShowColor = False
         fd.ShowHelp = False
         fd.Font = Me.txtTitlePage.Font
-        If fd.ShowDialog(Program.GetMainForm) = System.Windows.Forms.DialogResult.OK Then
-            Program.RefreshWindows()
+        If fd.ShowDialog(goPublic.GetMainForm) = System.Windows.Forms.DialogResult.OK Then
+            goPublic.RefreshWindows()
             txtTitlePage.Font = fd.Font
             txtTitlePage.Refresh()
         End If

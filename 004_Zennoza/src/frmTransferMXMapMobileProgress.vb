@@ -27,7 +27,7 @@ Public Class frmTransferMXMapMobileProgress
 
         Cursor = Cursors.WaitCursor
 
-        lbInfo.Text = Language.GetLanguageValue(Language.LanguageItem.transferMXMap, "", "", "", "", "", "", "")
+        lbInfo.Text = goPublic.GetLanguageValue(goPublic.LanguageItem.transferMXMap, "", "", "", "", "", "", "")
         pbarMain.Minimum = 0
         pbarMain.Maximum = TransferFiles.Count
 
@@ -59,13 +59,13 @@ Public Class frmTransferMXMapMobileProgress
                         ' marks the whole transfer as failed.
                         folder = Device.GetFolder(folder, outDir(i))
                         If folder Is Nothing Then
-                            Language.LogError(Language.Script.frmRemoteControl_debug, Language.Script.Error, "Missing folder:", "", "", f.inFile, "", False)
+                            goPublic.LogError(goPublic.Script.frmRemoteControl_debug, goPublic.Script.Error, "Missing folder:", "", "", f.inFile, "", False)
                             ret = False
                         End If
 
                     Next
                 Else
-                    Language.LogError(Language.Script.frmRemoteControl_debug, Language.Script.Error, "Missing root folder:", "", "", f.inFile, "", False)
+                    goPublic.LogError(goPublic.Script.frmRemoteControl_debug, goPublic.Script.Error, "Missing root folder:", "", "", f.inFile, "", False)
                     ret = False
                 End If
 
@@ -86,7 +86,7 @@ Public Class frmTransferMXMapMobileProgress
                     End If
 
                 Catch ex As Exception
-                    Language.LogError(Language.Script.frmRemoteControl_debug, Language.Script.Error, "upload", "", "", f.inFile, ex.Message, False)
+                    goPublic.LogError(goPublic.Script.frmRemoteControl_debug, goPublic.Script.Error, "upload", "", "", f.inFile, ex.Message, False)
                     ret = False
                 End Try
 
@@ -115,8 +115,8 @@ Public Class frmTransferMXMapMobileProgress
 
     Private Sub SetLanguage()
 
-        Text = Language.GetLanguageValue(Language.LanguageItem.frmCopyData_Header, "", "", "", "", "", "", "")
-        btnCancel.Text = Language.GetLanguageValue(Language.LanguageItem.Cancel, "", "", "", "", "", "", "")
+        Text = goPublic.GetLanguageValue(goPublic.LanguageItem.frmCopyData_Header, "", "", "", "", "", "", "")
+        btnCancel.Text = goPublic.GetLanguageValue(goPublic.LanguageItem.Cancel, "", "", "", "", "", "", "")
 
         lbInfo.Text = ""
 
@@ -154,7 +154,7 @@ Public Class frmTransferMXMapMobileProgress
         m_DialogResult = DialogResult.Cancel
         m_Canceled = False
 
-        mainForm = CType(Language.GetMainForm(), frmMain)
+        mainForm = CType(goPublic.GetMainForm(), frmMain)
 
         m_Thread = New Threading.Thread(AddressOf Me.DoTransfer)
         m_Thread.Start()
@@ -198,7 +198,7 @@ Public Class frmTransferMXMapMobileProgress
 #Region "Form buttons events"
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        lbInfo.Text = Language.GetLanguageValue(Language.LanguageItem.Canceling, "", "", "", "", "", "", "")
+        lbInfo.Text = goPublic.GetLanguageValue(goPublic.LanguageItem.Canceling, "", "", "", "", "", "", "")
         m_Canceled = True
     End Sub
 
