@@ -788,16 +788,7 @@ Public Module modPublicAliases
 
 End Module
 
-' Qualified names of goPublic: QuoGlobals.App, Zennoza.Globals.App, THEMES.PublicAPI, modGlobal.Pub,
-' Zennoza.MainModule.Quo, Freqity.Modules.Map, QuoCore.Globals.Script.
-Public NotInheritable Class QuoGlobals
-    Public Shared ReadOnly Property App() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
+' Qualified name of goPublic: Zennoza.Globals.App.
 Public NotInheritable Class Globals
     Public Shared ReadOnly Property App() As cPublic
         Get
@@ -805,51 +796,6 @@ Public NotInheritable Class Globals
         End Get
     End Property
 End Class
-
-Public NotInheritable Class THEMES
-    Public Shared ReadOnly Property PublicAPI() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Public NotInheritable Class modGlobal
-    Public Shared ReadOnly Property Pub() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Public NotInheritable Class MainModule
-    Public Shared ReadOnly Property Quo() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Namespace Freqity
-    Public NotInheritable Class Modules
-        Public Shared ReadOnly Property Map() As cPublic
-            Get
-                Return goPublic
-            End Get
-        End Property
-    End Class
-End Namespace
-
-Namespace QuoCore
-    ''' <summary>QuoCore.Globals.Script is goPublic; its .Script is the script object.</summary>
-    Public NotInheritable Class Globals
-        Public Shared ReadOnly Property Script() As cPublic
-            Get
-                Return goPublic
-            End Get
-        End Property
-    End Class
-End Namespace
 
 ' Names of goPublic used in one class each, too short to stand for it in the whole program.
 Partial Public Class cMapObjectTools

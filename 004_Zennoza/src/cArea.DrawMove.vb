@@ -16,7 +16,7 @@ Partial Public Class cArea
             mo_PointOnPosition.MarkOnMap(g, mo_PointWidth)
 
             Dim Inf As String = mo_Name & ",  " & AreaValue & ", " & mo_PointOnPosition.Name
-            If modGlobal.Pub.Settings.ShowNoteInTooltipOnMap = True And mo_PointOnPosition.Note <> "" Then
+            If goPublic.Settings.ShowNoteInTooltipOnMap = True And mo_PointOnPosition.Note <> "" Then
                 Inf = Inf & " " & mo_PointOnPosition.Note
             End If
             Return Inf
@@ -29,15 +29,15 @@ Partial Public Class cArea
 
         For i As Integer = 0 To Points.Count - 1
             pt = Points(i)
-            modGlobal.Pub.MapScreenXYToPix(pt.LocalX, pt.LocalY, PointsPix(i).X, PointsPix(i).Y)
+            goPublic.MapScreenXYToPix(pt.LocalX, pt.LocalY, PointsPix(i).X, PointsPix(i).Y)
         Next
 
         ' Farba značky. Používam jedinú farbu pre všetky objekty na mape.
-        Dim MarkColor As Color = modGlobal.Pub.Settings.MapObjectNormalMarkColor
+        Dim MarkColor As Color = goPublic.Settings.MapObjectNormalMarkColor
 
         '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
-        Dim pn As New Pen(MarkColor, mo_LineWidth + modGlobal.Pub.Settings.MapObjectMarkPixels)
+        Dim pn As New Pen(MarkColor, mo_LineWidth + goPublic.Settings.MapObjectMarkPixels)
         ' A bevel join keeps the thick pen from drawing long spikes at sharp corners.
         pn.LineJoin = LineJoin.Bevel
         g.DrawPolygon(pn, PointsPix)
@@ -47,7 +47,7 @@ Partial Public Class cArea
         ' This uses the same tooltip format without a point name, so the text ends with the
         ' separator.
         Dim MapInf As String = mo_Name & ",  " & AreaValue & ", "
-        If modGlobal.Pub.Settings.ShowNoteInTooltipOnMap = True And mo_Note <> "" Then
+        If goPublic.Settings.ShowNoteInTooltipOnMap = True And mo_Note <> "" Then
             MapInf = MapInf & " " & mo_Note
         End If
         Return MapInf
@@ -73,7 +73,7 @@ Partial Public Class cArea
 
         '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
         ' Ak sa objekty nedajú presúvať iba na existujúce body, tak vo vsetkych ostatnych pripadoch sa dá objekt posúvať.
-        If modGlobal.Pub.Settings.LockMoveToPointsOnly = False Then Return True
+        If goPublic.Settings.LockMoveToPointsOnly = False Then Return True
 
         '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
         ' Ak je nastavenie že sa dajú objekty presúvať iba na existujúce body, tak sa objekt dá posúvať pokiaľ leží na nejakamo bode.
@@ -124,7 +124,7 @@ Partial Public Class cArea
 
                 ' PrevX and PrevY hold the pixel position of the dragged corner under the pointer,
                 ' not of the previous neighbour.
-                modGlobal.Pub.MapScreenXYToPix(MouseLocalX, MouseLocalY, x, y)
+                goPublic.MapScreenXYToPix(MouseLocalX, MouseLocalY, x, y)
                 PrevY = CInt(y)
                 PrevX = CInt(x)
 
@@ -139,16 +139,16 @@ Partial Public Class cArea
                             ptPrev = Points(Points.Count - 1)   ' prvy
                             ptNext = Points(1) ' druha
                             '+++++++++++++++++++++++++++++++++++++++
-                            modGlobal.Pub.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
+                            goPublic.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
                             '+++++++++++++++++++++++++++++++++++++++
-                            modGlobal.Pub.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt2X, pt2Y)
+                            goPublic.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt2X, pt2Y)
                             '+++++++++++++++++++++++++++++++++++++++
                             g.DrawLine(pn, PrevX, PrevY, pt1X, pt1Y)
                             g.DrawLine(pn, PrevX, PrevY, pt2X, pt2Y)
                         Else
                             ptNext = Points(1) ' druha
                             '+++++++++++++++++++++++++++++++++++++++
-                            modGlobal.Pub.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt1X, pt1Y)
+                            goPublic.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt1X, pt1Y)
                             '+++++++++++++++++++++++++++++++++++++++
                             g.DrawLine(pn, PrevX, PrevY, pt1X, pt1Y)
                         End If
@@ -159,16 +159,16 @@ Partial Public Class cArea
                             ptPrev = Points(Points.Count - 2)   ' prvy
                             ptNext = Points(0) ' druha
                             '+++++++++++++++++++++++++++++++++++++++
-                            modGlobal.Pub.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
+                            goPublic.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
                             '+++++++++++++++++++++++++++++++++++++++
-                            modGlobal.Pub.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt2X, pt2Y)
+                            goPublic.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt2X, pt2Y)
                             '+++++++++++++++++++++++++++++++++++++++
                             g.DrawLine(pn, PrevX, PrevY, pt1X, pt1Y)
                             g.DrawLine(pn, PrevX, PrevY, pt2X, pt2Y)
                         Else
                             ptPrev = Points(Points.Count - 2)   ' prvy
                             '+++++++++++++++++++++++++++++++++++++++
-                            modGlobal.Pub.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
+                            goPublic.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
                             '+++++++++++++++++++++++++++++++++++++++
                             g.DrawLine(pn, PrevX, PrevY, pt1X, pt1Y)
                         End If
@@ -177,9 +177,9 @@ Partial Public Class cArea
                         ptPrev = Points(mo_MoveActionPointIndex - 1)    ' predchadzajuci
                         ptNext = Points(mo_MoveActionPointIndex + 1)    ' nasledujuci
                         '+++++++++++++++++++++++++++++++++++++++
-                        modGlobal.Pub.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
+                        goPublic.MapScreenXYToPix(ptPrev.LocalX, ptPrev.LocalY, pt1X, pt1Y)
                         '+++++++++++++++++++++++++++++++++++++++
-                        modGlobal.Pub.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt2X, pt2Y)
+                        goPublic.MapScreenXYToPix(ptNext.LocalX, ptNext.LocalY, pt2X, pt2Y)
                         '+++++++++++++++++++++++++++++++++++++++
                         g.DrawLine(pn, PrevX, PrevY, pt1X, pt1Y)
                         g.DrawLine(pn, PrevX, PrevY, pt2X, pt2Y)
@@ -204,7 +204,7 @@ Partial Public Class cArea
                 ' previews at (103,48).
                 x = pt.LocalX + Dx
                 y = pt.LocalY + Dy
-                modGlobal.Pub.MapScreenXYToPix(x, y, PointsPix(i).X, PointsPix(i).Y)
+                goPublic.MapScreenXYToPix(x, y, PointsPix(i).X, PointsPix(i).Y)
             Next
 
             ' The whole-shape preview is drawn only when the area's line is shown.

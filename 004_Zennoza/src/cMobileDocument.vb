@@ -38,14 +38,14 @@ Public Class cMobileDocument
         ' The group and layer hold the tiles. Registering the group in AppGroups is what makes
         ' them draw, and printing is turned off.
         m_AppGroup = New cGroup
-        m_AppGroup.Name = Globals.App.GetLanguageValue(935, "", "", "", "", "", "", "")
+        m_AppGroup.Name = goPublic.GetLanguageValue(935, "", "", "", "", "", "", "")
         m_AppGroup.Tag = "MOBILEDOC"
         m_AppGroup.Animated = False
         m_AppGroup.AppGroupPrint = False
-        Globals.App.AppGroups.Add(m_AppGroup)
+        goPublic.AppGroups.Add(m_AppGroup)
 
         m_Layer = New cLayer()
-        m_Layer.Name = Globals.App.GetLanguageValue(935, "", "", "", "", "", "", "")
+        m_Layer.Name = goPublic.GetLanguageValue(935, "", "", "", "", "", "", "")
         m_Layer.Tag = "MOBILEDOC_LAYER"
         m_AppGroup.Layers.Add(m_Layer)
 
@@ -59,7 +59,7 @@ Public Class cMobileDocument
             m_RAPIComm = New OpenNETCF.Desktop.Communication.RAPI
             Return True
         Catch ex As Exception
-            Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
             Return False
         End Try
 
@@ -89,9 +89,9 @@ Public Class cMobileDocument
         End Try
         m_RAPIComm = Nothing
 
-        Globals.App.AppGroups.Remove(m_AppGroup)
+        goPublic.AppGroups.Remove(m_AppGroup)
         If RedrawScr = True Then
-            Globals.App.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
 
 
@@ -100,12 +100,12 @@ Public Class cMobileDocument
     Public Function Prepare() As Boolean
 
         frmMain.Cursor = Cursors.WaitCursor
-        Globals.App.SetInfoText(Globals.App.GetLanguageValue(948, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(948, "", "", "", "", "", "", ""), False)
 
         Dim zoomExists As Boolean = False
         ' If no map matches the key, m_ZoomFactor keeps its previous value, 0 on first use. Tiles
         ' are still built, and the result only reports whether the map was found.
-        m_Map = Globals.App.FindMap(m_MapKey)
+        m_Map = goPublic.FindMap(m_MapKey)
         If Not m_Map Is Nothing Then
             m_ZoomFactor = m_Map.ZoomFactor
             zoomExists = True
@@ -114,9 +114,9 @@ Public Class cMobileDocument
         ' Tile numbers for names start at 1 and keep rising across the selection grid.
         m_UnpricisionMultiplier = 0
         If (m_ExportSelection = False) Then 'single
-            CalculateZoomCorrectionY(Globals.App.MapScreen.Xc, Globals.App.MapScreen.Yc)
+            CalculateZoomCorrectionY(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc)
             m_UnpricisionMultiplier += 1
-            Dim ar As cArea = MakeTile(Globals.App.MapScreen.Xc, Globals.App.MapScreen.Yc, m_UnpricisionMultiplier)
+            Dim ar As cArea = MakeTile(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, m_UnpricisionMultiplier)
             m_Layer.MapObjects.Add(ar)
         Else 'selection
             CreateFromSelection()
@@ -124,10 +124,10 @@ Public Class cMobileDocument
 
         ' CalculateZoomCorrectionY changed the screen-wide value, so it is put back before
         ' redrawing.
-        Globals.App.ResetZoomCorrectionY()
+        goPublic.ResetZoomCorrectionY()
 
-        Globals.App.RedrawScreen(False, True, True, False, True)
-        Globals.App.SetInfoText("", True)
+        goPublic.RedrawScreen(False, True, True, False, True)
+        goPublic.SetInfoText("", True)
         frmMain.Cursor = Cursors.Default
 
         Return zoomExists 'return TRUE if zoom exists
@@ -136,8 +136,8 @@ Public Class cMobileDocument
 
     Private Function MakeTile(ByVal Xc1 As Double, ByVal Yc1 As Double, ByVal TileIndex As Integer) As cArea
 
-        Dim ar As New cArea(Globals.App.GetLanguageValue(947, "", "", "", "", "", "", "") & " " & TileIndex.ToString, "", True, True, True, True, False, _
-                               Globals.App.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, _
+        Dim ar As New cArea(goPublic.GetLanguageValue(947, "", "", "", "", "", "", "") & " " & TileIndex.ToString, "", True, True, True, True, False, _
+                               goPublic.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, _
                                "", 4, Color.White, 0, Color.Black, 220, _
                                "", Color.Black, True, True)
 
@@ -151,25 +151,25 @@ Public Class cMobileDocument
         wX = Xc1 - TileWidthPix / 2 * m_ZoomFactor
         ' Point 0 is min X and max Y, then 1, 2, 3 go round through max X, then min Y, then back
         ' to min X.
-        wY = Yc1 + TileHeightPix / 2 * (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY)
+        wY = Yc1 + TileHeightPix / 2 * (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
         pt = New cPoint(wX, wY, 0, True)
         pt.Name = "0"
         ar.Points.Add(pt)
 
         wX = Xc1 + TileWidthPix / 2 * m_ZoomFactor
-        wY = Yc1 + TileHeightPix / 2 * (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY)
+        wY = Yc1 + TileHeightPix / 2 * (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
         pt = New cPoint(wX, wY, 0, True)
         pt.Name = "1"
         ar.Points.Add(pt)
 
         wX = Xc1 + TileWidthPix / 2 * m_ZoomFactor
-        wY = Yc1 - TileHeightPix / 2 * (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY)
+        wY = Yc1 - TileHeightPix / 2 * (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
         pt = New cPoint(wX, wY, 0, True)
         pt.Name = "2"
         ar.Points.Add(pt)
 
         wX = Xc1 - TileWidthPix / 2 * m_ZoomFactor
-        wY = Yc1 - TileHeightPix / 2 * (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY)
+        wY = Yc1 - TileHeightPix / 2 * (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
         pt = New cPoint(wX, wY, 0, True)
         pt.Name = "3"
         ar.Points.Add(pt)
@@ -186,7 +186,7 @@ Public Class cMobileDocument
         Dim bnd As New cMapObject.sBounds
 
         'Reset
-        Globals.App.MapObjectTools.ResetBounds(bnd)
+        goPublic.MapObjectTools.ResetBounds(bnd)
         ' The first item's type decides the path for the whole list. Text items go to
         ' PrepareBounds together. Other objects add their own points only when they have no
         ' segments, otherwise only their segments' points.
@@ -194,13 +194,13 @@ Public Class cMobileDocument
 
             Case "cText"
                 '           Score! (Avoid second 'For...' loop)
-                Globals.App.MapObjectTools.PrepareBounds(bnd, m_Selection)
+                goPublic.MapObjectTools.PrepareBounds(bnd, m_Selection)
 
             Case Else
                 For Each ob As cMapObject In m_Selection
-                    If Not ob.HasSegments Then Globals.App.MapObjectTools.PrepareBounds(bnd, ob.Points)
+                    If Not ob.HasSegments Then goPublic.MapObjectTools.PrepareBounds(bnd, ob.Points)
                     For Each OB2 As cMapObject In ob.Segments
-                        Globals.App.MapObjectTools.PrepareBounds(bnd, OB2.Points)
+                        goPublic.MapObjectTools.PrepareBounds(bnd, OB2.Points)
                     Next
                 Next
         End Select
@@ -221,15 +221,15 @@ Public Class cMobileDocument
         CalculateZoomCorrectionY((X_Min + X_Max) / 2, (Y_Min + Y_Max) / 2)
 
         Dim tileWidthLocal As Double = (TileWidthPix * m_ZoomFactor)
-        Dim tileHeightLocal As Double = (TileHeightPix * (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY))
+        Dim tileHeightLocal As Double = (TileHeightPix * (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY))
 
         ' The bounds are widened by 100 screen pixels' worth of local units on each side.
         Dim tilesToRound As Integer = 100
         Dim startleft As Double = X_Min - (m_ZoomFactor * tilesToRound)
         Dim endright As Double = X_Max + (m_ZoomFactor * tilesToRound)
 
-        Dim bottom As Double = Y_Min - (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY * tilesToRound)
-        Dim starttop As Double = Y_Max + (m_ZoomFactor / Globals.App.MapScreen.ZoomCorrectionY * tilesToRound)
+        Dim bottom As Double = Y_Min - (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY * tilesToRound)
+        Dim starttop As Double = Y_Max + (m_ZoomFactor / goPublic.MapScreen.ZoomCorrectionY * tilesToRound)
 
         Dim ar As cArea = Nothing
 
@@ -247,15 +247,15 @@ Public Class cMobileDocument
 
         ' The new tile must match the ones from Prepare, so the saved correction is swapped into
         ' the screen for MakeTile and the screen's own value is restored after.
-        Dim zco As Double = Globals.App.MapScreen.ZoomCorrectionY
-        Globals.App.MapScreen.ZoomCorrectionY = m_ZoomCorrectionY
+        Dim zco As Double = goPublic.MapScreen.ZoomCorrectionY
+        goPublic.MapScreen.ZoomCorrectionY = m_ZoomCorrectionY
         ' The name number is count + 1, so after removals it can repeat an existing tile's name.
-        Dim ar As cArea = MakeTile(Globals.App.MapScreen.Xc, Globals.App.MapScreen.Yc, m_Layer.MapObjects.Count + 1)
+        Dim ar As cArea = MakeTile(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, m_Layer.MapObjects.Count + 1)
 
         Dim index As Integer = m_Layer.MapObjects.Add(ar)
 
-        Globals.App.MapScreen.ZoomCorrectionY = zco
-        Globals.App.RedrawScreen(False, True, True, False, True)
+        goPublic.MapScreen.ZoomCorrectionY = zco
+        goPublic.RedrawScreen(False, True, True, False, True)
         Return index
 
     End Function
@@ -266,7 +266,7 @@ Public Class cMobileDocument
     Public Sub RemoveTile(ByVal Index As Integer)
 
         m_Layer.MapObjects.RemoveAt(Index)
-        Globals.App.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
     End Sub
 
@@ -274,7 +274,7 @@ Public Class cMobileDocument
 
         Dim ar As cArea = CType(m_Layer.MapObjects.Item(Index), cArea)
         ar.Name = NewName
-        Globals.App.RedrawScreen(False, True, True, False, True)
+        goPublic.RedrawScreen(False, True, True, False, True)
 
     End Sub
 
@@ -291,10 +291,10 @@ Public Class cMobileDocument
     ''' </summary>
     Private Sub CalculateZoomCorrectionY(ByVal Xc As Double, ByVal Yc As Double)
 
-        Globals.App.CalculateZoomCorrectionY(Globals.App.MapScreen.CrdSysId, _
+        goPublic.CalculateZoomCorrectionY(goPublic.MapScreen.CrdSysId, _
                                              m_ZoomFactor, Xc, Yc, _
                                              TileWidthPix, TileHeightPix)
-        m_ZoomCorrectionY = Globals.App.MapScreen.ZoomCorrectionY
+        m_ZoomCorrectionY = goPublic.MapScreen.ZoomCorrectionY
 
     End Sub
 
@@ -302,7 +302,7 @@ Public Class cMobileDocument
 
         Dim frm As New frmMobileExportProgress
         frm.MobileDocument = Me
-        If frm.ShowDialog(Globals.App.GetMainForm()) = DialogResult.OK Then
+        If frm.ShowDialog(goPublic.GetMainForm()) = DialogResult.OK Then
             Return True
         Else
             Return False
@@ -342,7 +342,7 @@ Public Class cMobileDocument
             m_RAPIComm.Connect(True)
             Return True
         Catch ex As Exception
-            Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
             Return False
         End Try
 
@@ -352,7 +352,7 @@ Public Class cMobileDocument
         Try
             m_RAPIComm.Connect(False, -1)
         Catch ex As Exception
-            Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
         End Try
     End Sub
 
@@ -381,10 +381,10 @@ Public Class cMobileDocument
             ' file.
             result = m_RAPIComm.DeviceFileExists(Path)
             If result = False And ErrorIfNotExists = True Then
-                Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", "", Path, False)
+                goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", "", Path, False)
             End If
         Catch ex As Exception
-            Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
             result = False
         End Try
         Return result
@@ -400,7 +400,7 @@ Public Class cMobileDocument
             ' ErrorIfNotExists is False because a missing file is the normal case here and should
             ' not be logged.
             If DeviceFileExists(Dest, False) = True Then
-                Select Case MessageBox.Show(Globals.App.GetLanguageValue(1294, Dest, "", "", "", "", "", ""), Globals.App.Script.ModuleName + Globals.App.GetLanguageValue(941, "", "", "", "", "", "", ""), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                Select Case MessageBox.Show(goPublic.GetLanguageValue(1294, Dest, "", "", "", "", "", ""), goPublic.Script.ModuleName + goPublic.GetLanguageValue(941, "", "", "", "", "", "", ""), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                     ' Yes falls through to the copy, which replaces the device file.
                     Case Windows.Forms.DialogResult.Yes
                     Case Windows.Forms.DialogResult.No
@@ -414,7 +414,7 @@ Public Class cMobileDocument
             m_RAPIComm.CopyFileToDevice(Src, Dest, True)
             Return 1
         Catch ex As Exception
-            Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", ex.Message, "", False)
             Return 0
         End Try
 
@@ -427,7 +427,7 @@ Public Class cMobileDocument
             m_RAPIComm.CopyFileFromDevice(Dest, Src, True)
             Return True
         Catch ex As Exception
-            Globals.App.LogError(Globals.App.Script.ModuleName, Globals.App.Script.ProcedureName, ClassName, Globals.App.Script.GetCurrentMethod.Name, "", ex.Message, Src, False)
+            goPublic.LogError(goPublic.Script.ModuleName, goPublic.Script.ProcedureName, ClassName, goPublic.Script.GetCurrentMethod.Name, "", ex.Message, Src, False)
             Return False
         End Try
 

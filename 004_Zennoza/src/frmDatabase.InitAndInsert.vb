@@ -9,13 +9,13 @@ Partial Public Class frmDatabase
 
     Public Function InitDatabase() As Boolean
         My.Forms.frmMain.Cursor = Cursors.WaitCursor
-        QuoGlobals.App.SetInfoText(QuoGlobals.App.GetLanguageValue(973, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(973, "", "", "", "", "", "", ""), False)
 
         Dim Result As Boolean = True
-        Dim Database As cDatabase = QuoGlobals.App.GetDatabaseFromKey(CStr(Me.Tag))
+        Dim Database As cDatabase = goPublic.GetDatabaseFromKey(CStr(Me.Tag))
         If Database Is Nothing Then
-            QuoGlobals.App.LogError(CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((1953994855 << 4) Xor 1199146206), CallType.Get)), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(687471342 Xor 687471394), CallType.Get)), StringDecoder.Decode(-670180508 Xor -670172370), StringDecoder.Decode(-2082709165 Xor 1163565243 Xor -964241298), StringDecoder.Decode(-84399844 Xor -84399590), StringDecoder.Decode(-961009593 Xor -961017371), CStr(Me.Tag), False)
-            MessageBox.Show(QuoGlobals.App.GetLanguageValue(966, Text, "", "", "", "", "", ""), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(-625217120 Xor -625216754), CallType.Get) + QuoGlobals.App.GetLanguageValue(967, Text, "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(CStr(CallByName(goPublic.Script, StringDecoder.Decode((1953994855 << 4) Xor 1199146206), CallType.Get)), CStr(CallByName(goPublic.Script, StringDecoder.Decode(687471342 Xor 687471394), CallType.Get)), StringDecoder.Decode(-670180508 Xor -670172370), StringDecoder.Decode(-2082709165 Xor 1163565243 Xor -964241298), StringDecoder.Decode(-84399844 Xor -84399590), StringDecoder.Decode(-961009593 Xor -961017371), CStr(Me.Tag), False)
+            MessageBox.Show(goPublic.GetLanguageValue(966, Text, "", "", "", "", "", ""), CStr(CallByName(goPublic.Script, StringDecoder.Decode(-625217120 Xor -625216754), CallType.Get) + goPublic.GetLanguageValue(967, Text, "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Result = False
         Else
             Me.Name = Database.Key.ToLower
@@ -29,16 +29,16 @@ Partial Public Class frmDatabase
             Catch ex As Exception
             End Try
             Try
-                MyConnection.ConnectionString = StringDecoder.Decode(1149420656 Xor 1149424526) + QuoGlobals.App.Settings.DataFolder + StringDecoder.Decode(1652973735 Xor 1652965715) + Database.File + StringDecoder.Decode(-2082709165 Xor 1163565243 Xor -964240408)
+                MyConnection.ConnectionString = StringDecoder.Decode(1149420656 Xor 1149424526) + goPublic.Settings.DataFolder + StringDecoder.Decode(1652973735 Xor 1652965715) + Database.File + StringDecoder.Decode(-2082709165 Xor 1163565243 Xor -964240408)
                 MyConnection.Open()
             Catch ex As Exception
-                QuoGlobals.App.LogError(CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(725870632 Xor 725871238), CallType.Get)), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(1069552775 Xor 876777661 Xor 193103350), CallType.Get)), StringDecoder.Decode(137536735 Xor 137528469), StringDecoder.Decode(270284106 Xor 270275788), StringDecoder.Decode(838990043 Xor 838984481), ex.Message, "", False)
-                MessageBox.Show(QuoGlobals.App.GetLanguageValue(966, Text, "", "", "", "", "", ""), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(592765766 Xor 592765416), CallType.Get) + QuoGlobals.App.GetLanguageValue(967, Text, "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.LogError(CStr(CallByName(goPublic.Script, StringDecoder.Decode(725870632 Xor 725871238), CallType.Get)), CStr(CallByName(goPublic.Script, StringDecoder.Decode(1069552775 Xor 876777661 Xor 193103350), CallType.Get)), StringDecoder.Decode(137536735 Xor 137528469), StringDecoder.Decode(270284106 Xor 270275788), StringDecoder.Decode(838990043 Xor 838984481), ex.Message, "", False)
+                MessageBox.Show(goPublic.GetLanguageValue(966, Text, "", "", "", "", "", ""), CStr(CallByName(goPublic.Script, StringDecoder.Decode(592765766 Xor 592765416), CallType.Get) + goPublic.GetLanguageValue(967, Text, "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Result = False
             End Try
             If Result Then Result = LoadAttributes()
         End If
-        QuoGlobals.App.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         My.Forms.frmMain.Cursor = Cursors.Default
 
         Return Result
@@ -57,7 +57,7 @@ Partial Public Class frmDatabase
             MyReader.Dispose()
             MyCommand.Dispose()
         Catch ex As Exception
-            QuoGlobals.App.LogError(CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(-32273091 Xor -32272493), CallType.Get)), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((319923602 << 3) Xor -1735578276), CallType.Get)), StringDecoder.Decode(573981914 Xor 573990032), StringDecoder.Decode(1069552775 Xor 876777661 Xor 193111728), StringDecoder.Decode(-1136814687 Xor -1136814425), ex.Message, "", False)
+            goPublic.LogError(CStr(CallByName(goPublic.Script, StringDecoder.Decode(-32273091 Xor -32272493), CallType.Get)), CStr(CallByName(goPublic.Script, StringDecoder.Decode((319923602 << 3) Xor -1735578276), CallType.Get)), StringDecoder.Decode(573981914 Xor 573990032), StringDecoder.Decode(1069552775 Xor 876777661 Xor 193111728), StringDecoder.Decode(-1136814687 Xor -1136814425), ex.Message, "", False)
         End Try
         Return Result + 1
     End Function
@@ -65,9 +65,9 @@ Partial Public Class frmDatabase
     Private Sub WriteToDatabase(DateTime As DateTime, WgsX As Double, WgsY As Double, NewAttributes As ArrayList)
 
         My.Forms.frmMain.Cursor = Cursors.WaitCursor
-        QuoGlobals.App.SetInfoText(QuoGlobals.App.GetLanguageValue(986, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(986, "", "", "", "", "", "", ""), False)
 
-        Dim Database As cDatabase = QuoGlobals.App.GetDatabaseFromKey(CStr(Me.Tag))
+        Dim Database As cDatabase = goPublic.GetDatabaseFromKey(CStr(Me.Tag))
 
         If Not Database.Activated And Not Database.Subscription.IsValid Then
             Dim MyCommandLimit As New SQLiteCommand(StringDecoder.Decode(372262213 Xor 372271077), MyConnection)
@@ -75,8 +75,8 @@ Partial Public Class frmDatabase
             Try
                 LastIdLimit = CInt(MyCommandLimit.ExecuteScalar)
             Catch ex As Exception
-                QuoGlobals.App.LogError(CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((136078176 << 1) Xor 272155758), CallType.Get)), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((1324017469 - 2146305935) Xor -822288798), CallType.Get)), StringDecoder.Decode(-2134653761 Xor -2134645515), StringDecoder.Decode(663366492 Xor 663357884), StringDecoder.Decode(-438667283 Xor -438668053), ex.Message, "", False)
-                MessageBox.Show(QuoGlobals.App.GetLanguageValue(976, "", "", "", "", "", "", ""), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode(-2080093026 Xor -2080092624), CallType.Get) + QuoGlobals.App.GetLanguageValue(975, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.LogError(CStr(CallByName(goPublic.Script, StringDecoder.Decode((136078176 << 1) Xor 272155758), CallType.Get)), CStr(CallByName(goPublic.Script, StringDecoder.Decode((1324017469 - 2146305935) Xor -822288798), CallType.Get)), StringDecoder.Decode(-2134653761 Xor -2134645515), StringDecoder.Decode(663366492 Xor 663357884), StringDecoder.Decode(-438667283 Xor -438668053), ex.Message, "", False)
+                MessageBox.Show(goPublic.GetLanguageValue(976, "", "", "", "", "", "", ""), CStr(CallByName(goPublic.Script, StringDecoder.Decode(-2080093026 Xor -2080092624), CallType.Get) + goPublic.GetLanguageValue(975, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GoTo Finish
             End Try
             Try
@@ -99,7 +99,7 @@ Partial Public Class frmDatabase
                     sValues &= StringDecoder.Decode(-2082709165 Xor 1163565243 Xor -964239878) & Attribute.NewValue & StringDecoder.Decode(-1805143192 Xor 803457205 Xor -1148952635)
                 Case StringDecoder.Decode(1941811202 Xor 1941804032)
                     If Trim(Attribute.NewValue) <> "" Then
-                        sValues &= StringDecoder.Decode(-625217120 Xor -625224270) & Val(Attribute.NewValue.Replace(QuoGlobals.App.DecimalSeparator, StringDecoder.Decode(1522908760 Xor 1522905804))).ToString.Replace(QuoGlobals.App.DecimalSeparator, StringDecoder.Decode(1522908760 Xor 1522905804)) & StringDecoder.Decode(-217324549 Xor -217331741)
+                        sValues &= StringDecoder.Decode(-625217120 Xor -625224270) & Val(Attribute.NewValue.Replace(goPublic.DecimalSeparator, StringDecoder.Decode(1522908760 Xor 1522905804))).ToString.Replace(goPublic.DecimalSeparator, StringDecoder.Decode(1522908760 Xor 1522905804)) & StringDecoder.Decode(-217324549 Xor -217331741)
                     Else
                         sValues &= StringDecoder.Decode(-1925899097 Xor 2122794588 Xor -206405925)
                     End If
@@ -113,8 +113,8 @@ Partial Public Class frmDatabase
         'generate value pairs
         SQL = SQL.Replace(StringDecoder.Decode(592765766 Xor 592758636), CStr(LastId))
         SQL = SQL.Replace(StringDecoder.Decode(573981914 Xor 573989100), StringDecoder.Decode(-693357478 Xor -693366712) & DateTime.ToString(StringDecoder.Decode(-693357478 Xor -693366774)) & StringDecoder.Decode((-1914604905 << 1) Xor 465748284))
-        SQL = SQL.Replace(StringDecoder.Decode(-1785398705 Xor -1785405899), StringDecoder.Decode(270284106 Xor 270274904) & WgsX.ToString.Replace(QuoGlobals.App.DecimalSeparator, StringDecoder.Decode((319923602 << 3) Xor -1735581692)) & StringDecoder.Decode(-1136814687 Xor -1136807501))
-        SQL = SQL.Replace(StringDecoder.Decode((-1897365552 >> 1) Xor -948692126), StringDecoder.Decode(-1006058402 Xor -1006051252) & WgsY.ToString.Replace(QuoGlobals.App.DecimalSeparator, StringDecoder.Decode(-693357478 Xor -693356338)) & StringDecoder.Decode((Not -899029922) Xor 899039155))
+        SQL = SQL.Replace(StringDecoder.Decode(-1785398705 Xor -1785405899), StringDecoder.Decode(270284106 Xor 270274904) & WgsX.ToString.Replace(goPublic.DecimalSeparator, StringDecoder.Decode((319923602 << 3) Xor -1735581692)) & StringDecoder.Decode(-1136814687 Xor -1136807501))
+        SQL = SQL.Replace(StringDecoder.Decode((-1897365552 >> 1) Xor -948692126), StringDecoder.Decode(-1006058402 Xor -1006051252) & WgsY.ToString.Replace(goPublic.DecimalSeparator, StringDecoder.Decode(-693357478 Xor -693356338)) & StringDecoder.Decode((Not -899029922) Xor 899039155))
         SQL = SQL.Replace(StringDecoder.Decode(-217324549 Xor -217331871), sIds)
         SQL = SQL.Replace(StringDecoder.Decode(1941811202 Xor 1941804200), sValues)
 
@@ -125,8 +125,8 @@ Partial Public Class frmDatabase
             MyInsertCommand.ExecuteNonQuery()
             MyInsertCommand.Dispose()
         Catch ex As Exception
-            QuoGlobals.App.LogError(CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((1244889316 >> 3) Xor 155611826), CallType.Get)), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((402064087 >> 5) Xor 12564954), CallType.Get)), StringDecoder.Decode((1324017469 - 2146305935) Xor -822280220), StringDecoder.Decode(1003915687 Xor 1003924295), StringDecoder.Decode((-333596361 - -1420051760) Xor 1086449053), ex.Message, "", False)
-            MessageBox.Show(QuoGlobals.App.GetLanguageValue(976, "", "", "", "", "", "", ""), CStr(CallByName(QuoGlobals.App.Script, StringDecoder.Decode((1231725358 << 2) Xor 631934486), CallType.Get) + QuoGlobals.App.GetLanguageValue(975, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            goPublic.LogError(CStr(CallByName(goPublic.Script, StringDecoder.Decode((1244889316 >> 3) Xor 155611826), CallType.Get)), CStr(CallByName(goPublic.Script, StringDecoder.Decode((402064087 >> 5) Xor 12564954), CallType.Get)), StringDecoder.Decode((1324017469 - 2146305935) Xor -822280220), StringDecoder.Decode(1003915687 Xor 1003924295), StringDecoder.Decode((-333596361 - -1420051760) Xor 1086449053), ex.Message, "", False)
+            MessageBox.Show(goPublic.GetLanguageValue(976, "", "", "", "", "", "", ""), CStr(CallByName(goPublic.Script, StringDecoder.Decode((1231725358 << 2) Xor 631934486), CallType.Get) + goPublic.GetLanguageValue(975, "", "", "", "", "", "", "")), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo Finish
         End Try
 
@@ -137,7 +137,7 @@ Partial Public Class frmDatabase
         End If
 
 Finish:
-        QuoGlobals.App.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         My.Forms.frmMain.Cursor = Cursors.Default
 
     End Sub

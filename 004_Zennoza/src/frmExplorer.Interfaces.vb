@@ -111,33 +111,33 @@ Partial Public Class frmExplorer
 
     Public Sub PrepareEdit() Implements IEditor.PrepareEdit
         ' With no control holding edit focus, all four commands are disabled.
-        If Freqity.Modules.Map.Edit.EditControl Is Nothing Then
-            Freqity.Modules.Map.Edit.EnableEdit(False, False, False, False)
+        If goPublic.Edit.EditControl Is Nothing Then
+            goPublic.Edit.EnableEdit(False, False, False, False)
             Exit Sub
         End If
 
         ' The project tree (its selection: groups, layers, areas and other map objects) and the
         ' points grid take edit commands; any other control falls to Case Else, all disabled.
-        Select Case Freqity.Modules.Map.Edit.EditControl.Name
+        Select Case goPublic.Edit.EditControl.Name
             Case "DataGridAreas", treeProject.Name
-                If Freqity.Modules.Map.SelectionProject.Count > 0 Then
+                If goPublic.SelectionProject.Count > 0 Then
                     ' Paste keeps its current state whatever the selection. The other three
                     ' commands need at least one selected area.
-                    Freqity.Modules.Map.Edit.EnableEdit(True, True, Freqity.Modules.Map.Edit.PasteEnabled, True)
+                    goPublic.Edit.EnableEdit(True, True, goPublic.Edit.PasteEnabled, True)
                 Else
-                    Freqity.Modules.Map.Edit.EnableEdit(False, False, Freqity.Modules.Map.Edit.PasteEnabled, False)
+                    goPublic.Edit.EnableEdit(False, False, goPublic.Edit.PasteEnabled, False)
                 End If
 
             Case "DataGridPoints"
-                If Freqity.Modules.Map.SelectionPoints.Count > 0 Then
-                    Freqity.Modules.Map.Edit.EnableEdit(True, True, Freqity.Modules.Map.Edit.PasteEnabled, True)
+                If goPublic.SelectionPoints.Count > 0 Then
+                    goPublic.Edit.EnableEdit(True, True, goPublic.Edit.PasteEnabled, True)
                 Else
-                    Freqity.Modules.Map.Edit.EnableEdit(False, False, Freqity.Modules.Map.Edit.PasteEnabled, False)
+                    goPublic.Edit.EnableEdit(False, False, goPublic.Edit.PasteEnabled, False)
                 End If
 
             Case Else
 
-                Freqity.Modules.Map.Edit.EnableEdit(False, False, False, False)
+                goPublic.Edit.EnableEdit(False, False, False, False)
         End Select
     End Sub
 
@@ -145,12 +145,12 @@ Partial Public Class frmExplorer
     Public Sub DoEditAction(ByVal a As String) Implements IEditor.DoEditAction
         ' Ends any map drawing or object editing first, so the grid command does not act while a
         ' map object is still active.
-        If Freqity.Modules.Map.ActiveMapObject IsNot Nothing Then Freqity.Modules.Map.ActiveMapObject.Deactivate()
-        Freqity.Modules.Map.ActiveMapObject = Nothing
-        Freqity.Modules.Map.DrawingActive = False
+        If goPublic.ActiveMapObject IsNot Nothing Then goPublic.ActiveMapObject.Deactivate()
+        goPublic.ActiveMapObject = Nothing
+        goPublic.DrawingActive = False
 
         ' Only the project tree and the points grid act on edit commands. Any other control does nothing.
-        Select Case Freqity.Modules.Map.Edit.EditControl.Name
+        Select Case goPublic.Edit.EditControl.Name
             Case "DataGridAreas", treeProject.Name
 
                 Select Case a

@@ -9,7 +9,7 @@ Public Class frmGpsImportExport
     ''' IEType picks the import or the export branch in every Select Case below, so set it before
     ''' the form is shown; Load builds the title and the device list from it.
     ''' </summary>
-    Public IEType As String = THEMES.PublicAPI.GetLanguageValue(-1)
+    Public IEType As String = goPublic.GetLanguageValue(-1)
     ''' <summary>
     ''' The caller reads this after the dialog closes. It is emptied on load and on cancel, and only
     ''' Finish fills it.
@@ -39,9 +39,9 @@ Public Class frmGpsImportExport
     Private Sub LoadLanguage()
         ' texts      
         Select Case IEType
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 Me.Text = goPublic.GetLanguageValue(573, "", "", "", "", "", "", "")
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 Me.Text = goPublic.GetLanguageValue(574, "", "", "", "", "", "", "")
         End Select
         btnFinish.Text = goPublic.GetLanguageValue(400, "", "", "", "", "", "", "")
@@ -64,12 +64,12 @@ Public Class frmGpsImportExport
         For Idx As Integer = 0 To goPublic.GpsDeviceTypes.Count - 1
             GpsDevice = CType(goPublic.GpsDeviceTypes(Idx), cPublic.sImportExport)
             Select Case IEType
-                Case THEMES.PublicAPI.GetLanguageValue(-1)
+                Case goPublic.GetLanguageValue(-1)
                     ' import only
                     If GpsDevice.RteR Or GpsDevice.TrkR Or GpsDevice.WptR Then
                         cmbGpsDevice.Items.Add(GpsDevice.Name)
                     End If
-                Case THEMES.PublicAPI.GetLanguageValue(-1)
+                Case goPublic.GetLanguageValue(-1)
                     ' export only
                     If GpsDevice.RteW Or GpsDevice.TrkW Or GpsDevice.WptW Then
                         cmbGpsDevice.Items.Add(GpsDevice.Name)
@@ -89,7 +89,7 @@ Public Class frmGpsImportExport
         Dim Ports As Byte() = SerialNET.Port.List
         cmbPort.Items.Clear()
         For idx As Integer = 0 To Ports.Length - 1
-            cmbPort.Items.Add(THEMES.PublicAPI.GetLanguageValue(464) & Ports(idx).ToString)
+            cmbPort.Items.Add(goPublic.GetLanguageValue(464) & Ports(idx).ToString)
         Next
         If cmbPort.Items.Count > 0 Then
             cmbPort.SelectedIndex = 0
@@ -108,7 +108,7 @@ Public Class frmGpsImportExport
                 ' open xml file using deserializer and find the object through casting
                 GS = CType(xmlDS.Deserialize(fs), sGpsSettings)
             Catch ex As Exception
-                goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, THEMES.PublicAPI.GetLanguageValue(576), THEMES.PublicAPI.GetLanguageValue(72), THEMES.PublicAPI.GetLanguageValue(-1), ex.Message, "", False)
+                goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, goPublic.GetLanguageValue(576), goPublic.GetLanguageValue(72), goPublic.GetLanguageValue(-1), ex.Message, "", False)
                 ' A file that cannot be read falls back to the same defaults as a missing file.
                 GoTo SetDefaults
             End Try
@@ -140,7 +140,7 @@ SetDefaults:
         For Idx As Integer = 0 To cmbPort.Items.Count - 1
             ' The label prefix is stripped and Val parses the rest, e.g. prefix & "3" gives 3.
             ' Text that is not a number gives 0.
-            If Val(cmbPort.Items(Idx).ToString.Replace(THEMES.PublicAPI.GetLanguageValue(464), "").Trim) = GS.ComPort Then
+            If Val(cmbPort.Items(Idx).ToString.Replace(goPublic.GetLanguageValue(464), "").Trim) = GS.ComPort Then
                 cmbPort.SelectedIndex = Idx
                 Exit For
             End If
@@ -159,7 +159,7 @@ SetDefaults:
         GS.DeviceName = cmbGpsDevice.Text
         ' Val returns a Double that is narrowed to Int16 under Option Strict Off. With no port
         ' listed, Text is empty and 0 is saved.
-        GS.ComPort = Val(cmbPort.Text.Replace(THEMES.PublicAPI.GetLanguageValue(464), "").Trim)
+        GS.ComPort = Val(cmbPort.Text.Replace(goPublic.GetLanguageValue(464), "").Trim)
         GS.Waypoints = chkWpts.Checked
         GS.Routes = chkRoutes.Checked
         GS.Tracks = chkTracks.Checked
@@ -182,7 +182,7 @@ SetDefaults:
             ' write xml file using serializer
             xmlSR.Serialize(fs, GS)
         Catch ex As Exception
-            goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, THEMES.PublicAPI.GetLanguageValue(576), THEMES.PublicAPI.GetLanguageValue(73), THEMES.PublicAPI.GetLanguageValue(-1), ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, goPublic.GetLanguageValue(576), goPublic.GetLanguageValue(73), goPublic.GetLanguageValue(-1), ex.Message, "", False)
         End Try
         Try
             fs.Close()
@@ -229,31 +229,31 @@ SetDefaults:
 
         ' display/hide serial port selection
         Select Case GpsDevice.FileType
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 Me.cmbPort.Enabled = False
             Case Else
                 Me.cmbPort.Enabled = True
         End Select
         ' invoke chkbox to enable correct routes|tracks|waypoints options
         Select Case IEType
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 chkRoutes.Enabled = GpsDevice.RteR
                 chkTracks.Enabled = GpsDevice.TrkR
                 chkWpts.Enabled = GpsDevice.WptR
                 ' button text preference
-                If GpsDevice.Code = THEMES.PublicAPI.GetLanguageValue(-1) Then
+                If GpsDevice.Code = goPublic.GetLanguageValue(-1) Then
                     btnFinish.Text = goPublic.GetLanguageValue(373, "", "", "", "", "", "", "")
                 Else
                     btnFinish.Text = goPublic.GetLanguageValue(400, "", "", "", "", "", "", "")
                 End If
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 chkRoutes.Enabled = GpsDevice.RteW
                 chkTracks.Enabled = GpsDevice.TrkW
                 chkWpts.Enabled = GpsDevice.WptW
         End Select
         '
         Select Case GpsDevice.Flags
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 ' Checked is set before Enabled is cleared. Any CheckedChanged raised here runs
                 ' while the boxes are still enabled, so Finish stays on. Clearing Enabled first
                 ' would switch it off.
@@ -296,25 +296,25 @@ SetDefaults:
         Else
             ' The port is the list item with its label prefix removed, e.g. prefix & "5" gives
             ' "5".
-            GpsDevicePort = Replace(cmbPort.Items(cmbPort.SelectedIndex), THEMES.PublicAPI.GetLanguageValue(464), "")
+            GpsDevicePort = Replace(cmbPort.Items(cmbPort.SelectedIndex), goPublic.GetLanguageValue(464), "")
         End If
         '
         GpsBabelCode = ""
         Select Case GpsDevice.Code
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 ' create gpx file - loading tracks
                 ' dont need to load gpx file - we already have it saved in quo convert it to gpx and import gps
                 GpsBabelCode = GpsDevice.Code
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 ' generate geocaches
                 ' export        
                 GpsBabelCode = GpsDevice.Code
-            Case THEMES.PublicAPI.GetLanguageValue(-1)
+            Case goPublic.GetLanguageValue(-1)
                 ' load progress bar to show map tiles loading
                 GpsBabelCode = GpsDevice.Code
             Case Else
                 Select Case IEType
-                    Case THEMES.PublicAPI.GetLanguageValue(-1)
+                    Case goPublic.GetLanguageValue(-1)
                         'import
                         GpsBabelCode = "-w" ' waypoint verbose
                         If chkWpts.Enabled And chkWpts.Checked = True Then
@@ -327,11 +327,11 @@ SetDefaults:
                             GpsBabelCode = GpsBabelCode & "t" 'track import
                         End If
                         GpsBabelCode = GpsBabelCode & " -i " 'label for input file type
-                        GpsBabelCode = GpsBabelCode & GpsDevice.Code & THEMES.PublicAPI.GetLanguageValue(-1)
-                        GpsBabelCode = GpsBabelCode & THEMES.PublicAPI.GetLanguageValue(-1)
-                        GpsBabelCode = GpsBabelCode & GpsDevicePort.ToLower & THEMES.PublicAPI.GetLanguageValue(-1)
-                        GpsBabelCode = GpsBabelCode & THEMES.PublicAPI.GetLanguageValue(-1)
-                    Case THEMES.PublicAPI.GetLanguageValue(-1)
+                        GpsBabelCode = GpsBabelCode & GpsDevice.Code & goPublic.GetLanguageValue(-1)
+                        GpsBabelCode = GpsBabelCode & goPublic.GetLanguageValue(-1)
+                        GpsBabelCode = GpsBabelCode & GpsDevicePort.ToLower & goPublic.GetLanguageValue(-1)
+                        GpsBabelCode = GpsBabelCode & goPublic.GetLanguageValue(-1)
+                    Case goPublic.GetLanguageValue(-1)
                         'export
                         GpsBabelCode = "-w" ' waypoint verbose
                         If chkWpts.Enabled And chkWpts.Checked = True Then
@@ -344,10 +344,10 @@ SetDefaults:
                             GpsBabelCode = GpsBabelCode & "t" 'track export
                         End If
                         '
-                        GpsBabelCode = GpsBabelCode & THEMES.PublicAPI.GetLanguageValue(-1)
-                        GpsBabelCode = GpsBabelCode & THEMES.PublicAPI.GetLanguageValue(-1) & TempGpxFile & THEMES.PublicAPI.GetLanguageValue(-1) 'file path in double quotes
-                        GpsBabelCode = GpsBabelCode & THEMES.PublicAPI.GetLanguageValue(-1) & GpsDevice.Code & THEMES.PublicAPI.GetLanguageValue(-1)
-                        GpsBabelCode = GpsBabelCode & THEMES.PublicAPI.GetLanguageValue(-1) & GpsDevicePort.ToLower & THEMES.PublicAPI.GetLanguageValue(-1) 'must be in double quotes
+                        GpsBabelCode = GpsBabelCode & goPublic.GetLanguageValue(-1)
+                        GpsBabelCode = GpsBabelCode & goPublic.GetLanguageValue(-1) & TempGpxFile & goPublic.GetLanguageValue(-1) 'file path in double quotes
+                        GpsBabelCode = GpsBabelCode & goPublic.GetLanguageValue(-1) & GpsDevice.Code & goPublic.GetLanguageValue(-1)
+                        GpsBabelCode = GpsBabelCode & goPublic.GetLanguageValue(-1) & GpsDevicePort.ToLower & goPublic.GetLanguageValue(-1) 'must be in double quotes
                 End Select
         End Select
         '

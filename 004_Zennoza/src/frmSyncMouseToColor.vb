@@ -54,7 +54,7 @@ Public Class frmSyncMouseToColor
     End Function
 
     Public Sub PrepareEdit()
-        Zennoza.MainModule.Quo.Edit.EnableEdit(False, False, False, False)
+        goPublic.Edit.EnableEdit(False, False, False, False)
     End Sub
 
 
@@ -62,7 +62,7 @@ Public Class frmSyncMouseToColor
 
     Private Sub TranslateInterface()
 
-        With Zennoza.MainModule.Quo
+        With goPublic
 
             Me.Text = .GetLanguageValue(245, "", "", "", "", "", "", "")
             lbMinCap.Text = .GetLanguageValue(247, "", "", "", "", "", "", "")

@@ -25,7 +25,7 @@ Module QuoRule
         QuoRuleArray = New ArrayList
         QuoRuleArray.Clear()
 
-        QuoRuleFile = QuoCore.Globals.Script.ApplicationDataFolder() & QuoStrings.StringTable.GetString(1427584748 Xor 1427548742)
+        QuoRuleFile = goPublic.ApplicationDataFolder() & QuoStrings.StringTable.GetString(1427584748 Xor 1427548742)
 
         If System.IO.File.Exists(QuoRuleFile) Then
 
@@ -75,8 +75,8 @@ Module QuoRule
 OldStyle:
 
             Catch ex As Exception
-                QuoCore.Globals.Script.LogError(CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString((Not -899029922) Xor 899029263), CallType.Get),
-                                                CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(-1925899097 Xor 2122794588 Xor -206415049), CallType.Get),
+                goPublic.LogError(CallByName(goPublic.Script, QuoStrings.StringTable.GetString((Not -899029922) Xor 899029263), CallType.Get),
+                                                CallByName(goPublic.Script, QuoStrings.StringTable.GetString(-1925899097 Xor 2122794588 Xor -206415049), CallType.Get),
                                                 QuoStrings.StringTable.GetString(1003915687 Xor 1003951287),
                                                 QuoStrings.StringTable.GetString(185616065 Xor 185610907),
                                                 QuoStrings.StringTable.GetString(-1581006004 Xor -1581006774),
@@ -173,7 +173,7 @@ OldStyle:
                 xtw.WriteAttributeString(QuoStrings.StringTable.GetString((Not -2139876865) Xor 2139779898), "", 90 - i)
                 ' Val ignores the current culture when reading, so the culture's decimal separator
                 ' is swapped out before writing.
-                xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-2080093026 Xor -2080059650), "", Replace(tQuoRule.Velocity.ToString(), QuoCore.Globals.Script.DecimalSeparator, QuoStrings.StringTable.GetString(1352400992 Xor 1352404212)))
+                xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-2080093026 Xor -2080059650), "", Replace(tQuoRule.Velocity.ToString(), goPublic.DecimalSeparator, QuoStrings.StringTable.GetString(1352400992 Xor 1352404212)))
                 xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-524465759 Xor -524495707), "", tQuoRule.SlopeLimit.ToString)
                 xtw.WriteEndElement()
 
@@ -185,8 +185,8 @@ OldStyle:
             xtw.Close()
 
         Catch ex As Exception
-            QuoCore.Globals.Script.LogError(CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(-654695260 Xor -654694902), CallType.Get),
-                                            CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(-91827021 Xor -91826817), CallType.Get),
+            goPublic.LogError(CallByName(goPublic.Script, QuoStrings.StringTable.GetString(-654695260 Xor -654694902), CallType.Get),
+                                            CallByName(goPublic.Script, QuoStrings.StringTable.GetString(-91827021 Xor -91826817), CallType.Get),
                                             QuoStrings.StringTable.GetString(-1338837717 Xor -1338808261),
                                             QuoStrings.StringTable.GetString(471249438 Xor 471247308),
                                             QuoStrings.StringTable.GetString(-629001093 Xor -629000323),
@@ -245,8 +245,8 @@ OldStyle:
             Next
 
         Catch ex As Exception
-            QuoCore.Globals.Script.LogError(CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(1593484357 Xor 1593485035), CallType.Get),
-                                            CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(-2082709165 Xor 1163565243 Xor -964233180), CallType.Get),
+            goPublic.LogError(CallByName(goPublic.Script, QuoStrings.StringTable.GetString(1593484357 Xor 1593485035), CallType.Get),
+                                            CallByName(goPublic.Script, QuoStrings.StringTable.GetString(-2082709165 Xor 1163565243 Xor -964233180), CallType.Get),
                                             QuoStrings.StringTable.GetString((366204620 << 1) Xor 732311688),
                                             QuoStrings.StringTable.GetString((-1914604905 << 1) Xor 465795174),
                                             QuoStrings.StringTable.GetString(592765766 Xor 592764992),
@@ -257,8 +257,8 @@ OldStyle:
         ' Anything other than 181 entries is rejected with a message box, and the method returns
         ' False.
         If NewQuoRuleArray.Count <> 181 Then
-            QuoCore.Globals.Script.LogError(CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(1522144122 Xor 1522143700), CallType.Get),
-                                            CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(-894005318 Xor -894005642), CallType.Get),
+            goPublic.LogError(CallByName(goPublic.Script, QuoStrings.StringTable.GetString(1522144122 Xor 1522143700), CallType.Get),
+                                            CallByName(goPublic.Script, QuoStrings.StringTable.GetString(-894005318 Xor -894005642), CallType.Get),
                                             QuoStrings.StringTable.GetString(1522144122 Xor 1522241130),
                                             QuoStrings.StringTable.GetString((374762524 >> 5) Xor 11742760),
                                             QuoStrings.StringTable.GetString(-1086938343 Xor -1086932765),
@@ -280,8 +280,8 @@ OldStyle:
 OldStyle:
         ' This is shared by parse errors and wrong entry counts. Language entries 800 and 801 make
         ' up the text, and the path fills entry 800.
-        MessageBox.Show(QuoCore.Globals.Script.GetLanguageValue(800, Path, "", "", "", "", "", ""),
-                        CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(137536735 Xor 137537137), CallType.Get) + QuoCore.Globals.Script.GetLanguageValue(801, "", "", "", "", "", "", ""),
+        MessageBox.Show(goPublic.GetLanguageValue(800, Path, "", "", "", "", "", ""),
+                        CallByName(goPublic.Script, QuoStrings.StringTable.GetString(137536735 Xor 137537137), CallType.Get) + goPublic.GetLanguageValue(801, "", "", "", "", "", "", ""),
                         MessageBoxButtons.OK, MessageBoxIcon.Error)
         Return False
     End Function
@@ -309,7 +309,7 @@ OldStyle:
                 tQuoRule = CType(QuoRuleArray(i), QuoRuleValue)
                 xtw.WriteStartElement(QuoStrings.StringTable.GetString(1593484357 Xor 1593477833))
                 xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-914698992 Xor -914665430), "", 90 - i)
-                xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-926690754 Xor -926724002), "", Replace(tQuoRule.Velocity.ToString(), QuoCore.Globals.Script.DecimalSeparator, QuoStrings.StringTable.GetString(1412622518 Xor 1412621346)))
+                xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-926690754 Xor -926724002), "", Replace(tQuoRule.Velocity.ToString(), goPublic.DecimalSeparator, QuoStrings.StringTable.GetString(1412622518 Xor 1412621346)))
                 xtw.WriteAttributeString(QuoStrings.StringTable.GetString(-1750102645 Xor -1750200177), "", tQuoRule.SlopeLimit.ToString)
                 xtw.WriteEndElement()
 
@@ -321,8 +321,8 @@ OldStyle:
             xtw.Close()
 
         Catch ex As Exception
-            QuoCore.Globals.Script.LogError(CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(-889216573 Xor -889216147), CallType.Get),
-                                            CallByName(QuoCore.Globals.Script.Script, QuoStrings.StringTable.GetString(1467518095 Xor 1467518275), CallType.Get),
+            goPublic.LogError(CallByName(goPublic.Script, QuoStrings.StringTable.GetString(-889216573 Xor -889216147), CallType.Get),
+                                            CallByName(goPublic.Script, QuoStrings.StringTable.GetString(1467518095 Xor 1467518275), CallType.Get),
                                             QuoStrings.StringTable.GetString(-670180508 Xor -670284172),
                                             QuoStrings.StringTable.GetString((Not -91478261) Xor 91374968),
                                             QuoStrings.StringTable.GetString(1239119690 Xor 1239118924),
