@@ -854,33 +854,8 @@ Partial Public Class frmMain
     End Property
 End Class
 
-' Callers reach goPublic through chains of names (goPublic.Globals.Tools, goPublic.Zonal.Msg, goPublic.Zonal.Script) and reach
-' the main form as goPublic.frmMain: each link returns the same instance.
+' Callers reach the main form as goPublic.frmMain.
 Partial Public Class cPublic
-    Public ReadOnly Property Globals() As cPublic
-        Get
-            Return Me
-        End Get
-    End Property
-
-    Public ReadOnly Property Tools() As cPublic
-        Get
-            Return Me
-        End Get
-    End Property
-
-    Public ReadOnly Property Zonal() As cPublic
-        Get
-            Return Me
-        End Get
-    End Property
-
-    Public ReadOnly Property Msg() As cPublic
-        Get
-            Return Me
-        End Get
-    End Property
-
     Public ReadOnly Property frmMain() As frmMain
         Get
             Return My.Forms.frmMain

@@ -8,7 +8,7 @@ Public Class cGridSettings
 
     Sub LoadDataGridSettings(ByVal DataGridName As String)
 
-        Dim AppDataFolder As String = goPublic.Globals.Tools.ApplicationDataFolder() & "\"
+        Dim AppDataFolder As String = goPublic.ApplicationDataFolder() & "\"
         Dim XMLFileName As String = DataGridName & ".qxt"
         Dim fullFileName As String = AppDataFolder & XMLFileName
 
@@ -19,8 +19,8 @@ Public Class cGridSettings
             XMLDocument = New System.Xml.XPath.XPathDocument(fullFileName)
             XMLNavigator = XMLDocument.CreateNavigator
         Else
-            If goPublic.Globals.Tools.GetEmbeddedResource(XMLFileName) IsNot Nothing Then
-                goPublic.Globals.Tools.CreateApplicationData(fullFileName, XMLFileName)
+            If goPublic.GetEmbeddedResource(XMLFileName) IsNot Nothing Then
+                goPublic.CreateApplicationData(fullFileName, XMLFileName)
                 XMLDocument = New System.Xml.XPath.XPathDocument(fullFileName)
                 XMLNavigator = XMLDocument.CreateNavigator
             Else
@@ -42,7 +42,7 @@ Public Class cGridSettings
             NavIterator.MoveNext()
             ' A missing attribute gives an empty string, and Val of that is 0.
             DisplayIndex = Val(NavIterator.Current.GetAttribute("DisplayIndex", ""))
-            Visible = goPublic.Globals.Tools.ConvertToBoolean(NavIterator.Current.GetAttribute("Visible", ""), False)
+            Visible = goPublic.ConvertToBoolean(NavIterator.Current.GetAttribute("Visible", ""), False)
             Width = Val(NavIterator.Current.GetAttribute("Width", ""))
             Return True
         Else
@@ -54,7 +54,7 @@ Public Class cGridSettings
         ' A grid with no columns returns before the file is opened, so any existing file is
         ' left as it was.
         If DGV.Columns.Count < 1 Then Exit Sub
-        Dim AppDataFolder As String = goPublic.Globals.Tools.ApplicationDataFolder() & "\"
+        Dim AppDataFolder As String = goPublic.ApplicationDataFolder() & "\"
         Dim XMLFileName As String = DGV.Name & ".qxt"
         Dim fullFileName As String = AppDataFolder & XMLFileName
         If System.IO.Directory.Exists(AppDataFolder) = False Then System.IO.Directory.CreateDirectory(AppDataFolder)

@@ -14,7 +14,7 @@ Public Class frmImportFromQmxt
             pl.AddRange(Directory.GetFiles(QmxtPath & "\layers\gps_logs", "*.pl"))
             pl.Sort()
         Catch ex As Exception
-            goPublic.Zonal.Msg.LogError(goPublic.Zonal.Script.ThisName, goPublic.Zonal.Script.ThisMethod, "", "", "", ex.Message, QmxtPath, True)
+            goPublic.LogError(goPublic.Script.ThisName, goPublic.Script.ThisMethod, "", "", "", ex.Message, QmxtPath, True)
             Return False
         End Try
 
@@ -32,7 +32,7 @@ Public Class frmImportFromQmxt
             pf.AddRange(Directory.GetFiles(QmxtPath & "\files", "*.pf"))
             pf.Sort()
         Catch ex As Exception
-            goPublic.Zonal.Msg.LogError(goPublic.Zonal.Script.ThisName, goPublic.Zonal.Script.ThisMethod, "", "", "", ex.Message, QmxtPath, True)
+            goPublic.LogError(goPublic.Script.ThisName, goPublic.Script.ThisMethod, "", "", "", ex.Message, QmxtPath, True)
             Return False
         End Try
 
@@ -49,16 +49,16 @@ Public Class frmImportFromQmxt
 
 
     Private Sub Localize()
-        Me.Text = goPublic.Zonal.GetLanguageValue(1613, "", "", "", "", "", "", "")
-        lbGpsLogs.Text = goPublic.Zonal.GetLanguageValue(1596, "", "", "", "", "", "", "")
-        lbGpxFiles.Text = goPublic.Zonal.GetLanguageValue(1597, "", "", "", "", "", "", "")
-        btnFinish.Text = goPublic.Zonal.GetLanguageValue(400, "", "", "", "", "", "", "")
-        btnCancel.Text = goPublic.Zonal.GetLanguageValue(374, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(1613, "", "", "", "", "", "", "")
+        lbGpsLogs.Text = goPublic.GetLanguageValue(1596, "", "", "", "", "", "", "")
+        lbGpxFiles.Text = goPublic.GetLanguageValue(1597, "", "", "", "", "", "", "")
+        btnFinish.Text = goPublic.GetLanguageValue(400, "", "", "", "", "", "", "")
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
     End Sub
 
     Private Sub frmImportFromQmxt_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Localize()
-        goPublic.Zonal.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
         ' Runs after the auto-scroll preparation so the list heights match the adjusted control
         ' positions.
         frmImportFromQmxt_Resize(sender, e)
@@ -81,7 +81,7 @@ Public Class frmImportFromQmxt
     Private Sub btnFinish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFinish.Click
         ' Finish closes the dialog only when at least one item is ticked in either list.
         If (lstGpsLogs.CheckedItems.Count < 1 And lstGpxFiles.CheckedItems.Count < 1) Then
-            MessageBox.Show(goPublic.Zonal.GetLanguageValue(1598, "", "", "", "", "", "", ""), goPublic.Zonal.Script.ThisName + goPublic.Zonal.GetLanguageValue(422, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(goPublic.GetLanguageValue(1598, "", "", "", "", "", "", ""), goPublic.Script.ThisName + goPublic.GetLanguageValue(422, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
             DialogResult = System.Windows.Forms.DialogResult.OK
         End If

@@ -100,7 +100,7 @@ Module DmtLimits
         If Gis10K = True Then i = i + 1
         If Geometric = True Then i = i + 1
 
-        If i > UBound(DmtCategories) Then Return goPublic.Globals.Tools.DefaultEmptyValue
+        If i > UBound(DmtCategories) Then Return goPublic.DefaultEmptyValue
 
         Dim aText() As String = Split(DmtCategoriesText(i), "_")
 
@@ -179,13 +179,13 @@ Module DmtLimits
             ' When nothing matches, lowerValue stays empty and Val gives 0, so the empty value is
             ' returned.
             If Val(lowerValue) = 0 Then
-                Return goPublic.Globals.Tools.DefaultEmptyValue
+                Return goPublic.DefaultEmptyValue
             Else
                 Return Val(lowerValue)
             End If
 
         Else
-            If Val(lowerValue) = 0 Or Val(upperValue) = 0 Then Return goPublic.Globals.Tools.DefaultEmptyValue
+            If Val(lowerValue) = 0 Or Val(upperValue) = 0 Then Return goPublic.DefaultEmptyValue
             ' This is linear interpolation. Values of 30 at 10 and 40 at 12 with Equidistance 11
             ' give 30 + (10 / 2) * 1 = 35.
             Dim valueSpan As Single = Val(upperValue) - Val(lowerValue)
