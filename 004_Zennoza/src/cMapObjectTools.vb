@@ -12,11 +12,11 @@ Public Class cMapObjectTools
 		' List order is the order of the convert and merge menus. cTrack is the only type with
 		' segments and cSegment the only segment type, and each names the other as child and
 		' parent.
-		MapObjectsInfo.Add(New cMapObjectInfo(g.GetLanguageValue(450), "cWpts", False, False, "", ""))
-		MapObjectsInfo.Add(New cMapObjectInfo(g.GetLanguageValue(168), "cRoute", False, False, "", ""))
-		MapObjectsInfo.Add(New cMapObjectInfo(g.GetLanguageValue(370), "cTrack", True, False, "", "cSegment"))
-		MapObjectsInfo.Add(New cMapObjectInfo(g.GetLanguageValue(371), "cArea", False, False, "", ""))
-		MapObjectsInfo.Add(New cMapObjectInfo(g.GetLanguageValue(533), "cSegment", False, True, "cTrack", ""))
+		MapObjectsInfo.Add(New cMapObjectInfo(goPublic.GetLanguageValue(450), "cWpts", False, False, "", ""))
+		MapObjectsInfo.Add(New cMapObjectInfo(goPublic.GetLanguageValue(168), "cRoute", False, False, "", ""))
+		MapObjectsInfo.Add(New cMapObjectInfo(goPublic.GetLanguageValue(370), "cTrack", True, False, "", "cSegment"))
+		MapObjectsInfo.Add(New cMapObjectInfo(goPublic.GetLanguageValue(371), "cArea", False, False, "", ""))
+		MapObjectsInfo.Add(New cMapObjectInfo(goPublic.GetLanguageValue(533), "cSegment", False, True, "cTrack", ""))
 
 	End Sub
 
@@ -36,13 +36,13 @@ Public Class cMapObjectTools
 
 	Public Function CreateGroup(ByRef GroupIndex As Integer, Optional ByVal CopyrightValue As Integer = 0) As cGroup
 
-		g.SuppressAfterCheckEvent = True
+		goPublic.SuppressAfterCheckEvent = True
 
 		Dim NewGroup As New cGroup
-		NewGroup.Name = g.GetLanguageValue(145) + " " + (g.Groups.Count + 1).ToString
+		NewGroup.Name = goPublic.GetLanguageValue(145) + " " + (goPublic.Groups.Count + 1).ToString
 		NewGroup.Copyright = CopyrightValue
 		'Explorer
-		GroupIndex = g.Groups.Add(NewGroup)
+		GroupIndex = goPublic.Groups.Add(NewGroup)
 		NewGroup.ProjectNode = New Crownwood.DotNetMagic2005.Controls.Node(NewGroup.Name)
 		NewGroup.ProjectNode.Visible = NewGroup.VisibleInProject
 		NewGroup.ProjectNode.Image = NewGroup.TreeImage
@@ -58,22 +58,22 @@ Public Class cMapObjectTools
 		frmMain.fExplorer.treeProject.EnsureDisplayed(NewGroup.ProjectNode)
 		frmMain.fExplorer.treeProject.SelectSameLevel = True
 		'
-		g.ProjectSaved = False
-		g.ProjectDefault = False
-		g.Edit.RecordHistory(g.GetLanguageValue(327, NewGroup.Name))
+		goPublic.ProjectSaved = False
+		goPublic.ProjectDefault = False
+		goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(327, NewGroup.Name))
 
-		g.SuppressAfterCheckEvent = False
+		goPublic.SuppressAfterCheckEvent = False
 		Return NewGroup
 
 	End Function
 
 	Public Function CreateLayer(ByVal GroupIndex As Integer, ByRef LayerIndex As Integer, Optional ByVal CopyrightValue As Integer = 0) As cLayer
 
-		g.SuppressAfterCheckEvent = True
+		goPublic.SuppressAfterCheckEvent = True
 
-		Dim ParentGroup As cGroup = CType(g.Groups(GroupIndex), cGroup)
+		Dim ParentGroup As cGroup = CType(goPublic.Groups(GroupIndex), cGroup)
 		Dim NewLayer As New cLayer
-		NewLayer.Name = g.GetLanguageValue(158) + " " + (ParentGroup.Layers.Count + 1).ToString
+		NewLayer.Name = goPublic.GetLanguageValue(158) + " " + (ParentGroup.Layers.Count + 1).ToString
 		NewLayer.Copyright = CopyrightValue
 		'Explorer
 		LayerIndex = ParentGroup.Layers.Add(NewLayer)
@@ -90,11 +90,11 @@ Public Class cMapObjectTools
 		frmMain.fExplorer.treeProject.EnsureDisplayed(NewLayer.ProjectNode)
 		frmMain.fExplorer.treeProject.SelectSameLevel = True
 		'
-		g.ProjectSaved = False
-		g.ProjectDefault = False
-		g.Edit.RecordHistory(g.GetLanguageValue(328, NewLayer.Name))
+		goPublic.ProjectSaved = False
+		goPublic.ProjectDefault = False
+		goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(328, NewLayer.Name))
 
-		g.SuppressAfterCheckEvent = False
+		goPublic.SuppressAfterCheckEvent = False
 		Return NewLayer
 
 	End Function
@@ -109,18 +109,18 @@ Public Class cMapObjectTools
 
 		Dim NewMapObject As cMapObject = Nothing
 
-		Dim ParentGroup As cGroup = CType(g.Groups(GroupIndex), cGroup)
+		Dim ParentGroup As cGroup = CType(goPublic.Groups(GroupIndex), cGroup)
 		Dim ParentLayer As cLayer = CType(ParentGroup.Layers(LayerIndex), cLayer)
 
 		Dim MapObject As cMapObject = CreateMapObjectEx(MapObjectType)
 		If MapObject Is Nothing Then
-			g.LogError(g.Script.SctName, g.Script.SubName, g.ERR_NOT_IMPLEMENTED, g.ERR_NOT_IMPLEMENTED_INT, "Missing MapObject Create", "", MapObjectType, False)
+			goPublic.LogError(goPublic.Script.SctName, goPublic.Script.SubName, goPublic.ERR_NOT_IMPLEMENTED, goPublic.ERR_NOT_IMPLEMENTED_INT, "Missing MapObject Create", "", MapObjectType, False)
 			Return Nothing
 		End If
 
 		' Set only after the type check, so the early return above leaves it untouched. Every
 		' later exit must reset it, as is done before Return.
-		g.SuppressAfterCheckEvent = True
+		goPublic.SuppressAfterCheckEvent = True
 
 		If MapObjectName <> "$EMPTY$" Then
 			MapObject.NameEx = MapObjectName
@@ -128,7 +128,7 @@ Public Class cMapObjectTools
 			' Auto-numbering counts the objects of this type already in the layer, e.g. two
 			' routes give " 3". The drawing tools (ActivateDrawing) leave the name to this
 			' numbering.
-			MapObject.NameEx &= " " & g.GetMapObjectsCountFromLayer(ParentLayer, MapObjectType) + 1
+			MapObject.NameEx &= " " & goPublic.GetMapObjectsCountFromLayer(ParentLayer, MapObjectType) + 1
 		End If
 
 		MapObject.Copyright = CopyrightValue
@@ -171,11 +171,11 @@ Public Class cMapObjectTools
 			'
 			NewMapObject = chMapObject
 		End If
-		g.ProjectSaved = False
-		g.ProjectDefault = False
-		g.Edit.RecordHistory(g.GetLanguageValue(329, GetMapObjectName(MapObjectType).ToLower, MapObject.NameEx))
+		goPublic.ProjectSaved = False
+		goPublic.ProjectDefault = False
+		goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(329, GetMapObjectName(MapObjectType).ToLower, MapObject.NameEx))
 
-		g.SuppressAfterCheckEvent = False
+		goPublic.SuppressAfterCheckEvent = False
 		Return NewMapObject
 
 	End Function
@@ -189,8 +189,8 @@ Public Class cMapObjectTools
 		Dim oi As New frmExplorer.sObjectInfo
 		' With exactly one group holding one layer, the tree selection is ignored and drawing
 		' goes there. Otherwise the selected node's key must carry a LayerIndex of 0 or more.
-		If (g.Groups.Count = 1) Then
-			Group = CType(g.Groups(0), cGroup)
+		If (goPublic.Groups.Count = 1) Then
+			Group = CType(goPublic.Groups(0), cGroup)
 			If Group.Layers.Count = 1 Then
 				oi.GroupIndex = 0
 				oi.LayerIndex = 0
@@ -200,27 +200,27 @@ Public Class cMapObjectTools
 		Dim selNode As Crownwood.DotNetMagic2005.Controls.Node = frmMain.fExplorer.treeProject.SelectedNode
 		If selNode Is Nothing Then
 			' We don't know where to store new route
-			MessageBox.Show(g.GetLanguageValue(184), g.Script.SctName + g.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+			MessageBox.Show(goPublic.GetLanguageValue(184), goPublic.Script.SctName + goPublic.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Exit Sub
 		End If
 		oi = frmMain.fExplorer.GetProjectObjectInfo(selNode.Key)
 		If (oi.LayerIndex < 0) Then
 			' We don't know where to store new route
-			MessageBox.Show(g.GetLanguageValue(184), g.Script.SctName + g.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+			MessageBox.Show(goPublic.GetLanguageValue(184), goPublic.Script.SctName + goPublic.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Exit Sub
 		End If
 		'
 ReadyForCreate:
 
-		Group = CType(g.Groups(oi.GroupIndex), cGroup)
+		Group = CType(goPublic.Groups(oi.GroupIndex), cGroup)
 		If Group.Copyright > 0 Then
-			MessageBox.Show(g.GetLanguageValue(301), g.Script.SctName + g.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+			MessageBox.Show(goPublic.GetLanguageValue(301), goPublic.Script.SctName + goPublic.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Exit Sub
 		End If
 		'
 		Layer = CType(Group.Layers(oi.LayerIndex), cLayer)
 		If Layer.Copyright > 0 Then
-			MessageBox.Show(g.GetLanguageValue(302), g.Script.SctName + g.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+			MessageBox.Show(goPublic.GetLanguageValue(302), goPublic.Script.SctName + goPublic.GetLanguageValue(185), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Exit Sub
 		End If
 		'
@@ -228,15 +228,15 @@ ReadyForCreate:
 
 		Dim PreviousActiveMapObjectIndex As Integer = 0
 
-		g.ActiveMapObject = CreateMapObject(MapObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0)
+		goPublic.ActiveMapObject = CreateMapObject(MapObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0)
 
 		' DrawingActive follows HasActiveDrawing of the new object and is False if creation
 		' failed.
-		If g.ActiveMapObject IsNot Nothing Then
-			g.ActiveMapObject.Activate()
-			g.DrawingActive = g.ActiveMapObject.HasActiveDrawing
+		If goPublic.ActiveMapObject IsNot Nothing Then
+			goPublic.ActiveMapObject.Activate()
+			goPublic.DrawingActive = goPublic.ActiveMapObject.HasActiveDrawing
 		Else
-			g.DrawingActive = False
+			goPublic.DrawingActive = False
 		End If
 
 	End Sub
@@ -251,17 +251,17 @@ ReadyForCreate:
 
 		' Does nothing unless drawing is active. The key is read before Deactivate, so oi
 		' still holds the old object's place for CreateNew.
-		If g.DrawingActive Then
+		If goPublic.DrawingActive Then
 
 			' Find the group and layer to create MapObject from Selected MapObject in The Tree
-			If g.ActiveMapObject IsNot Nothing Then
-				oi = frmMain.fExplorer.GetProjectObjectInfo(g.ActiveMapObject.ProjectNode.Key)
-				g.ActiveMapObject.Deactivate()
+			If goPublic.ActiveMapObject IsNot Nothing Then
+				oi = frmMain.fExplorer.GetProjectObjectInfo(goPublic.ActiveMapObject.ProjectNode.Key)
+				goPublic.ActiveMapObject.Deactivate()
 			End If
-			g.ActiveMapObject = Nothing
-			g.DrawingActive = False
+			goPublic.ActiveMapObject = Nothing
+			goPublic.DrawingActive = False
 
-			If Redraw Then g.RedrawScreen(False, True, True, False, True)
+			If Redraw Then goPublic.RedrawScreen(False, True, True, False, True)
 
 			If CreateNew Then
 
@@ -271,18 +271,18 @@ ReadyForCreate:
 				' newMapObject here only serves to test the type.
 				If newMapObject.IsSegment Then
 					'Create another segment
-					Dim ParentGroup As cGroup = CType(g.Groups(oi.GroupIndex), cGroup)
+					Dim ParentGroup As cGroup = CType(goPublic.Groups(oi.GroupIndex), cGroup)
 					Dim ParentLayer As cLayer = CType(ParentGroup.Layers(oi.LayerIndex), cLayer)
 					Dim ActiveObject As cMapObject = CType(ParentLayer.MapObjects(oi.MapObjectIndex), cMapObject)
 					ActiveObject.CreateSegment()
 				Else
 					Dim PreviousActiveMapObjectIndex As Integer = 0
-					g.ActiveMapObject = CreateMapObject(oi.ObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0)
-					If g.ActiveMapObject IsNot Nothing Then
-						g.ActiveMapObject.Activate()
-						g.DrawingActive = g.ActiveMapObject.HasActiveDrawing
+					goPublic.ActiveMapObject = CreateMapObject(oi.ObjectType, oi.GroupIndex, oi.LayerIndex, PreviousActiveMapObjectIndex, 0)
+					If goPublic.ActiveMapObject IsNot Nothing Then
+						goPublic.ActiveMapObject.Activate()
+						goPublic.DrawingActive = goPublic.ActiveMapObject.HasActiveDrawing
 					Else
-						g.DrawingActive = False
+						goPublic.DrawingActive = False
 					End If
 				End If
 			End If
@@ -326,7 +326,7 @@ ReadyForCreate:
 	Public Function FindMapObjectsOnPosition(ByVal LocalX As Double, ByVal LocalY As Double, ByVal SensitivePixels As Single, ByVal mg As Graphics) As ArrayList
 		'Called during MouseMove to obtain the list of mapobjects under pointer
 		Dim mObj As New ArrayList
-		For Each gp As cGroup In g.Groups
+		For Each gp As cGroup In goPublic.Groups
 			' An object is tested only when it, its group and its layer are all visible and
 			' detectable.
 			If gp.Visible And gp.Detectable Then
@@ -336,9 +336,9 @@ ReadyForCreate:
 							If mo.VisibleEx And mo.DetectableEx Then
 								If mo.IsOnPosition(LocalX, LocalY, SensitivePixels, False) Then
 									mObj.Add(mo)
-									' Appends to g.MapToolTipText without clearing it first,
+									' Appends to goPublic.MapToolTipText without clearing it first,
 									' so the caller must reset it before each search.
-									g.MapToolTipText &= mo.MarkOnMap(mg) & vbCrLf
+									goPublic.MapToolTipText &= mo.MarkOnMap(mg) & vbCrLf
 								End If
 							End If
 						Next
@@ -347,18 +347,18 @@ ReadyForCreate:
 			End If
 		Next
 		'
-		If g.PrintActive Then g.PrintDocument.FindMapObjectsOnPosition(LocalX, LocalY, SensitivePixels, mg, mObj, g.MapToolTipText)
+		If goPublic.PrintActive Then goPublic.PrintDocument.FindMapObjectsOnPosition(LocalX, LocalY, SensitivePixels, mg, mObj, goPublic.MapToolTipText)
 		' Print, advanced print and mobile views add their hits to the same list and text.
-		If g.AdvancedPrintActive Then g.AdvancedPrintForm.FindMapObjectsOnPosition(LocalX, LocalY, SensitivePixels, mg, mObj, g.MapToolTipText)
-		If g.MobileActive Then g.MobileDocument.FindMapObjectsOnPosition(LocalX, LocalY, SensitivePixels, mg, mObj, g.MapToolTipText)
+		If goPublic.AdvancedPrintActive Then goPublic.AdvancedPrintForm.FindMapObjectsOnPosition(LocalX, LocalY, SensitivePixels, mg, mObj, goPublic.MapToolTipText)
+		If goPublic.MobileActive Then goPublic.MobileDocument.FindMapObjectsOnPosition(LocalX, LocalY, SensitivePixels, mg, mObj, goPublic.MapToolTipText)
 		'
-		g.MapToolTipText = g.MapToolTipText.Trim(vbCrLf)   'remove last vbCrLf
+		goPublic.MapToolTipText = goPublic.MapToolTipText.Trim(vbCrLf)   'remove last vbCrLf
 		Return mObj
 	End Function
 
 	Public Function GetPointOnMousePosition() As cPoint
 		' The first hit wins, and a parent's own point is checked before its segments' points.
-		For Each mo As cMapObject In g.MapObjectsOnMouse
+		For Each mo As cMapObject In goPublic.MapObjectsOnMouse
 			If mo.PointOnPosition IsNot Nothing Then Return mo.PointOnPosition
 			For Each ch As cMapObject In mo.Segments
 				If ch.PointOnPosition IsNot Nothing Then Return ch.PointOnPosition
@@ -406,8 +406,8 @@ ReadyForCreate:
 					Next
 				Case "cPoint"
 					'Extract single point that has been clicked
-					If g.SelectionProject.Count > 0 Then
-						selMapObject = CType(g.SelectionProject(0), cMapObject)
+					If goPublic.SelectionProject.Count > 0 Then
+						selMapObject = CType(goPublic.SelectionProject(0), cMapObject)
 						If selMapObject.Copyright < 1 And selMapObject.IsGhost = False Then
 							selPoint = CType(ProjectObjects(i), cPoint)
 							selPoints.Add(selPoint)
@@ -426,7 +426,7 @@ ReadyForCreate:
 	End Function
 
 	Public Function FindUniqueMapObject(ByVal UniqueId As String) As cMapObject
-		For Each gp As cGroup In g.Groups
+		For Each gp As cGroup In goPublic.Groups
 			For Each ly As cLayer In gp.Layers
 				For Each mo As cMapObject In ly.MapObjects
 					If mo.UniqueId = UniqueId Then Return mo
@@ -447,7 +447,7 @@ ReadyForCreate:
 
 	Public Function PrepareConvertToMenu(ByVal MapObject As cMapObject) As Crownwood.DotNetMagic.Menus.MenuCommand
 
-		Dim topMenu As New Crownwood.DotNetMagic.Menus.MenuCommand(g.GetLanguageValue(1199))
+		Dim topMenu As New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1199))
 		'
 		Dim subMenu As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
@@ -470,7 +470,7 @@ ReadyForCreate:
 	Private Sub ConvertToExEventHandler(ByVal sender As Object, ByVal e As EventArgs)
 
 		frmMain.Cursor = Cursors.WaitCursor
-		g.SetInfoText(g.GetLanguageValue(1200), False)
+		goPublic.SetInfoText(goPublic.GetLanguageValue(1200), False)
 		'
 		Dim oldMapObject As cMapObject = CType(sender.Tag, cMapObject)
 		Dim Points As ArrayList = Nothing
@@ -481,13 +481,13 @@ ReadyForCreate:
 			For Each seg As cMapObject In oldMapObject.Segments
 				ChildPoints.AddRange(seg.Points)
 			Next
-			Points = g.ClonePoints(ChildPoints)
+			Points = goPublic.ClonePoints(ChildPoints)
 		Else
-			Points = g.ClonePoints(oldMapObject.Points)
+			Points = goPublic.ClonePoints(oldMapObject.Points)
 		End If
 		'
 		Dim newMapObject As cMapObject = CreateMapObjectEx(sender.Description)
-		newMapObject.NameEx = g.GetLanguageValue(1202, GetMapObjectName(sender.Description), oldMapObject.NameEx)
+		newMapObject.NameEx = goPublic.GetLanguageValue(1202, GetMapObjectName(sender.Description), oldMapObject.NameEx)
 		If newMapObject.HasSegments Then
 			Dim ch As cMapObject = CreateMapObjectEx(newMapObject.ParentChildType)
 			' Segments.Count is 0 on a fresh object, so the child name gets 1 appended.
@@ -501,7 +501,7 @@ ReadyForCreate:
 		End If
 		'
 		Dim objInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(oldMapObject.ProjectNode.Key)
-		Dim group As cGroup = CType(g.Groups(objInfo.GroupIndex), cGroup)
+		Dim group As cGroup = CType(goPublic.Groups(objInfo.GroupIndex), cGroup)
 		Dim layer As cLayer = CType(group.Layers(objInfo.LayerIndex), cLayer)
 		' The new object goes right after the source, which stays in place. Insert shifts the
 		' indexes of later objects, and those indexes are part of node keys, so no single node
@@ -514,11 +514,11 @@ ReadyForCreate:
 							"_mapobject" + (objInfo.MapObjectIndex + 1).ToString + "_"
 		'
 		frmMain.fExplorer.PopulateProject(str, True)
-		g.RedrawScreen(False, True, True, False, True)
-		g.ProjectSaved = False
-		g.ProjectDefault = False
-		g.Edit.RecordHistory(g.GetLanguageValue(1201, oldMapObject.NameEx, GetMapObjectName(sender.Description)))
-		g.SetInfoText("", True)
+		goPublic.RedrawScreen(False, True, True, False, True)
+		goPublic.ProjectSaved = False
+		goPublic.ProjectDefault = False
+		goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1201, oldMapObject.NameEx, GetMapObjectName(sender.Description)))
+		goPublic.SetInfoText("", True)
 		frmMain.Cursor = Cursors.Default
 
 	End Sub
@@ -534,7 +534,7 @@ ReadyForCreate:
 				Return Nothing
 		End Select
 
-		Dim topMenu As New Crownwood.DotNetMagic.Menus.MenuCommand(g.GetLanguageValue(1326))
+		Dim topMenu As New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(1326))
 		Dim subMenu As Crownwood.DotNetMagic.Menus.MenuCommand = Nothing
 
 		For Each moi As cMapObjectInfo In MapObjectsInfo
@@ -554,7 +554,7 @@ ReadyForCreate:
 	Private Sub MergeExEventHandler(ByVal sender As Object, ByVal e As EventArgs)
 
 		frmMain.Cursor = Cursors.WaitCursor
-		g.SetInfoText(g.GetLanguageValue(1327), False)
+		goPublic.SetInfoText(goPublic.GetLanguageValue(1327), False)
 		'
 		Dim objects As ArrayList = CType(sender.Tag, ArrayList)
 		Dim newMapObjectPoints As New ArrayList
@@ -563,16 +563,16 @@ ReadyForCreate:
 		For Each obj As cMapObject In objects
 			If obj.HasSegments Then
 				For Each seg As cMapObject In obj.Segments
-					newMapObjectPoints.AddRange(g.ClonePoints(seg.Points))
+					newMapObjectPoints.AddRange(goPublic.ClonePoints(seg.Points))
 				Next
 			Else
-				newMapObjectPoints.AddRange(g.ClonePoints(obj.Points))
+				newMapObjectPoints.AddRange(goPublic.ClonePoints(obj.Points))
 			End If
 		Next
 
 		' Make new MapObject
 		Dim newMapObject As cMapObject = CreateMapObjectEx(sender.Description)
-		newMapObject.NameEx = g.GetLanguageValue(1329, GetMapObjectName(sender.Description))
+		newMapObject.NameEx = goPublic.GetLanguageValue(1329, GetMapObjectName(sender.Description))
 		If newMapObject.HasSegments Then
 			Dim ch As cMapObject = CreateMapObjectEx(newMapObject.ParentChildType)
 			ch.NameEx &= newMapObject.Segments.Count + 1
@@ -586,7 +586,7 @@ ReadyForCreate:
 		'
 		Dim obj1 As cMapObject = CType(objects(0), cMapObject)
 		Dim objInfo As frmExplorer.sObjectInfo = frmMain.fExplorer.GetProjectObjectInfo(obj1.ProjectNode.Key)
-		Dim group As cGroup = CType(g.Groups(objInfo.GroupIndex), cGroup)
+		Dim group As cGroup = CType(goPublic.Groups(objInfo.GroupIndex), cGroup)
 		Dim layer As cLayer = CType(group.Layers(objInfo.LayerIndex), cLayer)
 		' Added at the end of the first selected object's layer, whatever layers the other
 		' objects are in.
@@ -596,11 +596,11 @@ ReadyForCreate:
 							"_mapobject" + objInfo.MapObjectIndex.ToString + "_"
 		'
 		frmMain.fExplorer.PopulateProject(str, True)
-		g.RedrawScreen(False, True, True, False, True)
-		g.ProjectSaved = False
-		g.ProjectDefault = False
-		g.Edit.RecordHistory(g.GetLanguageValue(1328, GetMapObjectName(sender.Description)))
-		g.SetInfoText("", True)
+		goPublic.RedrawScreen(False, True, True, False, True)
+		goPublic.ProjectSaved = False
+		goPublic.ProjectDefault = False
+		goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1328, GetMapObjectName(sender.Description)))
+		goPublic.SetInfoText("", True)
 		frmMain.Cursor = Cursors.Default
 
 	End Sub
@@ -658,9 +658,9 @@ ReadyForCreate:
 		Select Case Control_Key_Pressed
 			Case 2
 				'Control
-				Return g.Settings.MapObjectDetectedMarkColor
+				Return goPublic.Settings.MapObjectDetectedMarkColor
 			Case Else
-				Return g.Settings.MapObjectNormalMarkColor
+				Return goPublic.Settings.MapObjectNormalMarkColor
 		End Select
 	End Function
 
@@ -672,9 +672,9 @@ ReadyForCreate:
 		'
 		If (Points Is Nothing) OrElse (Points.Count < 3) Then Return Points
 		'
-		CoordSysUnit = g.GetCoordSysUnit(g.CoordSysUnitKey(g.MapScreen.CrdSysId))
-		MetersPerPixel = g.CalculateMetersPerPixel(g.MapScreen.ZoomFactor, g.MapScreen.CrdSysId, g.MapScreen.X1, g.MapScreen.Y1, g.MapScreen.X2, g.MapScreen.Y2, _
-			CInt(g.MapScreen.Xpix), CInt(g.MapScreen.Ypix), PixWidth, PixHeight)
+		CoordSysUnit = goPublic.GetCoordSysUnit(goPublic.CoordSysUnitKey(goPublic.MapScreen.CrdSysId))
+		MetersPerPixel = goPublic.CalculateMetersPerPixel(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.CrdSysId, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, _
+			CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), PixWidth, PixHeight)
 		'
 		Dim firstPoint As Integer = 0
 		Dim lastPoint As Integer = Points.Count - 1
@@ -755,7 +755,7 @@ ReadyForCreate:
 		Dim Height As Double = Area / Bottom * 2
 		'
 		If CoordSysUnit = "DEGREES" Then
-			Height /= g.MapScreen.ZoomFactor
+			Height /= goPublic.MapScreen.ZoomFactor
 			Height *= MetersPerPixel
 		End If
 		'
@@ -804,7 +804,7 @@ ReadyForCreate:
 
 		' X and Y in CrdSysId are converted to the Longitude and Latitude the point is built
 		' from.
-		g.WorldConverter.MathConvert(CrdSysId, 100, X, Y, Longitude, Latitude)
+		goPublic.WorldConverter.MathConvert(CrdSysId, 100, X, Y, Longitude, Latitude)
 
 		Dim p As New cPoint(Longitude, Latitude, False)
 
@@ -848,7 +848,7 @@ ReadyForCreate:
 			' order is returned.
 			area = CType(Layer.MapObjects(i), cArea)
 			If area.Visible And area.Detectable Then
-				If area.IsOnPosition(MouseInfo.OrgLocalX, MouseInfo.OrgLocalY, g.Settings.MouseMoveSensitivityPix, True) Then
+				If area.IsOnPosition(MouseInfo.OrgLocalX, MouseInfo.OrgLocalY, goPublic.Settings.MouseMoveSensitivityPix, True) Then
 					Return area
 				End If
 			End If
@@ -873,13 +873,13 @@ ReadyForCreate:
 			' name leaves msMapObject as Nothing; the resulting exception is caught and
 			' logged, and Nothing is returned.
 			Dim mapObjectType As String = binReader.ReadString
-			Dim msMapObject As cMapObject = g.MapObjectTools.CreateMapObjectEx(mapObjectType)
+			Dim msMapObject As cMapObject = goPublic.MapObjectTools.CreateMapObjectEx(mapObjectType)
 			msMapObject.Open(binReader, moProjectBuild, False)
 
 			Return msMapObject
 
 		Catch ex As Exception
-			g.LogError(g.Script.SctName, g.Script.SubName, g.ERR_EXCEPTION, "0", g.ERR_EXCEPTION_TEXT, ex.Message, "", False)
+			goPublic.LogError(goPublic.Script.SctName, goPublic.Script.SubName, goPublic.ERR_EXCEPTION, "0", goPublic.ERR_EXCEPTION_TEXT, ex.Message, "", False)
 			Return Nothing
 		End Try
 
