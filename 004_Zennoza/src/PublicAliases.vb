@@ -798,14 +798,6 @@ Public NotInheritable Class Globals
 End Class
 
 ' Names of goPublic used in one class each, too short to stand for it in the whole program.
-Partial Public Class frmImport
-    Private Shared ReadOnly Property Q() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
 Partial Public Class frmAdvancedPrint
     Private Shared ReadOnly Property Globals() As cPublic
         Get

@@ -4,29 +4,29 @@ Public Class frmImport
     Private mDialogResult As DialogResult = Windows.Forms.DialogResult.Cancel
 
     Private Sub SetLanguageText()
-        Me.Text = Q.GetLanguageValue(372, "", "", "", "", "", "", "")
-        btnNext.Text = Q.GetLanguageValue(373, "", "", "", "", "", "", "")
-        btnCancel.Text = Q.GetLanguageValue(374, "", "", "", "", "", "", "")
-        rbFile.Text = Q.GetLanguageValue(376, "", "", "", "", "", "", "")
-        rbGps.Text = Q.GetLanguageValue(377, "", "", "", "", "", "", "")
-        rbQuo1x.Text = Q.GetLanguageValue(378, "", "", "", "", "", "", "")
-        lbFileInfo.Text = Q.GetLanguageValue(437, "", "", "", "", "", "", "")
-        lbGpsInfo.Text = Q.GetLanguageValue(438, "", "", "", "", "", "", "")
-        lbQuo1xInfo.Text = Q.GetLanguageValue(439, "", "", "", "", "", "", "")
-        rbMapImage.Text = Q.GetLanguageValue(1106, "", "", "", "", "", "", "")
-        lbMapImageInfo.Text = Q.GetLanguageValue(1107, "", "", "", "", "", "", "")
-        rbSrtm.Text = Q.GetLanguageValue(1615, "", "", "", "", "", "", "")
-        lbSrtmInfo.Text = Q.GetLanguageValue(1616, "", "", "", "", "", "", "")
+        Me.Text = goPublic.GetLanguageValue(372, "", "", "", "", "", "", "")
+        btnNext.Text = goPublic.GetLanguageValue(373, "", "", "", "", "", "", "")
+        btnCancel.Text = goPublic.GetLanguageValue(374, "", "", "", "", "", "", "")
+        rbFile.Text = goPublic.GetLanguageValue(376, "", "", "", "", "", "", "")
+        rbGps.Text = goPublic.GetLanguageValue(377, "", "", "", "", "", "", "")
+        rbQuo1x.Text = goPublic.GetLanguageValue(378, "", "", "", "", "", "", "")
+        lbFileInfo.Text = goPublic.GetLanguageValue(437, "", "", "", "", "", "", "")
+        lbGpsInfo.Text = goPublic.GetLanguageValue(438, "", "", "", "", "", "", "")
+        lbQuo1xInfo.Text = goPublic.GetLanguageValue(439, "", "", "", "", "", "", "")
+        rbMapImage.Text = goPublic.GetLanguageValue(1106, "", "", "", "", "", "", "")
+        lbMapImageInfo.Text = goPublic.GetLanguageValue(1107, "", "", "", "", "", "", "")
+        rbSrtm.Text = goPublic.GetLanguageValue(1615, "", "", "", "", "", "", "")
+        lbSrtmInfo.Text = goPublic.GetLanguageValue(1616, "", "", "", "", "", "", "")
     End Sub
     Private Sub Form_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         SetLanguageText()
-        rbQuo1x.Enabled = Q.Script.SimulatedJoystick
-        rbQuo1x.Visible = Q.Script.SimulatedJoystick
-        lbQuo1xInfo.Enabled = Q.Script.SimulatedJoystick
-        lbQuo1xInfo.Visible = Q.Script.SimulatedJoystick
+        rbQuo1x.Enabled = goPublic.Script.SimulatedJoystick
+        rbQuo1x.Visible = goPublic.Script.SimulatedJoystick
+        lbQuo1xInfo.Enabled = goPublic.Script.SimulatedJoystick
+        lbQuo1xInfo.Visible = goPublic.Script.SimulatedJoystick
 
         ' change layout if no sim/joy
-        If Q.Script.SimulatedJoystick = False Then
+        If goPublic.Script.SimulatedJoystick = False Then
             ' Move the later options up into the hidden old-file slot. SRTM must take the map
             ' image position before the map image row is moved, or both rows would share one spot.
             rbSrtm.Location = rbMapImage.Location
@@ -36,7 +36,7 @@ Public Class frmImport
         End If
 
 
-        Select Case Q.Settings.LastImportType
+        Select Case goPublic.Settings.LastImportType
             Case "gps" : rbGps.Checked = True
             ' The saved choice may name the old-file option while the script hides it, so fall
             ' back to the file option rather than check a button the user cannot see.
@@ -46,7 +46,7 @@ Public Class frmImport
             Case Else : rbFile.Checked = True
         End Select
         mDialogResult = Windows.Forms.DialogResult.Cancel
-        Q.PrepareFixedSizeFormAutoScroll(Me)
+        goPublic.PrepareFixedSizeFormAutoScroll(Me)
     End Sub
     Private Sub Form_Closed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' Closing by Escape or the window box keeps the Cancel value, so only Next reports OK.
@@ -62,7 +62,7 @@ Public Class frmImport
         If rbQuo1x.Checked Then Me.Tag = "quo1x"
         If rbMapImage.Checked Then Me.Tag = "mapImage"
         If rbSrtm.Checked Then Me.Tag = "srtm"
-        Q.Settings.LastImportType = CStr(Me.Tag)
+        goPublic.Settings.LastImportType = CStr(Me.Tag)
         mDialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
