@@ -823,21 +823,6 @@ Partial Public Class cProfile
     End Property
 End Class
 
-' frmMain.oMap and frmMain.fVault are goPublic (callers use cPublic members through them).
-Partial Public Class frmMain
-    Public ReadOnly Property oMap() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-
-    Public ReadOnly Property fVault() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
 ' Callers reach the main form as goPublic.frmMain.
 Partial Public Class cPublic
     Public ReadOnly Property frmMain() As frmMain

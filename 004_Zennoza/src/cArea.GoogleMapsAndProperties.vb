@@ -86,11 +86,11 @@ Partial Public Class cArea
 
 
     ''' <summary>
-    ''' Runs the generated scripts through fVault and returns its result.
+    ''' Runs the generated scripts through goPublic and returns its result.
     ''' </summary>
     Public Overrides Function ShowInGoogleMaps() As Boolean
         Dim scripts As ArrayList = GetGoogleMapsScripts()
-        Return frmMain.fVault.ExecuteGoogleMapsScripts(scripts)
+        Return goPublic.ExecuteGoogleMapsScripts(scripts)
     End Function
 
     ''' <summary>
@@ -142,7 +142,7 @@ Partial Public Class cArea
             ' This keeps the tree node text in step with the name.
             If ProjectNode IsNot Nothing Then ProjectNode.Text = Value
             ' The active profile is redisplayed only when mo_ProfileIndex is not -1.
-            If Not mo_ProfileIndex = -1 Then frmMain.fVault.DisplayActiveProfile()
+            If Not mo_ProfileIndex = -1 Then goPublic.DisplayActiveProfile()
         End Set
     End Property
 
@@ -184,10 +184,10 @@ Partial Public Class cArea
             If mo_Copyright > 0 Then Return
             mo_TreeImage = Value
             ' The tag is set only when an image is given.
-            If Not mo_TreeImage Is Nothing Then mo_TreeImage.Tag = frmMain.fVault.ImagePropertyTag
-            ' The stored bytes are read from fVault.ImageBytes, not from Value, and are assigned
+            If Not mo_TreeImage Is Nothing Then mo_TreeImage.Tag = goPublic.ImagePropertyTag
+            ' The stored bytes are read from goPublic.ImageBytes, not from Value, and are assigned
             ' even when Value is Nothing.
-            mo_TreeImageBytes = frmMain.fVault.ImageBytes
+            mo_TreeImageBytes = goPublic.ImageBytes
             If ProjectNode IsNot Nothing Then ProjectNode.Image = Value
         End Set
     End Property
@@ -214,7 +214,7 @@ Partial Public Class cArea
             Dim i As Integer = 0
             For Each scrap As cPoint In Points
                 i = i + 1
-                scrap.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, i.ToString(frmMain.fVault.Settings.PointNameFormat))
+                scrap.Name = Replace(mo_PointDefaultName, cPublic.mcParamPointsCount, i.ToString(goPublic.Settings.PointNameFormat))
             Next
             ' The explorer is refreshed once, after all points are renamed.
             frmMain.fExplorer.RefreshContent()
@@ -241,9 +241,9 @@ Partial Public Class cArea
             If ProjectNode IsNot Nothing Then
                 ' The flag is raised only around the Checked assignment made here and lowered
                 ' right after it.
-                frmMain.fVault.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 ProjectNode.Checked = Value
-                frmMain.fVault.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property
@@ -771,9 +771,9 @@ Partial Public Class cArea
             ' point before the first.
             pt1 = Points(0)
             pt2 = Points(Points.Count - 1)
-            Dim seg_length As Double = frmMain.fVault.CalculateDistanceWgs(pt2.Longitude, pt2.Latitude, pt1.Longitude, pt1.Latitude)
+            Dim seg_length As Double = goPublic.CalculateDistanceWgs(pt2.Longitude, pt2.Latitude, pt1.Longitude, pt1.Latitude)
             Dim total_length As Double = pt2.TotalDistance + seg_length
-            Return frmMain.fVault.ConvertDistanceToString(total_length, frmMain.fVault.Settings.DisplayDistanceId)
+            Return goPublic.ConvertDistanceToString(total_length, goPublic.Settings.DisplayDistanceId)
         End Get
     End Property
 

@@ -21,11 +21,11 @@ Partial Public Class cSegment
             ' A profile index of -1 means the line is not in any profile, so there is no profile
             ' view to redraw.
             If Me.mo_ProfileIndex <> -1 Then
-                frmMain.oMap.RedrawProfile(Me.mo_ProfileIndex, True)
+                goPublic.RedrawProfile(Me.mo_ProfileIndex, True)
             End If
-            frmMain.oMap.Edit.RecordHistory(frmMain.oMap.GetLanguageValue(1558))
+            goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(1558))
             ' Count - 1 is the index of the last point. For an empty line this is -1.
-            frmMain.oMap.UpdateActiveContent(Me.Points.Count - 1)
+            goPublic.UpdateActiveContent(Me.Points.Count - 1)
         Else
 
             'popup menu - popup here - closes automatically 
@@ -35,7 +35,7 @@ Partial Public Class cSegment
             ' objects' entries can share one popup.
             If Not Point Is Nothing Then
                 menu = PopupMenu
-            ElseIf frmMain.oMap.MenuProjectObjects.Count > 1 Then
+            ElseIf goPublic.MenuProjectObjects.Count > 1 Then
                 menu = New Crownwood.DotNetMagic.Menus.MenuCommand(My.Resources.PROJECT_SELECTED & Me.mo_Name)
                 PopupMenu.MenuCommands.Add(menu)
             Else
@@ -44,13 +44,13 @@ Partial Public Class cSegment
             mnuItem = Nothing
 
             'add points (of all objects in project / profile)
-            mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(534), AddressOf Me.OnPopupMenuClick)
+            mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(534), AddressOf Me.OnPopupMenuClick)
             mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp
             menu.menucommands.Add(mnuItem)
 
             'snap (only add if snap defined and we are snapping)
             If Not Point Is Nothing Then
-                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(535), AddressOf Me.OnPopupMenuClick)
+                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(535), AddressOf Me.OnPopupMenuClick)
                 mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp2
                 ' The snap point travels with the item so the click handler gets it from sender's
                 ' tag.
@@ -77,13 +77,13 @@ Partial Public Class cSegment
             menu.menucommands.Add(mnuItem)
 
             'end marker
-            mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(228),
+            mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(228),
              AddressOf Me.OnPopupMenuClick)
             mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp0
             menu.menucommands.Add(mnuItem)
 
             ' close area
-            mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(229),
+            mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(229),
              AddressOf Me.OnPopupMenuClick)
             mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp6
             ' Closing needs existing points, so the item is disabled on an empty line.
@@ -110,7 +110,7 @@ Partial Public Class cSegment
             ' routed to OnRightClickMenuClick, not OnPopupMenuClick.
             If Me.mo_ProfileIndex = -1 Then
                 ' if not profiled -  add to  profile
-                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(819),
+                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(819),
                  AddressOf Me.OnRightClickMenuClick)
 
                 mnuItem.Description = MenuItemDescription(819)
@@ -118,7 +118,7 @@ Partial Public Class cSegment
 
             Else
                 ' if profiled - remove from profile
-                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(821),
+                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(821),
                    AddressOf Me.OnRightClickMenuClick)
                 mnuItem.Description = MenuItemDescription(821)
                 menu.menucommands.Add(mnuItem)
@@ -132,13 +132,13 @@ Partial Public Class cSegment
                 menu.menucommands.Add(mnuItem)
 
                 ' closest points
-                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(215),
+                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(215),
                  AddressOf Me.OnPopupMenuClick)
                 mnuItem.Description = My.Resources.proc_Segment_ActiveMouseUp1
                 menu.menucommands.Add(mnuItem)
 
                 ' point properties
-                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(frmMain.oMap.GetLanguageValue(216),
+                mnuItem = New Crownwood.DotNetMagic.Menus.MenuCommand(goPublic.GetLanguageValue(216),
                  AddressOf Me.OnPopupMenuClick)
                 mnuItem.Description = My.Resources.id04531
                 menu.menucommands.Add(mnuItem)
@@ -152,51 +152,51 @@ Partial Public Class cSegment
         'menu click
 
         Select Case sender.Text
-            Case frmMain.oMap.GetLanguageValue(330)
+            Case goPublic.GetLanguageValue(330)
                 'done - deactivate 
                 Me.Deactivate()
                 'drawing stops
-                frmMain.oMap.DrawingActive = False
+                goPublic.DrawingActive = False
                 'no active map object
-                frmMain.oMap.ActiveMapObject = Nothing
+                goPublic.ActiveMapObject = Nothing
                 'clear active  
-                frmMain.oMap.RedrawScreen(False, True, True, False, True)
+                goPublic.RedrawScreen(False, True, True, False, True)
 
-            Case frmMain.oMap.GetLanguageValue(321)
+            Case goPublic.GetLanguageValue(321)
                 'add point after selected point
                 Dim iNewIndex As Integer = Me.ActiveMouseDown(sender.tag, False, False)
                 ' A result of -1 means no point was added, so the object stays active and drawing
                 ' continues.
                 If iNewIndex <> -1 Then
                     'changed active point
-                    frmMain.oMap.UpdateActiveContent(iNewIndex)
+                    goPublic.UpdateActiveContent(iNewIndex)
 
                     Me.Deactivate()
                     'drawing stops
-                    frmMain.oMap.DrawingActive = False
+                    goPublic.DrawingActive = False
                     'no active map object
-                    frmMain.oMap.ActiveMapObject = Nothing
+                    goPublic.ActiveMapObject = Nothing
                     ' clear active point 
-                    frmMain.oMap.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
 
-            Case frmMain.oMap.GetLanguageValue(534)
+            Case goPublic.GetLanguageValue(534)
                 'add to end of active object - used only by cSegment , cArea ,cArc
 
-                frmMain.oMap.UserCreatePointXY()
+                goPublic.UserCreatePointXY()
 
-            Case frmMain.oMap.GetLanguageValue(545)
+            Case goPublic.GetLanguageValue(545)
                 'snap 
                 'points collection allready in - add it - and redraw both old and active object
                 Dim Point1 As cPoint = CType(Me.Points(Me.Points.Count - 1), cPoint)
-                frmMain.oMap.UserCreatePointDistBearing(Point1)
+                goPublic.UserCreatePointDistBearing(Point1)
 
 
-            Case frmMain.oMap.GetLanguageValue(535)
+            Case goPublic.GetLanguageValue(535)
                 'snap and edit
                 'points collection allready in - add it - and redraw both old and active object
                 frmMain.Cursor = Cursors.WaitCursor
-                frmMain.oMap.SetInfoText(frmMain.oMap.GetLanguageValue(297), False)
+                goPublic.SetInfoText(goPublic.GetLanguageValue(297), False)
                 ''remove last added point
                 Me.Points.RemoveAt(Me.Points.Count - 1)
 
@@ -204,8 +204,8 @@ Partial Public Class cSegment
 
                 ' The Count check keeps index 0 from being read on an empty selection. The
                 ' explorer is refreshed only when this object is first in the selection.
-                If frmMain.oMap.SelectionProject.Count > 0 Then
-                    If frmMain.oMap.SelectionProject(0) Is Me Then
+                If goPublic.SelectionProject.Count > 0 Then
+                    If goPublic.SelectionProject(0) Is Me Then
                         frmMain.fExplorer.PopulateContent(-1, True)
                     End If
                 End If
@@ -215,24 +215,24 @@ Partial Public Class cSegment
                 ' last point.
                 If Me.Points.Count > 0 Then
                     Dim Point1 As cPoint = CType(Me.Points(Me.Points.Count - 1), cPoint)
-                    frmMain.oMap.CenterMap(100, Point1.Longitude, Point1.Latitude, False)
+                    goPublic.CenterMap(100, Point1.Longitude, Point1.Latitude, False)
                 Else
-                    frmMain.oMap.RedrawScreen(False, True, True, False, True)
+                    goPublic.RedrawScreen(False, True, True, False, True)
                 End If
-                frmMain.oMap.Edit.RecordHistory(frmMain.oMap.GetLanguageValue(339))
-                frmMain.oMap.SetInfoText("")
+                goPublic.Edit.RecordHistory(goPublic.GetLanguageValue(339))
+                goPublic.SetInfoText("")
                 frmMain.Cursor = Cursors.Default
-            Case frmMain.oMap.GetLanguageValue(819)
+            Case goPublic.GetLanguageValue(819)
                 ' add to current profile  
 
-                mo_ProfileIndex = frmMain.oMap.AddToProfile(Me)
+                mo_ProfileIndex = goPublic.AddToProfile(Me)
 
-            Case frmMain.oMap.GetLanguageValue(821)
+            Case goPublic.GetLanguageValue(821)
                 'remove from current  profile if added 
-                frmMain.oMap.RemoveFromProfile(Me, True)
+                goPublic.RemoveFromProfile(Me, True)
 
 
-            Case frmMain.oMap.GetLanguageValue(215)
+            Case goPublic.GetLanguageValue(215)
                 ' closest points
 
         End Select
