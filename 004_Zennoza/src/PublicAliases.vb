@@ -797,32 +797,6 @@ Public NotInheritable Class Globals
     End Property
 End Class
 
-' Names of goPublic used in one class each, too short to stand for it in the whole program.
-Partial Public Class frmAdvancedPrint
-    Private Shared ReadOnly Property Globals() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-' Names of goPublic inside one class: cPrintDocument calls it MapScreen, cProfile calls it frmMain.
-Partial Public Class cPrintDocument
-    Private Shared ReadOnly Property MapScreen() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class cProfile
-    Private Shared ReadOnly Property frmMain() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
 ' Callers reach the main form as goPublic.frmMain.
 Partial Public Class cPublic
     Public ReadOnly Property frmMain() As frmMain

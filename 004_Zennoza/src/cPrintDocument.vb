@@ -69,16 +69,16 @@ Public Class cPrintDocument
     p_PrintDoc.DocumentName = Name
 
     m_PrintGroup = New cGroup
-    m_PrintGroup.Name = MapScreen.GetLanguageValue(904, "", "", "", "", "", "", "") 'Plot
+    m_PrintGroup.Name = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "") 'Plot
     m_PrintGroup.Tag = "plot"
     m_PrintGroup.Animated = False
     ' With AppGroupPrint False, the page frames show on screen but are left out of DrawScene. The
     ' group stays in AppGroups until Dispose removes it.
     m_PrintGroup.AppGroupPrint = False
-    MapScreen.AppGroups.Add(m_PrintGroup)
+    goPublic.AppGroups.Add(m_PrintGroup)
 
     m_PrintLayer = New cLayer
-    m_PrintLayer.Name = MapScreen.GetLanguageValue(904, "", "", "", "", "", "", "") 'Plot
+    m_PrintLayer.Name = goPublic.GetLanguageValue(904, "", "", "", "", "", "", "") 'Plot
     m_PrintLayer.Tag = "plotLayer"
     m_PrintGroup.Layers.Add(m_PrintLayer)
     '#End Region
@@ -93,16 +93,16 @@ Public Class cPrintDocument
     End If
 
     ' Takes the page frames off the screen. Pass RedrawScr False to skip the repaint.
-    MapScreen.AppGroups.Remove(m_PrintGroup)
+    goPublic.AppGroups.Remove(m_PrintGroup)
 
     If RedrawScr = True Then
-      MapScreen.RedrawScreen(False, True, True, False, True)
+      goPublic.RedrawScreen(False, True, True, False, True)
     End If
   End Sub
 
   Public Sub Prepare()
     frmMain.Cursor = Cursors.WaitCursor
-    MapScreen.SetInfoText(MapScreen.GetLanguageValue(900, "", "", "", "", "", "", ""), False)
+    goPublic.SetInfoText(goPublic.GetLanguageValue(900, "", "", "", "", "", "", ""), False)
 
     m_PrintAreaWidth = p_PrintDoc.DefaultPageSettings.Bounds.Width
     m_PrintAreaHeight = p_PrintDoc.DefaultPageSettings.Bounds.Height
@@ -160,29 +160,29 @@ Public Class cPrintDocument
 
     Dim cellSizeX As Double = -1
     Dim cellSizeY As Double = -1
-    Dim meterPerPixMapX As Double = MapScreen.CalculateMetersPerPixel(MapScreen.MapScreen.ZoomFactor, _
-                                                                   MapScreen.MapScreen.CrdSysId, _
-                                                                   MapScreen.MapScreen.X1, _
-                                                                   MapScreen.MapScreen.Y1, _
-                                                                   MapScreen.MapScreen.X2, _
-                                                                   MapScreen.MapScreen.Y2, _
-                                                                   CInt(MapScreen.MapScreen.Xpix), _
-                                                                   CInt(MapScreen.MapScreen.Ypix), _
+    Dim meterPerPixMapX As Double = goPublic.CalculateMetersPerPixel(goPublic.MapScreen.ZoomFactor, _
+                                                                   goPublic.MapScreen.CrdSysId, _
+                                                                   goPublic.MapScreen.X1, _
+                                                                   goPublic.MapScreen.Y1, _
+                                                                   goPublic.MapScreen.X2, _
+                                                                   goPublic.MapScreen.Y2, _
+                                                                   CInt(goPublic.MapScreen.Xpix), _
+                                                                   CInt(goPublic.MapScreen.Ypix), _
                                                                    cellSizeX, _
                                                                    cellSizeY)
 
     ' The ratio ZoomFactor / meterPerPixMapX turns ground metres into the units of ZoomFactor, so
     ' m_MapMeterPerPix is map units per print unit. Every page size below comes from it, so
     ' MapScale must be set before Prepare.
-    m_MapMeterPerPix = MapScreen.MapScreen.ZoomFactor / meterPerPixMapX * meterPerPixPrint
+    m_MapMeterPerPix = goPublic.MapScreen.ZoomFactor / meterPerPixMapX * meterPerPixPrint
 
     m_AreaIndex = 0
     If m_PrintSelection = False Then
       'Add first new page to map bounds object ...
-      Call ApplyZoomCorrection(MapScreen.MapScreen.Xc, MapScreen.MapScreen.Yc)
+      Call ApplyZoomCorrection(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc)
       m_AreaIndex = m_AreaIndex + 1
 
-      Dim newMapArea As cArea = CalculateMapArea(MapScreen.MapScreen.Xc, MapScreen.MapScreen.Yc, m_AreaIndex)
+      Dim newMapArea As cArea = CalculateMapArea(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, m_AreaIndex)
 
       m_PrintLayer.MapObjects.Add(newMapArea)
     Else
@@ -191,29 +191,29 @@ Public Class cPrintDocument
     End If
     ' The screen gets its own correction back. The one for the pages stays in
     ' m_ZoomCorrectionYXfer, which AddPage, Print and PrintPreview swap in while they work.
-    MapScreen.ResetZoomCorrectionY()
+    goPublic.ResetZoomCorrectionY()
 
-    MapScreen.RedrawScreen(False, True, True, False, True) 'Recalc Dimensions since m_PrintLayer may contain new objects...
-    MapScreen.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
+    goPublic.RedrawScreen(False, True, True, False, True) 'Recalc Dimensions since m_PrintLayer may contain new objects...
+    goPublic.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
     frmMain.Cursor = Cursors.Default
   End Sub
 
   Public Function AddPage() As Integer
-    Dim tmpZoomCorrY As Double = MapScreen.MapScreen.ZoomCorrectionY
+    Dim tmpZoomCorrY As Double = goPublic.MapScreen.ZoomCorrectionY
     ' Pages added later use the correction from Prepare, so their height matches the existing
     ' pages. The screen value is restored afterwards.
-    MapScreen.MapScreen.ZoomCorrectionY = m_ZoomCorrectionYXfer
+    goPublic.MapScreen.ZoomCorrectionY = m_ZoomCorrectionYXfer
 
     ' Count + 1 continues the numbering in page names. The return value is the zero-based index in
     ' the print layer.
-    Dim newMapArea As cArea = CalculateMapArea(MapScreen.MapScreen.Xc, MapScreen.MapScreen.Yc, m_PrintLayer.MapObjects.Count + 1)
+    Dim newMapArea As cArea = CalculateMapArea(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, m_PrintLayer.MapObjects.Count + 1)
 
     Dim newPageIndex As Integer
     newPageIndex = m_PrintLayer.MapObjects.Add(newMapArea)
 
-    MapScreen.MapScreen.ZoomCorrectionY = tmpZoomCorrY
+    goPublic.MapScreen.ZoomCorrectionY = tmpZoomCorrY
 
-    MapScreen.RedrawScreen(False, True, True, False, True) 'Recalc Dimensions since m_PrintLayer may contain new objects...
+    goPublic.RedrawScreen(False, True, True, False, True) 'Recalc Dimensions since m_PrintLayer may contain new objects...
 
     Return newPageIndex
   End Function
@@ -223,11 +223,11 @@ Public Class cPrintDocument
     ' Names are rebuilt from list positions so the numbers run from 1 to n without gaps. Every
     ' object in the print layer must be a cArea.
     Call RenumerateMapAreas()
-    MapScreen.RedrawScreen(False, True, True, False, True)
+    goPublic.RedrawScreen(False, True, True, False, True)
   End Sub
 
   Private Function CalculateMapArea(ByVal Xc As Double, ByVal Yc As Double, ByVal index As Integer) As cArea
-    Dim newMapBoundary As New cArea(MapScreen.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & index.ToString, "", True, True, True, True, False, MapScreen.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
+    Dim newMapBoundary As New cArea(goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & index.ToString, "", True, True, True, True, False, goPublic.GetLanguageValue(1209, "", "", "", "", "", "", ""), 1, Color.Black, 0, "", 4, Color.White, 0, Color.Black, 220, "", Color.Black, True, True)
 
     '-get boundary points
     Dim Pt As cPoint = Nothing
@@ -235,25 +235,25 @@ Public Class cPrintDocument
     ' ZoomCorrectionY. With a width of 627 at 6.35 the page spans 3981.45 units, 1990.725 on each
     ' side of Xc.
     Dim newX As Double = Xc - ((m_PrintAreaWidth / 2) * m_MapMeterPerPix)
-    Dim newY As Double = Yc + ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY))
+    Dim newY As Double = Yc + ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY))
     Pt = New cPoint(newX, newY, 0, True)
     Pt.Name = Hex(1)
     newMapBoundary.Points.Add(Pt)
 
     newX = Xc + ((m_PrintAreaWidth / 2) * m_MapMeterPerPix)
-    newY = Yc + ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY))
+    newY = Yc + ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY))
     Pt = New cPoint(newX, newY, 0, True)
     Pt.Name = Hex(2)
     newMapBoundary.Points.Add(Pt)
 
     newX = Xc + ((m_PrintAreaWidth / 2) * m_MapMeterPerPix)
-    newY = Yc - ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY))
+    newY = Yc - ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY))
     Pt = New cPoint(newX, newY, 0, True)
     Pt.Name = Hex(3)
     newMapBoundary.Points.Add(Pt)
 
     newX = Xc - ((m_PrintAreaWidth / 2) * m_MapMeterPerPix)
-    newY = Yc - ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY))
+    newY = Yc - ((m_PrintAreaHeight / 2) * (m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY))
     Pt = New cPoint(newX, newY, 0, True)
     Pt.Name = Hex(4)
     newMapBoundary.Points.Add(Pt)
@@ -277,8 +277,8 @@ Public Class cPrintDocument
         Dim aPoints As New ArrayList
         For Each aMapObj As cMapObject In m_Selection : aPoints.AddRange(aMapObj.Points) : Next
         'Set new boundaries...
-        MapScreen.MapObjectTools.ResetBounds(aBounds)
-        MapScreen.MapObjectTools.PrepareBounds(aBounds, aPoints)
+        goPublic.MapObjectTools.ResetBounds(aBounds)
+        goPublic.MapObjectTools.PrepareBounds(aBounds, aPoints)
 
         Dim selectionPages As ArrayList = CalculatePrintPages(aBounds.LocalX_Min, aBounds.LocalX_Max, aBounds.LocalY_Min, aBounds.LocalY_Max)
         AddMapObjectsPerPage(selectionPages, aPoints, False, True)
@@ -301,9 +301,9 @@ Public Class cPrintDocument
       Next mapObj
 
       Dim selBounds As New cMapObject.sBounds
-      MapScreen.MapObjectTools.ResetBounds(selBounds)
+      goPublic.MapObjectTools.ResetBounds(selBounds)
 
-      MapScreen.MapObjectTools.PrepareBounds(selBounds, pointValues)
+      goPublic.MapObjectTools.PrepareBounds(selBounds, pointValues)
 
       Dim selPages As ArrayList = CalculatePrintPages(selBounds.LocalX_Min, selBounds.LocalX_Max, selBounds.LocalY_Min, selBounds.LocalY_Max)
       AddMapObjectsPerPage(selPages, pointValues, False, False)
@@ -348,13 +348,13 @@ Public Class cPrintDocument
     Call ApplyZoomCorrection((FromX + ToX) / 2, (FromY + ToY) / 2)
 
     Dim subsetDx As Double = m_PrintAreaWidth * m_MapMeterPerPix
-    Dim subsetDy As Double = m_PrintAreaHeight * (m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY)
+    Dim subsetDy As Double = m_PrintAreaHeight * (m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY)
     ' 100 print units is one inch of extra map around the bounds.
     Dim nObjZ As Integer = 100 'Add additional pages before/behind selection bounds...
     Dim nXmin As Double = FromX - (m_MapMeterPerPix * nObjZ)
     Dim nXmax As Double = ToX + (m_MapMeterPerPix * nObjZ)
-    Dim nYmin As Double = FromY - ((m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY) * nObjZ)
-    Dim nYmax As Double = ToY + ((m_MapMeterPerPix / MapScreen.MapScreen.ZoomCorrectionY) * nObjZ)
+    Dim nYmin As Double = FromY - ((m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY) * nObjZ)
+    Dim nYmax As Double = ToY + ((m_MapMeterPerPix / goPublic.MapScreen.ZoomCorrectionY) * nObjZ)
     Dim retPages As New ArrayList
 
     Dim newY As Double
@@ -377,12 +377,12 @@ Public Class cPrintDocument
   ''' objects, the correction from the last bounds computed is the one later used for all pages.
   ''' </summary>
   Private Sub ApplyZoomCorrection(ByVal Xc As Double, ByVal Yc As Double)
-    MapScreen.CalculateZoomCorrectionY(MapScreen.MapScreen.CrdSysId, _
+    goPublic.CalculateZoomCorrectionY(goPublic.MapScreen.CrdSysId, _
                                   m_MapMeterPerPix, _
                                   Xc, Yc, _
                                   m_PrintAreaWidth, _
                                   m_PrintAreaHeight)
-    m_ZoomCorrectionYXfer = MapScreen.MapScreen.ZoomCorrectionY
+    m_ZoomCorrectionYXfer = goPublic.MapScreen.ZoomCorrectionY
   End Sub
 
   ''' <summary>
@@ -394,7 +394,7 @@ Public Class cPrintDocument
     If m_PagePerBounds = True Or isArrow = True Then
       For Each Page As cArea In pages
         m_AreaIndex = m_AreaIndex + 1
-        Page.Name = MapScreen.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & m_AreaIndex.ToString
+        Page.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & m_AreaIndex.ToString
         m_PrintLayer.MapObjects.Add(Page)
       Next Page
     Else
@@ -403,7 +403,7 @@ Public Class cPrintDocument
           For Each Page As cArea In pages
             If IsPointOnPage(MapObj, Page) = True Then
               m_AreaIndex = m_AreaIndex + 1
-              Page.Name = MapScreen.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & m_AreaIndex.ToString
+              Page.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & m_AreaIndex.ToString
               m_PrintLayer.MapObjects.Add(Page)
               ' Exit For must follow Remove, because the For Each over pages would throw on its
               ' next step once the list has changed.
@@ -421,8 +421,8 @@ Public Class cPrintDocument
           For cntr = 0 To MapObjs.Count - 2
             Dim cpt As cPoint = CType(MapObjs(cntr), cPoint)
             Dim npt As cPoint = CType(MapObjs(cntr + 1), cPoint)
-            Dim dist As Double = MapScreen.CalculateDistanceWgs(cpt.Longitude, cpt.Latitude, npt.Longitude, npt.Latitude)
-            Dim bear As Double = MapScreen.CalculateBearingWgs(cpt.Longitude, cpt.Latitude, npt.Longitude, npt.Latitude, False)
+            Dim dist As Double = goPublic.CalculateDistanceWgs(cpt.Longitude, cpt.Latitude, npt.Longitude, npt.Latitude)
+            Dim bear As Double = goPublic.CalculateBearingWgs(cpt.Longitude, cpt.Latitude, npt.Longitude, npt.Latitude, False)
 
             Dim i As Double
             ' Samples lie at 1, 11, 21 metres and so on from the segment start, so a 35 m segment
@@ -430,13 +430,13 @@ Public Class cPrintDocument
             For i = 1 To dist Step 10 '10 meters step...
               Dim nLon As Double
               Dim nLat As Double
-              MapScreen.CalculateLonLatFromDistBearing(cpt.Longitude, cpt.Latitude, bear, i, nLon, nLat)
+              goPublic.CalculateLonLatFromDistBearing(cpt.Longitude, cpt.Latitude, bear, i, nLon, nLat)
               Dim newPt As New cPoint(nLon, nLat, False)
 
               For Each Page As cArea In pages
                 If IsPointOnPage(newPt, Page) = True Then
                   m_AreaIndex = m_AreaIndex + 1
-                  Page.Name = MapScreen.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & m_AreaIndex.ToString
+                  Page.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & m_AreaIndex.ToString
                   m_PrintLayer.MapObjects.Add(Page)
                   pages.Remove(Page)
                   Exit For
@@ -469,16 +469,16 @@ Public Class cPrintDocument
     Dim newMapBoundary As cArea = Nothing
     For i As Integer = 0 To m_PrintLayer.MapObjects.Count - 1
       newMapBoundary = CType(m_PrintLayer.MapObjects(i), cArea)
-      newMapBoundary.Name = MapScreen.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & (i + 1).ToString
+      newMapBoundary.Name = goPublic.GetLanguageValue(901, "", "", "", "", "", "", "") & Hex(1) & (i + 1).ToString
     Next i
   End Sub
 
   Public Sub Print()
     frmMain.Cursor = Cursors.WaitCursor
-    MapScreen.SetInfoText(MapScreen.GetLanguageValue(890, "", "", "", "", "", "", ""), False)
-    MapScreen.ResetTileBuffers()
-    Dim tmpZoomCorrY As Double = MapScreen.MapScreen.ZoomCorrectionY
-    MapScreen.MapScreen.ZoomCorrectionY = m_ZoomCorrectionYXfer
+    goPublic.SetInfoText(goPublic.GetLanguageValue(890, "", "", "", "", "", "", ""), False)
+    goPublic.ResetTileBuffers()
+    Dim tmpZoomCorrY As Double = goPublic.MapScreen.ZoomCorrectionY
+    goPublic.MapScreen.ZoomCorrectionY = m_ZoomCorrectionYXfer
     m_PreviewAreas = New ArrayList
     m_PagesCount = 0
     '-determine page count
@@ -505,19 +505,19 @@ Public Class cPrintDocument
       m_PreviewAreas.Clear()
       m_PreviewAreas = Nothing
     End If
-    MapScreen.ClearMemory("cPrintDocument.Print")
-    MapScreen.MapScreen.ZoomCorrectionY = tmpZoomCorrY
-    MapScreen.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
+    goPublic.ClearMemory("cPrintDocument.Print")
+    goPublic.MapScreen.ZoomCorrectionY = tmpZoomCorrY
+    goPublic.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
     frmMain.Cursor = Cursors.Default
   End Sub
 
   Public Sub PrintPreview(ByVal Owner As Form)
     frmMain.Cursor = Cursors.WaitCursor
-    MapScreen.SetInfoText(MapScreen.GetLanguageValue(905, "", "", "", "", "", "", ""), False)
-    MapScreen.ResetTileBuffers()
+    goPublic.SetInfoText(goPublic.GetLanguageValue(905, "", "", "", "", "", "", ""), False)
+    goPublic.ResetTileBuffers()
 
-    Dim tmpZoomCorrY As Double = MapScreen.MapScreen.ZoomCorrectionY
-    MapScreen.MapScreen.ZoomCorrectionY = m_ZoomCorrectionYXfer
+    Dim tmpZoomCorrY As Double = goPublic.MapScreen.ZoomCorrectionY
+    goPublic.MapScreen.ZoomCorrectionY = m_ZoomCorrectionYXfer
 
     m_PreviewAreas = New ArrayList
     m_PagesCount = 0
@@ -542,7 +542,7 @@ Public Class cPrintDocument
     ' The preview control sets its own controller on the document; the document's own comes back after.
     m_OwnPrintController = p_PrintDoc.PrintController
     newPreview.ctrlPreview.Document = p_PrintDoc
-    MapScreen.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
+    goPublic.SetInfoText("", True) 'Default Statusleistentext wird hergestellt...
     frmMain.Cursor = Cursors.Default
     ' The preview renders while the dialog is open, so m_PreviewAreas and the swapped correction
     ' must stay until ShowDialog returns.
@@ -555,8 +555,8 @@ Public Class cPrintDocument
       m_PreviewAreas.Clear()
       m_PreviewAreas = Nothing
     End If
-    MapScreen.ClearMemory("cPrintDocument.PrintPreview")
-    MapScreen.MapScreen.ZoomCorrectionY = tmpZoomCorrY
+    goPublic.ClearMemory("cPrintDocument.PrintPreview")
+    goPublic.MapScreen.ZoomCorrectionY = tmpZoomCorrY
   End Sub
 
   Private Sub p_PrintDoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles p_PrintDoc.PrintPage
@@ -598,16 +598,16 @@ Public Class cPrintDocument
 
       ' Sharpening runs MapSharpenLevel times; a value of 0 or less skips it.
       If m_MapSharpen > 0 Then
-        MapScreen.PTwix.SetImage(mapB)
+        goPublic.PTwix.SetImage(mapB)
         mapB.Dispose()
         mapB = Nothing
 
         Dim cnt As Integer
         For cnt = 1 To m_MapSharpen
-          MapScreen.PTwix.Sharpen(False) 'Brightness=false
+          goPublic.PTwix.Sharpen(False) 'Brightness=false
         Next cnt
 
-        mapB = MapScreen.PTwix.GetBitmap
+        mapB = goPublic.PTwix.GetBitmap
       End If
 
       ' The bitmap is m_MapQuality times the area size and is scaled down here. At quality 2, a
@@ -658,8 +658,8 @@ Public Class cPrintDocument
     'Retrieve bounds for scale...
     Dim cellSizeX As Double = -1
     Dim cellSizeY As Double = -1
-    Dim meterPerPix As Double = MapScreen.CalculateMetersPerPixel(m_MapMeterPerPix, _
-                                                                    MapScreen.MapScreen.CrdSysId, _
+    Dim meterPerPix As Double = goPublic.CalculateMetersPerPixel(m_MapMeterPerPix, _
+                                                                    goPublic.MapScreen.CrdSysId, _
                                                                     MapObject.Bounds.LocalX_Min, _
                                                                     MapObject.Bounds.LocalY_Min, _
                                                                     MapObject.Bounds.LocalX_Max, _
@@ -673,14 +673,14 @@ Public Class cPrintDocument
     ' The caller disposes the returned bitmap.
     Dim MapImage As New Bitmap(m_PrintAreaWidth * m_MapQuality, m_PrintAreaHeight * m_MapQuality, Imaging.PixelFormat.Format32bppPArgb)
     Dim graph As Graphics = Graphics.FromImage(MapImage)
-    graph.Clear(MapScreen.MapScreen.MapBackgroundColor)
-    graph.InterpolationMode = MapScreen.Settings.MapInterpolation
+    graph.Clear(goPublic.MapScreen.MapBackgroundColor)
+    graph.InterpolationMode = goPublic.Settings.MapInterpolation
 
     '-MapBitmaps...
     Dim aMap As cMap = Nothing
     For Each aMap In m_Maps
       If Not (aMap Is Nothing) Then
-        If MapScreen.IsMapLoaded(aMap.Key) = True And aMap.Visible = True Then
+        If goPublic.IsMapLoaded(aMap.Key) = True And aMap.Visible = True Then
           aMap.DrawMap("cPrintDocument.DrawScene", _
                         m_MapMeterPerPix / m_MapQuality, _
                         MapObject.Bounds.LocalX_Min, _
@@ -700,17 +700,17 @@ Public Class cPrintDocument
     vecGraph.Clear(Color.Transparent)
     vecGraph.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
     If m_ReliefShading > 0 Then
-      MapScreen.DrawShadedRelief(m_MapMeterPerPix, _
+      goPublic.DrawShadedRelief(m_MapMeterPerPix, _
                                  MapObject.Bounds.LocalX_Min, MapObject.Bounds.LocalY_Min, _
                                  MapObject.Bounds.LocalX_Max, MapObject.Bounds.LocalY_Max, _
                                  m_PrintAreaWidth, m_PrintAreaHeight, _
                                  vecGraph, m_ReliefShading)
     End If
-    MapScreen.DrawBrightness(vecGraph, MapScreen.MapScreen.MapBrightness, m_PrintAreaWidth, m_PrintAreaHeight)
+    goPublic.DrawBrightness(vecGraph, goPublic.MapScreen.MapBrightness, m_PrintAreaWidth, m_PrintAreaHeight)
 
-    If MapScreen.MapScreen.MapRulerEnabled = True Then
-      MapScreen.DrawRuler(m_MapMeterPerPix, _
-                             MapScreen.MapScreen.CrdSysId, _
+    If goPublic.MapScreen.MapRulerEnabled = True Then
+      goPublic.DrawRuler(m_MapMeterPerPix, _
+                             goPublic.MapScreen.CrdSysId, _
                              MapObject.Bounds.LocalX_Min, _
                              MapObject.Bounds.LocalY_Min, _
                              MapObject.Bounds.LocalX_Max, _
@@ -720,12 +720,12 @@ Public Class cPrintDocument
                              vecGraph)
     End If
 
-    If MapScreen.MapScreen.OSGridEnabled = True Then
+    If goPublic.MapScreen.OSGridEnabled = True Then
       ' Grid lines are drawn only for these two coordinate system ids; any other system prints no
       ' grid.
-      Select Case MapScreen.MapScreen.CrdSysId
+      Select Case goPublic.MapScreen.CrdSysId
         Case 800
-          MapScreen.DrawOSGrid(m_MapMeterPerPix, _
+          goPublic.DrawOSGrid(m_MapMeterPerPix, _
                                MapObject.Bounds.LocalX_Min, _
                                MapObject.Bounds.LocalY_Min, _
                                MapObject.Bounds.LocalX_Max, _
@@ -734,7 +734,7 @@ Public Class cPrintDocument
                                m_PrintAreaHeight, _
                                vecGraph)
         Case 1000
-          MapScreen.DrawOSiGrid(m_MapMeterPerPix, _
+          goPublic.DrawOSiGrid(m_MapMeterPerPix, _
                                  MapObject.Bounds.LocalX_Min, _
                                  MapObject.Bounds.LocalY_Min, _
                                  MapObject.Bounds.LocalX_Max, _
@@ -745,13 +745,13 @@ Public Class cPrintDocument
       End Select
     End If
 
-    vecGraph.SmoothingMode = MapScreen.Settings.Layers1Smoothing
+    vecGraph.SmoothingMode = goPublic.Settings.Layers1Smoothing
 
     '-Groups + AppGroups (not animated)
     Dim aGroup As cGroup = Nothing
 
-    For i As Integer = 0 To MapScreen.Groups.Count - 1
-      aGroup = CType(MapScreen.Groups.Item(i), cGroup)
+    For i As Integer = 0 To goPublic.Groups.Count - 1
+      aGroup = CType(goPublic.Groups.Item(i), cGroup)
       If aGroup.Animated = False Then
         aGroup.Draw(m_MapMeterPerPix, _
                      MapObject.Bounds.LocalX_Min, _
@@ -764,8 +764,8 @@ Public Class cPrintDocument
       End If
     Next i
 
-    For i As Integer = 0 To MapScreen.AppGroups.Count - 1
-      aGroup = CType(MapScreen.AppGroups.Item(i), cGroup)
+    For i As Integer = 0 To goPublic.AppGroups.Count - 1
+      aGroup = CType(goPublic.AppGroups.Item(i), cGroup)
       ' AppGroups are printed only with AppGroupPrint set.
       If aGroup.AppGroupPrint = True And aGroup.Animated = False Then
         aGroup.Draw(m_MapMeterPerPix, _
@@ -779,10 +779,10 @@ Public Class cPrintDocument
       End If
     Next i
 
-    vecGraph.SmoothingMode = MapScreen.Settings.Layers2Smoothing
+    vecGraph.SmoothingMode = goPublic.Settings.Layers2Smoothing
     '-Groups + AppGroups (animated)
-    For i As Integer = 0 To MapScreen.Groups.Count - 1
-      aGroup = CType(MapScreen.Groups.Item(i), cGroup)
+    For i As Integer = 0 To goPublic.Groups.Count - 1
+      aGroup = CType(goPublic.Groups.Item(i), cGroup)
       If aGroup.Animated = True Then
         aGroup.Draw(m_MapMeterPerPix, _
                      MapObject.Bounds.LocalX_Min, _
@@ -795,8 +795,8 @@ Public Class cPrintDocument
       End If
     Next i
 
-    For i As Integer = 0 To MapScreen.AppGroups.Count - 1
-      aGroup = CType(MapScreen.AppGroups.Item(i), cGroup)
+    For i As Integer = 0 To goPublic.AppGroups.Count - 1
+      aGroup = CType(goPublic.AppGroups.Item(i), cGroup)
       If aGroup.AppGroupPrint = True And aGroup.Animated = True Then
         aGroup.Draw(m_MapMeterPerPix, _
                      MapObject.Bounds.LocalX_Min, _
@@ -809,7 +809,7 @@ Public Class cPrintDocument
       End If
     Next i
 
-    vecGraph.SmoothingMode = MapScreen.Settings.PluginsSmoothing
+    vecGraph.SmoothingMode = goPublic.Settings.PluginsSmoothing
 
     '-Send draw message to plugins... 
     frmMain.SendDrawMessage(m_MapMeterPerPix, _
@@ -820,7 +820,7 @@ Public Class cPrintDocument
                             m_PrintAreaWidth, _
                             m_PrintAreaHeight, _
                             vecGraph, _
-                            MapScreen.MapScreen.ZoomCorrectionY, _
+                            goPublic.MapScreen.ZoomCorrectionY, _
                             "DrawEmxPluginCmd.cs")
 
     graph.DrawImage(vecImage, 0, 0, m_PrintAreaWidth * m_MapQuality, m_PrintAreaHeight * m_MapQuality)
@@ -850,16 +850,16 @@ Public Class cPrintDocument
 
   Private Sub PrintScriptText(ByVal g As Graphics, ByVal X1 As Single, ByVal Y1 As Single)
     Dim Fnt As New Font("Arial", 8.0, FontStyle.Regular)
-    Dim mySize As SizeF = g.MeasureString(CStr(MapScreen.Script.PrintText), Fnt)
+    Dim mySize As SizeF = g.MeasureString(CStr(goPublic.Script.PrintText), Fnt)
 
     If m_PrintToEdge = True Then
-      g.DrawString(CStr(MapScreen.Script.PrintText), Fnt, Brushes.Black, X1 + 100, Y1 + 30)
-      g.DrawString(CStr(MapScreen.Script.PrintText), Fnt, Brushes.Black, X1 - 100 + m_PrintAreaWidth - mySize.Width, Y1 + 30)
+      g.DrawString(CStr(goPublic.Script.PrintText), Fnt, Brushes.Black, X1 + 100, Y1 + 30)
+      g.DrawString(CStr(goPublic.Script.PrintText), Fnt, Brushes.Black, X1 - 100 + m_PrintAreaWidth - mySize.Width, Y1 + 30)
     Else
       ' The script text goes to both top corners, 70 units above the frame, which puts it above
       ' the header at 40.
-      g.DrawString(CStr(MapScreen.Script.PrintText), Fnt, Brushes.Black, X1, Y1 - 70)
-      g.DrawString(CStr(MapScreen.Script.PrintText), Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width, Y1 - 70)
+      g.DrawString(CStr(goPublic.Script.PrintText), Fnt, Brushes.Black, X1, Y1 - 70)
+      g.DrawString(CStr(goPublic.Script.PrintText), Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width, Y1 - 70)
     End If
     Fnt.Dispose()
     Fnt = Nothing
@@ -871,7 +871,7 @@ Public Class cPrintDocument
     For i As Integer = m_Maps.Count - 1 To 0 Step -1
       Dim aMap As cMap = CType(m_Maps(i), cMap)
       If Not (aMap Is Nothing) Then
-        If MapScreen.IsMapLoaded(aMap.Key) = True And aMap.Visible = True Then
+        If goPublic.IsMapLoaded(aMap.Key) = True And aMap.Visible = True Then
           If aMap.GetCopyright(copyrightText, copyrightImage) = True Then
             If Not (copyrightImage Is Nothing) Then
               If m_PrintToEdge = True Then
@@ -924,28 +924,28 @@ Public Class cPrintDocument
   Private Sub PrintCornerCoord(ByVal g As Graphics, ByVal mapObject As cArea, ByVal X1 As Single, ByVal Y1 As Single)
     Dim cn1 As String = ""
     Dim cn2 As String = ""
-    MapScreen.WorldConverter.DisplayConvert(MapScreen.MapScreen.CrdSysId, _
-                                  MapScreen.MapScreen.DisplayCrdSysId, _
+    goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, _
+                                  goPublic.MapScreen.DisplayCrdSysId, _
                                   mapObject.Bounds.LocalX_Min, _
                                   mapObject.Bounds.LocalY_Max, _
                                   cn1, cn2)
     ' s0 to s3 are top-left, top-right, bottom-left and bottom-right. Every call overwrites cn1
     ' and cn2.
     Dim s0 As String = cn1 & "   /   " & cn2
-    MapScreen.WorldConverter.DisplayConvert(MapScreen.MapScreen.CrdSysId, _
-                                  MapScreen.MapScreen.DisplayCrdSysId, _
+    goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, _
+                                  goPublic.MapScreen.DisplayCrdSysId, _
                                   mapObject.Bounds.LocalX_Max, _
                                   mapObject.Bounds.LocalY_Max, _
                                   cn1, cn2)
     Dim s1 As String = cn1 & "   /   " & cn2
-    MapScreen.WorldConverter.DisplayConvert(MapScreen.MapScreen.CrdSysId, _
-                                  MapScreen.MapScreen.DisplayCrdSysId, _
+    goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, _
+                                  goPublic.MapScreen.DisplayCrdSysId, _
                                   mapObject.Bounds.LocalX_Min, _
                                   mapObject.Bounds.LocalY_Min, _
                                   cn1, cn2)
     Dim s2 As String = cn1 & "   /   " & cn2
-    MapScreen.WorldConverter.DisplayConvert(MapScreen.MapScreen.CrdSysId, _
-                                  MapScreen.MapScreen.DisplayCrdSysId, _
+    goPublic.WorldConverter.DisplayConvert(goPublic.MapScreen.CrdSysId, _
+                                  goPublic.MapScreen.DisplayCrdSysId, _
                                   mapObject.Bounds.LocalX_Max, _
                                   mapObject.Bounds.LocalY_Min, _
                                   cn1, cn2)
@@ -1011,15 +1011,15 @@ Public Class cPrintDocument
 
     '-Ruler title
     Dim RulerTitle As String = ""
-    If MapScreen.MapScreen.MapRulerEnabled = True Then
-      RulerTitle = MapScreen.GetLanguageValue(902, "", "", "", "", "", "", "") & MapScreen.MapScreen.MapRulerValue.ToString("N0") & " m   "
+    If goPublic.MapScreen.MapRulerEnabled = True Then
+      RulerTitle = goPublic.GetLanguageValue(902, "", "", "", "", "", "", "") & goPublic.MapScreen.MapRulerValue.ToString("N0") & " m   "
     End If
 
     ' The scale part is always appended, for example "25000.0", so the title is never empty.
     If RulerTitle = "" Then
-      RulerTitle = MapScreen.GetLanguageValue(903, "", "", "", "", "", "", "") & m_MapScale.ToString("0.0")
+      RulerTitle = goPublic.GetLanguageValue(903, "", "", "", "", "", "", "") & m_MapScale.ToString("0.0")
     Else
-      RulerTitle = RulerTitle & "   " & MapScreen.GetLanguageValue(903, "", "", "", "", "", "", "") & m_MapScale.ToString("0.0")
+      RulerTitle = RulerTitle & "   " & goPublic.GetLanguageValue(903, "", "", "", "", "", "", "") & m_MapScale.ToString("0.0")
     End If
 
     If RulerTitle <> "" Then
@@ -1074,7 +1074,7 @@ Public Class cPrintDocument
   Private Sub PrintPageNumber(ByVal g As Graphics, ByVal X1 As Single, ByVal Y1 As Single)
     Dim Fnt As New Font("Arial", 8.0, FontStyle.Regular)
     ' The count includes the title page.
-    Dim newText As String = MapScreen.GetLanguageValue(1552, m_PrintCounter.ToString, m_PagesCount.ToString, "", "", "", "", "") 'Seite (0) von (1)
+    Dim newText As String = goPublic.GetLanguageValue(1552, m_PrintCounter.ToString, m_PagesCount.ToString, "", "", "", "", "") 'Seite (0) von (1)
     Dim mySize As SizeF = g.MeasureString(newText, Fnt)
     g.DrawString(newText, Fnt, Brushes.Black, X1 + m_PrintAreaWidth - mySize.Width, Y1 + m_PrintAreaHeight + 40)
     Fnt.Dispose()

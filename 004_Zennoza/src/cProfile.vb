@@ -161,11 +161,11 @@ Public Class cProfile
          If YmaxMeters <= YminMeters Then YmaxMeters = YminMeters + 1.0#
       End If
 
-      XminUnits = frmMain.ConvertDistance(XminMeters, frmMain.Settings.DisplayDistanceId)
-      XmaxUnits = frmMain.ConvertDistance(XmaxMeters, frmMain.Settings.DisplayDistanceId)
+      XminUnits = goPublic.ConvertDistance(XminMeters, goPublic.Settings.DisplayDistanceId)
+      XmaxUnits = goPublic.ConvertDistance(XmaxMeters, goPublic.Settings.DisplayDistanceId)
 
-      YminUnits = frmMain.ConvertDistance(YminMeters, frmMain.Settings.DisplayAltitudeId)
-      YmaxUnits = frmMain.ConvertDistance(YmaxMeters, frmMain.Settings.DisplayAltitudeId)
+      YminUnits = goPublic.ConvertDistance(YminMeters, goPublic.Settings.DisplayAltitudeId)
+      YmaxUnits = goPublic.ConvertDistance(YmaxMeters, goPublic.Settings.DisplayAltitudeId)
 
       X1Pix = LeftMargin
       Y1Pix = TopMargin
@@ -247,9 +247,9 @@ Public Class cProfile
 
                   P = SingleProfile.Points.Item(K)
 
-                  Xunit = frmMain.ConvertDistance(P.TotalAirDistance, frmMain.Settings.DisplayDistanceId)
-                  Y1unit = frmMain.ConvertDistance(P.Altitude, frmMain.Settings.DisplayAltitudeId)
-                  Y2unit = frmMain.ConvertDistance(P.AnalysisAltitude, frmMain.Settings.DisplayAltitudeId)
+                  Xunit = goPublic.ConvertDistance(P.TotalAirDistance, goPublic.Settings.DisplayDistanceId)
+                  Y1unit = goPublic.ConvertDistance(P.Altitude, goPublic.Settings.DisplayAltitudeId)
+                  Y2unit = goPublic.ConvertDistance(P.AnalysisAltitude, goPublic.Settings.DisplayAltitudeId)
 
                   CurrX = X1Pix + (Xunit - XminUnits) / UnitsPerPixelX
                   CurrY = Y2Pix - (Y1unit - YminUnits) / UnitsPerPixelY
@@ -285,7 +285,7 @@ Public Class cProfile
                P1.Dispose()
 
                ' AnalysisAltitude is drawn as a separate red line over the profile.
-               If frmMain.Settings.DrawGradeConsideredAsLevelOnProfile Then
+               If goPublic.Settings.DrawGradeConsideredAsLevelOnProfile Then
                   P1 = New Pen(Color.Red, 1)
                   G.DrawLines(P1, PREV)
                   P1.Dispose()
@@ -321,19 +321,19 @@ Public Class cProfile
       B = New SolidBrush(Color.Black)
 
       ' X units label & values
-      DisplayUnitsX = frmMain.GetDisplayDistanceUnit(frmMain.Settings.DisplayDistanceId)
-      DisplayUnitsY = frmMain.GetDisplayDistanceUnit(frmMain.Settings.DisplayAltitudeId)
+      DisplayUnitsX = goPublic.GetDisplayDistanceUnit(goPublic.Settings.DisplayDistanceId)
+      DisplayUnitsY = goPublic.GetDisplayDistanceUnit(goPublic.Settings.DisplayAltitudeId)
 
-      DisplayText = frmMain.GetLanguageValue(833, DisplayUnitsX, "", "", "", "", "", "")
+      DisplayText = goPublic.GetLanguageValue(833, DisplayUnitsX, "", "", "", "", "", "")
       S = G.MeasureString(DisplayText, F)
       G.DrawString(DisplayText, F, B, myGraphBitMap.Width - (S.Width + 5), myGraphBitMap.Height - (S.Height + 5))
 
       ' Y units label & values
-      DisplayText = frmMain.GetLanguageValue(834, DisplayUnitsY, "", "", "", "", "", "")
+      DisplayText = goPublic.GetLanguageValue(834, DisplayUnitsY, "", "", "", "", "", "")
       G.DrawString(DisplayText, F, B, 5, 5)
 
-      DecimalPlacesX = frmMain.GetDisplayDistanceDecimalPlaces(frmMain.Settings.DisplayDistanceId)
-      DecimalPlacesY = frmMain.GetDisplayDistanceDecimalPlaces(frmMain.Settings.DisplayAltitudeId)
+      DecimalPlacesX = goPublic.GetDisplayDistanceDecimalPlaces(goPublic.Settings.DisplayDistanceId)
+      DecimalPlacesY = goPublic.GetDisplayDistanceDecimalPlaces(goPublic.Settings.DisplayAltitudeId)
 
       For I As Single = 0 To (WidthPix + 1) Step XstepPix
          ' The label shows the value at pixel offset I. For example, a minimum of 0 at 0.05 per
@@ -434,26 +434,26 @@ Public Class cProfile
 
             ' The map position is found by walking the remaining distance from PrevPoint along the
             ' bearing to NextPoint.
-            Dim tmpAzimuth As Double = frmMain.CalculateBearingWgs(PrevPoint.Longitude, PrevPoint.Latitude, _
+            Dim tmpAzimuth As Double = goPublic.CalculateBearingWgs(PrevPoint.Longitude, PrevPoint.Latitude, _
                                                                    NextPoint.Longitude, NextPoint.Latitude, _
                                                                    True)
 
             Dim tmpLon As Double = 0.0#
             Dim tmpLat As Double = 0.0#
 
-            frmMain.CalculateLonLatFromDistBearing(PrevPoint.Longitude, PrevPoint.Latitude, _
+            goPublic.CalculateLonLatFromDistBearing(PrevPoint.Longitude, PrevPoint.Latitude, _
                                                    tmpAzimuth, _
                                                    tmpTargetDistance, _
                                                    tmpLon, tmpLat)
             Select Case Action
                Case 1  ' click
                   If e.Clicks > 1 Then
-                     frmMain.CenterMap(100, tmpLon, tmpLat, True)
+                     goPublic.CenterMap(100, tmpLon, tmpLat, True)
                   Else
-                     frmMain.DrawCross(100, tmpLon, tmpLat)
+                     goPublic.DrawCross(100, tmpLon, tmpLat)
                   End If
                Case 2  ' move
-                  frmMain.DrawCross(100, tmpLon, tmpLat)
+                  goPublic.DrawCross(100, tmpLon, tmpLat)
                Case Else
             End Select
 
@@ -465,7 +465,7 @@ Public Class cProfile
             XaxisValue = XminUnits + (XPix * UnitsPerPixelX)
             YaxisValue = AltValue
             XaxisValueDisplay = Math.Round(XaxisValue, DecimalPlacesX).ToString(QuoMath.QuoMath.sDecode(".##")) + " " + DisplayUnitsX
-            YaxisValueDisplay = frmMain.ConvertDistanceToString(YaxisValue, frmMain.Settings.DisplayAltitudeId)
+            YaxisValueDisplay = goPublic.ConvertDistanceToString(YaxisValue, goPublic.Settings.DisplayAltitudeId)
 
             ' The Single result is converted to the Integer return type.
             Return (Y2Pix - ((AltValue - YminMeters) / (UnitsPerPixY)))
@@ -476,8 +476,8 @@ Public Class cProfile
 
 ' Outputs are reset so the caller can clear its readout.
 NoMatch:
-      XaxisValue = frmMain.DefaultEmptyValue
-      YaxisValue = frmMain.DefaultEmptyValue
+      XaxisValue = goPublic.DefaultEmptyValue
+      YaxisValue = goPublic.DefaultEmptyValue
       XaxisValueDisplay = ""
       YaxisValueDisplay = ""
       Return -1

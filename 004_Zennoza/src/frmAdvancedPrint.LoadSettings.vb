@@ -19,7 +19,7 @@ Partial Public Class frmAdvancedPrint
         Dim FormHeight As Integer
         ' Only the saved left and top are applied. The form keeps its designer size even when
         ' saved settings are found.
-        If Globals.Settings.LoadFormSettings(Me, FormLeft, FormTop, FormWidth, FormHeight) Then
+        If goPublic.Settings.LoadFormSettings(Me, FormLeft, FormTop, FormWidth, FormHeight) Then
             Me.Left = FormLeft
             Me.Top = FormTop
         Else
@@ -29,7 +29,7 @@ Partial Public Class frmAdvancedPrint
             Me.Top = 100
         End If
 
-        Dim xmlFile As String = Globals.ApplicationDataFolder() & XServer.GlobalVariables.PrinterSettingsFileName
+        Dim xmlFile As String = goPublic.ApplicationDataFolder() & XServer.GlobalVariables.PrinterSettingsFileName
         ' Without a saved file, the dialog keeps its designer values. The position set above still
         ' applies.
         If System.IO.File.Exists(xmlFile) = False Then Exit Sub
@@ -39,7 +39,7 @@ Partial Public Class frmAdvancedPrint
             printSettingsXDoc = New System.Xml.XmlDocument
             printSettingsXDoc.Load(xmlFile)
         Catch ex As Exception
-            Globals.LogError(Globals.Script.GetCallStack(), Globals.Script.GetFormattedCallStack(), "LoadSettings", "frmAdvancedPrint", "", ex.Message, xmlFile, False)
+            goPublic.LogError(goPublic.Script.GetCallStack(), goPublic.Script.GetFormattedCallStack(), "LoadSettings", "frmAdvancedPrint", "", ex.Message, xmlFile, False)
             Exit Sub
         End Try
 
@@ -97,7 +97,7 @@ Partial Public Class frmAdvancedPrint
         chkTitlePageEnabled.Checked = ReadBooleanValueFromXml(printSettingsXDoc, GlobalVariables.TitlePageEnabled, False)
         InnerText = ReadStringValueFromXml(printSettingsXDoc, GlobalVariables.PrintTitleFont)
         ' An empty or missing font entry leaves the designer font unchanged.
-        If InnerText <> "" Then txtTitlePage.Font = Globals.StringToFont(InnerText)
+        If InnerText <> "" Then txtTitlePage.Font = goPublic.StringToFont(InnerText)
         InnerText = ReadStringValueFromXml(printSettingsXDoc, GlobalVariables.PrintTitleText)
         ' Saved text has its line breaks stored as a marker, which is turned back into CRLF here.
         ' An empty or missing entry leaves the current text in place, so a saved blank title
