@@ -824,34 +824,10 @@ Partial Public Class frmMobileExportProgress
     End Property
 End Class
 
-' In these classes `Script` is goPublic (they call cPublic members through it, and its script object as
-' Script.Script); elsewhere the module's Script is the script object.
-
-Partial Public Class cMapOSAPI
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
+' In cMxRasterMap `Script` is goPublic (its tile licence checks call cPublic members through it); elsewhere the
+' module's Script is the script object.
 
 Partial Public Class cMxRasterMap
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmAdvancedPrint
-    Private Shared ReadOnly Property Script() As cPublic
-        Get
-            Return goPublic
-        End Get
-    End Property
-End Class
-
-Partial Public Class frmExplorer
     Private Shared ReadOnly Property Script() As cPublic
         Get
             Return goPublic

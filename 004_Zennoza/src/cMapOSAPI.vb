@@ -35,12 +35,12 @@ Public Class cMapOSAPI
   Public Overrides Function Load() As Boolean
     LastError = Nothing
 
-    DiskCache = Script.Settings.TempDownloadFolder & "\OSAPI\"
+    DiskCache = goPublic.Settings.TempDownloadFolder & "\OSAPI\"
     If IO.Directory.Exists(DiskCache) = False Then
       Try
         IO.Directory.CreateDirectory(DiskCache)
       Catch ex As Exception
-        Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.ProductVersion), "cMapOSAPI", "Load", "Error", ex.Message, DiskCache, False)
+        goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.ProductVersion), "cMapOSAPI", "Load", "Error", ex.Message, DiskCache, False)
         LastError = ex
         Return False
       End Try
@@ -54,7 +54,7 @@ Public Class cMapOSAPI
     Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
     Net.ServicePointManager.DefaultConnectionLimit = 9999
 
-    Dim Proxy As Net.WebProxy = Script.GetProxy()
+    Dim Proxy As Net.WebProxy = goPublic.GetProxy()
     If Proxy IsNot Nothing Then
       WebClient.Proxy = Proxy
     End If
@@ -64,11 +64,11 @@ Public Class cMapOSAPI
 
     ' Smooth panning is saved and turned off while this map is loaded. Unload restores the saved
     ' value.
-    QualitySmoothPan = Script.MapScreen.SmoothPan
-    Script.MapScreen.SmoothPan = False
-    Script.SetSmoothPanEnabled = False
+    QualitySmoothPan = goPublic.MapScreen.SmoothPan
+    goPublic.MapScreen.SmoothPan = False
+    goPublic.SetSmoothPanEnabled = False
 
-    If Script.LoadingApplication = False And frmMain.fExplorer IsNot Nothing Then frmMain.fExplorer.propMapScreen.Refresh()
+    If goPublic.LoadingApplication = False And frmMain.fExplorer IsNot Nothing Then frmMain.fExplorer.propMapScreen.Refresh()
 
     Return True
   End Function
@@ -79,10 +79,10 @@ Public Class cMapOSAPI
     If WebClient IsNot Nothing Then WebClient.Dispose()
     WebClient = Nothing
 
-    Script.SetSmoothPanEnabled = True
-    Script.MapScreen.SmoothPan = QualitySmoothPan
+    goPublic.SetSmoothPanEnabled = True
+    goPublic.MapScreen.SmoothPan = QualitySmoothPan
 
-    If Script.UnloadingApplication = False And frmMain.fExplorer IsNot Nothing Then frmMain.fExplorer.propMapScreen.Refresh()
+    If goPublic.UnloadingApplication = False And frmMain.fExplorer IsNot Nothing Then frmMain.fExplorer.propMapScreen.Refresh()
 
     Return True
   End Function
@@ -93,13 +93,13 @@ Public Class cMapOSAPI
                            Optional ByVal OverrideForceZoom As Boolean = False, Optional ByVal UseTileBuffer As Boolean = True, Optional ByVal IgnoreEscapeKey As Boolean = False, _
                           Optional ByRef DrawnTilesCount As Integer = 0) As Boolean
 
-    Script.DrawingMap = True
+    goPublic.DrawingMap = True
     LastError = Nothing
 
     Select Case mOpacity
       ' An opacity of 0 draws nothing and returns False, with DrawingMap reset first.
       Case 0
-        Script.DrawingMap = False
+        goPublic.DrawingMap = False
         Return False
 
       Case 1
@@ -146,15 +146,15 @@ Public Class cMapOSAPI
           If TileImage Is Nothing And mOfflineMode = False Then
             ' DONTSET keeps the status text unchanged during the download.
             If Source <> "DONTSET" Then
-              Script.SetInfoText(Script.GetLanguageValue(1578, "", "", "", "", "", "", ""), False)
+              goPublic.SetInfoText(goPublic.GetLanguageValue(1578, "", "", "", "", "", "", ""), False)
             End If
-            Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.ProductVersion), "cMapOSAPI", "DrawMap", "Error", Tile.Zoom.ToString & "," & Tile.X1.ToString & "," & Tile.Y1.ToString & "," & Tile.X2.ToString & "," & Tile.Y2.ToString, Tile.FileName, False)
+            goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.ProductVersion), "cMapOSAPI", "DrawMap", "Error", Tile.Zoom.ToString & "," & Tile.X1.ToString & "," & Tile.Y1.ToString & "," & Tile.X2.ToString & "," & Tile.Y2.ToString, Tile.FileName, False)
             TileImage = GetTileFromWeb(DiskCache, Tile.Url, Tile.FileName)
             If Source = "APPLYCHANGES" Then
               IsInRedCache = True
             End If
             If Source <> "DONTSET" Then
-              Script.SetInfoText("", True)
+              goPublic.SetInfoText("", True)
             End If
           End If
         End If
@@ -167,13 +167,13 @@ Public Class cMapOSAPI
           ' measured down from Y2, and ZoomCorrectionY stretches it vertically. For example,
           ' Tile.X1 - X1 = 5000 at ZoomFactor 10 gives 500 px.
           Dim p1x1 As Single = (Tile.X1 - X1) / ZoomFactor
-          Dim p1y1 As Single = (Y2 - Tile.Y2) / (ZoomFactor / Script.MapScreen.ZoomCorrectionY)
+          Dim p1y1 As Single = (Y2 - Tile.Y2) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
           Dim p2x1 As Single = (Tile.X2 - X1) / ZoomFactor
-          Dim p2y1 As Single = (Y2 - Tile.Y2) / (ZoomFactor / Script.MapScreen.ZoomCorrectionY)
+          Dim p2y1 As Single = (Y2 - Tile.Y2) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
           Dim p3x1 As Single = (Tile.X1 - X1) / ZoomFactor
-          Dim p3y1 As Single = (Y2 - Tile.Y1) / (ZoomFactor / Script.MapScreen.ZoomCorrectionY)
+          Dim p3y1 As Single = (Y2 - Tile.Y1) / (ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
 
           Dim DestRect() As PointF = {New PointF(p1x1, p1y1), New PointF(p2x1, p2y1), New PointF(p3x1, p3y1)}
           g.DrawImage(TileImage, DestRect, New RectangleF(0, 0, TileImage.Width, TileImage.Height), _
@@ -188,7 +188,7 @@ Public Class cMapOSAPI
       End If
     Next
 
-    Script.DrawingMap = False
+    goPublic.DrawingMap = False
     Return True
   End Function
 
@@ -246,7 +246,7 @@ Public Class cMapOSAPI
   <Browsable(False)> _
   Overrides ReadOnly Property ZoomFactor() As Double
     Get
-      Return GetZoomValue(Script.MapScreen.ZoomFactor)
+      Return GetZoomValue(goPublic.MapScreen.ZoomFactor)
     End Get
   End Property
   <LocalDisplayName(106, "01."), TypeConverter(GetType(YesNoTypeConverter)), DefaultValue(True), LocalCategory(151, "A."), LocalDescription(107), Bindable(False), DesignOnly(False), Browsable(True), [ReadOnly](False)> _
@@ -260,9 +260,9 @@ Public Class cMapOSAPI
       ' act on the map a second time.
       Dim n As Node = frmMain.fExplorer.treeMaps.GetNodeFromKey(Key)
       If n Is Nothing = False Then
-        Script.SuppressAfterCheckEvent = True
+        goPublic.SuppressAfterCheckEvent = True
         n.Checked = Value
-        Script.SuppressAfterCheckEvent = False
+        goPublic.SuppressAfterCheckEvent = False
       End If
     End Set
   End Property
@@ -345,27 +345,27 @@ Public Class cMapOSAPI
   End Function
 
   Public Sub AddTileToBuffer(ByVal tUrl As String, ByVal tFileName As String, ByVal tZoom As Integer, ByVal tX1 As Double, ByVal tY1 As Double, ByVal tX2 As Double, ByVal tY2 As Double, ByVal tTileImage As Bitmap)
-    For Each t As cTileOSAPI In Script.TileBufferOSAPI
+    For Each t As cTileOSAPI In goPublic.TileBufferOSAPI
       ' A file name already in the buffer is ignored, so there are no duplicate entries.
       If t.FileName = tFileName Then Return
     Next
 
     ' Oldest entry first: index 0 is the earliest added, and one entry is removed for each add
     ' once the limit is reached.
-    If Script.TileBufferOSAPI.Count >= Script.Settings.MapBuffer Then
-      Dim rt As cTileOSAPI = Script.TileBufferOSAPI(0)
+    If goPublic.TileBufferOSAPI.Count >= goPublic.Settings.MapBuffer Then
+      Dim rt As cTileOSAPI = goPublic.TileBufferOSAPI(0)
       rt.Dispose() : rt = Nothing
-      Script.TileBufferOSAPI.RemoveAt(0)
+      goPublic.TileBufferOSAPI.RemoveAt(0)
     End If
 
     Dim t1 As New cTileOSAPI(tUrl, tFileName, tZoom, tX1, tY1, tX2, tY2)
     ' The buffer stores a clone, so the caller keeps ownership of tTileImage.
     t1.TileImage = tTileImage.Clone
-    Script.TileBufferOSAPI.Add(t1)
+    goPublic.TileBufferOSAPI.Add(t1)
   End Sub
 
   Public Function GetTileFromBuffer(ByVal FileName As String) As Bitmap
-    For Each t As cTileOSAPI In Script.TileBufferOSAPI
+    For Each t As cTileOSAPI In goPublic.TileBufferOSAPI
       If t.FileName = FileName Then
         ' Returns a clone that the caller must dispose. The buffered image itself stays alive.
         Return t.TileImage.Clone
@@ -396,7 +396,7 @@ Public Class cMapOSAPI
         tmp.Dispose() : tmp = Nothing
         Return (bmp)
       Catch ex As Exception
-        Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.ProductVersion), "cMapOSAPI", "GetTileFromFile", "Error", ex.Message, DiskCacheFile, False)
+        goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.ProductVersion), "cMapOSAPI", "GetTileFromFile", "Error", ex.Message, DiskCacheFile, False)
         Return (Nothing)
       End Try
     Else
@@ -408,12 +408,12 @@ Public Class cMapOSAPI
     Dim DiskCacheFile As String = TempPath & "\" & FileName
     Try
       WebClient.DownloadFile(Url, DiskCacheFile)
-      Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.ProductVersion), "cMapOSAPI", "GetTileFromWeb", "Info", Url, DiskCacheFile, False)
+      goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.ProductVersion), "cMapOSAPI", "GetTileFromWeb", "Info", Url, DiskCacheFile, False)
       ' Expiry is not checked here, so a file just downloaded is always used.
       Return (GetTileFromFile(TempPath, FileName, False))
     Catch ex As Exception
-      Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.ProductVersion), "cMapOSAPI", "GetTileFromWeb", "Error", ex.Message, Url, False)
-      Script.LogError(CStr(Script.Script.ProductName), CStr(Script.Script.ProductVersion), "cMapOSAPI", "GetTileFromWeb", "Error", ex.Message, DiskCacheFile, False)
+      goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.ProductVersion), "cMapOSAPI", "GetTileFromWeb", "Error", ex.Message, Url, False)
+      goPublic.LogError(CStr(goPublic.Script.ProductName), CStr(goPublic.Script.ProductVersion), "cMapOSAPI", "GetTileFromWeb", "Error", ex.Message, DiskCacheFile, False)
       Return (Nothing)
     End Try
   End Function

@@ -241,13 +241,13 @@ Partial Public Class cMxRasterMap
         'Read the map definition file using decryption and
         'extract the required information
         If Not LoadMXM() Then
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
             Return False
         End If
 
         'Read the map data file
         If Not LoadMXT() Then
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
             Return False
         End If
 
@@ -264,7 +264,7 @@ Partial Public Class cMxRasterMap
     Public Overrides Sub LoadTilesInfoFile()
 
         If Not LoadMXT() Then
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
         End If
     End Sub
 
@@ -293,7 +293,7 @@ Partial Public Class cMxRasterMap
 
                 'This map tile is not available
                 lMTSubNode.ForeColor = Color.Red
-                lMTSubNode.Tooltip = Script.GetLanguageValue(1161, "", "", "", "", "", "", "")
+                lMTSubNode.Tooltip = goPublic.GetLanguageValue(1161, "", "", "", "", "", "", "")
 
             End If
 
@@ -321,14 +321,14 @@ Partial Public Class cMxRasterMap
         Dim lStream As New MemoryStream
 
         Try
-            Script.Security.DecryptStreamFromFile(pDataFolder + pHeaderFile, pEncPass, lSecureStream)
+            goPublic.Security.DecryptStreamFromFile(pDataFolder + pHeaderFile, pEncPass, lSecureStream)
         Catch ex As Exception
             pLastError = ex
             Return False
         End Try
 
         Try
-            Script.Zip.SevenZip.UnZip(lSecureStream, lStream)
+            goPublic.Zip.SevenZip.UnZip(lSecureStream, lStream)
         Catch ex As Exception
             pLastError = ex
             Return False
@@ -384,14 +384,14 @@ Partial Public Class cMxRasterMap
             Dim imageSize As Integer = lReader.ReadInt32
             If imageSize > 0 Then
                 Dim imageBytes As Object = lReader.ReadBytes(imageSize)
-                mCopyrightImage = Script.ByteArrayToImage(imageBytes)
+                mCopyrightImage = goPublic.ByteArrayToImage(imageBytes)
             End If
 
             'Read the embedded navigator image
             imageSize = lReader.ReadInt32
             If imageSize > 0 Then
                 Dim imageBytes As Object = lReader.ReadBytes(imageSize)
-                mNavigatorImage = Script.ByteArrayToImage(imageBytes)
+                mNavigatorImage = goPublic.ByteArrayToImage(imageBytes)
                 ' The mini map flag is set only when a navigator image is present. GetNavigator
                 ' depends on it.
                 Me.mHasMiniMap = True
@@ -423,14 +423,14 @@ Partial Public Class cMxRasterMap
         End Try
 
         Try
-            Script.Security.DecryptStreamFromMemory(lReadStream, pEncPass, lXMLStream)
+            goPublic.Security.DecryptStreamFromMemory(lReadStream, pEncPass, lXMLStream)
         Catch ex As Exception
             LastError = ex
             Return False
         End Try
 
         Try
-            Script.Zip.SevenZip.UnZip(lXMLStream, lReadStream)
+            goPublic.Zip.SevenZip.UnZip(lXMLStream, lReadStream)
         Catch ex As Exception
             LastError = ex
             Return False
@@ -610,7 +610,7 @@ Partial Public Class cMxRasterMap
 
             pLastError = ex
 
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", pLastError.Message, "", False)
 
             Return False
 
@@ -635,7 +635,7 @@ Partial Public Class cMxRasterMap
 
             LastError = ex
 
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", LastError.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", LastError.Message, "", False)
 
             Return False
 
@@ -674,7 +674,7 @@ Partial Public Class cMxRasterMap
 
         Dim ZoomFactorX As Double = ZoomFactor
         ' Y uses a corrected zoom so that map units map to screen pixels correctly in both axes.
-        Dim ZoomFactorY As Double = ZoomFactor / Script.MapScreen.ZoomCorrectionY
+        Dim ZoomFactorY As Double = ZoomFactor / goPublic.MapScreen.ZoomCorrectionY
 
         'Check if any part of the map is visible
         If mLeft > X2 Or mBottom > Y2 Or mRight < X1 Or mTop < Y1 Then
@@ -758,10 +758,10 @@ Partial Public Class cMxRasterMap
                 'Draw the rectangle in the main form
                 Dim tlPixX As Single
                 Dim tlPixY As Single
-                Script.MapScreenXYToPix(tileLeft, tileTop, tlPixX, tlPixY)
+                goPublic.MapScreenXYToPix(tileLeft, tileTop, tlPixX, tlPixY)
                 Dim brPixX As Single
                 Dim brPixY As Single
-                Script.MapScreenXYToPix(tileRight, tileBottom, brPixX, brPixY)
+                goPublic.MapScreenXYToPix(tileRight, tileBottom, brPixX, brPixY)
 
                 ' Top-left comes from the tile's left and top, and bottom-right from its right and
                 ' bottom, because screen Y grows downward.
@@ -778,7 +778,7 @@ Partial Public Class cMxRasterMap
             boxes.Clear()
 
         Catch ex As Exception
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", ex.Message, "", False)
         End Try
     End Sub
 
@@ -792,10 +792,10 @@ Partial Public Class cMxRasterMap
             'Go through each tile
             For Each tile As cMxRasterMapTile In mTiles
 
-                Dim screenRect As New Rectangle(Script.MapScreen.X1, Script.MapScreen.Y1, Script.MapScreen.X2, Script.MapScreen.Y2)
+                Dim screenRect As New Rectangle(goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2)
 
-                Dim ZoomFactorX As Double = Script.MapScreen.ZoomFactor
-                Dim ZoomFactorY As Double = ZoomFactorX / Script.MapScreen.ZoomCorrectionY
+                Dim ZoomFactorX As Double = goPublic.MapScreen.ZoomFactor
+                Dim ZoomFactorY As Double = ZoomFactorX / goPublic.MapScreen.ZoomCorrectionY
 
                 'Draw the rectangle
                 Dim WindowX1 As Double = 0
@@ -807,11 +807,11 @@ Partial Public Class cMxRasterMap
                 'Need to convert these X and Y's in metres to pixels
                 Dim LeftPx As Integer = 0
                 Dim TopPx As Integer = 0
-                Script.MapScreenXYToPix(WindowX1, WindowY2, LeftPx, TopPx)
+                goPublic.MapScreenXYToPix(WindowX1, WindowY2, LeftPx, TopPx)
 
                 Dim RightPx As Integer = 0
                 Dim BottomPx As Integer = 0
-                Script.MapScreenXYToPix(WindowX2, WindowY1, RightPx, BottomPx)
+                goPublic.MapScreenXYToPix(WindowX2, WindowY1, RightPx, BottomPx)
 
                 Dim textSize As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(tile.GetName).ToUpper, New Drawing.Font("Arial", 10))
                 ' The label is the tile name after the last backslash, without extension and in
@@ -848,7 +848,7 @@ Partial Public Class cMxRasterMap
             boxes.Clear()
 
         Catch ex As Exception
-            Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "gsDataFileString", "", "", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", ex.Message, "", False)
         End Try
 
     End Sub
@@ -932,9 +932,9 @@ Partial Public Class cMxRasterMap
             If mapNode IsNot Nothing Then
                 ' The flag is raised only around the Checked change. This lets check handlers tell
                 ' this programmatic change apart from a user click.
-                Script.SuppressAfterCheckEvent = True
+                goPublic.SuppressAfterCheckEvent = True
                 mapNode.Checked = value
-                Script.SuppressAfterCheckEvent = False
+                goPublic.SuppressAfterCheckEvent = False
             End If
         End Set
     End Property
@@ -1158,7 +1158,7 @@ Partial Public Class cMxRasterMap
                         mFileStream = IO.File.OpenRead(DataFolder & _mapTileFolder & mKey)
 
                     Catch ex As Exception
-                        Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "", "", "", "Could not open file : " + DataFolder + _mapTileFolder + mKey, ex.Message, False)
+                        goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "", "", "", "Could not open file : " + DataFolder + _mapTileFolder + mKey, ex.Message, False)
 
                     End Try
                 End If
@@ -1215,13 +1215,13 @@ Partial Public Class cMxRasterMap
         Public Sub DrawCross(ByVal CrdSysId As Integer)
             Dim lMapXCen As Double = (mRight + mLeft) / 2
             Dim lMapYCen As Double = (mTop + mBottom) / 2
-            Script.DrawCross(CrdSysId, lMapXCen, lMapYCen)
+            goPublic.DrawCross(CrdSysId, lMapXCen, lMapYCen)
         End Sub
 
         Public Sub CenterMap(ByVal CrdSysId As Integer)
             Dim lMapXCen As Double = (mRight + mLeft) / 2
             Dim lMapYCen As Double = (mTop + mBottom) / 2
-            Script.CenterMap(CrdSysId, lMapXCen, lMapYCen, True)
+            goPublic.CenterMap(CrdSysId, lMapXCen, lMapYCen, True)
         End Sub
 
         Public Sub FreeHandle()
@@ -1370,7 +1370,7 @@ Partial Public Class cMxRasterMap
                 Catch ex As Exception
 
                     SetSubtileError()
-                    Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "", "", "", "Error loading Raster File Data", ex.Message, False)
+                    goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "", "", "", "Error loading Raster File Data", ex.Message, False)
 
                 End Try
             End If
@@ -1390,7 +1390,7 @@ Partial Public Class cMxRasterMap
             'Read the data into memory stream using decryption
             Dim encryptedStream As New IO.MemoryStream(bData)
             Dim decryptedStream As New IO.MemoryStream
-            Script.Security.DecryptStreamFromMemory(encryptedStream, encPassword, decryptedStream)
+            goPublic.Security.DecryptStreamFromMemory(encryptedStream, encPassword, decryptedStream)
 
             bData = decryptedStream.ToArray
 
@@ -1398,11 +1398,11 @@ Partial Public Class cMxRasterMap
             If bData(0) = &H1F And bData(1) = &H8C Then
             ElseIf bData(0) = &H5D And bData(1) = &H0 And bData(2) = &H0 And bData(3) = &H80 Then
                 'This data is LZMA compressed
-                bData = Script.Zip.SevenZip.UnZip(decryptedStream.ToArray)
+                bData = goPublic.Zip.SevenZip.UnZip(decryptedStream.ToArray)
             End If
 
             Dim tmpStream As Bitmap
-            tmpStream = Script.ByteArrayToImage(bData)
+            tmpStream = goPublic.ByteArrayToImage(bData)
 
             ' Opacity is the whole-percent property, so the fraction here is rounded to 1/100. For
             ' example, a pOpacity of 0.456 gives Opacity 46 and 0.46 here.
@@ -1505,7 +1505,7 @@ Partial Public Class cMxRasterMap
 
                 Catch ex As Exception
 
-                    Script.LogError("", "", "", "", _osMapDataFolder, "Error drawing subtile", "", False)
+                    goPublic.LogError("", "", "", "", _osMapDataFolder, "Error drawing subtile", "", False)
 
                 End Try
 
@@ -1543,7 +1543,7 @@ Partial Public Class cMxRasterMap
                 g.DrawImage(img, destinationPoints, destinationRectangle, GraphicsUnit.Pixel, Attributes)
 
                 'Always force screen refresh when map movement is real time and not batch
-                If Source = "Dragging" And Not Script.MapScreen.SmoothPan Then
+                If Source = "Dragging" And Not goPublic.MapScreen.SmoothPan Then
                     frmMain.picMap.Refresh()
                 End If
 
@@ -1554,7 +1554,7 @@ Partial Public Class cMxRasterMap
                     st = ex.InnerException.Message
                 End If
 
-                Script.LogError(Script.Script.TypeName, Script.Script.CurrentMethod, "", "", "", ex.Message, st, False)
+                goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "", "", "", ex.Message, st, False)
 
             End Try
 

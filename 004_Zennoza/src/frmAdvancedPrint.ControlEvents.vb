@@ -35,13 +35,13 @@ Partial Public Class frmAdvancedPrint
         ' Clearing needs at least one page. An empty list only shows a message and asks no
         ' question.
         If _printingLayer.MapObjects.Count < 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1646, "", "", "", "", "", "", ""),
-                    CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1646, "", "", "", "", "", "", ""),
+                    CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
-        Dim msgResult As DialogResult = MessageBox.Show(Script.GetLanguageValue(1641, "", "", "", "", "", "", ""),
-                    CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+        Dim msgResult As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(1641, "", "", "", "", "", "", ""),
+                    CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                     MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         ' Pages are removed only on an explicit Yes.
         If msgResult <> DialogResult.Yes Then Exit Sub
@@ -53,8 +53,8 @@ Partial Public Class frmAdvancedPrint
     Private Sub btnPrintPreview_Click(sender As Object, e As EventArgs) Handles btnPrintPreview.Click
         ' Preview, print and insert all need at least one page and share the same message.
         If _printingLayer.MapObjects.Count < 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1640, "", "", "", "", "", "", ""),
-                    CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1640, "", "", "", "", "", "", ""),
+                    CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
@@ -63,8 +63,8 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub btnPrint_Click(sender As Object, e As EventArgs) Handles btnPrint.Click
         If _printingLayer.MapObjects.Count < 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1640, "", "", "", "", "", "", ""),
-                    CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1640, "", "", "", "", "", "", ""),
+                    CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
@@ -83,8 +83,8 @@ Partial Public Class frmAdvancedPrint
         printDialog.UseEXDialog = False
         printDialog.PrintToFile = False
         printDialog.ShowHelp = False
-        If printDialog.ShowDialog(Script.GetMainForm()) = DialogResult.OK Then
-            Script.RefreshWindows()
+        If printDialog.ShowDialog(goPublic.GetMainForm()) = DialogResult.OK Then
+            goPublic.RefreshWindows()
             ' Store the chosen printer first, then save the options, then redraw the page previews
             ' against that printer.
             SetPrintDocument(printDialog.Document)
@@ -109,7 +109,7 @@ Partial Public Class frmAdvancedPrint
         ' these same PageSettings. SwitchLandscape needs both the old and the new orientation.
         Dim prevLandscape As Boolean = pageSetupDialog.PageSettings.Landscape
         If pageSetupDialog.ShowDialog(Me) = DialogResult.OK Then
-            Script.RefreshWindows()
+            goPublic.RefreshWindows()
             ' The chosen paper and orientation become the document's default page settings, which
             ' are then saved.
             GetPrintDocument().DefaultPageSettings = pageSetupDialog.PageSettings
@@ -205,7 +205,7 @@ Partial Public Class frmAdvancedPrint
         colordlg.Color = lbMapOverlapColorValue.BackColor
         colordlg.FullOpen = True
         colordlg.ShowHelp = False
-        If colordlg.ShowDialog(Script.GetMainForm()) = DialogResult.OK Then
+        If colordlg.ShowDialog(goPublic.GetMainForm()) = DialogResult.OK Then
             lbMapOverlapColorValue.BackColor = colordlg.Color
         End If
         colordlg.Dispose()
@@ -223,9 +223,9 @@ Partial Public Class frmAdvancedPrint
         fontDialog.ShowHelp = False
         ' Start the dialog at the current title font so that Cancel leaves it unchanged.
         fontDialog.Font = txtTitlePage.Font
-        Dim result As DialogResult = fontDialog.ShowDialog(Script.GetMainForm())
+        Dim result As DialogResult = fontDialog.ShowDialog(goPublic.GetMainForm())
         If result = DialogResult.OK Then
-            Script.RefreshWindows()
+            goPublic.RefreshWindows()
             txtTitlePage.Font = fontDialog.Font
             txtTitlePage.Refresh()
         End If
@@ -266,14 +266,14 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub lstPages_DoubleClick(sender As Object, e As EventArgs) Handles lstPages.DoubleClick
         If lstPages.SelectedItem Is Nothing Then Exit Sub
-        Script.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
         Dim mapArea As cArea = CType(lstPages.SelectedItem, cArea)
         ' The page centre is the midpoint of its bounds. For example, longitudes 10 and 12 give
         ' 11.
         Dim mapPointX As Double = (mapArea.Bounds.Longitude_Min + mapArea.Bounds.Longitude_Max) / 2.0
         Dim mapPointY As Double = (mapArea.Bounds.Latitude_Min + mapArea.Bounds.Latitude_Max) / 2.0
-        Script.CenterMap(100, mapPointX, mapPointY, True)
-        Script.SetMouseCursor(Cursors.Default)
+        goPublic.CenterMap(100, mapPointX, mapPointY, True)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 
     Private Sub lstPages_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstPages.SelectedIndexChanged
@@ -285,7 +285,7 @@ Partial Public Class frmAdvancedPrint
         ' Same midpoint as on double-click, but here the map is only marked, not recentred.
         Dim mapPointX As Double = (mapArea.Bounds.Longitude_Min + mapArea.Bounds.Longitude_Max) / 2.0
         Dim mapPointY As Double = (mapArea.Bounds.Latitude_Min + mapArea.Bounds.Latitude_Max) / 2.0
-        Script.DrawCross(100, mapPointX, mapPointY)
+        goPublic.DrawCross(100, mapPointX, mapPointY)
     End Sub
 
     Private Sub chkLockMovePages_CheckedChanged(sender As Object, e As EventArgs) Handles chkLockMovePages.CheckedChanged
@@ -295,12 +295,12 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub btnPagesInsert_Click(sender As Object, e As EventArgs) Handles btnPagesInsert.Click
         If _printingLayer.MapObjects.Count < 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1640, "", "", "", "", "", "", ""),
-                    CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1640, "", "", "", "", "", "", ""),
+                    CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
-        Script.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
         ' Nothing when no page is selected. In that case the new page is appended.
         Dim selectedPage As cMapObject = CType(lstPages.SelectedItem, cMapObject)
         ' The new page goes right after the selected page, or at the end of the list when nothing
@@ -309,33 +309,33 @@ Partial Public Class frmAdvancedPrint
         If selectedPage IsNot Nothing Then newPosition = _printingLayer.MapObjects.IndexOf(selectedPage) + 1
         ' The new page area must be computed at the original map resolution, not the current zoom
         ' correction. The current value is saved so it can be put back after the area is built.
-        Dim oldZoomCorrection As Double = Script.MapScreen.ZoomCorrectionY
-        Script.MapScreen.ZoomCorrectionY = _originalMapResolution
-        Dim newMapArea As cArea = MapScreenBoundsToMapArea(Script.MapScreen.Xc, Script.MapScreen.Yc, 0)
+        Dim oldZoomCorrection As Double = goPublic.MapScreen.ZoomCorrectionY
+        goPublic.MapScreen.ZoomCorrectionY = _originalMapResolution
+        Dim newMapArea As cArea = MapScreenBoundsToMapArea(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, 0)
         _printingLayer.MapObjects.Insert(newPosition, newMapArea)
         ' Restored only after the insert so the map screen keeps its current zoom correction
         ' afterwards.
-        Script.MapScreen.ZoomCorrectionY = oldZoomCorrection
+        goPublic.MapScreen.ZoomCorrectionY = oldZoomCorrection
         RefreshLvPages()
         ' Reloading with the new area selects the page that was just inserted.
         LoadLvPages(newMapArea)
-        Script.RedrawScreen(False, True, True, False, True)
-        Script.SetMouseCursor(Cursors.Default)
+        goPublic.RedrawScreen(False, True, True, False, True)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 
     Private Sub btnPagesRemove_Click(sender As Object, e As EventArgs) Handles btnPagesRemove.Click
         If _printingLayer.MapObjects.Count < 1 Or lstPages.SelectedItems.Count < 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1645, "", "", "", "", "", "", ""),
-                     CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1645, "", "", "", "", "", "", ""),
+                     CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                      MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
-        Dim msgResult As DialogResult = MessageBox.Show(Script.GetLanguageValue(1644, "", "", "", "", "", "", ""),
-                     CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+        Dim msgResult As DialogResult = MessageBox.Show(goPublic.GetLanguageValue(1644, "", "", "", "", "", "", ""),
+                     CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                      MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         ' Pages are removed only on an explicit Yes.
         If msgResult <> DialogResult.Yes Then Exit Sub
-        Script.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
         ' The loop walks the list box selection rather than MapObjects, and the list box is
         ' rebuilt only after the loop ends.
         For Each mapObject As cMapObject In lstPages.SelectedItems
@@ -343,20 +343,20 @@ Partial Public Class frmAdvancedPrint
         Next
         RefreshLvPages()
         LoadLvPages(Nothing)
-        Script.RedrawScreen(False, True, True, False, True)
-        Script.SetMouseCursor(Cursors.Default)
+        goPublic.RedrawScreen(False, True, True, False, True)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 
     Private Sub btnPagesMoveUp_Click(sender As Object, e As EventArgs) Handles btnPagesMoveUp.Click
         ' Moving a page needs exactly one selected page; zero or several selected pages get the
         ' same message.
         If _printingLayer.MapObjects.Count < 1 Or lstPages.SelectedItems.Count < 1 Or lstPages.SelectedItems.Count > 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1647, "", "", "", "", "", "", ""),
-                     CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1647, "", "", "", "", "", "", ""),
+                     CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                      MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
-        Script.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
         Dim selectedPage As cMapObject = CType(lstPages.SelectedItem, cMapObject)
         Dim index As Integer = _printingLayer.MapObjects.IndexOf(selectedPage)
         ' The first page cannot move up. When nothing is swapped, the list and the map are not
@@ -369,19 +369,19 @@ Partial Public Class frmAdvancedPrint
             ' Reloading with the moved page keeps it selected, so repeated clicks keep moving the
             ' same page.
             LoadLvPages(selectedPage)
-            Script.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
-        Script.SetMouseCursor(Cursors.Default)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 
     Private Sub btnPagesMoveDown_Click(sender As Object, e As EventArgs) Handles btnPagesMoveDown.Click
         If _printingLayer.MapObjects.Count < 1 Or lstPages.SelectedItems.Count < 1 Or lstPages.SelectedItems.Count > 1 Then
-            MessageBox.Show(Script.GetLanguageValue(1647, "", "", "", "", "", "", ""),
-                     CStr(Script.Script.QUO + Script.GetLanguageValue(1639, "", "", "", "", "", "", "")),
+            MessageBox.Show(goPublic.GetLanguageValue(1647, "", "", "", "", "", "", ""),
+                     CStr(goPublic.Script.QUO + goPublic.GetLanguageValue(1639, "", "", "", "", "", "", "")),
                      MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
-        Script.SetMouseCursor(Cursors.WaitCursor)
+        goPublic.SetMouseCursor(Cursors.WaitCursor)
         Dim selectedPage As cMapObject = CType(lstPages.SelectedItem, cMapObject)
         Dim index As Integer = _printingLayer.MapObjects.IndexOf(selectedPage)
         ' The last page cannot move down. When nothing is swapped, the list and the map are not
@@ -392,9 +392,9 @@ Partial Public Class frmAdvancedPrint
             _printingLayer.MapObjects(index + 1) = selectedPage
             RefreshLvPages()
             LoadLvPages(selectedPage)
-            Script.RedrawScreen(False, True, True, False, True)
+            goPublic.RedrawScreen(False, True, True, False, True)
         End If
-        Script.SetMouseCursor(Cursors.Default)
+        goPublic.SetMouseCursor(Cursors.Default)
     End Sub
 
 #End Region

@@ -31,7 +31,7 @@ Partial Public Class frmAdvancedPrint
         Try
             NewCfg.DefaultPageSettings.Landscape = ReadBooleanValueFromXml(Xdoc, "Landscape", False)
         Catch ex As Exception
-            Script.LogError(Script.Script.Err, Script.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "1", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Err, goPublic.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "1", ex.Message, "", False)
         End Try
 
         Try
@@ -58,7 +58,7 @@ Partial Public Class frmAdvancedPrint
                 NewCfg.DefaultPageSettings.Margins.Bottom = Val(Value)
             End If
         Catch ex As Exception
-            Script.LogError(Script.Script.Err, Script.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "2", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Err, goPublic.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "2", ex.Message, "", False)
         End Try
 
         Try
@@ -76,7 +76,7 @@ Partial Public Class frmAdvancedPrint
                 Next PaperKind
             End If
         Catch ex As Exception
-            Script.LogError(Script.Script.Err, Script.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "3", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Err, goPublic.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "3", ex.Message, "", False)
         End Try
 
         Try
@@ -92,7 +92,7 @@ Partial Public Class frmAdvancedPrint
                 Next PaperSource
             End If
         Catch ex As Exception
-            Script.LogError(Script.Script.Err, Script.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "4", ex.Message, "", False)
+            goPublic.LogError(goPublic.Script.Err, goPublic.Script.ModuleName, "frmPrint", "SetDefaultPageSettings", "4", ex.Message, "", False)
         End Try
 
     End Sub
@@ -105,7 +105,7 @@ Partial Public Class frmAdvancedPrint
             Dim ProposedValue As Decimal
             ' Val always expects "." whatever the culture, so the local separator is swapped
             ' first.
-            ProposedValue = Val(Value.Replace(Script.DecimalSeparator, "."))
+            ProposedValue = Val(Value.Replace(goPublic.DecimalSeparator, "."))
             ' Clamping avoids the exception NumericUpDown throws for a value outside
             ' Minimum..Maximum.
             If ProposedValue < Num.Minimum Then ProposedValue = Num.Minimum
@@ -113,7 +113,7 @@ Partial Public Class frmAdvancedPrint
             Num.Value = ProposedValue
 
         Catch ex As Exception
-            Script.LogError(Script.Script.Err, Script.Script.ModuleName, "frmPrint", "SetNumValue", "1", ex.Message, Num.ToString & " -> " & Value, False)
+            goPublic.LogError(goPublic.Script.Err, goPublic.Script.ModuleName, "frmPrint", "SetNumValue", "1", ex.Message, Num.ToString & " -> " & Value, False)
         End Try
 
     End Sub
@@ -128,7 +128,7 @@ Partial Public Class frmAdvancedPrint
             Return Color.FromArgb(Val(Value))
 
         Catch ex As Exception
-            Script.LogError(Script.Script.Err, Script.Script.ModuleName, "frmPrint", "GetColor", "1", ex.Message, Value, False)
+            goPublic.LogError(goPublic.Script.Err, goPublic.Script.ModuleName, "frmPrint", "GetColor", "1", ex.Message, Value, False)
             Return Color.Blue
         End Try
 
@@ -177,7 +177,7 @@ Partial Public Class frmAdvancedPrint
         ExportLayer.Tag = "GrupoPantallasExportación"
         ExportLayer.Animated = False
         ExportLayer.AppGroupPrint = False
-        Script.AppGroups.Add(ExportLayer)
+        goPublic.AppGroups.Add(ExportLayer)
 
         ExportPagesLayer = New cLayer
         ExportPagesLayer.Tag = "CapaAreasExportación"
@@ -189,12 +189,12 @@ Partial Public Class frmAdvancedPrint
 
         ' The group leaves the app groups before its pages are disposed. Redraw is skipped while
         ' the application is unloading.
-        Script.AppGroups.Remove(ExportLayer)
+        goPublic.AppGroups.Remove(ExportLayer)
         ClearPageObjects(False, False)
 
         ExportLayer.Layers.Clear()
-        If Script.UnloadingApplication Then Exit Sub
-        Script.RedrawScreen(False, True, True, False, True)
+        If goPublic.UnloadingApplication Then Exit Sub
+        goPublic.RedrawScreen(False, True, True, False, True)
 
     End Sub
 
@@ -265,11 +265,11 @@ Partial Public Class frmAdvancedPrint
         Dim RealAreaCm As Double = RealAreaDcm * MapScale
         Dim InchPerPixel As Double = -1
         Dim CmPerPixel As Double = -1
-        Dim CurrentMetersPerPixel As Double = Script.CalculateMetersPerPixel(Script.MapScreen.ZoomFactor, Script.MapScreen.CrdSysId, Script.MapScreen.X1, Script.MapScreen.Y1, Script.MapScreen.X2, Script.MapScreen.Y2, CInt(Script.MapScreen.Xpix), CInt(Script.MapScreen.Ypix), InchPerPixel, CmPerPixel)
+        Dim CurrentMetersPerPixel As Double = goPublic.CalculateMetersPerPixel(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.CrdSysId, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), InchPerPixel, CmPerPixel)
         ' The screen's ZoomFactor is divided by its metres per pixel and multiplied by the page
         ' factor. The result depends on the current map view, so call this again after the view
         ' changes.
-        MetersPerPixel = ((Script.MapScreen.ZoomFactor / CurrentMetersPerPixel) * RealAreaCm)
+        MetersPerPixel = ((goPublic.MapScreen.ZoomFactor / CurrentMetersPerPixel) * RealAreaCm)
 
     End Sub
 
@@ -279,8 +279,8 @@ Partial Public Class frmAdvancedPrint
 
     Private Sub CreateAreas(ByVal RestrictionPolygon As ArrayList)
 
-        Script.SetMouseCursor(System.Windows.Forms.Cursors.WaitCursor)
-        Script.SetInfoText(Script.GetLanguageValue(900, "", "", "", "", "", "", ""), False)
+        goPublic.SetMouseCursor(System.Windows.Forms.Cursors.WaitCursor)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(900, "", "", "", "", "", "", ""), False)
         ' This refreshes the size and scale fields from the current controls, then disposes the
         ' old pages before any new page is built.
         SetNewCfg()
@@ -290,19 +290,19 @@ Partial Public Class frmAdvancedPrint
         ExportAreaCounter = 0
         If rbSourceSelection.Checked = False Then
             ' AREAS
-            CreateOneAreaCenter(Script.MapScreen.Xc, Script.MapScreen.Yc)
+            CreateOneAreaCenter(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc)
             ExportAreaCounter += 1
-            Dim NewMapObject As cArea = GetAreaObject(Script.MapScreen.Xc, Script.MapScreen.Yc, ExportAreaCounter)
+            Dim NewMapObject As cArea = GetAreaObject(goPublic.MapScreen.Xc, goPublic.MapScreen.Yc, ExportAreaCounter)
             ExportPagesLayer.MapObjects.Add(NewMapObject)
         Else
             CreateTotalArea(RestrictionPolygon)
         End If
 
-        Script.ResetZoomCorrectionY()
-        Script.RedrawScreen(False, True, True, False, True)
+        goPublic.ResetZoomCorrectionY()
+        goPublic.RedrawScreen(False, True, True, False, True)
 
-        Script.SetInfoText("", True)
-        Script.SetMouseCursor(System.Windows.Forms.Cursors.Default)
+        goPublic.SetInfoText("", True)
+        goPublic.SetMouseCursor(System.Windows.Forms.Cursors.Default)
 
 
     End Sub
@@ -310,8 +310,8 @@ Partial Public Class frmAdvancedPrint
     Private Sub ClearPageObjects(ByVal ShowProgress As Boolean, ByVal Redraw As Boolean)
 
         If ShowProgress Then
-            Script.SetMouseCursor(System.Windows.Forms.Cursors.WaitCursor)
-            Script.SetInfoText(Script.GetLanguageValue(1629, "", "", "", "", "", "", ""), False)
+            goPublic.SetMouseCursor(System.Windows.Forms.Cursors.WaitCursor)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(1629, "", "", "", "", "", "", ""), False)
         End If
 
         For Each O As cMapObject In ExportPagesLayer.MapObjects
@@ -319,18 +319,18 @@ Partial Public Class frmAdvancedPrint
             O = Nothing
         Next
         ExportPagesLayer.MapObjects.Clear()
-        If Redraw = True Then Script.RedrawScreen(False, True, True, False, True)
+        If Redraw = True Then goPublic.RedrawScreen(False, True, True, False, True)
 
         If ShowProgress Then
-            Script.SetInfoText("", True)
-            Script.SetMouseCursor(System.Windows.Forms.Cursors.Default)
+            goPublic.SetInfoText("", True)
+            goPublic.SetMouseCursor(System.Windows.Forms.Cursors.Default)
         End If
 
     End Sub
 
     Private Sub RefreshPagesList(ByVal NewSelectedItem As cMapObject)
 
-        Script.SetMouseCursor(System.Windows.Forms.Cursors.WaitCursor)
+        goPublic.SetMouseCursor(System.Windows.Forms.Cursors.WaitCursor)
 
         ' BeginUpdate suppresses repainting while the list is rebuilt, and the selection is set
         ' before EndUpdate.
@@ -342,7 +342,7 @@ Partial Public Class frmAdvancedPrint
         lstPages.SelectedItem = NewSelectedItem
         lstPages.EndUpdate()
 
-        Script.SetMouseCursor(System.Windows.Forms.Cursors.Default)
+        goPublic.SetMouseCursor(System.Windows.Forms.Cursors.Default)
     End Sub
 
 #End Region

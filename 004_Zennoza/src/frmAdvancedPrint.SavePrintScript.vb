@@ -316,7 +316,7 @@ Partial Public Class frmAdvancedPrint
     Catch e As Exception
         ' Any XML failure logs the error and returns before the file is opened, so an existing
         ' file at Path is left untouched.
-        LogError(Script.Script.FormName, Script.Script.FuncName, 10, 10, 10, e.Message, "", False)
+        LogError(goPublic.Script.FormName, goPublic.Script.FuncName, 10, 10, 10, e.Message, "", False)
         Return False
     End Try
 
@@ -324,7 +324,7 @@ Partial Public Class frmAdvancedPrint
 
     ' arFull receives the compressed XML. On failure, Zip.LastError holds the reason.
     If Not Zip.CompressFromStreamToByteArrayEx(msS, "Print_Settings", System.IO.Path.GetFileNameWithoutExtension(Path), arFull) Then
-        LogError(Script.Script.FormName, Script.Script.FuncName, 10, 10, 10, Zip.LastError.Message, "", False)
+        LogError(goPublic.Script.FormName, goPublic.Script.FuncName, 10, 10, 10, Zip.LastError.Message, "", False)
         Return False
     Else
 
@@ -333,7 +333,7 @@ Partial Public Class frmAdvancedPrint
             msS.Dispose()
             msS = Nothing
         Catch e As Exception
-            LogError(Script.Script.FormName, Script.Script.FuncName, 10, 10, 10, e.Message, "", False)
+            LogError(goPublic.Script.FormName, goPublic.Script.FuncName, 10, 10, 10, e.Message, "", False)
             Return False
         End Try
 
@@ -346,7 +346,7 @@ Partial Public Class frmAdvancedPrint
             ' The file layout is fixed, and a reader has to take the parts in this order: the
             ' script points, the string "1", QUOCrdSysPrinter, MapScreen.CrdSysId, the length of
             ' the compressed block, then the block itself.
-            bw.Write(Script.Script.SavePointsToStream)
+            bw.Write(goPublic.Script.SavePointsToStream)
 
             ' BinaryWriter writes a string with a length prefix, so "1" becomes two bytes: 0x01
             ' then 0x31.
@@ -370,7 +370,7 @@ Partial Public Class frmAdvancedPrint
             bw = Nothing
             fs = Nothing
         Catch e As Exception
-            LogError(Script.Script.FormName, Script.Script.FuncName, 10, 10, 10, e.Message, Path, False)
+            LogError(goPublic.Script.FormName, goPublic.Script.FuncName, 10, 10, 10, e.Message, Path, False)
             Return False
         End Try
         arFull = Nothing

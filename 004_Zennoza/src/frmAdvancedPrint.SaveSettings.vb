@@ -254,7 +254,7 @@ Partial Public Class frmAdvancedPrint
             fileStream = Nothing
 
         Catch ex As Exception
-            LogError(Script.Script.GetCurrentMethodName, Script.Script.GetCurrentClassName,
+            LogError(goPublic.Script.GetCurrentMethodName, goPublic.Script.GetCurrentClassName,
                      MsgSeverity.ERRORR, "SerialPort", "Advanced print", ex.Message, fileName, False)
         End Try
 
@@ -274,7 +274,7 @@ Partial Public Class frmAdvancedPrint
                 Return ""
             End If
         Catch ex As Exception
-            LogError(Script.Script.GetCurrentMethodName, Script.Script.GetCurrentClassName,
+            LogError(goPublic.Script.GetCurrentMethodName, goPublic.Script.GetCurrentClassName,
                                     MsgSeverity.ERRORR, "Minidom", "Advanced print", ex.Message, Xpath, False)
             Return ""
         End Try
@@ -293,7 +293,7 @@ Partial Public Class frmAdvancedPrint
                 Return bDefaultValue
             End If
         Catch ex As Exception
-            LogError(Script.Script.GetCurrentMethodName, Script.Script.GetCurrentClassName,
+            LogError(goPublic.Script.GetCurrentMethodName, goPublic.Script.GetCurrentClassName,
                                     MsgSeverity.ERRORR, "Minidom", "Advanced print", ex.Message, Xpath, False)
             Return bDefaultValue
         End Try
@@ -308,7 +308,7 @@ Partial Public Class frmAdvancedPrint
         Try
             PrintDocument1.PrinterSettings.PrinterName = PrinterName
         Catch ex As Exception
-            LogError(Script.Script.GetCurrentMethodName, Script.Script.GetCurrentClassName,
+            LogError(goPublic.Script.GetCurrentMethodName, goPublic.Script.GetCurrentClassName,
                                                MsgSeverity.ERRORR, "Set printer", "Advanced print", ex.Message, PrinterName, False)
         End Try
     End Sub

@@ -17,8 +17,8 @@ Partial Public Class frmExplorer
     Private Sub DataGridPoints_SelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataGridPoints.SelectionChanged
         If mSuppressPointsSelection Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(90, "", "", "", "", "", "", ""), False)
-        Script.SetProgressBar(0, DataGridPoints.SelectedRows.Count - 1, 0, False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(90, "", "", "", "", "", "", ""), False)
+        goPublic.SetProgressBar(0, DataGridPoints.SelectedRows.Count - 1, 0, False)
         ' This loop runs once and leaves at Exit Do. Continue Do restarts it only when Escape is
         ' pressed: the grid selection is then empty, so the second pass deselects the points added
         ' so far and leaves SelectionPoints empty.
@@ -27,10 +27,10 @@ Partial Public Class frmExplorer
             Dim [cObj] As cPoint
             ' Points must be unmarked before the list is cleared, or points that drop out of the
             ' selection stay flagged as Selected.
-            For Each [cObj] In Script.SelectionPoints
+            For Each [cObj] In goPublic.SelectionPoints
                 [cObj].Selected = False
             Next
-            Script.SelectionPoints.Clear()
+            goPublic.SelectionPoints.Clear()
 
             Me.propProject.SelectedObjects = Nothing
 
@@ -38,7 +38,7 @@ Partial Public Class frmExplorer
             ResetFileContent()
             ' Only the first selected project object is used. A grid row index is taken as that
             ' track's or route's point index.
-            If Script.SelectionProject.Count > 0 Then
+            If goPublic.SelectionProject.Count > 0 Then
                 Dim lSelectedRows As New ArrayList
 
                 'Build arraylist of selected rows
@@ -55,15 +55,15 @@ Partial Public Class frmExplorer
                 Dim lPointIndex As Integer = 0
                 ' Types are matched by name, so a subclass of cTrack or cRoute does not match and
                 ' no points are selected.
-                Select Case Script.SelectionProject(0).GetType.Name
+                Select Case goPublic.SelectionProject(0).GetType.Name
                     Case GetType(cTrack).Name, GetType(cRoute).Name
-                        Dim cMapObject As cMapObject = Script.SelectionProject(0)
+                        Dim cMapObject As cMapObject = goPublic.SelectionProject(0)
                         Dim cPoint As cPoint = Nothing
                         For cCount As Integer = 0 To lSelectedRows.Count - 1
                             lPointIndex = lSelectedRows(cCount)
                             cPoint = cMapObject.Points(lPointIndex)
                             cPoint.Selected = True
-                            Script.SelectionPoints.Add(cPoint)
+                            goPublic.SelectionPoints.Add(cPoint)
                             ' A negative result from GetAsyncKeyState means Escape is down at this
                             ' moment.
                             If GetAsyncKeyState(Keys.Escape) < 0 Then
@@ -72,22 +72,22 @@ Partial Public Class frmExplorer
                             End If
                             ' This stays within the range 0 to SelectedRows.Count - 1 that was set
                             ' for the progress bar at the start.
-                            Script.Progress.Value = cCount
+                            goPublic.Progress.Value = cCount
                         Next
                 End Select
             End If
             Exit Do
         Loop
-        Me.propProject.SelectedObjects = Script.SelectionPoints.ToArray
-        If Script.SelectionPoints.Count > 0 Then PopulateFileContent(Script.SelectionPoints.Item(0))
-        Script.Edit.EditControl = DataGridPoints
+        Me.propProject.SelectedObjects = goPublic.SelectionPoints.ToArray
+        If goPublic.SelectionPoints.Count > 0 Then PopulateFileContent(goPublic.SelectionPoints.Item(0))
+        goPublic.Edit.EditControl = DataGridPoints
         PrepareEdit()
-        If Script.SelectionPoints.Count > 0 Then
-            Dim cPoint As cPoint = Script.SelectionPoints.Item(0)
-            Script.DrawCross(100, cPoint.Longitude, cPoint.Latitude)
+        If goPublic.SelectionPoints.Count > 0 Then
+            Dim cPoint As cPoint = goPublic.SelectionPoints.Item(0)
+            goPublic.DrawCross(100, cPoint.Longitude, cPoint.Latitude)
         End If
-        Script.SetInfoText("", True)
-        Script.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -96,7 +96,7 @@ Partial Public Class frmExplorer
     ''' </summary>
     Private Sub DataGridPoints_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGridPoints.MouseUp
         If e.Button = MouseButtons.Right Then
-            Script.CreateMapObjectsRightClickMenu(Script.SelectionPoints, False, sender, e)
+            goPublic.CreateMapObjectsRightClickMenu(goPublic.SelectionPoints, False, sender, e)
         End If
     End Sub
 
@@ -146,30 +146,30 @@ Partial Public Class frmExplorer
 
         ' FilePath and RegisteredContent are late bound on Object. A type without them throws
         ' MissingMemberException at run time.
-        Script.ManageContent(ProjectObject, ProjectObject.FilePath, ProjectObject.RegisteredContent)
+        goPublic.ManageContent(ProjectObject, ProjectObject.FilePath, ProjectObject.RegisteredContent)
     End Sub
 
     Private Sub lstFileContent_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstFileContent.DoubleClick
         Dim cContent As cContent = lstFileContent.SelectedItem
         If cContent Is Nothing Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(871, "", "", "", "", "", "", ""), False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(871, "", "", "", "", "", "", ""), False)
         If cContent.Show() = False Then
-            MessageBox.Show(Script.GetLanguageValue(872, "", "", "", "", "", "", ""), _
-                            Script.Script.CurrentEndLine + Script.GetLanguageValue(873, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(goPublic.GetLanguageValue(872, "", "", "", "", "", "", ""), _
+                            goPublic.Script.CurrentEndLine + goPublic.GetLanguageValue(873, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
-        Script.SetInfoText("", True)
+        goPublic.SetInfoText("", True)
         Me.Cursor = Cursors.Default
     End Sub
 
     Sub PopulateLoadedMaps(ByVal SelectedMapKey As String, ByVal bSendSysMsgToPlugins As Boolean)
         Me.Cursor = Cursors.WaitCursor
-        Script.SetInfoText(Script.GetLanguageValue(161, "", "", "", "", "", "", ""), False)
-        Script.SetProgressBar(0, Script.LoadedMaps.Count() - 1, 0, False)
+        goPublic.SetInfoText(goPublic.GetLanguageValue(161, "", "", "", "", "", "", ""), False)
+        goPublic.SetProgressBar(0, goPublic.LoadedMaps.Count() - 1, 0, False)
 
         ' Setting cNode.Checked below would raise treeMaps_AfterCheck, which changes Visible and
         ' redraws. The flag blocks that until the tree is rebuilt.
-        Script.SuppressAfterCheckEvent = True
+        goPublic.SuppressAfterCheckEvent = True
 
         Me.propMaps.SelectedObject = Nothing
         Dim cNode As Crownwood.DotNetMagic2005.Controls.Node = Nothing
@@ -177,8 +177,8 @@ Partial Public Class frmExplorer
         Dim cMap As cMap = Nothing
 
         Me.treeMaps.Nodes.Clear()
-        For mCount As Integer = 0 To Script.LoadedMaps.Count - 1
-            cMap = Script.LoadedMaps.Item(mCount)
+        For mCount As Integer = 0 To goPublic.LoadedMaps.Count - 1
+            cMap = goPublic.LoadedMaps.Item(mCount)
             cNode = New Crownwood.DotNetMagic2005.Controls.Node(cMap.Name)
             cNode.CheckStates = Crownwood.DotNetMagic2005.Controls.NodeCheckStates.Tristate
             cNode.Tooltip = cMap.Note
@@ -201,7 +201,7 @@ Partial Public Class frmExplorer
                     cNode.Tooltip &= " - " & cMap.Subscription.ToString()
                 Else
                     cNode.ForeColor = Color.Red
-                    cNode.Tooltip &= " (" & Script.GetLanguageValue(1160, "", "", "", "", "", "", "")
+                    cNode.Tooltip &= " (" & goPublic.GetLanguageValue(1160, "", "", "", "", "", "", "")
                 End If
             End If
             Me.treeMaps.Nodes.Add(cNode)
@@ -212,7 +212,7 @@ Partial Public Class frmExplorer
             If cMap.Key = SelectedMapKey Then
                 sNode = cNode
             End If
-            Script.Progress.Value = mCount
+            goPublic.Progress.Value = mCount
         Next
 
         If Not sNode Is Nothing Then
@@ -223,14 +223,14 @@ Partial Public Class frmExplorer
 
         DisplayLicensesOnMap()
 
-        Script.SuppressAfterCheckEvent = False
+        goPublic.SuppressAfterCheckEvent = False
 
         If bSendSysMsgToPlugins Then
             frmMain.SendSystemMessage("MapsLoaded", "", Nothing)
         End If
 
-        Script.SetInfoText("", True)
-        Script.SetProgressBar(0, 0, 0, True)
+        goPublic.SetInfoText("", True)
+        goPublic.SetProgressBar(0, 0, 0, True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -263,11 +263,11 @@ Partial Public Class frmExplorer
                     ' Moving needs exactly one map. The first map can only move down and the last
                     ' only up; this assumes root nodes follow LoadedMaps order, as built by
                     ' PopulateLoadedMaps.
-                    If Script.LoadedMaps.Count > 1 And Me.treeMaps.SelectedNodes.Count = 1 Then
+                    If goPublic.LoadedMaps.Count > 1 And Me.treeMaps.SelectedNodes.Count = 1 Then
                         Select Case lNode.Index
                             Case 0
                                 btnLMapsMoveDown.Enabled = True
-                            Case Script.LoadedMaps.Count - 1
+                            Case goPublic.LoadedMaps.Count - 1
                                 btnLMapsMoveUp.Enabled = True
                             Case Else
                                 btnLMapsMoveUp.Enabled = True
@@ -283,7 +283,7 @@ Partial Public Class frmExplorer
                     btnLMapsUnload.Enabled = True
                     btnLMapsMapLegend.Enabled = False
                     If Me.treeMaps.SelectedNodes.Count = 1 Then
-                        Dim cMap As cMap = Script.FindMap(lNode.Key)
+                        Dim cMap As cMap = goPublic.FindMap(lNode.Key)
                         If cMap.MapLegendPath <> "" Then
                             btnLMapsMapLegend.Enabled = True
                         End If
@@ -310,7 +310,7 @@ Partial Public Class frmExplorer
         ' This removes every child control of picMap, not only the licence images.
         frmMain.picMap.Controls.Clear()
         Dim Licenses As New ArrayList
-        For Each newMap As cMap In Script.LoadedMaps
+        For Each newMap As cMap In goPublic.LoadedMaps
             If newMap.LicenseKey <> "" And newMap.LicenseAlwaysOnMap And newMap.IncludesLicenseFile And Not newMap.LicenseImage Is Nothing Then
                 ' found stays True when no earlier entry has the same LicenseKey; it means "add
                 ' this map".
@@ -330,13 +330,13 @@ Partial Public Class frmExplorer
 
         ' Note: use negative DefaultEmptyValue to prevent left and top properties to be stored in user.config
         '       this makes user.config file smaller and prevent relocation of license texts after application reopening
-        Dim lLeftLocation As Single = Script.DefaultEmptyValue
-        Dim lTopLocation As Single = Script.DefaultEmptyValue
+        Dim lLeftLocation As Single = goPublic.DefaultEmptyValue
+        Dim lTopLocation As Single = goPublic.DefaultEmptyValue
 
         For Each Map As cMap In Licenses
             ' DefaultEmptyValue marks the first image. That image goes at the left, 4 px above the
             ' bottom: with picMap 500 high and an image 40 high, Top = 456.
-            If lLeftLocation = Script.DefaultEmptyValue And lTopLocation = Script.DefaultEmptyValue Then
+            If lLeftLocation = goPublic.DefaultEmptyValue And lTopLocation = goPublic.DefaultEmptyValue Then
                 lLeftLocation = 0
                 lTopLocation = frmMain.picMap.Height - Map.LicenseImage.Height - 4
             End If
@@ -367,13 +367,13 @@ Partial Public Class frmExplorer
     Private Sub treeMaps_AfterCheck(ByVal sender As Crownwood.DotNetMagic2005.Controls.TreeControl, ByVal e As Crownwood.DotNetMagic2005.Controls.NodeEventArgs) Handles treeMaps.AfterCheck
 
         ' This is set while PopulateLoadedMaps fills the check boxes.
-        If Script.SuppressAfterCheckEvent = True Then Exit Sub
+        If goPublic.SuppressAfterCheckEvent = True Then Exit Sub
 
-        Dim cMap As cMap = Script.FindMap(e.Node.Key)
+        Dim cMap As cMap = goPublic.FindMap(e.Node.Key)
         If Not cMap Is Nothing Then
             cMap.Visible() = e.Node.Checked
             Me.propMaps.Refresh()
-            Script.RedrawScreen(True, False, False, False, True)
+            goPublic.RedrawScreen(True, False, False, False, True)
         End If
 
     End Sub
@@ -386,8 +386,8 @@ Partial Public Class frmExplorer
         Else
 
             Me.Cursor = Cursors.WaitCursor
-            Script.SetInfoText(Script.GetLanguageValue(162, "", "", "", "", "", "", ""), False)
-            Script.SetProgressBar(0, Me.treeMaps.SelectedNodes.Count - 1, 0, False)
+            goPublic.SetInfoText(goPublic.GetLanguageValue(162, "", "", "", "", "", "", ""), False)
+            goPublic.SetProgressBar(0, Me.treeMaps.SelectedNodes.Count - 1, 0, False)
 
             Dim cNode As Crownwood.DotNetMagic2005.Controls.Node = Me.treeMaps.SelectedNodes.Item(0)
             Select Case cNode.Tag
@@ -397,9 +397,9 @@ Partial Public Class frmExplorer
                     ReDim lMaps(Me.treeMaps.SelectedNodes.Count - 1)
                     For mCount As Integer = 0 To Me.treeMaps.SelectedNodes.Count - 1
                         cNode = Me.treeMaps.SelectedNodes.Item(mCount)
-                        Dim lCMap As cMap = Script.FindMap(cNode.Key)
+                        Dim lCMap As cMap = goPublic.FindMap(cNode.Key)
                         lMaps(mCount) = lCMap
-                        Script.Progress.Value = mCount
+                        goPublic.Progress.Value = mCount
                     Next
 
                     Me.propMaps.SelectedObjects = lMaps
@@ -410,14 +410,14 @@ Partial Public Class frmExplorer
                     Me.propMaps.SelectedObject = Nothing
                     ' A tile node's parent is its map node.
                     Dim cNodeMap As Crownwood.DotNetMagic2005.Controls.Node = cNode.Parent
-                    Dim cTileMap As cMap = Script.FindMap(cNodeMap.Key)
+                    Dim cTileMap As cMap = goPublic.FindMap(cNodeMap.Key)
                     ' The tile key is split on ":". The first part is passed on as text. Val reads
                     ' the leading number of the second part, or 0 if there is none.
                     Dim lMapTile() As String = Split(cNode.Key, ":", -1, CompareMethod.Text)
                     cTileMap.DrawCrossInMapTileCenter(lMapTile(0), Val(lMapTile(1)))
             End Select
-            Script.SetInfoText("", True)
-            Script.SetProgressBar(0, 0, 0, True)
+            goPublic.SetInfoText("", True)
+            goPublic.SetProgressBar(0, 0, 0, True)
             Me.Cursor = Cursors.Default
         End If
     End Sub

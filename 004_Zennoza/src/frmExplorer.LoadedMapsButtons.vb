@@ -8,7 +8,7 @@ Partial Public Class frmExplorer
   Private Sub btnLMapsOriginalZoom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLMapsOriginalZoom.Click
     ' Only the first selected node decides which branch runs.
     If treeMaps.SelectedNodes.Count < 1 Then
-      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(97, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(97, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
     Else
       Dim tNode As Crownwood.DotNetMagic2005.Controls.Node = treeMaps.SelectedNodes(0)
       Select Case tNode.Tag
@@ -43,12 +43,12 @@ Partial Public Class frmExplorer
 
   Private Sub btnLMapsUnload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLMapsUnload.Click
     If treeMaps.SelectedNodes.Count < 1 Then
-      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
     Else
       Dim tNode As Crownwood.DotNetMagic2005.Controls.Node = treeMaps.SelectedNodes(0)
       Select Case tNode.Tag
         Case CategoryNode
-          Dim Result As DialogResult = MessageBox.Show(GetLanguageValue(94, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+          Dim Result As DialogResult = MessageBox.Show(GetLanguageValue(94, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
           If Result = DialogResult.Yes Then
             Me.Cursor = Cursors.WaitCursor
             Dim iErrors As Integer = 0
@@ -65,18 +65,18 @@ Partial Public Class frmExplorer
             PopulateLoadedMaps("", True)
             PopulateMiniMapsMenu()
             RedrawScreen(True, True, True, True, True)
-            If iErrors > 0 Then MessageBox.Show(GetLanguageValue(95, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If iErrors > 0 Then MessageBox.Show(GetLanguageValue(95, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Cursor = Cursors.Default
           End If
         Case ManagedMapsNode
-          MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+          MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(93, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End Select
     End If
   End Sub
 
   Private Sub btnLMapsMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLMapsMoveUp.Click, btnLMapsMoveDown.Click
     If treeMaps.SelectedNodes.Count < 1 Then
-      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(92, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(92, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
     Else
       Dim tNode As Crownwood.DotNetMagic2005.Controls.Node = treeMaps.SelectedNodes(0)
       Select Case tNode.Tag
@@ -112,7 +112,7 @@ Partial Public Class frmExplorer
           RedrawScreen(True, True, True, True, True)
           Me.Cursor = Cursors.Default
         Case ManagedMapsNode
-          MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(92, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+          MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(92, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End Select
     End If
   End Sub
@@ -128,7 +128,7 @@ Partial Public Class frmExplorer
 
   Private Sub btnLMapsMapLegend_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLMapsMapLegend.Click
     If treeMaps.SelectedNodes.Count < 1 Then
-      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(1280, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+      MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(1280, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
     Else
       Dim tNode As Crownwood.DotNetMagic2005.Controls.Node = treeMaps.SelectedNodes(0)
       Select Case tNode.Tag
@@ -140,12 +140,12 @@ Partial Public Class frmExplorer
             ' rather than thrown.
             Process.Start(ThisMap.MapLegendPath)
           Catch exc As Exception
-            LogError(Script.Script.ThisModule, Script.Script.ThisFunction, "Starting", "", "", exc.Message, ThisMap.MapLegendPath, False)
-            MessageBox.Show(GetLanguageValue(1281, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(1280, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            LogError(goPublic.Script.ThisModule, goPublic.Script.ThisFunction, "Starting", "", "", exc.Message, ThisMap.MapLegendPath, False)
+            MessageBox.Show(GetLanguageValue(1281, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(1280, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
           End Try
           Me.Cursor = Cursors.Default
         Case ManagedMapsNode
-          MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), Script.Script.ThisModule + GetLanguageValue(1280, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+          MessageBox.Show(GetLanguageValue(91, "", "", "", "", "", "", ""), goPublic.Script.ThisModule + GetLanguageValue(1280, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Warning)
       End Select
     End If
   End Sub
