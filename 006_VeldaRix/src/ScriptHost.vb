@@ -71,24 +71,6 @@ Friend Module HostNames
         End Get
     End Property
 
-    Friend ReadOnly Property qApp As Object
-        Get
-            Return PublicClass
-        End Get
-    End Property
-
-    Friend ReadOnly Property LNG As Object
-        Get
-            Return PublicClass
-        End Get
-    End Property
-
-    Friend ReadOnly Property MainForm As Object
-        Get
-            Return PublicClass
-        End Get
-    End Property
-
     Friend ReadOnly Property CheckFree As Object
         Get
             Return PublicClass
@@ -126,15 +108,9 @@ Friend Module cs
 End Module
 
 ''' <summary>
-''' MyTools.Mt, and MtAsm for the script's own embedded files.
+''' MyTools.MtAsm, for the script's own embedded files.
 ''' </summary>
 Friend Module MyTools
-
-    Friend ReadOnly Property Mt As Object
-        Get
-            Return PublicClass
-        End Get
-    End Property
 
     Friend Function MtAsm(ByVal ResourceName As String) As IO.Stream
         Return GetResourceStream(ResourceName)

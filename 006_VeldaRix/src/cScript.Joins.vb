@@ -32,7 +32,7 @@ Partial Public Class cScript
     End Function
 
     Private Function ParseDestinationVariables(ByVal Destination As String) As String
-        Return ExpandFolder(Destination.Replace(INSTALLDIR_QUOMOBILEXT, CStr(brasatorBase.GetQuoMobileXTPath())))
+        Return ExpandFolder(Destination.Replace(INSTALLDIR_QUOMOBILEXT, CStr(Host.GetQuoMobileXTPath())))
     End Function
 
     ''' <summary>

@@ -179,7 +179,7 @@ Partial Public Class cScript
     End Sub
 
     ''' <summary>
-    ''' The tile selector's order (MainForm.ActiveShop.FinishTileOrder): the chosen tile IDs,
+    ''' The tile selector's order (Host.ActiveShop.FinishTileOrder): the chosen tile IDs,
     ''' separated by ";", go to the e-shop's cart.
     ''' </summary>
     Public Function FinishTileOrder(ByVal ProductArray As String) As Boolean
@@ -187,7 +187,7 @@ Partial Public Class cScript
     End Function
 
     ''' <summary>
-    ''' The tile selector has closed (MainForm.ActiveShop.ExitCurrentState), so the next RunTileShop
+    ''' The tile selector has closed (Host.ActiveShop.ExitCurrentState), so the next RunTileShop
     ''' opens a new one.
     ''' </summary>
     Public Sub ExitCurrentState()

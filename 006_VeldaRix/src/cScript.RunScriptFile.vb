@@ -18,8 +18,8 @@ Partial Public Class cScript
         ' Guards against re-entry while a script is already being processed. The flag is cleared
         ' only at Quit, so every early exit must jump there.
         If bScriptIsRunning = True Then Exit Sub
-        frmMain.SetCursor(Cursors.WaitCursor)
-        frmMain.UpdateStatus(frmMain.GetString(1050))
+        Host.SetCursor(Cursors.WaitCursor)
+        Host.UpdateStatus(Host.GetString(1050))
         bScriptIsRunning = True
 
         Dim fsFile As FileStream = Nothing
@@ -38,8 +38,8 @@ Partial Public Class cScript
         ' ReadString reads a length-prefixed string, so the file must start with the version
         ' string written that way. Any other value is rejected before the payload is read.
         If Not sScriptVersion = SCRIPT_REV_2_0 Then
-            frmMain.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "ReadString", "Invalid script schema", sScriptVersion, False)
-            MessageBox.Show(CStr(frmMain.GetString(1051)), CStr(Name() + frmMain.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "ReadString", "Invalid script schema", sScriptVersion, False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
             ' The streams are closed here because the Quit block does not close them.
             binReader.Close()
             fsFile.Close()
@@ -50,8 +50,8 @@ Partial Public Class cScript
         ' Rejects a negative length or one longer than the bytes left in the file. For example,
         ' with a 100-byte file at position 10, at most 90 bytes are accepted.
         If lLength < 0 OrElse lLength > fsFile.Length - fsFile.Position Then
-            frmMain.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "ReadInt32", "Invalid script length", lLength.ToString, False)
-            MessageBox.Show(CStr(frmMain.GetString(1051)), CStr(Name() + frmMain.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "ReadInt32", "Invalid script length", lLength.ToString, False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
             binReader.Close()
             fsFile.Close()
             GoTo Quit
@@ -64,17 +64,17 @@ Partial Public Class cScript
         Dim msCompressed As MemoryStream
 
         msCompressed = New MemoryStream
-        If frmMain.Decompress.DecompressGzip(bData, "Script", msCompressed) = False Then
-            frmMain.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "DecompressGzip", frmMain.Decompress.LastError.Message, "", False)
-            MessageBox.Show(CStr(frmMain.GetString(1051)), CStr(Name() + frmMain.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If Host.Decompress.DecompressGzip(bData, "Script", msCompressed) = False Then
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "DecompressGzip", Host.Decompress.LastError.Message, "", False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo Quit
         End If
 
         Dim msDecompressed As MemoryStream
         msDecompressed = New MemoryStream
-        If frmMain.TempStream.ReadDataFromTempStream(msCompressed, "TEMP", msDecompressed) = False Then
-            frmMain.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "ReadDataFromTempStream", frmMain.TempStream.LastError.Message, "", False)
-            MessageBox.Show(CStr(frmMain.GetString(1051)), CStr(Name() + frmMain.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        If Host.TempStream.ReadDataFromTempStream(msCompressed, "TEMP", msDecompressed) = False Then
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "ReadDataFromTempStream", Host.TempStream.LastError.Message, "", False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo Quit
         End If
 
@@ -85,8 +85,8 @@ Partial Public Class cScript
             ' entities or DTDs.
             xpDoc = New XPathDocument(XmlReader.Create(msDecompressed, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
         Catch ex As Exception
-            frmMain.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "XPathDocument", ex.Message, "", False)
-            MessageBox.Show(CStr(frmMain.GetString(1051)), CStr(Name() + frmMain.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "XPathDocument", ex.Message, "", False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo Quit
         End Try
 
@@ -94,8 +94,8 @@ Partial Public Class cScript
         Try
             xnav = xpDoc.CreateNavigator()
         Catch nex As Exception
-            frmMain.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "CreateNavigator", nex.Message, "", False)
-            MessageBox.Show(CStr(frmMain.GetString(1051)), CStr(Name() + frmMain.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "CreateNavigator", nex.Message, "", False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo Quit
         End Try
 
@@ -134,7 +134,7 @@ Partial Public Class cScript
             End With
         Next
 
-        frmMain.ResetStatus()
+        Host.ResetStatus()
 
         Dim dlgResult As DialogResult = DialogResult.Cancel
         Dim fI As New frmInstall
@@ -143,16 +143,16 @@ Partial Public Class cScript
         fI.ScriptData = aScriptData
         fI.IncludesQuoMobileXTFiles = bIncludesQuoMobileXTFiles
 
-        dlgResult = fI.ShowDialog(frmMain.MainForm)
+        dlgResult = fI.ShowDialog(Host.MainForm)
         fI.Dispose()
         ' The dialog result is reported before the device database is refreshed.
-        frmMain.OnInstallResult(dlgResult)
+        Host.OnInstallResult(dlgResult)
 
         Select Case dlgResult
             Case DialogResult.OK
                 ' The database is refreshed only after OK and only when a device is connected.
                 If RAPI_CheckForActiveConnection() Then
-                    frmMain.btnGetDatabase_Click()
+                    Host.btnGetDatabase_Click()
                 End If
             Case DialogResult.Cancel
                 'Do Nothing
@@ -162,8 +162,8 @@ Partial Public Class cScript
 ' Every failure path jumps here, so the guard flag, status and cursor are always reset.
 Quit:
         bScriptIsRunning = False
-        frmMain.UpdateStatus("", True)
-        frmMain.SetCursor(Cursors.Default)
+        Host.UpdateStatus("", True)
+        Host.SetCursor(Cursors.Default)
 
     End Sub
 

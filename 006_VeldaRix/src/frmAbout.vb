@@ -7,20 +7,20 @@ Partial Public Class frmAbout
     Public Script As cScript = Nothing
 
     Private Sub frmAbout_Load(ByVal s As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Mt.SetCursor(Cursors.WaitCursor)
-        Me.Text = Mt.LangString(359, , , , , , "About VeldaRix", "")
-        Me.btnClose.Text = Mt.LangString(231)
+        Host.SetCursor(Cursors.WaitCursor)
+        Me.Text = Host.LangString(359, , , , , , "About VeldaRix", "")
+        Me.btnClose.Text = Host.LangString(231)
         Me.lbBuild.Text = "Build " & Script.Build()
-        If Mt.DebugMode = True Then Me.lbBuild.Text &= " (Debug)"
+        If Host.DebugMode = True Then Me.lbBuild.Text &= " (Debug)"
         Me.lbCopyright.Text = Script.CopyrightText()
         Me.lbUrl.Text = Script.CompanyUrl()
 
         Me.txtInfo.Text = Me.txtInfo.Text + Script.Name() + vbCrLf + Script.Build() + _
-                           IIf(Mt.DebugMode = True, " Debug Version", "") + vbCrLf + _
-                           Mt.ProductName + vbCrLf + vbCrLf
+                           IIf(Host.DebugMode = True, " Debug Version", "") + vbCrLf + _
+                           Host.ProductName + vbCrLf + vbCrLf
 
         Try
-            Dim stream As System.IO.Stream = MtAsm("txt" + Mt.Language.Code + "png")
+            Dim stream As System.IO.Stream = MtAsm("txt" + Host.Language.Code + "png")
             Dim reader As New System.IO.StreamReader(stream, System.Text.Encoding.Default)
             Me.txtInfo.Text &= reader.ReadToEnd()
             reader.Close()
@@ -30,11 +30,11 @@ Partial Public Class frmAbout
             Me.txtInfo.Text = objException.Message
         End Try
 
-        Mt.Repaint(Me)
+        Host.Repaint(Me)
 
         ' Called once here so the info box is sized before it is first shown.
         Call frmAbout_Resize(s, e)
-        Mt.SetCursor(Cursors.Default)
+        Host.SetCursor(Cursors.Default)
 
     End Sub
 

@@ -23,44 +23,44 @@ Partial Class frmInstall
                 ProcessData.Add(i)
             End If
 
-            lstResult_UpdateItemStatus(x, qApp.GetText(1054), False)
+            lstResult_UpdateItemStatus(x, Host.GetText(1054), False)
             If i.Install = False Then
-                lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+                lstResult_UpdateItemStatus(x, Host.GetText(1070), False)
             ElseIf i.Action = cScript.FILE_DELETE Then
-                lbInfo.Text = qApp.GetText(1056, i.Name)
+                lbInfo.Text = Host.GetText(1056, i.Name)
                 lbInfo.Refresh()
                 Try
                     SetFileProperties(i.Destination)
                     System.IO.File.Delete(i.Destination)
-                    lstResult_UpdateItemStatus(x, qApp.GetText(1068), False)
+                    lstResult_UpdateItemStatus(x, Host.GetText(1068), False)
                 Catch ex As Exception
-                    qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Destination, False)
+                    Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Destination, False)
                     iErrorCount += 1
-                    lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                    lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
                 End Try
             ElseIf CheckFileExists(i.Destination) = False Then
-                lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+                lstResult_UpdateItemStatus(x, Host.GetText(1070), False)
             ElseIf CheckDestinationFolder(i.Destination) = False Then
                 iErrorCount += 1
-                lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
             Else
-                lbInfo.Text = qApp.GetText(1056, i.Name)
+                lbInfo.Text = Host.GetText(1056, i.Name)
                 lbInfo.Refresh()
                 Try
                     System.IO.File.Copy(i.Source, i.Destination, True)
                     SetFileProperties(i.Destination, Now())
-                    lstResult_UpdateItemStatus(x, qApp.GetText(1068), False)
+                    lstResult_UpdateItemStatus(x, Host.GetText(1068), False)
                 Catch ex As Exception
-                    qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Source, False)
+                    Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Source, False)
                     iErrorCount += 1
-                    lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                    lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
                 End Try
             End If
 
             If _bCancelRequest = True Then
                 _bCancelRequest = False
-                Result = MessageBox.Show(qApp.GetText(1061),
-                                         qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                Result = MessageBox.Show(Host.GetText(1061),
+                                         Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If Result = Windows.Forms.DialogResult.Yes Then
                     _Result = Windows.Forms.DialogResult.Cancel
                     Me.Close()
@@ -81,14 +81,14 @@ Partial Class frmInstall
         _bCancelRequest = False
 
         btnCancel.Enabled = False
-        lbInfo.Text = qApp.GetText(1071)
+        lbInfo.Text = Host.GetText(1071)
         Me.Cursor = Cursors.Default
         If iErrorCount < 1 Then
             _Result = Windows.Forms.DialogResult.OK
-            MessageBox.Show(qApp.GetText(1063), qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(Host.GetText(1063), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
             _Result = Windows.Forms.DialogResult.Cancel
-            MessageBox.Show(qApp.GetText(1064), qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(Host.GetText(1064), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
 
         Me.Close()

@@ -22,13 +22,13 @@ Public Class frmInstall
 
 #Region "Form Functions"
     Private Sub SetTexts()
-        Me.Text = qApp.GetText(1055, qApp.Info.Name) + " (" + Path.GetFileName(ScriptFile) + ")"
-        lbInfo.Text = qApp.GetText(1057)
-        colFile.Text = qApp.GetText(1066)
-        colStatus.Text = qApp.GetText(1067)
-        btnInstall.Text = qApp.GetText(1053)
-        btnCancel.Text = qApp.GetText(374)
-        chkOverwrite.Text = qApp.GetText(1169)
+        Me.Text = Host.GetText(1055, Host.Info.Name) + " (" + Path.GetFileName(ScriptFile) + ")"
+        lbInfo.Text = Host.GetText(1057)
+        colFile.Text = Host.GetText(1066)
+        colStatus.Text = Host.GetText(1067)
+        btnInstall.Text = Host.GetText(1053)
+        btnCancel.Text = Host.GetText(374)
+        chkOverwrite.Text = Host.GetText(1169)
     End Sub
 #End Region
 #Region "Form Events"
@@ -46,9 +46,9 @@ Public Class frmInstall
         _bInstallRunning = False
         _bCancelRequest = False
         _Result = Windows.Forms.DialogResult.Cancel
-        qApp.Disconnect(Me)
-        qApp.LogEvent("", True)
-        qApp.SetMouseCursor(Cursors.Default)
+        Host.Disconnect(Me)
+        Host.LogEvent("", True)
+        Host.SetMouseCursor(Cursors.Default)
     End Sub
 
     Private Sub frmInstall_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
@@ -63,8 +63,8 @@ Public Class frmInstall
     Private Sub btnInstall_Click(sender As Object, e As EventArgs) Handles btnInstall.Click
         Control.CheckForIllegalCrossThreadCalls = False
         If IsAdministrator() = False Then
-            Dim R As DialogResult = MessageBox.Show(qApp.GetText(1290),
-                                                    qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            Dim R As DialogResult = MessageBox.Show(Host.GetText(1290),
+                                                    Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If R <> Windows.Forms.DialogResult.Yes Then
                 _bInstallRunning = False
                 btnCancel_Click(sender, e)
@@ -73,10 +73,10 @@ Public Class frmInstall
         End If
 
         If IncludesQuoMobileXTFiles = True Then
-            Dim sPassword As String = qApp.Password
+            Dim sPassword As String = Host.Password
             If sPassword = "" Then
-                MessageBox.Show(qApp.GetText(596), qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "btnInstall_Click", "Error", "No password defined", "", False)
+                MessageBox.Show(Host.GetText(596), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "btnInstall_Click", "Error", "No password defined", "", False)
                 Exit Sub
             End If
         End If
@@ -84,7 +84,7 @@ Public Class frmInstall
         btnInstall.Enabled = False
         _bInstallRunning = True
         _bCancelRequest = False
-        qApp.SetText(qApp.GetText(1054))
+        Host.SetText(Host.GetText(1054))
 
         Select Case ScriptType
             Case cScript.TYPE_COPY_DOWNLOAD
@@ -98,7 +98,7 @@ Public Class frmInstall
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         If _bInstallRunning = True Then
             'User wants to close, but the process is still running, ask for confirmation
-            lbInfo.Text = qApp.GetText(1062)
+            lbInfo.Text = Host.GetText(1062)
             lbInfo.Refresh()
             _bCancelRequest = True
         Else
@@ -166,17 +166,17 @@ Public Class frmInstall
                 ProcessData.Add(i)
             End If
 
-            lstResult_UpdateItemStatus(x, qApp.GetText(1054), False)
+            lstResult_UpdateItemStatus(x, Host.GetText(1054), False)
             If i.Install = True Then
 
-                lbInfo.Text = qApp.GetText(1056, i.Name)
+                lbInfo.Text = Host.GetText(1056, i.Name)
                 lbInfo.Refresh()
 
                 If CheckFileExists(i.Destination) = True Then
                     Dim bCheckDestination As Boolean = CheckDestinationFolder(i.Destination)
                     If bCheckDestination = False Then
                         iErrorCount += 1
-                        lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                        lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
                     Else
 RetryDownload:
                         Me.Downloader = New WebFileDownloader
@@ -184,33 +184,33 @@ RetryDownload:
                         If bAdded = True Then
                             Dim bSetFileProp As Boolean = SetFileProperties(i.Destination, Now())
                             If bSetFileProp = True Then
-                                lstResult_UpdateItemStatus(x, qApp.GetText(1068), False)
+                                lstResult_UpdateItemStatus(x, Host.GetText(1068), False)
                             Else
                                 iErrorCount += 1
-                                lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                                lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
                             End If
                         Else
-                            Result = MessageBox.Show(qApp.GetText(1059, i.Name),
-                                                     qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                            Result = MessageBox.Show(Host.GetText(1059, i.Name),
+                                                     Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                             If Result = Windows.Forms.DialogResult.Yes Then
                                 GoTo RetryDownload
                             Else
                                 iErrorCount += 1
-                                lstResult_UpdateItemStatus(x, qApp.GetText(1069), True)
+                                lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
                             End If
                         End If
                     End If
                 Else
-                    lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+                    lstResult_UpdateItemStatus(x, Host.GetText(1070), False)
                 End If
             Else
-                lstResult_UpdateItemStatus(x, qApp.GetText(1070), False)
+                lstResult_UpdateItemStatus(x, Host.GetText(1070), False)
             End If
 
             If _bCancelRequest = True Then
                 _bCancelRequest = False
-                Result = MessageBox.Show(qApp.GetText(1061),
-                                         qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                Result = MessageBox.Show(Host.GetText(1061),
+                                         Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If Result = Windows.Forms.DialogResult.Yes Then
                     _Result = Windows.Forms.DialogResult.Cancel
                     Me.Close()
@@ -235,16 +235,16 @@ RetryDownload:
         _bCancelRequest = False
 
         btnCancel.Enabled = False
-        lbInfo.Text = qApp.GetText(1071)
+        lbInfo.Text = Host.GetText(1071)
         Me.Cursor = Cursors.Default
         If iErrorCount < 1 Then
             _Result = Windows.Forms.DialogResult.OK
-            MessageBox.Show(qApp.GetText(1063),
-                            qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(Host.GetText(1063),
+                            Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
             _Result = Windows.Forms.DialogResult.Cancel
-            MessageBox.Show(qApp.GetText(1064),
-                            qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(Host.GetText(1064),
+                            Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
 
         Me.Close()
@@ -263,7 +263,7 @@ RetryDownload:
         ProgressOne.Value = ProgressOne.Maximum
     End Sub
     Private Sub Downloader_FileDownloadFailed(ByVal ex As System.Exception) Handles Downloader.FileDownloadFailed
-        qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "Downloader_FileDownloadFailed", "Error", ex.Message, "", False)
+        Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "Downloader_FileDownloadFailed", "Error", ex.Message, "", False)
     End Sub
     Private Function SetFileProperties(ByVal Path As String, ByVal CreationDate As Date) As Boolean
         Try
@@ -274,13 +274,13 @@ RetryDownload:
                 System.IO.File.SetAttributes(Path, System.IO.FileAttributes.Normal)
             End If
         Catch ex As Exception
-            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "SetFileProperties", "Error", ex.Message, Path, False)
+            Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "SetFileProperties", "Error", ex.Message, Path, False)
         End Try
         Try
             Dim t As New System.IO.FileInfo(Path)
             t.CreationTime = CreationDate
         Catch ex As Exception
-            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "SetFileProperties", "Warning", ex.Message, Path, False)
+            Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "SetFileProperties", "Warning", ex.Message, Path, False)
         End Try
         Return True
     End Function
@@ -293,7 +293,7 @@ RetryDownload:
                 System.IO.File.SetAttributes(Path, System.IO.FileAttributes.Normal)
             End If
         Catch ex As Exception
-            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "SetFileProperties", "Info", ex.Message, Path, False)
+            Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "SetFileProperties", "Info", ex.Message, Path, False)
         End Try
 
         Return True
@@ -308,8 +308,8 @@ RetryDownload:
 
         'File exists, ask user for confirmation
         If chkOverwrite.Checked = True Then Return True
-        Dim R As DialogResult = MessageBox.Show(qApp.GetText(1065, e),
-                                                qApp.Info.Name + qApp.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        Dim R As DialogResult = MessageBox.Show(Host.GetText(1065, e),
+                                                Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If R = Windows.Forms.DialogResult.Yes Then
             Return True
         Else
@@ -326,7 +326,7 @@ RetryDownload:
             End If
             Return True
         Catch ex As Exception
-            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "CheckDestinationFolder", "Error", ex.Message, Destination, False)
+            Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "CheckDestinationFolder", "Error", ex.Message, Destination, False)
             Return False
         End Try
     End Function
@@ -369,7 +369,7 @@ RetryDownload:
                 Return False
             End If
         Catch ex As Exception
-            qApp.LogMessage(qApp.Info.Name, qApp.Info.Version, "frmInstall", "IsAdministrator", "Error", ex.Message, "", False)
+            Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "IsAdministrator", "Error", ex.Message, "", False)
             Return False
         End Try
     End Function

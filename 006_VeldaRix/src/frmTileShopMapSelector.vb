@@ -4,11 +4,11 @@ Imports System.IO
 
 Public Class frmTileShopMapSelector
     Private Sub InitLanguage()
-        Me.Text = LNG.CLng(1133)
-        Me.btnOK.Text = LNG.CLng(384)
-        Me.btnCancel.Text = LNG.CLng(374)
-        Me.lbInfo1.Text = LNG.CLng(1134)
-        Me.lbInfo2.Text = LNG.CLng(1025)
+        Me.Text = Host.CLng(1133)
+        Me.btnOK.Text = Host.CLng(384)
+        Me.btnCancel.Text = Host.CLng(374)
+        Me.lbInfo1.Text = Host.CLng(1134)
+        Me.lbInfo2.Text = Host.CLng(1025)
     End Sub
     Public Function Init(ByVal TileShopDataPath As String) As Boolean
 
@@ -35,7 +35,7 @@ Public Class frmTileShopMapSelector
                 ' The display name comes from the child element named after the current language,
                 ' so each Map needs one such element per language. For mapIndex 2 the next query
                 ' reads /Maps/Map[2]/Key.
-                xniItemFinder = xnMapData.Select("/Maps/Map[" & mapIndex.ToString() & "]/" + LNG.Language.NodeName)
+                xniItemFinder = xnMapData.Select("/Maps/Map[" & mapIndex.ToString() & "]/" + Host.Language.NodeName)
                 xniItemFinder.MoveNext()
                 text = xniItemFinder.Current.Value
 
@@ -63,13 +63,13 @@ Public Class frmTileShopMapSelector
 
             Return True
         Catch before As Exception
-            LNG.PrintException(LNG.ErrorLog.Source, LNG.ErrorLog.Target, "QSTSMS6", "frmTileShopMapSelector", "Init", before.Message, TileShopDataPath, False)
+            Host.PrintException(Host.ErrorLog.Source, Host.ErrorLog.Target, "QSTSMS6", "frmTileShopMapSelector", "Init", before.Message, TileShopDataPath, False)
             Return False
         End Try
     End Function
     Private Sub frmTileShopMapSelector_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.InitLanguage()
-        LNG.Make(Me)
+        Host.Make(Me)
     End Sub
     ''' <summary>
     ''' This also fires while another control has focus, because the form has KeyPreview set.

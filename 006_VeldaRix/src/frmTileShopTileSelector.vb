@@ -26,7 +26,7 @@ Public Class frmTileShopTileSelector
     <System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")>
     Protected Overloads Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         ' The plugin host sees every message before the default handling runs.
-        MainForm.PluginHost.WndProc(Me, m)
+        Host.PluginHost.WndProc(Me, m)
         MyBase.WndProc(m)
     End Sub
 
@@ -34,7 +34,7 @@ Public Class frmTileShopTileSelector
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal KeyData As System.Windows.Forms.Keys) As Boolean
         ' Always returns False, so the form still handles every key normally after the plugin host
         ' has seen it.
-        MainForm.PluginHost.ProcessCmdKey(Me, msg, KeyData)
+        Host.PluginHost.ProcessCmdKey(Me, msg, KeyData)
         Return False
     End Function
 
@@ -47,7 +47,7 @@ Public Class frmTileShopTileSelector
         Select Case MouseAction
             Case 1
                 If MouseButton = Windows.Forms.MouseButtons.Left Then
-                    TileInfo = MainForm.TileProvider.GetTileInfoAt(ParentWindow, MouseInfo)
+                    TileInfo = Host.TileProvider.GetTileInfoAt(ParentWindow, MouseInfo)
                     If TileInfo IsNot Nothing Then
                         Dim DR As DialogResult = DialogResult.No
                         Dim NewIndex As Integer = 0
@@ -55,9 +55,9 @@ Public Class frmTileShopTileSelector
                         ' tiles get a question that defaults to Yes.
                         If TileInfo.Selected = False Then
                             If TileInfo.Active = True Then
-                                DR = MessageBox.Show(MainForm.mGetLanguageString(528, TileInfo.Name), MainForm.ActiveShop.Name + MainForm.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2)
+                                DR = MessageBox.Show(Host.mGetLanguageString(528, TileInfo.Name), Host.ActiveShop.Name + Host.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2)
                             Else
-                                DR = MessageBox.Show(MainForm.mGetLanguageString(1139, TileInfo.Name), MainForm.ActiveShop.Name + MainForm.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                                DR = MessageBox.Show(Host.mGetLanguageString(1139, TileInfo.Name), Host.ActiveShop.Name + Host.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                             End If
                             If DR = Windows.Forms.DialogResult.Yes Then
                                 ' Selected is True exactly while the tile sits in the order list,
@@ -73,10 +73,10 @@ Public Class frmTileShopTileSelector
                                 lstOrderList.SelectedIndex = NewIndex
                                 lstOrderList.Refresh()
                                 OnItemStateChange()
-                                MainForm.RefreshMap(False, True, True, False, True)
+                                Host.RefreshMap(False, True, True, False, True)
                             End If
                         Else
-                            DR = MessageBox.Show(MainForm.mGetLanguageString(1140, TileInfo.Name), MainForm.ActiveShop.Name + MainForm.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                            DR = MessageBox.Show(Host.mGetLanguageString(1140, TileInfo.Name), Host.ActiveShop.Name + Host.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                             If DR = Windows.Forms.DialogResult.Yes Then
                                 TileInfo.Selected = False
                                 ' Unselected active tiles go back to transparent and inactive ones
@@ -93,14 +93,14 @@ Public Class frmTileShopTileSelector
                                 lstTileList.SelectedIndex = NewIndex
                                 lstTileList.Refresh()
                                 OnItemStateChange()
-                                MainForm.RefreshMap(False, True, True, False, True)
+                                Host.RefreshMap(False, True, True, False, True)
                             End If
                         End If
                     End If
                 End If
             Case 2
                 'Paint
-                TileInfo = MainForm.TileProvider.GetTileInfoAt(ParentWindow, MouseInfo)
+                TileInfo = Host.TileProvider.GetTileInfoAt(ParentWindow, MouseInfo)
                 If TileInfo IsNot Nothing Then TileInfo.Paint(g)
         End Select
     End Sub
@@ -111,29 +111,29 @@ Public Class frmTileShopTileSelector
         Return False
     End Function
     Public Sub PrepareEdit()
-        MainForm.MapLayers.SetFeaturesUnVisible(False, False, False, False)
+        Host.MapLayers.SetFeaturesUnVisible(False, False, False, False)
     End Sub
 
     Private Sub RefreshLanguage()
-        Text = MainForm.mGetLanguageString(1133)
+        Text = Host.mGetLanguageString(1133)
 
-        lbTileList.Text = MainForm.mGetLanguageString(1137)
-        lbOrderList.Text = MainForm.mGetLanguageString(1138)
-        btnContinueToEShop.Text = MainForm.mGetLanguageString(1136)
+        lbTileList.Text = Host.mGetLanguageString(1137)
+        lbOrderList.Text = Host.mGetLanguageString(1138)
+        btnContinueToEShop.Text = Host.mGetLanguageString(1136)
         lbMapName.Text = MapName
-        lbInfo.Text = MainForm.mGetLanguageString(1155)
+        lbInfo.Text = Host.mGetLanguageString(1155)
 
-        btnAdd.Text = MainForm.mGetLanguageString(1144)
-        btnRemove.Text = MainForm.mGetLanguageString(1145)
+        btnAdd.Text = Host.mGetLanguageString(1144)
+        btnRemove.Text = Host.mGetLanguageString(1145)
 
-        lbTilePriceCap.Text = MainForm.mGetLanguageString(1146)
-        lbMinCap.Text = MainForm.mGetLanguageString(1147)
-        lbMaxCap.Text = MainForm.mGetLanguageString(1148)
-        lbOrderListCountCap.Text = MainForm.mGetLanguageString(1149)
-        lbTotalSizeCap.Text = MainForm.mGetLanguageString(1150)
-        lbTotalPriceCap.Text = MainForm.mGetLanguageString(1151)
+        lbTilePriceCap.Text = Host.mGetLanguageString(1146)
+        lbMinCap.Text = Host.mGetLanguageString(1147)
+        lbMaxCap.Text = Host.mGetLanguageString(1148)
+        lbOrderListCountCap.Text = Host.mGetLanguageString(1149)
+        lbTotalSizeCap.Text = Host.mGetLanguageString(1150)
+        lbTotalPriceCap.Text = Host.mGetLanguageString(1151)
 
-        chkShowNames.Text = MainForm.mGetLanguageString(1154)
+        chkShowNames.Text = Host.mGetLanguageString(1154)
     End Sub
 
     ''' <summary>
@@ -146,14 +146,14 @@ Public Class frmTileShopTileSelector
         If TilePrice > 0 Then
             lbTilePrice.Text = TilePrice.ToString("0.00") + " " + Currency
         Else
-            lbTilePrice.Text = MainForm.mGetLanguageString(1152)
+            lbTilePrice.Text = Host.mGetLanguageString(1152)
         End If
         lbMin.Text = MinTiles.ToString
         ' A MaxTiles of 0 shows a language text in place of a limit.
         If MaxTiles > 0 Then
             lbMax.Text = MaxTiles.ToString
         Else
-            lbMax.Text = MainForm.mGetLanguageString(1153)
+            lbMax.Text = Host.mGetLanguageString(1153)
         End If
 
         lbOrderListCount.Text = lstOrderList.Items.Count.ToString
@@ -208,7 +208,7 @@ Public Class frmTileShopTileSelector
         ' Texts and totals are set before the window registers and the lists are sized.
         RefreshLanguage()
         OnItemStateChange()
-        MainForm.ActivatePluginWindow(Me)
+        Host.ActivatePluginWindow(Me)
         frmTileShopTileSelector_Resize(sender, e)
     End Sub
 
@@ -222,9 +222,9 @@ Public Class frmTileShopTileSelector
     Private Sub frmTileShopTileSelector_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' Releases the map provider, redraws the map without the overlays, then leaves the shop
         ' state.
-        MainForm.WindowManager.Release(MapProvider)
-        MainForm.RefreshMap(False, True, True, False, True)
-        MainForm.ActiveShop.ExitCurrentState()
+        Host.WindowManager.Release(MapProvider)
+        Host.RefreshMap(False, True, True, False, True)
+        Host.ActiveShop.ExitCurrentState()
     End Sub
 
     Private Sub btnContinueToEShop_Click(sender As Object, e As EventArgs) Handles btnContinueToEShop.Click
@@ -240,7 +240,7 @@ Public Class frmTileShopTileSelector
         ' Strips the separator added after the last ID, e.g. IDs 4 and 7 build "4;7;" and are sent
         ' as "4;7".
         str = str.Remove(str.Length - 1, 1)
-        If MainForm.ActiveShop.FinishTileOrder(str) = True Then
+        If Host.ActiveShop.FinishTileOrder(str) = True Then
             Close()
         Else
             btnContinueToEShop.Enabled = True
@@ -252,9 +252,9 @@ Public Class frmTileShopTileSelector
         ' The add button is enabled only while a tile is selected, so SelectedItem is set here.
         Dim TileInfo As Object = lstTileList.SelectedItem
         If TileInfo.Active = True Then
-            DR = MessageBox.Show(MainForm.mGetLanguageString(528, TileInfo.Name), MainForm.ActiveShop.Name + MainForm.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2)
+            DR = MessageBox.Show(Host.mGetLanguageString(528, TileInfo.Name), Host.ActiveShop.Name + Host.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2)
         Else
-            DR = MessageBox.Show(MainForm.mGetLanguageString(1139, TileInfo.Name), MainForm.ActiveShop.Name + MainForm.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+            DR = MessageBox.Show(Host.mGetLanguageString(1139, TileInfo.Name), Host.ActiveShop.Name + Host.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         End If
         If DR = Windows.Forms.DialogResult.Yes Then
             TileInfo.Selected = True
@@ -266,14 +266,14 @@ Public Class frmTileShopTileSelector
             lstOrderList.SelectedIndex = NewIndex
             lstOrderList.Refresh()
             OnItemStateChange()
-            MainForm.RefreshMap(False, True, True, False, True)
+            Host.RefreshMap(False, True, True, False, True)
         End If
     End Sub
 
     Private Sub btnRemove_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
         ' The remove button is enabled only while an order item is selected.
         Dim TileInfo As Object = lstOrderList.SelectedItem
-        Dim DR As DialogResult = MessageBox.Show(MainForm.mGetLanguageString(1140, TileInfo.Name), MainForm.ActiveShop.Name + MainForm.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+        Dim DR As DialogResult = MessageBox.Show(Host.mGetLanguageString(1140, TileInfo.Name), Host.ActiveShop.Name + Host.mGetLanguageString(1141), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
         If DR = Windows.Forms.DialogResult.Yes Then
             TileInfo.Selected = False
             If TileInfo.Active = True Then
@@ -288,7 +288,7 @@ Public Class frmTileShopTileSelector
             lstTileList.SelectedIndex = NewIndex
             lstTileList.Refresh()
             OnItemStateChange()
-            MainForm.RefreshMap(False, True, True, False, True)
+            Host.RefreshMap(False, True, True, False, True)
         End If
     End Sub
 
@@ -302,7 +302,7 @@ Public Class frmTileShopTileSelector
             CurTile = ParentWindow.CustomObjects(i)
             CurTile.NameVisible = chkShowNames.Checked
         Next
-        MainForm.RefreshMap(False, True, True, False, True)
+        Host.RefreshMap(False, True, True, False, True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -313,7 +313,7 @@ Public Class frmTileShopTileSelector
         ' Centres the map on the middle of the tile, e.g. Left 10 and Right 30 give X = 20.
         Dim X As Double = (CurTile.RealPosition.Left + CurTile.RealPosition.Right) / 2
         Dim Y As Double = (CurTile.RealPosition.Top + CurTile.RealPosition.Bottom) / 2
-        MainForm.SetMapLocation(MainForm.ActiveMap.Window, X, Y, True)
+        Host.SetMapLocation(Host.ActiveMap.Window, X, Y, True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -327,7 +327,7 @@ Public Class frmTileShopTileSelector
             Dim Y As Double = (CurTile.RealPosition.Top + CurTile.RealPosition.Bottom) / 2
             ' Selecting a tile only shows its location, while a double-click sets the map
             ' location.
-            MainForm.ShowMapLocation(MainForm.ActiveMap.Window, X, Y)
+            Host.ShowMapLocation(Host.ActiveMap.Window, X, Y)
         End If
     End Sub
 
@@ -337,7 +337,7 @@ Public Class frmTileShopTileSelector
         Dim CurTile As Object = lstOrderList.SelectedItem
         Dim X As Double = (CurTile.RealPosition.Left + CurTile.RealPosition.Right) / 2
         Dim Y As Double = (CurTile.RealPosition.Top + CurTile.RealPosition.Bottom) / 2
-        MainForm.SetMapLocation(MainForm.ActiveMap.Window, X, Y, True)
+        Host.SetMapLocation(Host.ActiveMap.Window, X, Y, True)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -349,7 +349,7 @@ Public Class frmTileShopTileSelector
             Dim CurTile As Object = lstOrderList.SelectedItem
             Dim X As Double = (CurTile.RealPosition.Left + CurTile.RealPosition.Right) / 2
             Dim Y As Double = (CurTile.RealPosition.Top + CurTile.RealPosition.Bottom) / 2
-            MainForm.ShowMapLocation(MainForm.ActiveMap.Window, X, Y)
+            Host.ShowMapLocation(Host.ActiveMap.Window, X, Y)
         End If
     End Sub
 End Class
