@@ -84,24 +84,11 @@ Friend Module HostNames
     End Property
 
     ''' <summary>
-    ''' The host's temporary folder (My.ML.TempPath), where the welcome screen's page lies.
+    ''' The host's temporary folder (Host.TempPath), where the welcome screen's page lies.
     ''' </summary>
     Friend ReadOnly Property PathTempApp As String
         Get
-            Return CStr(My.ML.TempPath)
-        End Get
-    End Property
-
-End Module
-
-''' <summary>
-''' cs.client
-''' </summary>
-Friend Module cs
-
-    Friend ReadOnly Property client As Object
-        Get
-            Return PublicClass
+            Return CStr(Host.TempPath)
         End Get
     End Property
 
@@ -173,24 +160,6 @@ Namespace Core
     Friend Module mCore
 
         Friend ReadOnly Property QuoCore As Object
-            Get
-                Return PublicClass
-            End Get
-        End Property
-
-    End Module
-
-End Namespace
-
-Namespace My
-
-    ''' <summary>
-    ''' My.ML
-    ''' </summary>
-    <HideModuleName()>
-    Friend Module MyHost
-
-        Friend ReadOnly Property ML As Object
             Get
                 Return PublicClass
             End Get

@@ -6,11 +6,11 @@ Partial Public Class cScript
 #Region "Data"
     Private Function DownloadTileShopData() As String
 
-        Dim BodyFile As String = cs.client.GetString("tileshop/" + cs.client.Settings.TileShop.Id + "/bodies.zip")
+        Dim BodyFile As String = Host.GetString("tileshop/" + Host.Settings.TileShop.Id + "/bodies.zip")
         ' An empty download returns "" without logging an error.
         If BodyFile <> "" Then
-            Dim TempFolder As String = cs.client.CacheFolder + cs.client.Settings.TileShop.Id + "\"
-            Dim Unzipped = cs.client.Zip.UnZip(BodyFile, TempFolder)
+            Dim TempFolder As String = Host.CacheFolder + Host.Settings.TileShop.Id + "\"
+            Dim Unzipped = Host.Zip.UnZip(BodyFile, TempFolder)
             Dim Files As String()
             If Unzipped = True Then
                 ' Only the folder's top level is checked, so files that sit only in subfolders
@@ -19,11 +19,11 @@ Partial Public Class cScript
                 If Files.Length > 0 Then
                     Return TempFolder
                 Else
-                    cs.client.ErrorString(cs.client.CurrentScript.Name, cs.client.CurrentScript.Build, "1973", "Tile shop data is empty", "Error", "No files found in the tile shop data", TempFolder, False)
+                    Host.ErrorString(Host.CurrentScript.Name, Host.CurrentScript.Build, "1973", "Tile shop data is empty", "Error", "No files found in the tile shop data", TempFolder, False)
                     Return ""
                 End If
             Else
-                cs.client.ErrorString(cs.client.CurrentScript.Name, cs.client.CurrentScript.Build, "1973", "Couldn't unzip the tile shop data", "Unzip", cs.client.Zip.LastError.Message, TempFolder, False)
+                Host.ErrorString(Host.CurrentScript.Name, Host.CurrentScript.Build, "1973", "Couldn't unzip the tile shop data", "Unzip", Host.Zip.LastError.Message, TempFolder, False)
                 Return ""
             End If
         End If
@@ -57,7 +57,7 @@ Partial Public Class cScript
             Next
             Return False
         Catch ex As Exception
-            cs.client.ErrorString(Me.Name, Me.Build, "1973", "Detect Hardware", "Error", ex.Message, "", False)
+            Host.ErrorString(Me.Name, Me.Build, "1973", "Detect Hardware", "Error", ex.Message, "", False)
             Return False
         End Try
     End Function
@@ -73,7 +73,7 @@ Partial Public Class cScript
                 Return ""
             End If
         Catch ex As Exception
-            cs.client.ErrorLog(Me.Name, Me.Build, "1973", "Does not have xml directory", "Error", ex.Message, Key, False)
+            Host.ErrorLog(Me.Name, Me.Build, "1973", "Does not have xml directory", "Error", ex.Message, Key, False)
             Return ""
         End Try
     End Function
@@ -81,19 +81,19 @@ Partial Public Class cScript
     Private Function ExpandCurrentFolder(ByVal FilePath As String, ByVal Folder As String) As String
         ' For "C:\a\b.txt", "{current}" becomes "C:\a".
         Folder = Folder.Replace("{current}", IO.Path.GetDirectoryName(FilePath))
-        Return cs.client.DirectoryExpand(Folder)
+        Return Host.DirectoryExpand(Folder)
     End Function
 
     Private Function ExpandFolder(ByVal Folder As String) As String
         ' Placeholders are replaced case-sensitively, so "{TempFolder}" needs its capitals while
         ' the others are lower case.
-        Folder = Folder.Replace("{TempFolder}", cs.client.TempFolder)
-        Folder = Folder.Replace("{profilefolder}", cs.client.ProfileFolder)
-        Folder = Folder.Replace("{inifolder}", cs.client.Settings.InifoldeR)
-        Folder = Folder.Replace("{installfolder}", cs.client.Settings.InstallFolder)
-        Folder = Folder.Replace("{datafolder}", cs.client.Settings.DataFolder)
-        Folder = Folder.Replace("{appfolder}", cs.client.AppFolder)
-        Return cs.client.DirectoryExpand(Folder)
+        Folder = Folder.Replace("{TempFolder}", Host.TempFolder)
+        Folder = Folder.Replace("{profilefolder}", Host.ProfileFolder)
+        Folder = Folder.Replace("{inifolder}", Host.Settings.InifoldeR)
+        Folder = Folder.Replace("{installfolder}", Host.Settings.InstallFolder)
+        Folder = Folder.Replace("{datafolder}", Host.Settings.DataFolder)
+        Folder = Folder.Replace("{appfolder}", Host.AppFolder)
+        Return Host.DirectoryExpand(Folder)
     End Function
 #End Region
 

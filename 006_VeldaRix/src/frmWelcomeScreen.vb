@@ -3,14 +3,14 @@ Public Class frmWelcomeScreen
     Public InstallerScriptFile As String = Nothing
 
     Private Sub frmWelcomeScreen_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Text = My.ML.Text(1412)
-        chkShowAtStartup.Text = My.ML.Text(1414)
-        btnClose.Text = My.ML.Text(231)
-        chkShowAtStartup.Checked = My.ML.Settings.ShowingWelcomeScreen
+        Text = Host.Text(1412)
+        chkShowAtStartup.Text = Host.Text(1414)
+        btnClose.Text = Host.Text(231)
+        chkShowAtStartup.Checked = Host.Settings.ShowingWelcomeScreen
 
         'Scriptpfad erzeugen und laden
-        Call My.ML.CallItem(Me)
-        WebBrowser1.Navigate(PathTempApp + My.ML.Settings.SCRIPT_WELCOME_SCREEN_PAGE)
+        Call Host.CallItem(Me)
+        WebBrowser1.Navigate(PathTempApp + Host.Settings.SCRIPT_WELCOME_SCREEN_PAGE)
     End Sub
 
     Private Sub frmWelcomeScreen_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
@@ -20,7 +20,7 @@ Public Class frmWelcomeScreen
     End Sub
 
     Private Sub chkShowAtStartup_CheckedChanged(sender As Object, e As EventArgs) Handles chkShowAtStartup.CheckedChanged
-        My.ML.Settings.ShowingWelcomeScreen = chkShowAtStartup.Checked
+        Host.Settings.ShowingWelcomeScreen = chkShowAtStartup.Checked
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
@@ -30,29 +30,29 @@ Public Class frmWelcomeScreen
     Private Sub WebBrowser1_Navigating(sender As Object, e As WebBrowserNavigatingEventArgs) Handles WebBrowser1.Navigating
         If InStr(1, e.Url.AbsoluteUri, "edit_script", CompareMethod.Text) > 0 Then
             e.Cancel = True
-            MessageBox.Show(My.ML.Text(1102), Script.Name() + My.ML.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
-            My.ML.Shell.SendKey(Chr(27))
+            MessageBox.Show(Host.Text(1102), Script.Name() + Host.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Host.Shell.SendKey(Chr(27))
             Me.DialogResult = Windows.Forms.DialogResult.Ignore
         End If
 
         If InStr(1, e.Url.AbsoluteUri, "run_script", CompareMethod.Text) > 0 Then
             e.Cancel = True
-            MessageBox.Show(My.ML.Text(1103), Script.Name() + My.ML.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
-            My.ML.Shell.SendKey(Chr(27))
+            MessageBox.Show(Host.Text(1103), Script.Name() + Host.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Host.Shell.SendKey(Chr(27))
             Me.DialogResult = Windows.Forms.DialogResult.Ignore
         End If
 
         If InStr(1, e.Url.AbsoluteUri, "open_about", CompareMethod.Text) > 0 Then
             e.Cancel = True
-            MessageBox.Show(My.ML.Text(1104), Script.Name() + My.ML.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
-            My.ML.Shell.SendKey(Chr(27))
+            MessageBox.Show(Host.Text(1104), Script.Name() + Host.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Host.Shell.SendKey(Chr(27))
             Me.DialogResult = Windows.Forms.DialogResult.Ignore
         End If
 
         If InStr(1, e.Url.AbsoluteUri, "open_settings", CompareMethod.Text) > 0 Then
             e.Cancel = True
-            MessageBox.Show(My.ML.Text(1105), Script.Name() + My.ML.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
-            My.ML.Shell.SendKey(Chr(27))
+            MessageBox.Show(Host.Text(1105), Script.Name() + Host.Text(1087), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Host.Shell.SendKey(Chr(27))
             Me.DialogResult = Windows.Forms.DialogResult.Ignore
         End If
 
@@ -60,7 +60,7 @@ Public Class frmWelcomeScreen
             e.Cancel = True
 
             Dim sScriptFileURL As String = e.Url.AbsoluteUri.ToUpper().Replace("SCRIPT_INSTALL@", "").ToLower()
-            InstallerScriptFile = My.ML.TempPath + System.IO.Path.GetFileName(sScriptFileURL)
+            InstallerScriptFile = Host.TempPath + System.IO.Path.GetFileName(sScriptFileURL)
 
             Try
                 If IO.File.Exists(InstallerScriptFile) Then
@@ -72,7 +72,7 @@ Public Class frmWelcomeScreen
             Dim hFileDl As WebFileDownloader = New WebFileDownloader()
             Dim sError As String = ""
             If (hFileDl.DownloadFileEx(sScriptFileURL, InstallerScriptFile, sError) = False) Then
-                My.ML.MsgBoxEx(Script.Name(), Script.Build(), vbCrLf, vbCrLf, vbCrLf, sError, sScriptFileURL, True)
+                Host.MsgBoxEx(Script.Name(), Script.Build(), vbCrLf, vbCrLf, vbCrLf, sError, sScriptFileURL, True)
                 Return
             End If
 
