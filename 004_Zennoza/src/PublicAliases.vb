@@ -8,9 +8,10 @@ Imports DravaRex
 
 ''' <summary>
 ''' The program has one cPublic instance, goPublic (created in QuoModules.modPublic as PublicVars), and one
-''' splash form. Its files reach the same instance under many names, and call many cPublic members without
-''' naming the instance. Each of those names is declared here once and returns the one instance, or hands the
-''' call on to it; no second instance is made.
+''' splash form. The files call it goPublic, except on the licence, activation and purchase lines, which still
+''' reach it under the other names in the region below; many files also call cPublic members without naming the
+''' instance. Each of those names is declared here once and returns the one instance, or hands the call on to it;
+''' no second instance is made.
 ''' </summary>
 Public Module modPublicAliases
 
