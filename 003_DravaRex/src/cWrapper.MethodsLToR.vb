@@ -34,10 +34,11 @@ Partial Public Class cWrapper
     ''' </summary>
     Public Function OpenGpx(ByVal Path As String, ByRef ErrEx As Exception) As gpx11.gpxType
         Dim bResult As gpx11.gpxType = Nothing
+        Dim fs As FileStream = Nothing
 
         Try
 
-            Dim fs As New FileStream(Path, FileMode.Open, FileAccess.Read)
+            fs = New FileStream(Path, FileMode.Open, FileAccess.Read)
 
             Dim ser As New XmlSerializer(GetType(gpx11.gpxType))
             bResult = DirectCast(ser.Deserialize(fs), gpx11.gpxType)
@@ -50,6 +51,10 @@ Partial Public Class cWrapper
 
             ErrEx = ex
             bResult = Nothing
+
+        Finally
+
+            If fs IsNot Nothing Then fs.Dispose()
 
         End Try
 
