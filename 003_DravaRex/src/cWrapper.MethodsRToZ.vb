@@ -22,12 +22,13 @@ Partial Public Class cWrapper
     Public Function SaveGpx(Gpx As gpxType, Path As String, ByRef ErrEx As Exception) As Boolean
 
         Dim valid As Boolean = False
+        Dim fs As FileStream = Nothing
 
         Try
 
             ' FileMode.Create overwrites an existing file, and FileShare.None keeps others from
             ' opening it while it is written.
-            Dim fs As New FileStream(Path, FileMode.Create, FileAccess.Write, FileShare.None)
+            fs = New FileStream(Path, FileMode.Create, FileAccess.Write, FileShare.None)
             Dim s As New XmlSerializer(GetType(gpxType))
             s.Serialize(fs, Gpx)
             fs.Flush()
@@ -42,6 +43,10 @@ Partial Public Class cWrapper
             ' ErrEx is set only on failure and keeps its old value when the save succeeds.
             ErrEx = ex
             valid = False
+
+        Finally
+
+            If fs IsNot Nothing Then fs.Dispose()
 
         End Try
 
