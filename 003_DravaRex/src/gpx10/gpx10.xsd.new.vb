@@ -53,7 +53,7 @@ Public Class gpxType
     ''' Deserializing overwrites it with the file's own value.
     ''' </summary>
     Public Sub New()
-        Me.versionField = "GPX_VERSION"
+        Me.versionField = "1.0"
     End Sub
     
     Public Property name() As String
