@@ -33,7 +33,7 @@ Partial Public Class cArea
         ' latitude and longitude, ye and xe as the largest. xs_sum and ys_sum end as the latitude
         ' and longitude totals.
         For Each Point As cPoint In Points
-            points_list += "[" + Point.Latitude.ToString + "," + Point.Longitude.ToString + "]" + ","
+            points_list += "[" + Point.Latitude.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + Point.Longitude.ToString(System.Globalization.CultureInfo.InvariantCulture) + "]" + ","
             ny = Math.Min(Point.Latitude, ny)
             xe = Math.Max(Point.Longitude, xe)
             ye = Math.Max(Point.Latitude, ye)
@@ -48,13 +48,13 @@ Partial Public Class cArea
         xs_sum = xs_sum / Math.Max(1, Points.Count)
         ys_sum = ys_sum / Math.Max(1, Points.Count)
 
-        Dim outline As String = "rgba(" + ColorToHex(mo_LineColor) + ")"
+        Dim outline As String = "'" + ColorToHex(mo_LineColor) + "'"
 
         ' Transparency 0..255 becomes opacity 1..0, so 0 gives 1, 51 gives 0.8 and 255 gives 0.
         ' The setter clamps the field, so the result stays in that range.
         Dim line_alpha As Single = CSng((255 - Me.mo_LineTransparency) / 255)
 
-        Dim fill As String = "rgba(" + ColorToHex(mo_FillColor) + ")"
+        Dim fill As String = "'" + ColorToHex(mo_FillColor) + "'"
 
         ' Fill transparency maps to opacity the same way as the line.
         Dim fill_alpha As Single = CSng((255 - Me.mo_FillTransparency) / 255)
@@ -69,17 +69,17 @@ Partial Public Class cArea
                         + mo_UniqueId.ToString + "," _
                         + points_list + "," _
                         + outline + "," _
-                        + line_alpha.ToString + "," _
+                        + line_alpha.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," _
                         + mo_LineWidth.ToString + "," _
                         + fill + "," _
-                        + fill_alpha.ToString + ");")
+                        + fill_alpha.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
 
         ' SouthWest gets the smallest latitude and longitude, NorthEast the largest.
-        scripts.Add("SouthWest(" + ny.ToString + "," + nx.ToString + ");")
-        scripts.Add("NorthEast(" + ye.ToString + "," + xe.ToString + ");")
+        scripts.Add("SouthWest(" + ny.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + nx.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
+        scripts.Add("NorthEast(" + ye.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + xe.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
         scripts.Add("AddBound();")
         scripts.Add("ZoomToBound();")
-        scripts.Add("SetCenter(" + xs_sum.ToString + "," + ys_sum.ToString + ");")
+        scripts.Add("SetCenter(" + xs_sum.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + ys_sum.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
 
         Return scripts
     End Function
