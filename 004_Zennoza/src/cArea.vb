@@ -474,6 +474,8 @@ Partial Public Class cArea
             Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
         End If
 
+        g.Dispose()
+
         ' Bounds take in the new point before it joins the list. Draw relies on those bounds for
         ' culling and the centred name.
         PrepareBounds(Point)
@@ -522,6 +524,8 @@ Partial Public Class cArea
             linePen.LineJoin = Drawing2D.LineJoin.Bevel
 
             g.DrawLine(linePen, x1, y1, MouseXpix, MouseYpix)
+
+            linePen.Dispose()
 
             Dim s As String = " " & goPublic.ConvertDistanceToString(distance, goPublic.Settings.DisplayDistanceId) & "   " & goPublic.ConvertDistanceToString(distanceSum, goPublic.Settings.DisplayDistanceId) & "   " & goPublic.ConvertBearingToString(bearing, 0)
             Dim textSize As SizeF = g.MeasureString(s, goPublic.FontRegular)
