@@ -61,25 +61,31 @@ Public Class cGridSettings
         ' FileMode.Create truncates any earlier file, so every save rewrites the whole layout.
         Dim fs As New IO.FileStream(fullFileName, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
         Dim xw As New Xml.XmlTextWriter(fs, System.Text.Encoding.Unicode)
-        xw.Formatting = Xml.Formatting.Indented
-        Dim oneCOlumn As DataGridViewColumn = Nothing
-        xw.WriteStartDocument()
-        xw.WriteStartElement("list")
-        ' The loop starts at 1, so column 0 never gets an entry and GetColumnValues returns
-        ' False for it.
-        For i = 1 To DGV.Columns.Count - 1
-            oneCOlumn = DGV.Columns(i)
-            xw.WriteStartElement(oneCOlumn.Name)
-            xw.WriteAttributeString("DisplayIndex", "", oneCOlumn.DisplayIndex.ToString)
-            xw.WriteAttributeString("Visible", "", oneCOlumn.Visible.ToString)
-            xw.WriteAttributeString("Width", "", oneCOlumn.Width.ToString)
+        Try
+            xw.Formatting = Xml.Formatting.Indented
+            Dim oneCOlumn As DataGridViewColumn = Nothing
+            xw.WriteStartDocument()
+            xw.WriteStartElement("list")
+            ' The loop starts at 1, so column 0 never gets an entry and GetColumnValues returns
+            ' False for it.
+            For i = 1 To DGV.Columns.Count - 1
+                oneCOlumn = DGV.Columns(i)
+                xw.WriteStartElement(oneCOlumn.Name)
+                xw.WriteAttributeString("DisplayIndex", "", oneCOlumn.DisplayIndex.ToString)
+                xw.WriteAttributeString("Visible", "", oneCOlumn.Visible.ToString)
+                xw.WriteAttributeString("Width", "", oneCOlumn.Width.ToString)
+                xw.WriteEndElement()
+            Next
             xw.WriteEndElement()
-        Next
-        xw.WriteEndElement()
-        xw.WriteEndDocument()
-        xw.Flush()
-        xw.Close()
-        fs.Close()
+            xw.WriteEndDocument()
+            xw.Flush()
+        Finally
+            Try
+                xw.Close()
+            Finally
+                fs.Close()
+            End Try
+        End Try
 
         ' The file is reloaded so later GetColumnValues calls read the layout just written.
         LoadDataGridSettings(DGV.Name)
