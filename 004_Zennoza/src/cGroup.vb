@@ -172,7 +172,7 @@ Imports DravaRex
         ' This compares the raw name without the "*" prefix, using culture-sensitive string
         ' comparison. A non-cGroup argument throws on the cast. A Nothing argument, or a Nothing
         ' name after Dispose, throws a NullReferenceException.
-        Return Me.mName.CompareTo(other.Name)
+        Return Me.mName.CompareTo(other.mName)
     End Function
 
     Public Overrides Function ToString() As String
