@@ -65,9 +65,9 @@ Public Class cLayer
         Dim CompObj As cLayer
         CompObj = CType(obj, cLayer)
         ' A sender that is not a cLayer throws InvalidCastException, and Nothing throws
-        ' NullReferenceException. This layer's bare m_Name is compared with the other layer's Name
-        ' property.
-        Return (m_Name.CompareTo(CompObj.Name))
+        ' NullReferenceException. This layer's bare m_Name is compared with the other layer's bare
+        ' m_Name.
+        Return (m_Name.CompareTo(CompObj.m_Name))
     End Function
 
     Public Overrides Function ToString() As String
