@@ -230,6 +230,7 @@ Public MustInherit Class cMap
             For C As Integer = 1 To xnList.Count
                 xnList.MoveNext()
                 xnList.Current.MoveToNextAttribute()
+                cN.Name = Nothing
                 cN.Key = xnList.Current.GetAttribute("Key", "")
                 xnList2 = xnList.Current.SelectChildren(XPathNodeType.Element)
                 For C2 As Integer = 1 To xnList2.Count
