@@ -468,6 +468,7 @@ Public Class cMapOSOS
         Dim pI As Bitmap
 
         Try
+            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(TileFileName))
             client.DownloadFile(Url, TileFileName)
             ' Expiry is skipped because the file was just written.
             pI = GetTileFromFile(TempPath, FileName, False)
