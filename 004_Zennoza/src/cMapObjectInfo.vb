@@ -7,7 +7,7 @@ Public Class cMapObjectInfo
 	Private mName As String = Nothing
 	Private mType As String = Nothing
 	Private mHasSegments As Boolean = Nothing
-	Private mIsSegment As String = Nothing
+	Private mIsSegment As Boolean = Nothing
 	Private mParentType As String = Nothing
 	Private mChildType As String = Nothing
 #End Region ' Private Variables
