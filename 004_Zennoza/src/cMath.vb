@@ -68,7 +68,7 @@ Public Class cMath
             Case 200
                 ret = UTM_to_WGS84deg(InX.ToString, InY.ToString, WgsX, WgsY)
             Case 201
-                ret = UTM_Custom_to_WGS84deg(Grid.UTM_North, "", CDbl(InX), CDbl(InY), WgsX, WgsY)
+                ret = ConvertToDouble(InX, InY, xGk, yGk) AndAlso UTM_Custom_to_WGS84deg(Grid.UTM_North, "", xGk, yGk, WgsX, WgsY)
             Case 300
                 If ConvertToDouble(InX, InY, xGk, yGk) Then
                     ret = GK5_to_WGS84deg(xGk, yGk, WgsX, WgsY)
@@ -382,6 +382,11 @@ Public Class cMath
             End Select
 
 
+            Do While fi.Contains("  ")
+                fi = fi.Replace("  ", " ")
+            Loop
+            fi = Trim(fi)
+
             ' Missing parts count as zero: one number is whole degrees, and two numbers are
             ' degrees and minutes.
             Dim xA() As String = Split(fi, " ", -1, CompareMethod.Binary)
@@ -445,8 +450,13 @@ Public Class cMath
             Dim OS2 As Double = f * 60
 
 
+            ' Minutes are cut to whole numbers before the carries, because their fraction has
+            ' already been turned into seconds.
+            OS = Int(OS)
+            OS2 = Round(OS2, 2)
+
             ' Seconds are carried before minutes so that a carry into the minutes can itself roll
-            ' over. For example, 15.9999999 gives 59.99964 s, which pushes minutes to about 61 and
+            ' over. For example, 15.9999999 gives 59.99964 s, which pushes minutes to 60 and
             ' then degrees to 16, written 16°00'0.00".
             If OS2 > 59.9999 Then
                 OS2 = 0
@@ -457,11 +467,6 @@ Public Class cMath
                 OS = 0
                 xM += 1
             End If
-
-            ' Minutes are cut to whole numbers only after the carries, because their fraction has
-            ' already been turned into seconds.
-            OS = Int(OS)
-            OS2 = Round(OS2, 2)
 
 
             Dim fn1 As String = CStr(xM)
@@ -665,6 +670,7 @@ Public Class cMath
         N = fa / Sqrt(1 - e2 * Sin(myFi) ^ 2)
         bw = Z1N / Cos(myFi) - N
 
+        zgk = bw
         LaxOUT = outLa
         FiixOUT = outFi
 
@@ -759,7 +765,7 @@ Public Class cMath
 
             e2 = (A_etr89 ^ 2 - B_etr89 ^ 2) / A_etr89 ^ 2          'eccentricity of reference ellipsoid, squared
             E6 = (A_etr89 ^ 2 - B_etr89 ^ 2) / B_etr89 ^ 2          '2nd eccentricity of reference ellipsoid, squared
-            N = a / Sqrt(1 - e2 * Sin(Fi) ^ 2)
+            N = a / Sqrt(1 - (a ^ 2 - b ^ 2) / a ^ 2 * Sin(Fi) ^ 2)
             X = (N + myHW) * Cos(Fi) * Cos(Bold)
             Y = (N + myHW) * Cos(Fi) * Sin(Bold)
             Z = (b ^ 2 / a ^ 2 * N + myHW) * Sin(Fi)
