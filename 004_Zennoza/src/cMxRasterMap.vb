@@ -454,14 +454,14 @@ Partial Public Class cMxRasterMap
                     'Read a Map Tile
                     Dim tmpTileName As String = reader.GetAttribute(_MapTileNodeName)
                     Dim tileKey As String = reader.GetAttribute(_mapGroupID)
-                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft))
-                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom))
-                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight))
-                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop))
-                    Dim MetersPerPixelX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelX))
-                    Dim MetersPerPixelY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelY))
-                    Dim RotationX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationX))
-                    Dim RotationY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationY))
+                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim MetersPerPixelX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelX), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim MetersPerPixelY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelY), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim RotationX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationX), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim RotationY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationY), System.Globalization.CultureInfo.InvariantCulture)
 
                     ' Only the last backslash-separated part of the group ID is used as the key
                     ' for the activation and subscription checks.
@@ -492,10 +492,10 @@ Partial Public Class cMxRasterMap
                 If (reader.Name = _SubtileNodeName) Then
                     'Read a SubTile
                     Dim tmpSubTileName As String = reader.GetAttribute(_MapTileNodeName)
-                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft))
-                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom))
-                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight))
-                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop))
+                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop), System.Globalization.CultureInfo.InvariantCulture)
                     Dim StreamPosition As Integer = Convert.ToInt32(reader.GetAttribute(_subtileNodeStreamPosition))
                     Dim StreamLength As Integer = Convert.ToInt32(reader.GetAttribute(_subtileNodeStreamLength))
 
@@ -588,8 +588,8 @@ Partial Public Class cMxRasterMap
 
         Try
             If mCopyrightImage IsNot Nothing Then
-                ' Only the images owned by the map are disposed here. The tile files stay open
-                ' until FreeHandles is called.
+                ' The images owned by the map are disposed here. The tile files are closed
+                ' below, before the tiles are dropped.
                 mCopyrightImage.Dispose()
                 mCopyrightImage = Nothing
             End If
@@ -601,6 +601,7 @@ Partial Public Class cMxRasterMap
 
             'Free up memory in the various draw subs
             UnloadTiles()
+            FreeHandles()
 
             mTiles.Clear()
 
@@ -786,6 +787,7 @@ Partial Public Class cMxRasterMap
     Public Overrides Sub DrawMapTilesLabels(ByVal g As System.Drawing.Graphics)
 
         Dim boxes As New List(Of System.Drawing.RectangleF)
+        Dim labelFont As New Drawing.Font("Arial", 10)
 
         Try
 
@@ -813,13 +815,13 @@ Partial Public Class cMxRasterMap
                 Dim BottomPx As Integer = 0
                 goPublic.MapScreenXYToPix(WindowX2, WindowY1, RightPx, BottomPx)
 
-                Dim textSize As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(tile.GetName).ToUpper, New Drawing.Font("Arial", 10))
+                Dim textSize As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(tile.GetName).ToUpper, labelFont)
                 ' The label is the tile name after the last backslash, without extension and in
                 ' upper case. For example, "maps\tile01.png" becomes "TILE01".
                 Dim slashIndex As Integer = tile.GetName.LastIndexOf("\")
 
                 If Not slashIndex = -1 Then
-                    textSize = g.MeasureString(Path.GetFileNameWithoutExtension(tile.GetName.Substring(slashIndex + 1)).ToUpper, New Drawing.Font("Arial", 10))
+                    textSize = g.MeasureString(Path.GetFileNameWithoutExtension(tile.GetName.Substring(slashIndex + 1)).ToUpper, labelFont)
                 End If
 
                 ' The label is centred on the tile's screen rectangle.
@@ -829,9 +831,9 @@ Partial Public Class cMxRasterMap
                 g.FillRectangle(Brushes.Yellow, x, y, textSize.Width, textSize.Height)
 
                 If Not slashIndex = -1 Then
-                    g.DrawString(Path.GetFileNameWithoutExtension(tile.GetName.Substring(slashIndex + 1)).ToUpper, New Drawing.Font("Arial", 10), Brushes.Red, New Point(x, y))
+                    g.DrawString(Path.GetFileNameWithoutExtension(tile.GetName.Substring(slashIndex + 1)).ToUpper, labelFont, Brushes.Red, New Point(x, y))
                 Else
-                    g.DrawString(Path.GetFileNameWithoutExtension(tile.GetName).ToUpper, New Drawing.Font("Arial", 10), Brushes.Red, New Point(x, y))
+                    g.DrawString(Path.GetFileNameWithoutExtension(tile.GetName).ToUpper, labelFont, Brushes.Red, New Point(x, y))
                 End If
 
                 ' Math.Abs keeps the width and height positive whichever way the corners convert.
@@ -850,6 +852,8 @@ Partial Public Class cMxRasterMap
         Catch ex As Exception
             goPublic.LogError(goPublic.Script.TypeName, goPublic.Script.CurrentMethod, "gsDataFileString", "", "", ex.Message, "", False)
         End Try
+
+        labelFont.Dispose()
 
     End Sub
 
