@@ -221,11 +221,11 @@ Public Class cMxRasterMap_v2 : Inherits cMap
         Me.mMxmFile = Me.DataFolder & Me.HeaderFile
 
         ' The mxt path is built from the lowercased mxm path, so "Area.MXM" yields "area.mxt". The
-        ' legend path below replaces only a lowercase ".mxm".
+        ' legend path below replaces ".mxm" in any letter case.
         Me.mMxtFile = Me.mMxmFile.ToLower
         Me.mMxtFile = Me.mMxtFile.Replace(".mxm", ".mxt")
 
-        Me.mMapLegendPath = Me.mMxmFile.Replace(".mxm", ".leg")
+        Me.mMapLegendPath = Replace(Me.mMxmFile, ".mxm", ".leg", 1, -1, CompareMethod.Text)
         Me.Key = ReadValueFromXml(xmlNav, "Key")                      'Kod mapy'
         ' The map counts as activated when the stored activation value for "Act" plus the key is
         ' not empty.
@@ -507,7 +507,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
             ' Tiles that are not activated are never read or drawn, even when they are on screen.
             If Not (mTile.Activated And mTile.Intersects(ScreenBorder)) Then Continue For
 
-            Dim cStream As Object = File.OpenRead(DataFolder & mTile.FileName)
+            Using cStream As FileStream = File.OpenRead(DataFolder & mTile.FileName)
 
             Dim FirstMxtIndex As Integer = Math.Max(mTile.FirstIndex, 0) '1. Mxt Index
             ' The sum is done in Long so FirstIndex plus PartCount cannot overflow Integer, and
@@ -535,7 +535,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 cStream.Seek(cMxt.Offset, SeekOrigin.Begin) 'Mxt Start
                 cStream.Read(BMPreadArray, 0, cMxt.Length)
 
-                Dim MxtBitMap As Bitmap = ByteArrayToImage(BMPreadArray)
+                Using MxtBitMap As Bitmap = ByteArrayToImage(BMPreadArray)
 
 
                 Dim TilePointX As Single = CType((cMxt.MinX - ScreenBorder.MinX) / ZoomFactor, Single)
@@ -556,6 +556,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 Dim TileRect As New Rectangle(0, 0, MxtBitMap.Width, MxtBitMap.Height)
 
                 g.DrawImage(MxtBitMap, PointsRect, TileRect, GraphicsUnit.Pixel, mImageAttributes)
+                End Using
 
                 ' While panning without smooth pan, the picture box is refreshed after every drawn
                 ' part.
@@ -564,6 +565,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 Drawn = True
 
             Next
+            End Using
 
         Next
 
@@ -596,10 +598,10 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 End If
             Next
 
-            Dim BrushFill As New SolidBrush(Color.FromArgb(100, 255, 0, 0))
-            Dim PenBorder As New Pen(Color.Black, 1)
+            Using BrushFill As New SolidBrush(Color.FromArgb(100, 255, 0, 0)), PenBorder As New Pen(Color.Black, 1)
             g.FillRectangles(BrushFill, VisibleTileAreas.ToArray)
             g.DrawRectangles(PenBorder, VisibleTileAreas.ToArray)
+            End Using
 
         Catch ex As Exception
 
@@ -627,13 +629,14 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                     Dim TileWidth As Single = CType(mTile.Width / ZoomFactor, Single)
                     Dim TileHeight As Single = CType(mTile.Height / ZoomCorr, Single)
 
-                    Dim TextSize As SizeF = g.MeasureString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName).ToUpper(), New Drawing.Font("bitstream vera sans", 10))
+                    Using LabelFont As New Drawing.Font("bitstream vera sans", 10)
+                    Dim TextSize As SizeF = g.MeasureString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName).ToUpper(), LabelFont)
 
                     ' Only the part after the last backslash is shown, upper-cased and without
                     ' extension.
                     Dim LastSlashPos As Integer = mTile.FileName.LastIndexOf("\")
                     If LastSlashPos <> -1 Then
-                        TextSize = g.MeasureString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName.Substring(LastSlashPos + 1)).ToUpper(), New Drawing.Font("bitstream vera sans", 10))
+                        TextSize = g.MeasureString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName.Substring(LastSlashPos + 1)).ToUpper(), LabelFont)
                     End If
 
                     ' The label is centred in the tile. A tile 200 px wide at x 50 with text 60 px
@@ -644,13 +647,15 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                     g.FillRectangle(Brushes.Yellow, LabelX, LabelY, TextSize.Width, TextSize.Height)
                     If Not LastSlashPos = -1 Then
 
-                        g.DrawString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName.Substring(LastSlashPos + 1)).ToUpper(), New Drawing.Font("bitstream vera sans", 10), Brushes.Red, New Point(LabelX, LabelY))
+                        g.DrawString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName.Substring(LastSlashPos + 1)).ToUpper(), LabelFont, Brushes.Red, New Point(LabelX, LabelY))
 
                     Else
 
-                        g.DrawString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName).ToUpper(), New Drawing.Font("bitstream vera sans", 10), Brushes.Red, New Point(LabelX, LabelY))
+                        g.DrawString(System.IO.Path.GetFileNameWithoutExtension(mTile.FileName).ToUpper(), LabelFont, Brushes.Red, New Point(LabelX, LabelY))
 
                     End If
+
+                    End Using
 
                     VisibleTileAreas.Add(New RectangleF(TilePointX, TilePointY, TileWidth, TileHeight))
                 End If
@@ -723,13 +728,13 @@ Public Class cMxRasterMap_v2 : Inherits cMap
     Public Overrides Function GetMapTileQmsPath(ByVal TileIndex As Integer) As String
         ' TileIndex must be within 0..Count-1; it is not checked here.
         Dim Mxm As cMxmTile = mMxmList(TileIndex)
-        Return DataFolder & "\Data\" & Mxm.FileName
+        Return DataFolder & Mxm.FileName
     End Function
 
     Public Overrides Function GetMapQmsPaths() As System.Collections.ArrayList
         Dim paths As New ArrayList
         For Each qms As cMxmTile In mMxmList
-            Dim path As String = DataFolder & "\Data\" & qms.FileName
+            Dim path As String = DataFolder & qms.FileName
             paths.Add(path)
         Next
         Return paths
@@ -824,7 +829,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
         ''' </summary>
         Private Sub Load()
             If Not IO.File.Exists(InFile) Then Throw New System.Exception(InFile & " was not found!")
-            Dim BinReadFile As New IO.BinaryReader(File.OpenRead(InFile))
+            Using BinReadFile As New IO.BinaryReader(File.OpenRead(InFile))
             Do Until BinReadFile.BaseStream.Position = BinReadFile.BaseStream.Length
                 Dim TileName As String = System.Text.Encoding.ASCII.GetString(BinReadFile.ReadBytes(128))
                 TileName = TileName.Substring(0, TileName.IndexOf(System.Convert.ToChar(0)))
@@ -837,6 +842,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 Dim mTile As New cMxmTile(TileName, MinX, MinY, MaxX, MaxY, FirstIndex, PartCount)
                 Me.Add(mTile)
             Loop
+            End Using
 
         End Sub
 
@@ -875,7 +881,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
         ''' </summary>
         Private Sub Load()
             If Not IO.File.Exists(InFile) Then Throw New System.Exception()
-            Dim BinReadFile As New IO.BinaryReader(File.OpenRead(InFile))
+            Using BinReadFile As New IO.BinaryReader(File.OpenRead(InFile))
             Do Until BinReadFile.BaseStream.Position = BinReadFile.BaseStream.Length
                 Dim MinX As Double = BinReadFile.ReadDouble
                 Dim MinY As Double = BinReadFile.ReadDouble
@@ -886,6 +892,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 Dim mMxt As New cMxtRecord(MinX, MinY, MaxX, MaxY, Offset, Length)
                 Me.Add(mMxt)
             Loop
+            End Using
 
         End Sub
     End Class
