@@ -840,7 +840,7 @@ Imports System.Drawing.Design
         ' Every occurrence of the delimiter is stripped from each field, so a split always yields
         ' exactly 13 fields.
         ConvertToTextLine = mName.Replace(Delimiter, "") & Delimiter _
-                         & mNote.Replace(Delimiter, "").Replace("~", ", ") & Delimiter _
+                         & mNote.Replace("~", ", ").Replace(Delimiter, "") & Delimiter _
                          & mUrl.Replace(Delimiter, "") & Delimiter _
                          & mLongitude.ToString.Replace(Delimiter, "") & Delimiter _
                          & mLatitude.ToString.Replace(Delimiter, "") & Delimiter _
@@ -939,12 +939,12 @@ Imports System.Drawing.Design
 #Region "GetGoogleMapScript"
     Public Function GetGoogleMapScripts() As ArrayList
         ' Latitude comes before longitude, the argument order google.maps.LatLng expects.
-        Dim LatLong As String = "" & Latitude.ToString & "," & Longitude.ToString & ""
+        Dim LatLong As String = "" & Latitude.ToString.Replace(oPublic.DecimalSeparator, ".") & "," & Longitude.ToString.Replace(oPublic.DecimalSeparator, ".") & ""
 
         Dim oScripts As New ArrayList
 
 
-        oScripts.Add("" & Latitude.ToString & "," & Longitude.ToString & "")
+        oScripts.Add("" & Latitude.ToString.Replace(oPublic.DecimalSeparator, ".") & "," & Longitude.ToString.Replace(oPublic.DecimalSeparator, ".") & "")
         ' The marker title is the escaped name followed directly by the escaped note.
         oScripts.Add("var LatLng = new google.maps.LatLng(" & LatLong & ");var Marker = new google.maps.Marker({position:LatLng,title:'" & EscapeJs(DisplayName) & "" & EscapeJs(DisplayNote) & "'});Marker.setMap(Map);")
         Return oScripts
