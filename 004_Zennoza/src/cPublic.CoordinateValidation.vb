@@ -146,7 +146,7 @@ Partial Public Class cPublic
                             iDMSX = Trim(Mid(iDMSX, 2))
                     End Select
                     'split DMS (original code)
-                    DMSparts = Split(iDMSX, " ")
+                    DMSparts = iDMSX.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
                     Select Case DMSparts.Length
                         Case Is < 1
                             ErrMsg = LonText & GetLanguageValue(236, "", "", "", "", "", "", "")
@@ -189,7 +189,7 @@ Partial Public Class cPublic
                             iDMSY = Trim(Mid(iDMSY, 2))
                     End Select
                     'split DMS (original code)
-                    DMSparts = Split(iDMSY, " ")
+                    DMSparts = iDMSY.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
                     Select Case DMSparts.Length
                         Case Is < 1
                             ErrMsg = LatText & GetLanguageValue(236, "", "", "", "", "", "", "")
@@ -234,7 +234,7 @@ Partial Public Class cPublic
                             iDDMX = Trim(Mid(iDDMX, 2))
                     End Select
                     'split DDM (original code)
-                    DDMparts = Split(iDDMX, " ")
+                    DDMparts = iDDMX.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
                     Select Case DDMparts.Length
                         Case Is < 1
                             ErrMsg = LonText & GetLanguageValue(236, "", "", "", "", "", "", "")
@@ -244,6 +244,9 @@ Partial Public Class cPublic
                             DegreeDDM = Val(DDMparts(0))
                             MinuteDDM = 0
                         Case 2
+                            DegreeDDM = Val(DDMparts(0))
+                            MinuteDDM = Val(DDMparts(1))
+                        Case Is > 2
                             DegreeDDM = Val(DDMparts(0))
                             MinuteDDM = Val(DDMparts(1))
                     End Select
@@ -264,7 +267,7 @@ Partial Public Class cPublic
                             iDDMY = Trim(Mid(iDDMY, 2))
                     End Select
                     'split DDM (original code)
-                    DDMparts = Split(iDDMY, " ")
+                    DDMparts = iDDMY.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
                     Select Case DDMparts.Length
                         Case Is < 1
                             ErrMsg = LatText & GetLanguageValue(236, "", "", "", "", "", "", "")
@@ -274,6 +277,9 @@ Partial Public Class cPublic
                             DegreeDDM = Val(DDMparts(0))
                             MinuteDDM = 0
                         Case 2
+                            DegreeDDM = Val(DDMparts(0))
+                            MinuteDDM = Val(DDMparts(1))
+                        Case Is > 2
                             DegreeDDM = Val(DDMparts(0))
                             MinuteDDM = Val(DDMparts(1))
                     End Select
