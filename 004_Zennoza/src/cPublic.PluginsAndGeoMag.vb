@@ -191,6 +191,7 @@ ReadGeoPDF:
 
         If System.IO.Directory.Exists(Settings.MapsFolder) Then
 
+            myFiles = Nothing
             Try
                 myFiles = System.IO.Directory.GetFiles(Settings.MapsFolder, StringDecoder.Decode(185616065 Xor 185619031), IO.SearchOption.TopDirectoryOnly)
             Catch ex As Exception
