@@ -167,11 +167,11 @@ Partial Public Class cPublic
 				VersionOK = True
 
 			Else
-				' Dots are removed from both versions before comparing. When the build sorts
+				' Both versions are compared part by part between the dots. When the build sorts
 				' before the map version, a message is shown, VersionOK stays False and the
 				' function returns 0.
-				Select Case mScript.Build.Replace(".", "")
-				Case Is < Map.Version.Replace(".", "") ' Quo je starší než mapa
+				Select Case CompareVersions(mScript.Build, Map.Version)
+				Case Is < 0 ' Quo je starší než mapa
 
 					System.Windows.Forms.MessageBox.Show("Map '" & Map.Name & "' is to be used with a later version of Quo.")
 
@@ -383,6 +383,25 @@ Partial Public Class cPublic
 			' told and nothing changed.
 			Return 0
 
+		End Function
+
+		Private Function CompareVersions(ByVal A As String, ByVal B As String) As Integer
+			Dim pa() As String = A.Split("."c)
+			Dim pb() As String = B.Split("."c)
+			For i As Integer = 0 To Math.Max(pa.Length, pb.Length) - 1
+				Dim sa As String = "0"
+				Dim sb As String = "0"
+				If i < pa.Length Then sa = pa(i).Trim()
+				If i < pb.Length Then sb = pb(i).Trim()
+				Dim na, nb, r As Integer
+				If Integer.TryParse(sa, na) AndAlso Integer.TryParse(sb, nb) Then
+					r = na.CompareTo(nb)
+				Else
+					r = String.CompareOrdinal(sa, sb)
+				End If
+				If r <> 0 Then Return r
+			Next
+			Return 0
 		End Function
 
 		Public Function UnloadMap(ByVal mKey As String, ByVal RecreateDisplayCrdSysMenu As Boolean, ByVal RedrawScr As Boolean) As Integer
