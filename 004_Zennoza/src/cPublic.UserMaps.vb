@@ -342,8 +342,9 @@ Partial Public Class cPublic
 		Dim dbFile As String = ApplicationDataFolder & "\UserMaps.dat"
 		If File.Exists(dbFile) = False Then Exit Sub
 
+		Dim dbStream As System.IO.FileStream = Nothing
 		Try
-			Dim dbStream As New System.IO.FileStream(dbFile, FileMode.Open, FileAccess.Read, FileShare.Read)
+			dbStream = New System.IO.FileStream(dbFile, FileMode.Open, FileAccess.Read, FileShare.Read)
 			Dim dbReader As New System.IO.BinaryReader(dbStream)
 			Dim txtTypeAndVersion As String = dbReader.ReadString()
 			' Any other header stops loading and does not touch the rest of the file.
@@ -370,6 +371,7 @@ Partial Public Class cPublic
 		Catch ex As Exception
 			' Maps read before the error stay in the list.
 			LogError(Script.ModuleName, Script.FunctionName, msModuleFileName, "OpenUserMaps", "", ex.Message, "", False)
+			If dbStream IsNot Nothing Then dbStream.Dispose()
 		End Try
 	End Sub
 
