@@ -82,6 +82,7 @@ Partial Public Class cPublic
 
             Catch ex As Exception
                 LogError(Script.ExProc, Script.ExCls, "cPublic", "RedrawScreen", "f(111)", ex.Message)
+                If gm IsNot Nothing Then gm.Dispose()
                 GoTo Catch1
             End Try
 
@@ -103,6 +104,7 @@ Partial Public Class cPublic
 
             Catch ex As Exception
                 LogError(Script.ExProc, Script.ExCls, "cPublic", "RedrawScreen", "f(112)", ex.Message)
+                gm.Dispose()
                 GoTo Catch1
             End Try
 
@@ -125,6 +127,7 @@ Partial Public Class cPublic
 
                 Catch ex As Exception
                     LogError(Script.ExProc, Script.ExCls, "cPublic", "RedrawScreen", "f(113)", ex.Message)
+                    gm.Dispose()
                     GoTo Catch1
                 End Try
             Else
@@ -266,6 +269,7 @@ Partial Public Class cPublic
                 gr1.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
             Catch ex As Exception
                 LogError(Script.ExProc, Script.ExCls, "cPublic", "RedrawScreen", "f(115)", ex.Message)
+                If gr1 IsNot Nothing Then gr1.Dispose()
                 GoTo Catch1
             End Try
 
@@ -319,6 +323,7 @@ Partial Public Class cPublic
                 gr2.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
             Catch ex As Exception
                 LogError(Script.ExProc, Script.ExCls, "cPublic", "RedrawScreen", "f(117)", ex.Message)
+                If gr2 IsNot Nothing Then gr2.Dispose()
                 GoTo Catch1
             End Try
 
@@ -370,6 +375,7 @@ Partial Public Class cPublic
 
             Catch ex As Exception
                 LogError(Script.ExProc, Script.ExCls, "cPublic", "RedrawScreen", "f(119)", ex.Message)
+                If gr3 IsNot Nothing Then gr3.Dispose()
                 GoTo Catch1
             End Try
             'draw screen from plugins markers 
@@ -406,6 +412,7 @@ Partial Public Class cPublic
             'create drawing graphics 
             gDrawing = Graphics.FromImage(Img.Drawing)
             gDrawing.Clear(Color.Transparent)
+            gDrawing.Dispose()
 
             gDrawing = Graphics.FromImage(Img.RealTime)
             gDrawing.Clear(Color.Transparent)
@@ -476,6 +483,11 @@ Partial Public Class cPublic
 Catch1:
         MessageBox.Show(GetLanguageValue(98), _
         CStr(Script.ExProc + GetLanguageValue(99)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+        If bShowGUI Then
+            frmMain.Cursor = Cursors.Default
+            SetInfoText("", True)
+        End If
 
         RedrawingScreen = False
         Return False
