@@ -97,7 +97,7 @@ Partial Public Class cPublic
       If System.IO.File.Exists(RedirectFilePath) = True Then
 
         'Get redirected folders
-        Dim f1 As New System.IO.StreamReader(RedirectFilePath)
+        Using f1 As New System.IO.StreamReader(RedirectFilePath)
         ' The file must hold five lines in this fixed order: maps, data, plugins, appdata, temp.
         ' "%APPLICATION%" is replaced by the startup folder, e.g. "%APPLICATION%\Maps" becomes the
         ' startup folder plus "\Maps". A file with fewer lines makes ReadLine return Nothing,
@@ -109,6 +109,7 @@ Partial Public Class cPublic
         RedirectTempFolder = f1.ReadLine.Replace("%APPLICATION%", ApplicationFolder())
         f1.Close()
         f1.Dispose()
+        End Using
 
         'Enable redirection
         RedirectEnabled = True
