@@ -137,7 +137,14 @@ Partial Public Class cPublic
         If Result = False Then GoTo ExitFunction
 
         'Write the files
-        Dim FileStream As New FileStream(SaveFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+        Dim FileStream As FileStream = Nothing
+        Try
+            FileStream = New FileStream(SaveFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+        Catch ex As Exception
+            LogError(Script.strQuo, Script.strWhere, "cPublic", "SaveProject", "Error_Save", ex.Message, "", True)
+            Result = False
+            GoTo ExitFunction 'Error, exit
+        End Try
 
         'Binary writer
         Dim Writer As New BinaryWriter(FileStream)
@@ -177,6 +184,7 @@ Partial Public Class cPublic
 
         Catch ex As Exception
             LogError(Script.strQuo, Script.strWhere, "cPublic", "SaveProject", "Error_SaveHeader", ex.Message, "", True)
+            CloseProjectWriter(Writer)
             Result = False
             GoTo ExitFunction 'Error, exit
         End Try
@@ -191,6 +199,7 @@ Partial Public Class cPublic
 
         Catch ex As Exception
             LogError(Script.strQuo, Script.strWhere, "cPublic", "SaveProject", "Error_SavePackage", ex.Message, "", True)
+            CloseProjectWriter(Writer)
             Result = False
             GoTo ExitFunction 'Error, exit
         End Try
@@ -229,9 +238,9 @@ Partial Public Class cPublic
 ExitFunction:
 
         'Add to recent projects list
-        If Result Then
-            ' This runs for every successful save, including selection and protected copies. Any
-            ' of them can become the recent entry and the project opened at startup.
+        If Result And SelectionOnly = False And AsProtected = False Then
+            ' This runs only for a full, unprotected save, so selection and protected copies do
+            ' not become the recent entry or the project opened at startup.
             AddToRecentFilesList(SaveFile)
             Settings.LastProjectAtStartup = SaveFile
         End If
@@ -272,7 +281,10 @@ ExitFunction:
 
         'Save the project into a stream/package
         ObjectsCount = GetProjectObjectsCount(i_Groups)
-        GroupsCount = i_Groups.Count
+        For Each Item As Object In i_Groups
+            Dim CountGroup As cGroup = TryCast(Item, cGroup)
+            If CountGroup IsNot Nothing AndAlso CountGroup.Copyright < 1 Then GroupsCount += 1
+        Next
 
         'Groups
         Dim NewGroups As ArrayList = i_Groups
@@ -379,6 +391,7 @@ ExitFunction:
 
         Catch ex As Exception
             LogError(Script.strQuo, Script.strWhere, "cPublic", "SaveProjectEx", "Error_SaveHeader", ex.Message, "", False)
+            CloseProjectWriter(Writer)
             Return False 'Error, exit
         End Try
 
@@ -391,6 +404,7 @@ ExitFunction:
 
         Catch ex As Exception
             LogError(Script.strQuo, Script.strWhere, "cPublic", "SaveProjectEx", "Error_SavePackage", ex.Message, "", False)
+            CloseProjectWriter(Writer)
             Return False 'Error, exit
         End Try
 
@@ -417,6 +431,17 @@ ExitFunction:
 
     End Function
 
+
+    ''' <summary>
+    ''' Closes a project file writer and its stream, ignoring errors
+    ''' </summary>
+    Private Sub CloseProjectWriter(ByVal Writer As BinaryWriter)
+        Try
+            Writer.Close()
+        Catch ex As Exception
+            'Error
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Prepare for import
