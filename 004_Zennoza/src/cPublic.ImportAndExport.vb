@@ -270,7 +270,7 @@ Partial Public Class cPublic
 		Settings.LastFolderImportQuo1x = Path.GetDirectoryName(FileDlg.FileName)			'remember last import folder
 		RefreshWindows()														' refresh map and windows
 		Group = Quo1x.ConvertToProject(FileDlg.FileName)
-		If Group Is Nothing Then Return
+		If Group Is Nothing Then GoTo Exit_Sub
 
 		i = Groups.Add(Group) ' insert new group into project
 
@@ -511,7 +511,14 @@ Exit_Sub:
 		Dim FrmGpsIE As New frmGpsImportExport
 		FrmGpsIE.IEType = "GpsWrite"										' export from Project to GPS
 		FrmGpsIE.TempGpxFile = TempGpxFile
-		If FrmGpsIE.ShowDialog(GetMainForm()) <> DialogResult.OK Then Return
+		If FrmGpsIE.ShowDialog(GetMainForm()) <> DialogResult.OK Then
+			FrmGpsIE.Dispose()
+			Try
+				If File.Exists(TempGpxFile) Then File.Delete(TempGpxFile)
+			Catch ex As Exception
+			End Try
+			Return
+		End If
 
 		Dim IE_Code As String
 		Dim chkWpts As Boolean
