@@ -29,18 +29,21 @@ Partial Public Class cPublic
         Dim TempGpxFile As String = System.IO.Path.GetTempFileName
         Dim FileName As String
         Dim gpsBabelCode As cPublic.sImportExport
+        Dim MyXmlStream As System.IO.FileStream = Nothing
         Try
             ' FileMode.Create overwrites the empty file made by GetTempFileName. The stream is
             ' flushed and closed before conversion so the converter reads the complete GPX.
-            Dim MyXmlStream As New System.IO.FileStream(TempGpxFile, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
+            MyXmlStream = New System.IO.FileStream(TempGpxFile, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
             Dim MyXmlSerializer As New Serialization.XmlSerializer(GetType(DravaRex.gpx11.gpxType))
             'zapis gpx xml
             MyXmlSerializer.Serialize(MyXmlStream, Gpx)
             MyXmlStream.Flush()
             MyXmlStream.Close()
         Catch ex As Exception
+            If MyXmlStream IsNot Nothing Then MyXmlStream.Close()
             LogError(Script.xtQuoConnect, Script.FunctionName, "cPublic", "ExportToFileEx", "Serialize", ex.Message, "", False)
-            Return -1
+            Ret = -1
+            GoTo ExitFunction
         End Try
 
 
@@ -106,16 +109,19 @@ ExitFunction:
         Dim Ret As Integer = 2
         'vytvořit novy dočasný gpx soubor
         Dim TempGpxFile As String = System.IO.Path.GetTempFileName
+        Dim MyXmlStream As System.IO.FileStream = Nothing
         Try
-            Dim MyXmlStream As New System.IO.FileStream(TempGpxFile, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
+            MyXmlStream = New System.IO.FileStream(TempGpxFile, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
             Dim MyXmlSerializer As New Serialization.XmlSerializer(GetType(DravaRex.gpx11.gpxType))
             'zapis gpx xml
             MyXmlSerializer.Serialize(MyXmlStream, Gpx)
             MyXmlStream.Flush()
             MyXmlStream.Close()
         Catch ex As Exception
+            If MyXmlStream IsNot Nothing Then MyXmlStream.Close()
             LogError(Script.xtQuoConnect, Script.FunctionName, "cPublic", "ExportToGpsEx", "Serialize", ex.Message, "", False)
-            Return -1
+            Ret = -1
+            GoTo ExitFunction
         End Try
 
         'nasatavit parametry pro export
