@@ -157,6 +157,7 @@ Partial Public Class cPublic
         ' FileMode.Create overwrites any existing file at Path.
         Dim FileStream As New FileStream(Path, FileMode.Create, FileAccess.Write)
         Dim BinWriter As New BinaryWriter(FileStream)
+        Try
 
         BinWriter.Write(ProjectArray.Count)
 
@@ -167,15 +168,18 @@ Partial Public Class cPublic
         Next
 
         BinWriter.Flush()
+        Finally
         BinWriter.Close()
         FileStream.Close()
         FileStream.Dispose()
+        End Try
     End Sub
 
     Public Function FileToProject(Path As String, Build As Integer) As ArrayList
         Dim PArray As New ArrayList
         Dim Buffer As New FileStream(Path, FileMode.Open, FileAccess.Read)
         Dim BinReader As New BinaryReader(Buffer)
+        Try
 
         Dim ProjectCount As Integer = BinReader.ReadInt32()
         For p = 0 To ProjectCount - 1
@@ -184,9 +188,11 @@ Partial Public Class cPublic
             PArray.Add(Group)
         Next
 
+        Finally
         BinReader.Close()
         Buffer.Close()
         Buffer.Dispose()
+        End Try
 
         FileToProject = PArray
     End Function
