@@ -47,10 +47,10 @@ Partial Public Class cPublic
         End Select
 
         ' sestav commandline for gpsbabel
-        Dim CommandLine As String = "-w"
+        Dim CommandLine As String = ""
 
-        If IEType.WptW = True Then CommandLine &= " -t"
-        If IEType.TrkW = True Then CommandLine &= " -T"
+        If IEType.WptW = True Then CommandLine &= " -w"
+        If IEType.TrkW = True Then CommandLine &= " -t"
         If IEType.RteW = True Then CommandLine &= " -r"
 
         ' The paths are quoted so that spaces in them stay within a single argument.
@@ -76,11 +76,13 @@ Partial Public Class cPublic
         Dim SI As System.IO.StreamWriter
         Dim SO As System.IO.StreamReader
         Dim SE As System.IO.StreamReader
+        Dim ErrTask As System.Threading.Tasks.Task(Of String) = Nothing
         Try
             SI = Proces.StandardInput
             SI.AutoFlush = True
             SO = Proces.StandardOutput
             SE = Proces.StandardError
+            ErrTask = SE.ReadToEndAsync()
         Catch ex As Exception
             LogError(Script.ProgramName, Script.ProgramVersion, ModuleName, "GpsBabelConvertFromGpx", "Gpsbabel", ex.Message, "", True)
             GpsBabelConvertFromGpx = False
@@ -102,7 +104,7 @@ Partial Public Class cPublic
 
         Dim output_error As String = ""
         Try
-            output_error = Trim(SE.ReadToEnd())
+            output_error = Trim(ErrTask.Result)
 
         Catch ex As Exception
             LogError(Script.ProgramName, Script.ProgramVersion, ModuleName, "GpsBabelConvertFromGpx", "Gpsbabel", ex.Message, "", True)
