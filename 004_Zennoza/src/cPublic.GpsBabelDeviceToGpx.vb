@@ -94,8 +94,10 @@ Partial Public Class cPublic
         If ShowGUI = True Then Progress.Value = 2
         '
         Dim Output As String = ""
+        Dim ErrorReader As System.Threading.Tasks.Task(Of String) = Nothing
         Try
             '
+            ErrorReader = StreamError.ReadToEndAsync()
             Output = Trim(StreamOut.ReadToEnd)
             '
         Catch ex As Exception
@@ -108,7 +110,7 @@ Partial Public Class cPublic
         '
         Dim [Error] As String = ""
         Try
-            [Error] = Trim(StreamError.ReadToEnd)
+            [Error] = Trim(ErrorReader.Result)
         Catch ex As Exception
             LogError(Script.Name, Script.GetType.Name, "GPSBabelGpsDeviceToGpx", "", "", ex.Message, , ShowGUI)
             Result = Nothing
@@ -169,9 +171,8 @@ Partial Public Class cPublic
         Dim Memory As MemoryStream = Nothing
         '
         Try
-            ' ASCIIEncoding turns every non-ASCII character into '?', so the text is parsed as
-            ' plain ASCII.
-            Dim text As New ASCIIEncoding
+            ' The text is encoded as UTF-8 so that non-ASCII characters are kept.
+            Dim text As New UTF8Encoding(False)
             Dim bytes As Byte() = text.GetBytes(Output)
             Memory = New MemoryStream(bytes)
         Catch ex As Exception
