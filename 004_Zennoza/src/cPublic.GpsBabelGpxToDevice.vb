@@ -36,6 +36,8 @@ Partial Public Class cPublic
         Dim mystreamr, myerrorsr As StreamReader
         Dim text As String
         Dim errortext As String
+        Dim errortask As Threading.Tasks.Task(Of String) = Nothing
+        Dim failed As Boolean = False
 
         Try
             p.StartInfo.FileName = ApplicationFolder() & "pgm\gpsbabel.exe"
@@ -60,37 +62,42 @@ Partial Public Class cPublic
             mystreamw.AutoFlush = True
             mystreamr = p.StandardOutput()
             myerrorsr = p.StandardError()
+            errortask = myerrorsr.ReadToEndAsync()
         Catch ex As Exception
             LogError(CStr(Script.Name), CStr(Script.Version), "GpsBabelGpxToGpsDevice", "Parameters", "Streams", ex.Message, "", True)
             b1 = False
-            GoTo Cleanup
+            failed = True
+            GoTo KillAndClose
         End Try
 
         If ShowGUI Then Progress.Value = 2
 
         text = ""
         Try
-            ' Standard output is read to the end first, then standard error.
+            ' Standard error is read in the background while standard output is read to the end.
             text = Trim(mystreamr.ReadToEnd)
         Catch ex As Exception
             LogError(CStr(Script.Name), CStr(Script.Version), "GpsBabelGpxToGpsDevice", "Parameters", "StandardOutput", ex.Message, "", True)
             b1 = False
-            GoTo Cleanup
+            failed = True
+            GoTo KillAndClose
         End Try
 
         If ShowGUI Then Progress.Value = 3
 
         errortext = ""
         Try
-            errortext = Trim(myerrorsr.ReadToEnd)
+            errortext = Trim(errortask.Result)
         Catch ex As Exception
             LogError(CStr(Script.Name), CStr(Script.Version), "GpsBabelGpxToGpsDevice", "Parameters", "StandardError", ex.Message, "", True)
             b1 = False
-            GoTo Cleanup
+            failed = True
+            GoTo KillAndClose
         End Try
 
         If ShowGUI Then Progress.Value = 4
 
+KillAndClose:
         Try
             ' Kill runs only if the process is still running after both streams were read.
             If Not p.HasExited Then p.Kill()
@@ -101,9 +108,9 @@ Partial Public Class cPublic
         If ShowGUI Then Progress.Value = 5
 
         Try
-            mystreamw.Close()
-            mystreamr.Close()
-            myerrorsr.Close()
+            If mystreamw IsNot Nothing Then mystreamw.Close()
+            If mystreamr IsNot Nothing Then mystreamr.Close()
+            If myerrorsr IsNot Nothing Then myerrorsr.Close()
             p.Close()
             p.Dispose()
         Catch ex As Exception
@@ -111,6 +118,7 @@ Partial Public Class cPublic
         End Try
 
         If ShowGUI Then Progress.Value = 6
+        If failed Then GoTo Cleanup
 
         ' Success is judged only by standard error: any text there, even a warning, shows an error
         ' box and returns False.
