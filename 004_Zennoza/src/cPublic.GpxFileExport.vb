@@ -295,11 +295,12 @@ Partial Public Class cPublic
         Try
 
             ' serialize xml
-            Dim saveFile As New FileStream(GpxFile, FileMode.Create, FileAccess.Write, FileShare.Read)
-            Dim s As New XmlSerializer(GetType(gpx11.gpxType))
-            s.Serialize(saveFile, gpx)
-            saveFile.Flush()
-            saveFile.Close()
+            Using saveFile As New FileStream(GpxFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+                Dim s As New XmlSerializer(GetType(gpx11.gpxType))
+                s.Serialize(saveFile, gpx)
+                saveFile.Flush()
+                saveFile.Close()
+            End Using
 
             ' success
             Success = True
