@@ -134,7 +134,7 @@ Partial Public Class cPublic
 
                   If Not Dirs Is Nothing Then
                      For j As Integer = 0 To Dirs.Length - 1
-                        Select Case Dirs(j).ToUpper.Replace(Drives(i), "")
+                        Select Case Path.GetFileName(Dirs(j)).ToUpper
                            Case "ROUTES", "WAYPTS", "TRACKS"
                               MagellanCount += 1
                         End Select
