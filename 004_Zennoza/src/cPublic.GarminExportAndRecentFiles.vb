@@ -120,7 +120,7 @@ exitfunction:
             Dim FileName As String = ApplicationDataFolder() + ""
             Dim Record As String = ""
             If File.Exists(FileName) Then
-                Dim rdr As StreamReader = New StreamReader(FileName)
+                Using rdr As StreamReader = New StreamReader(FileName)
                 Do While rdr.Peek <> -1
                     Record = Trim(rdr.ReadLine)
                     ' Blank lines and files that no longer exist are dropped while loading.
@@ -130,6 +130,7 @@ exitfunction:
                 Loop
                 rdr.Close()
                 rdr.Dispose()
+                End Using
             End If
         Catch ex As Exception
             LogError(Script.GetCurrentMethod, Script.GetCurrentModule, "", "", "", ex.Message, "", False)
@@ -140,8 +141,8 @@ exitfunction:
     Public Sub SaveRecentFiles()
         Try
             Dim FileName As String = ApplicationDataFolder() + ""
-            Dim fs As FileStream = New FileStream(FileName, FileMode.Create, FileAccess.Write, FileShare.Read)
-            Dim wrtr As StreamWriter = New StreamWriter(fs)
+            Using fs As FileStream = New FileStream(FileName, FileMode.Create, FileAccess.Write, FileShare.Read)
+            Using wrtr As StreamWriter = New StreamWriter(fs)
             For i As Integer = 0 To RecentFiles.Count - 1
                 wrtr.WriteLine(RecentFiles(i))
             Next i
@@ -150,6 +151,8 @@ exitfunction:
             wrtr.Dispose()
             fs.Close()
             fs.Dispose()
+            End Using
+            End Using
         Catch ex As Exception
             LogError(Script.GetCurrentMethod, Script.GetCurrentModule, "", "", "", ex.Message, "", False)
         End Try
