@@ -336,6 +336,8 @@ Partial Public Class cPublic
         End If
 
 loc_Exit:
+        If SR IsNot Nothing Then SR.Dispose()
+        If FS IsNot Nothing Then FS.Dispose()
         ' The warning is shown on every failed import, whichever step failed.
         If bResult = False Or iLineNum > 0 Then
             MessageBox.Show(GetLanguageValue(426, "", "", "", "", "", "", ""), Me.Script.sProgramName + GetLanguageValue(422, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
