@@ -21,7 +21,7 @@ Partial Public Class cPublic
 
             Dim FS As New IO.FileStream(FilePath, FileMode.Open, FileAccess.Read)
 
-            ReDim ImageBytes(CInt(FS.Length))
+            ReDim ImageBytes(CInt(FS.Length) - 1)
             FS.Read(ImageBytes, 0, ImageBytes.Length)
             FS.Close()
             FS.Dispose()
