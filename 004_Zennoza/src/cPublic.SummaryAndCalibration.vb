@@ -65,9 +65,9 @@ Partial Public Class cPublic
         Str = Str.Replace(X8AfXyTGPNokLBlrSGo.wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(1231725358 << 2 Xor 631902902), GetLanguageValue(787, "", "", "", "", "", "", ""))
         Str = Str.Replace(X8AfXyTGPNokLBlrSGo.wgIx34TnjtEvNLqQiUe.XUpTpGVnrT(-(1136814687) Xor -1136850045), GetLanguageValue(788, "", "", "", "", "", "", ""))
 
-        Dim HighestAltitude As Double = 1000000000000.0
+        Dim HighestAltitude As Double = -1000000000000.0
 
-        Dim LowestAltitude As Double = -1000000000000.0
+        Dim LowestAltitude As Double = 1000000000000.0
 
         Dim CumulativeAltitude As Double = 0
 
@@ -91,9 +91,9 @@ Partial Public Class cPublic
             If P.AltitudeDifference > 0 Then Ascent += P.AltitudeDifference
             If P.AltitudeDifference < 0 Then Descent += P.AltitudeDifference
 
-            If P.Altitude < HighestAltitude Then HighestAltitude = P.Altitude
+            If P.Altitude > HighestAltitude Then HighestAltitude = P.Altitude
 
-            If P.Altitude > LowestAltitude Then LowestAltitude = P.Altitude
+            If P.Altitude < LowestAltitude Then LowestAltitude = P.Altitude
 
             CumulativeAltitude += P.Altitude
 
