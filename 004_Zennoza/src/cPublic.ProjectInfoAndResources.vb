@@ -122,10 +122,11 @@ Partial Public Class cPublic
                 If File.Exists(tmpInfoFile) Then File.Delete(tmpInfoFile)
             Catch ex As Exception
             End Try
-            Dim swriter As StreamWriter = New StreamWriter(tmpInfoFile)
-            swriter.Write(tmpBuffer)
-            swriter.Flush()
-            swriter.Close()
+            Using swriter As StreamWriter = New StreamWriter(tmpInfoFile)
+                swriter.Write(tmpBuffer)
+                swriter.Flush()
+                swriter.Close()
+            End Using
         Catch ex As Exception
             LogError(CStr(Script.ModuleName), CStr(Script.ProcedureName), "cPublic", "ShowProjectInfo", "2", ex.Message, "", True)
             ' An empty path tells the code below to skip the browser. The cursor, progress bar and
@@ -207,7 +208,12 @@ Partial Public Class cPublic
                 Dim fs As FileStream = New System.IO.FileStream(adPath, FileMode.Create, FileAccess.Write, FileShare.Read)
                 ' ReadWriteStream closes both the resource stream and the file stream when it
                 ' succeeds.
-                ReadWriteStream(br, fs)
+                If ReadWriteStream(br, fs) = False Then
+                    fs.Dispose()
+                    If br IsNot Nothing Then br.Dispose()
+                    File.Delete(adPath)
+                    Return False
+                End If
             End If
             Return True
         Catch ex As Exception
