@@ -344,8 +344,9 @@ Partial Public Class cPublic
     End Function
 
     ''' <summary>
-    ''' Rotates the image by Bearing degrees about its centre onto a transparent bitmap twice as
-    ''' wide and twice as high, so any angle fits without clipping. The caller owns and must dispose
+    ''' Rotates the image by Bearing degrees about its centre onto a transparent bitmap at least twice
+    ''' as wide and twice as high, and at least as large as the image diagonal in both directions, so
+    ''' any angle fits without clipping. The caller owns and must dispose
     ''' the returned bitmap. A zero-sized input makes the Bitmap constructor throw.
     ''' </summary>
     Public Function RotateImage(ByVal InputImage As Image, ByVal Bearing As Double) As Image
@@ -358,7 +359,7 @@ Partial Public Class cPublic
         ' Angle of that diagonal. For a 100x50 image this is Atan(0.5), about 0.464 rad.
         Dim radians As Single = System.Math.Atan(h / w)
 
-        Dim newImage As Bitmap = New Bitmap(InputImage.Width * 2, InputImage.Height * 2, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
+        Dim newImage As Bitmap = New Bitmap(System.Math.Max(InputImage.Width * 2, CInt(System.Math.Ceiling(hypotenuse * 2))), System.Math.Max(InputImage.Height * 2, CInt(System.Math.Ceiling(hypotenuse * 2))), System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
         Dim g As Graphics = Graphics.FromImage(newImage)
         g.Clear(Color.Transparent)
 
@@ -373,8 +374,8 @@ Partial Public Class cPublic
         Dim aX As Single = System.Math.Cos(finalRadians) * hypotenuse
         Dim aY As Single = System.Math.Sin(finalRadians) * hypotenuse
 
-        ' Worked example: 100x50 at bearing 0 gives a 200x100 canvas, aX=50 and aY=25, so the
-        ' top-left lands at (50,25) and the image is centred at (100,50).
+        ' Worked example: 100x50 at bearing 0 gives a 200x112 canvas, aX=50 and aY=25, so the
+        ' top-left lands at (50,31) and the image is centred at (100,56).
         cX -= aX
         cY -= aY
 
