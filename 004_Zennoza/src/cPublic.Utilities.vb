@@ -145,12 +145,13 @@ Partial Public Class cPublic
 
     Public Function ByteArrayToFile(ByVal Path As String, ByVal ByteArray As Byte()) As Boolean
         Try
-            Dim Stream As New System.IO.FileStream(Path, IO.FileMode.Create, IO.FileAccess.ReadWrite, IO.FileShare.Read)
+            Using Stream As New System.IO.FileStream(Path, IO.FileMode.Create, IO.FileAccess.ReadWrite, IO.FileShare.Read)
 
-            Stream.Write(ByteArray, 0, ByteArray.Length)
-            Stream.Flush()
-            Stream.Close()
-            Stream.Dispose()
+                Stream.Write(ByteArray, 0, ByteArray.Length)
+                Stream.Flush()
+                Stream.Close()
+                Stream.Dispose()
+            End Using
 
             Return True
         Catch ex As Exception
@@ -193,9 +194,6 @@ Partial Public Class cPublic
             Stream.Write(Data, 0, Data.Length)
 
             Dim Result As Image = Image.FromStream(Stream)
-
-            Stream.Close()
-            Stream.Dispose()
 
             Return Result
 
