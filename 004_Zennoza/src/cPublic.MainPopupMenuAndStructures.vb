@@ -89,6 +89,7 @@ Partial Public Class cPublic
             txt = txt.Replace("***LON***", lon3.ToString.Replace(DecimalSeparator, ".").Replace(",", "."))
             txt = txt.Replace("***DIS***", dis.ToString.Replace(DecimalSeparator, "."))
             txt = txt.Replace("***CRDSYS***", MapScreen.DisplayCrdSysId.ToString)
+            Clipboard.SetText(txt)
             SetMouseCursor(Cursors.Default)
          Case "ViewAreaToGoogleEarth"
             SetMouseCursor(Cursors.WaitCursor)
@@ -102,7 +103,8 @@ Partial Public Class cPublic
             WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, lat1 - (w / 2), lon1 - (h / 2), lat2, lon2)
             WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, lat1 + (w / 2), lon1 + (h / 2), lat3, lon3)
             Dim s As New ArrayList
-            s.Add("ZoomToArea(" & lon2.ToString & ", " & lat2.ToString & ", " & lon3.ToString & ", " & lat3.ToString & ")")
+            Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+            s.Add("ZoomToArea(" & lon2.ToString(inv) & ", " & lat2.ToString(inv) & ", " & lon3.ToString(inv) & ", " & lat3.ToString(inv) & ")")
             ' Visibility is checked before ShowInGoogleEarth may open the pane, so a marker is
             ' only added when the pane was already showing.
             If frmMain.fGoogleMaps.Visible Then
@@ -113,7 +115,7 @@ Partial Public Class cPublic
                yy = goPublic.MapScreen.Y2 - m2.Y * (goPublic.MapScreen.ZoomFactor / goPublic.MapScreen.ZoomCorrectionY)
                lat = 0 : lon = 0
                goPublic.WorldConverter.MathConvert(goPublic.MapScreen.CrdSysId, KoordinatniIndexi.WGS84, xx, yy, lon, lat)
-               s.Add("SetMarker(" & lat.ToString & ", " & lon.ToString & ")")
+               s.Add("SetMarker(" & lat.ToString(inv) & ", " & lon.ToString(inv) & ")")
             End If
             ' Awaiting keeps the wait cursor and info text until the scripts are handed over.
             Await ShowInGoogleEarth(s)
