@@ -26,7 +26,7 @@ Partial Public Class cPublic
             ' Only the body is URL-encoded; Recipient and Subject go into the mailto address as
             ' given. False means the shell could not start a handler, and the user has already
             ' seen the error box.
-            psi.FileName = "mailto:" & Recipient & "?Subject=" & Subject & "&Body=" & System.Web.HttpUtility.UrlEncode(Message)
+            psi.FileName = "mailto:" & Recipient & "?Subject=" & Subject & "&Body=" & System.Uri.EscapeDataString(Message)
             System.Diagnostics.Process.Start(psi)
             Return True
         Catch ex As Exception
@@ -75,15 +75,18 @@ Partial Public Class cPublic
             ' TemporaryFolder is joined without a separator, so it must end in one. For example,
             ' "C:\Temp\" and "a.zip" give "C:\Temp\a.zip". A file already there is deleted first,
             ' and any failure returns "".
-            Dim FileName As String = Me.TemporaryFolder & IO.Path.GetFileName(Url)
+            Dim FileName As String = Me.TemporaryFolder & IO.Path.GetFileName(Url.Split("?"c, "#"c)(0))
             If IO.File.Exists(FileName) Then IO.File.Delete(FileName)
             Dim oWebClient As New System.Net.WebClient()
+            Try
 
-            Dim ProxySettings As System.Net.WebProxy = Me.GetProxy
-            If Not ProxySettings Is Nothing Then oWebClient.Proxy = ProxySettings
+                Dim ProxySettings As System.Net.WebProxy = Me.GetProxy
+                If Not ProxySettings Is Nothing Then oWebClient.Proxy = ProxySettings
 
-            oWebClient.DownloadFile(Url, FileName)
-            oWebClient.Dispose()
+                oWebClient.DownloadFile(Url, FileName)
+            Finally
+                oWebClient.Dispose()
+            End Try
             oWebClient = Nothing
             Return FileName
 
