@@ -172,7 +172,7 @@ Partial Public Class cPublic
     ''' </summary>
     Public Function GetCustomZoomFactor(ByVal CoordSysId As Integer, ByVal CurrFactor As Double) As Double
         'Get the closest zoomfactor  
-        Dim newFactor As Double
+        Dim newFactor As Double = CurrFactor
         Dim minRange As Double = -1
         Dim maxRange As Double = -1
         Dim Factor As Double = -1
@@ -335,7 +335,8 @@ FoundRange:
         Dim mY As Double
         Dim X As String = ""
         Dim Y As String = ""
-        MapScreenPixToXY(MapScreen.Xc, MapScreen.Yc, mX, mY)
+        mX = MapScreen.Xc
+        mY = MapScreen.Yc
         WorldConverter.DisplayConvert(MapScreen.CrdSysId, MapScreen.DisplayCrdSysId, mX, mY, X, Y)
         CalculateMapScreenCoordinates()
         CopyCoordinateToClipboard(X, Y)
