@@ -19,9 +19,9 @@ Partial Public Class cPublic
         End If
 
         Dim dlg As New frmImportFromQmxt
-        If Not dlg.Init(qmxtPath) Then GoTo end2
+        If Not dlg.Init(qmxtPath) Then dlg.Dispose() : GoTo end2
 
-        If dlg.ShowDialog(GetMainForm) <> Windows.Forms.DialogResult.OK Then GoTo end2
+        If dlg.ShowDialog(GetMainForm) <> Windows.Forms.DialogResult.OK Then dlg.Dispose() : GoTo end2
         SetMouseCursor(Cursors.WaitCursor)
         SetInfoText(GetLanguageValue(580))
 
