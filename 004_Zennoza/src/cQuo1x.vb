@@ -843,8 +843,8 @@ Public Class cQuo1x
 
                 Dim XPix As Integer = (P1XPix + P2XPix) / 2
                 Dim YPix As Integer = (P1YPix + P2YPix) / 2
-                Dim rX As Integer = Abs(Abs(P1XPix) - Abs(P2XPix)) / 2
-                Dim rY As Integer = Abs(Abs(P1YPix) - Abs(P2YPix)) / 2
+                Dim rX As Integer = Abs(P1XPix - P2XPix) / 2
+                Dim rY As Integer = Abs(P1YPix - P2YPix) / 2
                 Dim LXPix As Integer
                 Dim LYPix As Integer
 
