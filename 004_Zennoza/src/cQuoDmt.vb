@@ -162,6 +162,7 @@ Imports DravaRex
 			Dim mRow As Long = CLng(Math.Floor((Y2 - Y) / Resolution))
 			mRow *= Cols
 			Dim mColum As Long = CLng(Math.Floor((X - X1) / Resolution))
+			If mColum >= Cols Then Return goPublic.DefaultEmptyValue
 			Dim mPosition As Long = (mRow + mColum) * AltBytes
 
 			' Positions outside the file give the empty value instead of a read past the end.
