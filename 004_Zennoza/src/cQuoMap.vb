@@ -791,9 +791,9 @@ Public Class cQuoMap : Inherits cMap
         LastError = Nothing
 
         Try
-            ' The index stream closes first. If any object here was never created, the failure
-            ' is logged and False is returned.
-            mIndexStream.Close()
+            ' The index stream closes first when it was opened. If any other object here was
+            ' never created, the failure is logged and False is returned.
+            If mIndexStream IsNot Nothing Then mIndexStream.Close()
             mNavigator.Dispose()
             attr.Dispose()
             Return True
@@ -1295,6 +1295,7 @@ NextTile:
     Public Overrides Sub DrawMapTilesLabels(ByVal g As Graphics)
         Try
             Dim Ap() As RectangleF
+            Dim lblFont As New Font("Arial", 10)
             ReDim Ap(mTiles.Tiles.Count - 1)
             Dim ti As sTileInfo
 
@@ -1310,25 +1311,26 @@ NextTile:
                 goPublic.MapScreenXYToPix(ti.Xmax, ti.Ymin, x2, y2)
                 Ap(i) = New RectangleF(x1, y1, Math.Abs(x2 - x1), Math.Abs(y2 - y1))
 
-                Dim sz As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(ti.Name).ToUpper, New Font("Arial", 10))
+                Dim sz As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(ti.Name).ToUpper, lblFont)
                 'always break on last dot
                 Dim j As Integer = ti.Name.LastIndexOf(".")
                 ' The label is the part after the last dot, without extension and in upper
                 ' case. Example: "N12.E5" is labelled "E5".
                 If j <> -1 Then
-                    sz = g.MeasureString(Path.GetFileNameWithoutExtension(ti.Name.Substring(j + 1)).ToUpper, New Font("Arial", 10))
+                    sz = g.MeasureString(Path.GetFileNameWithoutExtension(ti.Name.Substring(j + 1)).ToUpper, lblFont)
                 End If
                 ' This centres the yellow label box on the tile rectangle.
                 Dim xt As Single = x1 + (x2 - x1) / 2 - sz.Width / 2
                 Dim yt As Single = y1 + (y2 - y1) / 2 - sz.Height / 2
                 g.FillRectangle(Brushes.Yellow, xt, yt, sz.Width, sz.Height)
                 If j <> -1 Then
-                    g.DrawString(Path.GetFileNameWithoutExtension(ti.Name.Substring(j + 1)).ToUpper, New Font("Arial", 10), Brushes.Red, New Point(xt, yt))
+                    g.DrawString(Path.GetFileNameWithoutExtension(ti.Name.Substring(j + 1)).ToUpper, lblFont, Brushes.Red, New Point(xt, yt))
                 Else
-                    g.DrawString(Path.GetFileNameWithoutExtension(ti.Name).ToUpper, New Font("Arial", 10), Brushes.Red, New Point(xt, yt))
+                    g.DrawString(Path.GetFileNameWithoutExtension(ti.Name).ToUpper, lblFont, Brushes.Red, New Point(xt, yt))
                 End If
 
             Next
+            lblFont.Dispose()
 
             Dim fb As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
             Dim bp As New Pen(Color.Yellow, 2)
