@@ -237,7 +237,7 @@ Partial Public Class cRoute
             ' rebuild the route's display.
             Rte.extensions.Any(0) = DrawingToXml(New Xml.XmlDocument)
             'Create new points
-            ReDim Rte.rtept(Me.Points.Count)
+            ReDim Rte.rtept(Me.Points.Count - 1)
             Dim pointTmp As cPoint = Nothing
             Dim wptTmp As DravaRex.gpx11.wptType = Nothing
             For PointCount As Integer = 0 To Me.Points.Count - 1
