@@ -532,6 +532,9 @@ Partial Public Class cRoute
                 g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
         End If
 
+        g.Dispose()
+        g = Nothing
+
         ' Bounds grow to include the new point, so the culling in Draw does not hide it later.
         PrepareBounds(Point)
 
@@ -602,6 +605,9 @@ Partial Public Class cRoute
             If ls > 0 Then apen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
 
             g.DrawLine(apen, X1, Y1, MouseXpix, MouseYpix)
+
+            apen.Dispose()
+            apen = Nothing
 
             Dim Text As String
             Dim TextSize As SizeF
