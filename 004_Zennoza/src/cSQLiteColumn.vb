@@ -35,7 +35,7 @@ Public Class cSQLiteColumn
             Case eColumnType.Int : Return "[INTEGER]"
             Case eColumnType.Real : Return "REAL"
             Case eColumnType.Blob : Return "BLOB"
-            Case eColumnType.DateTime : Return "DATE/TIME"
+            Case eColumnType.DateTime : Return "DATETIME"
             Case eColumnType.Bool : Return "BOOL"
             Case Else : Return "NONE"
         End Select
