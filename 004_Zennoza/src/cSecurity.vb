@@ -16,9 +16,11 @@ Public Class cSecurity
 
         LastError = Nothing
 
+        Dim DiskStream As System.IO.Stream = Nothing
+
         Try
 
-            Dim DiskStream As System.IO.Stream = New System.IO.FileStream(myFile, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.None)
+            DiskStream = New System.IO.FileStream(myFile, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.None)
 
             Dim key() As Byte = Nothing
             Dim IV() As Byte = Nothing
@@ -55,6 +57,10 @@ Public Class cSecurity
         Catch ex As Exception
 
             LastError = ex
+            Try
+                If DiskStream IsNot Nothing Then DiskStream.Close()
+            Catch
+            End Try
             Return False
 
         End Try
@@ -112,8 +118,9 @@ Public Class cSecurity
         LastError = Nothing
 
 
+        Dim DiskStream As System.IO.Stream = Nothing
         Try
-            Dim DiskStream As System.IO.Stream = New System.IO.FileStream(myFile, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
+            DiskStream = New System.IO.FileStream(myFile, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
 
             DiskStream.Seek(0, IO.SeekOrigin.Begin)
             Dim key() As Byte = Nothing
@@ -150,6 +157,7 @@ Public Class cSecurity
         Catch ex As Exception
 
             LastError = ex
+            If DiskStream IsNot Nothing Then DiskStream.Close()
             Return False
 
         End Try
