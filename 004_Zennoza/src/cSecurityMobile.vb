@@ -15,9 +15,10 @@ Public Class cSecurityMobile
         LastError = Nothing
 
 
+        Dim DiskStream As System.IO.Stream = Nothing
         Try
 
-            Dim DiskStream As System.IO.Stream = New System.IO.FileStream(myFile, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.None)
+            DiskStream = New System.IO.FileStream(myFile, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.None)
 
             Dim key() As Byte = Nothing
             Dim IV() As Byte = Nothing
@@ -57,6 +58,8 @@ Public Class cSecurityMobile
             LastError = ex
             Return False
 
+        Finally
+            If DiskStream IsNot Nothing Then DiskStream.Close()
         End Try
     End Function
 
@@ -112,8 +115,9 @@ Public Class cSecurityMobile
         LastError = Nothing
 
 
+        Dim DiskStream As System.IO.Stream = Nothing
         Try
-            Dim DiskStream As System.IO.Stream = New System.IO.FileStream(myFile, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
+            DiskStream = New System.IO.FileStream(myFile, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
 
             DiskStream.Seek(0, IO.SeekOrigin.Begin)
             Dim key() As Byte = Nothing
@@ -152,6 +156,8 @@ Public Class cSecurityMobile
             LastError = ex
             Return False
 
+        Finally
+            If DiskStream IsNot Nothing Then DiskStream.Close()
         End Try
     End Function
 
