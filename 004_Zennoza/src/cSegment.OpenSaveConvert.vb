@@ -330,7 +330,7 @@ Partial Public Class cSegment
             OutTrkSeg.extensions = New extensionsType
             OutTrkSeg.extensions.Any = New XmlElement(0) {}
             OutTrkSeg.extensions.Any(0) = DrawingToXml(New XmlDocument)
-            OutTrkSeg.trkpt = New wptType(Points.Count) {}
+            OutTrkSeg.trkpt = New wptType(Points.Count - 1) {}
             Dim Point As cPoint = Nothing
             Dim wpt As wptType = Nothing
             For i As Integer = 0 To Points.Count - 1
@@ -373,7 +373,7 @@ Partial Public Class cSegment
             End If
             ' Prefixes are prepended in the order object, layer, group, so the finished line
             ' starts with the group. Empty names add no column.
-            If MapObjectName <> Empty Then Value = "M.O.Name" & MapObjectName.Replace(Delimiter, "") & Delimiter & Value
+            If MapObjectName <> Empty Then Value = MapObjectName.Replace(Delimiter, "") & Delimiter & Value
             If LayerName <> Empty Then Value = LayerName.Replace(Delimiter, "") & Delimiter & Value
             If GroupName <> Empty Then Value = GroupName.Replace(Delimiter, "") & Delimiter & Value
             StrWriter.WriteLine(Value)
@@ -421,7 +421,7 @@ Partial Public Class cSegment
         Dim Script As New ArrayList
         Script.Add("<Folder>")
         Script.Add("<visibility>1</visibility>")
-        Script.Add("<Folder>")
+        Script.Add("<LineString>")
 
 
         ' With interpolation on, points are placed at 500.0 relative to the ground instead of
