@@ -381,6 +381,8 @@ Partial Public Class cSegment
       Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g, mo_PointWidth, mo_PointColor, mo_PointTransparency)
     End If
 
+    g.Dispose()
+
     'Prepare object bounds
     PrepareBounds(Point)
 
@@ -478,6 +480,7 @@ Partial Public Class cSegment
       Pen.LineJoin = LineJoin.Bevel
       If DirectionStyle > 0 Then Pen.CustomEndCap = goPublic.GetCustomLineCap(mo_LineCapSize)
       g.DrawLine(Pen, X1, Y1, MouseXpix, MouseYpix)
+      Pen.Dispose()
 
       'Draw text
       Text = vbNewLine & goPublic.ConvertDistanceToString(d, goPublic.Settings.DisplayDistanceId) & _
