@@ -135,13 +135,13 @@ Imports System.Drawing.Drawing2D
                 ' partial opacity must be cleared for full opacity.
                 mImgAttributes.ClearColorMatrix()
             Case Else
-                ' Alpha scale is 0 and mOpacity is added as the alpha offset, so every pixel is
-                ' drawn with alpha equal to mOpacity; at 0.4 each pixel is 40 % opaque.
+                ' Alpha is scaled by mOpacity, so each pixel keeps its own alpha multiplied by
+                ' mOpacity; at 0.4 an opaque pixel is 40 % opaque.
                 Dim matrix As ColorMatrix = New ColorMatrix(New Single()() {New Single() {1, 0, 0, 0, 0},
                                                                              New Single() {0, 1, 0, 0, 0},
                                                                              New Single() {0, 0, 1, 0, 0},
-                                                                             New Single() {0, 0, 0, 0, 0},
-                                                                             New Single() {0, 0, 0, mOpacity, 1}})
+                                                                             New Single() {0, 0, 0, mOpacity, 0},
+                                                                             New Single() {0, 0, 0, 0, 1}})
                 mImgAttributes.SetColorMatrix(matrix)
         End Select
 
@@ -240,6 +240,7 @@ Imports System.Drawing.Drawing2D
             BinWriter.Write(mConvertTo32bitImage)   ' bConvertTo32bitImage
         Catch ex As Exception
             LogError(Script.MyClass, Script.MyMethod, "", "", "", ex.Message, "", False)
+            Throw
         End Try
 
     End Sub
@@ -325,6 +326,7 @@ Imports System.Drawing.Drawing2D
                 g.Dispose()
             Catch ex As Exception
                 LogError(Script.MyClass, Script.MyMethod, "", "", "", ex.Message, "", False)
+                image.Dispose()
                 mMapBitmap = Nothing
                 Return False
             End Try
