@@ -35,7 +35,11 @@ Public Class cZip
             zip.SetPassword(Password)
             Dim ba() As Byte = ms.ToArray
             zip.AppendData(System.IO.Path.GetFileName(outFile), ba)
-            zip.WriteZipAndClose()
+            If Not zip.WriteZipAndClose() Then
+                LastError = New Exception(zip.LastErrorText)
+                zip.Dispose()
+                Return False
+            End If
             zip.Dispose()
             zip = Nothing
             ba = Nothing
@@ -77,7 +81,13 @@ Public Class cZip
             zip.AppendData("a", ba)
             ' ByteArray is assigned only here, so on any failure the caller's array keeps its
             ' previous value.
-            ByteArray = zip.WriteToMemory
+            Dim zipData() As Byte = zip.WriteToMemory
+            If zipData Is Nothing OrElse zipData.Length = 0 Then
+                LastError = New Exception(zip.LastErrorText)
+                zip.Dispose()
+                Return False
+            End If
+            ByteArray = zipData
             zip.CloseZip()
             zip.Dispose()
             zip = Nothing
@@ -118,7 +128,13 @@ Public Class cZip
             zip.PasswordProtect = True
             zip.SetPassword(Password)
             zip.AppendData(FileName, ba)
-            ByteArray = zip.WriteToMemory
+            Dim zipData() As Byte = zip.WriteToMemory
+            If zipData Is Nothing OrElse zipData.Length = 0 Then
+                LastError = New Exception(zip.LastErrorText)
+                zip.Dispose()
+                Return False
+            End If
+            ByteArray = zipData
             zip.CloseZip()
             zip.Dispose()
             zip = Nothing
@@ -161,7 +177,7 @@ Public Class cZip
 
         Try
 
-            Dim zipIn As New Chilkat.Zip()
+            Using zipIn As New Chilkat.Zip()
 
             zipIn.UnlockComponent("YOUR_CHILKAT_UNLOCK_CODE")
             zipIn.TempDir = System.IO.Path.GetTempPath
@@ -184,6 +200,7 @@ Public Class cZip
                 Return False
 
             End If
+            End Using
 
         Catch ex As Exception
 
@@ -251,7 +268,7 @@ Public Class cZip
 
         Try
 
-            Dim zip As New Chilkat.Zip()
+            Using zip As New Chilkat.Zip()
 
             zip.UnlockComponent("YOUR_CHILKAT_UNLOCK_CODE")
             zip.TempDir = System.IO.Path.GetTempPath
@@ -270,6 +287,7 @@ Public Class cZip
                 LastError = New Exception(zip.LastErrorText)
                 Return False
             End If
+            End Using
 
         Catch ex As Exception
             LastError = ex
