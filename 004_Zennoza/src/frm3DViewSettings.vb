@@ -181,14 +181,14 @@ Public Class frm3DViewSettings
         Dim RectPosX As Integer
         Dim RectPosY As Integer
         ' Centres the 4-pixel marker on the point, e.g. x=35 gives 33. Near the right or bottom
-        ' edge it is shifted back by 4, so x=70 gives 68 and then 64.
+        ' edge it is held inside the box, so x=70 gives 66.
         RectPosX = CInt(VS.DirectionLightXpix - OneSide / 2)
         RectPosY = CInt(VS.DirectionLightYpix - OneSide / 2)
 
         If RectPosX <= 0 Then RectPosX = 0
         If RectPosY <= 0 Then RectPosY = 0
-        If RectPosX >= picLight.Width - OneSide Then RectPosX -= OneSide
-        If RectPosY >= picLight.Height - OneSide Then RectPosY -= OneSide
+        If RectPosX >= picLight.Width - OneSide Then RectPosX = picLight.Width - OneSide
+        If RectPosY >= picLight.Height - OneSide Then RectPosY = picLight.Height - OneSide
 
         Dim frameRect As New Rectangle(RectPosX, RectPosY, OneSide, OneSide)
         Dim LinePen As New Pen(Color.Red, 1)
