@@ -73,7 +73,7 @@ Partial Public Class frmAdvancedPrint
             lHeight = Math.Round(PrintDocument.DefaultPageSettings.PaperSize.Width * 0.254, 0).ToString
         End If
 
-        lbPageInfo.Text = lLines & ", " & lPage & ": " & lWidth & " cm x " & lHeight & " cm"
+        lbPageInfo.Text = lLines & ", " & lPage & ": " & lWidth & " mm x " & lHeight & " mm"
 
     End Sub
 
