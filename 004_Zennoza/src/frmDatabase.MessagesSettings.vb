@@ -64,7 +64,8 @@ Partial Public Class frmDatabase
 
     <PermissionSet(SecurityAction.Demand, Name:="FullTrust")> _
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal KeyData As System.Windows.Forms.Keys) As Boolean
-        frmMain.ProcessKeyborad(Me, msg, KeyData)
+        If frmMain.ProcessKeyborad(Me, msg, KeyData) Then Return True
+        Return MyBase.ProcessCmdKey(msg, KeyData)
     End Function
 
     ''' <summary>
