@@ -80,6 +80,10 @@ Partial Public Class frmDatabase
         Catch ex As Exception
             LogError(Script.GetMe, Script.GetMyName, Script.ExOnAPI, ex.Message, Sql)
             MessageBox.Show(GetLanguageValue(CInt(Msgs.MsgErrorDb)) & vbNewLine & vbNewLine & GetLanguageValue(CInt(Msgs.MsgError)) & vbNewLine & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            ds.Dispose()
+            adapt.Dispose()
+            cmd.Dispose()
+            frmMain.Cursor = Cursors.Default
             Exit Sub
         End Try
 
