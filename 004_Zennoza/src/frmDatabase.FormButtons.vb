@@ -134,6 +134,7 @@ Partial Public Class frmDatabase
             Dim s As String = ""
 
             Dim writer As New System.IO.StreamWriter(dlgSave.FileName, False)
+            Try
             ' Header columns are written in mList order, the same order the row loop reads the
             ' ATTRID_ cells.
             s = coordName & "  " & sec & "  " & goPublic.GetLanguageValue(970) & "  "
@@ -181,7 +182,9 @@ Partial Public Class frmDatabase
             ' The file is flushed and closed before the dialog is disposed.
             writer.Flush()
             writer.Close()
-            writer.Dispose()
+            Finally
+                writer.Dispose()
+            End Try
 
             goPublic.SetInfoText("", True)
             goPublic.SetProgressBar(0, 0, 0, True)
