@@ -21,13 +21,18 @@ Partial Public Class frmExplorer
         Dim ERROR_source As String = CurrentSourceFileName & ".rRbOBQjIIm"
         Dim selectDeviceForm As New frmMXMapMobileSelectDevice
         selectDeviceForm.ShowDialog()
-        If selectDeviceForm.DialogResult <> Windows.Forms.DialogResult.OK Then Exit Sub
+        If selectDeviceForm.DialogResult <> Windows.Forms.DialogResult.OK Then
+            selectDeviceForm.Dispose()
+            Exit Sub
+        End If
         Dim deviceId As String = selectDeviceForm.selected_device_id
         Dim deviceName As String = selectDeviceForm.selected_device_name
+        selectDeviceForm.Dispose()
         MessageBox.Show("Please, select a folder for downloading GPX files", Text, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         Dim strFolderName As String = Nothing
         Dim fbd As New FolderBrowserDialog
         If fbd.ShowDialog() = Windows.Forms.DialogResult.OK Then strFolderName = fbd.SelectedPath
+        fbd.Dispose()
         ' Cancelling the folder dialog leaves the folder as Nothing and ends the import before
         ' anything is downloaded.
         If strFolderName Is Nothing Then Exit Sub
@@ -89,7 +94,7 @@ Partial Public Class frmExplorer
             If all_success Then
                 MessageBox.Show("Files downloaded: " & success_files.ToString & vbCrLf & "to: " & strFolderName, Text, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Else
-                MessageBox.Show("Error downloading files: " & error_files.ToString & " of " & items.Length.ToString & vbCrLf & "from deviceId: ", Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Error downloading files: " & error_files.ToString & " of " & items.Length.ToString & vbCrLf & "from deviceId: " & deviceId, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End If
     End Sub
@@ -97,9 +102,13 @@ Partial Public Class frmExplorer
     Private Sub btnExportMXMapMobileData_Click(sender As Object, e As EventArgs) Handles btnExportMXMobileData.Click
         Dim selectDeviceForm As New frmMXMapMobileSelectDevice
         selectDeviceForm.ShowDialog()
-        If selectDeviceForm.DialogResult <> DialogResult.OK Then Exit Sub
+        If selectDeviceForm.DialogResult <> DialogResult.OK Then
+            selectDeviceForm.Dispose()
+            Exit Sub
+        End If
         Dim deviceId As String = selectDeviceForm.selected_device_id
         Dim deviceName As String = selectDeviceForm.selected_device_name
+        selectDeviceForm.Dispose()
         Dim tmpFolder As String = IO.Path.GetTempPath
         Dim tmpGPXFile As String = Me.DoExportTmpGPXFile(tmpFolder)
         Dim qes As New com.braririo.exchange.QuoExchangeService
@@ -119,6 +128,8 @@ Partial Public Class frmExplorer
             End If
             goPublic.LogError(goPublic.Script.ErrorHandler, goPublic.Script.DeviceId, "MXMapMobile", CurrentSourceFileName & ".btnExportMXMapMobileData_Click", "", ex.Message, inner_message, False)
             MessageBox.Show("Error during export to device", Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            IO.File.Delete(tmpGPXFile)
         End Try
     End Sub
 
@@ -138,7 +149,7 @@ Partial Public Class frmExplorer
         Next
 
         ' The UTC timestamp keeps repeated exports from reusing the same temp file name.
-        tmpGPXFile = tmpFolder & "\MAPXPLORE_export_" & DateTime.UtcNow.ToString("yyyyMMddhhmmsss") & ".gpx"
+        tmpGPXFile = tmpFolder & "\MAPXPLORE_export_" & DateTime.UtcNow.ToString("yyyyMMddHHmmsss") & ".gpx"
         goPublic.ConvertProjectObjectsToGpxFile(items, tmpGPXFile, False, True)
         Return tmpGPXFile
     End Function
