@@ -173,7 +173,7 @@ Partial Public Class frmExplorer
             End If
             If als.Count > 11 Then
                 sSet = CType(als(11), cSettings.sSetting)
-                scLMapsMain.Panel2Collapsed = True
+                scLMapsMain.Panel2Collapsed = CBool(sSet.Value)
             End If
             If als.Count > 12 Then
                 sSet = CType(als(12), cSettings.sSetting)
