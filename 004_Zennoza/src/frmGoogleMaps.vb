@@ -370,8 +370,8 @@ Public Class frmGoogleMaps
    Dim decodedDivText As String = serializer.Deserialize(Of String)(listOfLatLon)
    If decodedDivText IsNot Nothing Then
     Dim begin As Integer = decodedDivText.IndexOf("ScriptObject{")
-    ' A marker at index 0 is ignored; at least one character must come before it.
-    If begin >= 1 Then
+    ' A marker at index 0 is accepted; -1 means it was not found.
+    If begin >= 0 Then
      Dim ending As Integer = decodedDivText.IndexOf("}ScriptObject", begin)
      If ending >= 1 Then
       begin += "ScriptObject{".Length
