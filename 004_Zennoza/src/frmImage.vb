@@ -61,6 +61,7 @@ Public Class frmImage
                 MessageBox.Show(goPublic.GetLanguageValue(666, "", "", "", "", "", "", ""), goPublic.Script.MSG + goPublic.GetLanguageValue(1332, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 goPublic.ImagePropertyTag = Nothing
                 goPublic.ImageBytes = Nothing
+                If (fs IsNot Nothing) Then fs.Dispose()
                 ' Skips decoding but still disposes the dialog and restores the cursor.
                 GoTo Finish
             End Try
