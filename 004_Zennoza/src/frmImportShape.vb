@@ -75,6 +75,8 @@ Public Class frmImportShape
             sf.Open(Me.ShapeFile, GpsShapeNET.FileMode.Read)
         Catch ex As System.Exception
             QuoMapForm.Script.LogError(QuoMapForm.Script.Script.strProductName, QuoMapForm.Script.Script.strProcName, "frmImportShape", "PopulateShapeAttributes", "1", ex.Message, "", False)
+            QuoMapForm.Script.SetInfoText("", True)
+            Cursor.Current = Cursors.Default
             Return
         End Try
 
@@ -82,6 +84,12 @@ Public Class frmImportShape
             s = sf.Read
         Catch ex As System.Exception
             QuoMapForm.Script.LogError(QuoMapForm.Script.Script.strProductName, QuoMapForm.Script.Script.strProcName, "frmImportShape", "PopulateShapeAttributes", "2", ex.Message, "", False)
+            Try
+                sf.Close()
+            Catch
+            End Try
+            QuoMapForm.Script.SetInfoText("", True)
+            Cursor.Current = Cursors.Default
             Return
         End Try
 
@@ -154,6 +162,10 @@ Public Class frmImportShape
             End If
         Catch ex As System.Exception
             QuoMapForm.Script.LogError(QuoMapForm.Script.Script.strProductName, QuoMapForm.Script.Script.strProcName, "frmImportShape", "ImportShapeFile", "2", ex.Message, "", False)
+            Try
+                sf.Close()
+            Catch
+            End Try
             ImportShapeFile = False
             GoTo Done
         End Try
@@ -176,6 +188,10 @@ Public Class frmImportShape
                         ' Cancel returns True so the dialog closes without the failure message,
                         ' and nothing is added to the project.
                         ImportShapeFile = True
+                        Try
+                            sf.Close()
+                        Catch
+                        End Try
                         GoTo Done
                 End Select
         End Select
@@ -193,6 +209,10 @@ Public Class frmImportShape
             Shape = sf.Read
         Catch ex As System.Exception
             QuoMapForm.Script.LogError(QuoMapForm.Script.Script.strProductName, QuoMapForm.Script.Script.strProcName, "frmImportShape", "ImportShapeFile", "3", ex.Message, "", False)
+            Try
+                sf.Close()
+            Catch
+            End Try
             ImportShapeFile = False
             GoTo Done
         End Try
