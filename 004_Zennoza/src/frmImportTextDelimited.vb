@@ -487,7 +487,7 @@ Public Class frmImportTextDelimited
                                 ' value that comes back after a different one starts a separate
                                 ' object. The finished object is named after the previous value
                                 ' before it goes into the layer.
-                                If GroupByNew <> GroupByLast Then 'start new waypoint, route, area
+                                If iGrouping > 0 AndAlso GroupByNew <> GroupByLast Then 'start new waypoint, route, area
 
                                     If rbOutputWpts.Checked = True Then
                                         WayPoints.Name = GroupByLast
