@@ -17,6 +17,11 @@ Public Class frmMXMapMobileTransferInProgress
 
     End Sub
 
+    Private Sub frmMXMapMobileTransferInProgress_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        Me.dot_timer.Stop()
+        Me.dot_timer.Dispose()
+    End Sub
+
 
     Private Sub dot_timer_Tick(sender As Object, e As EventArgs) Handles dot_timer.Tick
         ' The suffix cycles "" to "." to ".." and back to "", so the dots repeat every 1.5 s.
