@@ -233,7 +233,7 @@ Partial Public Class frmMain
 
                     Dim s As New ArrayList
 
-                    s.Add(Blr22uuI9tLrIzzZG("8ODEZRWYzCbu8NzEIh6cOg==") & longgc.ToString & Blr22uuI9tLrIzzZG("m7UYyA==") & latgc.ToString & Blr22uuI9tLrIzzZG("oPXrnA=="))
+                    s.Add(Blr22uuI9tLrIzzZG("8ODEZRWYzCbu8NzEIh6cOg==") & longgc.ToString(System.Globalization.CultureInfo.InvariantCulture) & Blr22uuI9tLrIzzZG("m7UYyA==") & latgc.ToString(System.Globalization.CultureInfo.InvariantCulture) & Blr22uuI9tLrIzzZG("oPXrnA=="))
 
                     ExecuteGoogleMapsScripts(s)
                 Else
