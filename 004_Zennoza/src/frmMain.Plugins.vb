@@ -33,7 +33,7 @@ Partial Public Class frmMain
             Dim idx As Integer
             For idx = 0 To PluginArray.Length - 1
                 If Key = PluginArray(idx).Key Then
-                    Dim assemblyString As String = PluginArray(idx).Key & "."
+                    Dim assemblyString As String = PluginArray(idx).Key & ".frm1"
                     Dim PluginAssembly As Reflection.Assembly
                     Dim PluginFormType As Type
                     Dim PluginForm As Object
