@@ -129,6 +129,10 @@ Public Class frmMobileExportProgress
             ' and is written before the form closes.
             If CanceledByUser Then
                 MapScreen.ZoomCorrectionY = OldZoomCorrY
+                BW.Close()
+                FS.Close()
+                xDev.Close()
+                msDev.Close()
                 DialogResult_ = Windows.Forms.DialogResult.Cancel
                 Me.Close()
                 Exit Sub
@@ -164,6 +168,13 @@ Public Class frmMobileExportProgress
         ' Copying to the device and the outcome message run only when encryption succeeds.
         If Security.EncryptStreamToFile(msDev, "YOUR_MOBILE_PASSWORD", DevExportFile) = False Then
             LogError(Script.ClassName, Script.Me, "DoExport", Constants.cErrorSomethingFailed, "Encryption failed", Security.LastError.Message, "", True)
+            Try
+                xDev.Close()
+                msDev.Close()
+            Catch ex As Exception
+            End Try
+            Me.Cursor = Cursors.Default
+            Me.Close()
         Else
             Try
                 xDev.Close()
@@ -300,7 +311,7 @@ SkipCopy:
                     LogError(Script.ClassName, Script.Me, "DoExport", Constants.cErrorOpeningExplorer, "Unable to open folder", ex.Message, "", True)
                 End Try
             Else
-                System.Windows.Forms.MessageBox.Show(GetLanguageValue(TextID.AllFilesSuccessfullyTransferredToTheMobileDevice, "", "", "", "", "", "", ""), Script.MessageBoxCaption + GetLanguageValue(TextID.ErrorsOccured, "", "", "", "", "", "", ""), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                System.Windows.Forms.MessageBox.Show(GetLanguageValue(TextID.AllFilesSuccessfullyTransferredToTheMobileDevice, "", "", "", "", "", "", ""), Script.MessageBoxCaption, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
             DialogResult_ = Windows.Forms.DialogResult.OK
