@@ -365,12 +365,16 @@ Public Class frmMyQuo
         ' HttpWebRequest needs ContentLength set before GetRequestStream; once the stream is open
         ' the headers can no longer change.
         request.ContentLength = body.Length
-        Dim requestStream As IO.Stream = request.GetRequestStream
-        requestStream.Write(body, 0, body.Length)
-        Dim response As System.Net.HttpWebResponse = CType(request.GetResponse, System.Net.HttpWebResponse)
-        Dim responseStream As IO.Stream = response.GetResponseStream
-        Dim reader As IO.StreamReader = New System.IO.StreamReader(responseStream)
-        Dim sResponse As String = reader.ReadToEnd()
-        Return sResponse
+        Using requestStream As IO.Stream = request.GetRequestStream
+            requestStream.Write(body, 0, body.Length)
+        End Using
+        Using response As System.Net.HttpWebResponse = CType(request.GetResponse, System.Net.HttpWebResponse)
+            Using responseStream As IO.Stream = response.GetResponseStream
+                Using reader As IO.StreamReader = New System.IO.StreamReader(responseStream)
+                    Dim sResponse As String = reader.ReadToEnd()
+                    Return sResponse
+                End Using
+            End Using
+        End Using
     End Function
 End Class
