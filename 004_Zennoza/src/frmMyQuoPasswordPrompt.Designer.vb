@@ -52,6 +52,7 @@ Partial Class frmMyQuoPasswordPrompt
         '
         Me.txtEmail.Location = New System.Drawing.Point(15, 34)
         Me.txtEmail.Name = "txtEmail"
+        Me.txtEmail.UseSystemPasswordChar = True
         Me.txtEmail.Size = New System.Drawing.Size(302, 20)
         Me.txtEmail.TabIndex = 13
         '
