@@ -29,6 +29,7 @@ Public Class frmPrintToolbar
     <Security.Permissions.PermissionSet(Security.Permissions.SecurityAction.Demand, Name:="FullTrust")> _
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, KeyData As Keys) As Boolean
         frmMain.ProcessKeyborad(Me, msg, KeyData)
+        Return MyBase.ProcessCmdKey(msg, KeyData)
     End Function
     '#######################################################
     Public Sub PrepareEdit()
