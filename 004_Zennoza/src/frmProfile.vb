@@ -160,6 +160,7 @@ LoadProfileSettings:
             Catch ex As Exception
                 LogError(Script.ApplicationTitle, Script.ChkNull, "frmProfile", "LoadSettings", "Load profile settings", ex.Message, "", False)
                 ' Any read or parse error is logged and the defaults are used instead.
+                If L_FileStream IsNot Nothing Then L_FileStream.Dispose()
                 GoTo LoadDefaults
             End Try
 
@@ -594,6 +595,11 @@ LoadDefaults:
         End If
 
         ActiveProfileIndex = -1
+
+        If SummaryProfile IsNot Nothing Then SummaryProfile.Dispose()
+        SummaryProfile = Nothing
+        If RealTimeProfile IsNot Nothing Then RealTimeProfile.Dispose()
+        RealTimeProfile = Nothing
 
         SaveSettings()
 
