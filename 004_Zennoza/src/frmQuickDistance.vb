@@ -136,6 +136,7 @@ Public Class frmQuickDistance
             goPublic.MapScreenXYToPix(EP.LocalX, EP.LocalY, toep, toey)
             'draw
             g.DrawLine(LinePen, tofp, tofy, toep, toey)
+            LinePen.Dispose()
 
             'show cursor movement distance and bearing when creating a route
             Dim txt As String = goPublic.Ln3038 + goPublic.ConvertDistanceToString(dist, goPublic.Settings.DisplayDistanceId) + " " + goPublic.ConvertBearingToString(bear, 0)
