@@ -302,7 +302,7 @@ Public Class frmQuoRule
             QUO.Velocity = 5
             QuoModules.QuoRule.QuoRuleArray(90) = QUO
             Me.gridQuo.Cell(91, 1).Text = "5"
-            txt = "5"
+            If b.Row = 91 Then txt = "5"
         End If
 
         Dim ln As Integer = b.Row - 1
