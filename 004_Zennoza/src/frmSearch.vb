@@ -491,8 +491,8 @@ Public Class frmSearch
             'relation table
             sSelect = "Select * From OUTP_DataType_" + goPublic.Settings.Language
             sCom = New System.Data.SQLite.SQLiteCommand(sSelect, mSearchConnection)
-            sDR = sCom.ExecuteReader()
             cmbSearchDataType.BeginUpdate()
+            sDR = sCom.ExecuteReader()
             cmbSearchDataType.Items.Clear()
             ' Index 0 is the "all types" entry with id -1, which SearchAction treats as no filter.
             cmbSearchDataType.Items.Add(New cListItem(goPublic.GetLanguageValue(1007), -1))
@@ -505,6 +505,14 @@ Public Class frmSearch
             cmbSearchDataType.SelectedIndex = 0
             cmbSearchDataType.EndUpdate()
         Catch ex As Exception
+            If sDR IsNot Nothing Then
+                sDR.Close()
+                sDR.Dispose()
+            End If
+            If sCom IsNot Nothing Then
+                sCom.Dispose()
+            End If
+            cmbSearchDataType.EndUpdate()
             goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
             MessageBox.Show(goPublic.GetLanguageValue(1005, cd.Name), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LoadSearchDatabase = False
@@ -560,6 +568,13 @@ Public Class frmSearch
             sDR.Dispose()
             sCom.Dispose()
         Catch ex As Exception
+            If sDR IsNot Nothing Then
+                sDR.Close()
+                sDR.Dispose()
+            End If
+            If sCom IsNot Nothing Then
+                sCom.Dispose()
+            End If
             goPublic.LogError(goPublic.Script.GetActualMethod, goPublic.Script.GetActualFunction, "", "", "", ex.Message, cd.Database, False)
             MessageBox.Show(goPublic.GetLanguageValue(1005, cd.Name), goPublic.Script.GetActualMethod + goPublic.GetLanguageValue(1006), MessageBoxButtons.OK, MessageBoxIcon.Error)
             LoadSearchDatabase = False
@@ -840,7 +855,7 @@ EndOfProcedure:
                 Dim newx As Double
                 Dim newy As Double
 
-                For i As Integer = 0 To pa.Length - 1 Step 2
+                For i As Integer = 0 To pa.Length - 2 Step 2
                     newx = Val(pa(i)) - CoordValue
                     newy = Val(pa(i + 1)) - CoordValue
 
@@ -1166,7 +1181,7 @@ EndOfProcedure:
                 Dim nole As ArrayList = Nothing
                 Dim br As Boolean = False
                 Dim z As Double = Val(CType(cmbCrdSys.SelectedItem, cListItem).ItemData)
-                mo = CreateMapObject(iID, sName, X, Y, sGeometry, sCoordType, z, br)
+                mo = CreateMapObject(iID, sName, X, Y, sCoordType, sGeometry, z, br)
                 If mo IsNot Nothing Then
                     mJumpLayer.MapObjects.Add(mo)
                 End If
