@@ -49,7 +49,9 @@ Public Class frmSyncMouseToColor
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As System.Windows.Forms.Keys) As Boolean
 
         ' Redirect current shortcuts to mainform if they are not required in current form.
-        frmMain.ProcessKeyborad(Me, msg, keyData)
+        If frmMain.ProcessKeyborad(Me, msg, keyData) Then Return True
+
+        Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
 
