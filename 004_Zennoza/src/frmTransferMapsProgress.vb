@@ -97,16 +97,22 @@ Public Class frmTransferMapsProgress
         For i As Integer = 0 To FirstFilesID.Count - 2
             Dim MapInfo As cTransferFile = Files2014(FirstFilesID(i))
             '---
-            Dim encData As Byte() = File.ReadAllBytes(MapInfo.Src)
-            Dim InStream As New MemoryStream(encData)
-            Dim DeCryptStream As New MemoryStream
-            Call Security.DecryptStreamFromMemory(InStream, MapInfo.EncPass, DeCryptStream)
-            ' extrakce z 7z
-            Call Zip.SevenZip.UnZip(DeCryptStream, InStream)
-            ' konverze na XML
             Dim XMLDoc As New System.Xml.XmlDocument
-            XMLDoc.XmlResolver = Nothing
-            XMLDoc.Load(InStream)
+            Try
+                Dim encData As Byte() = File.ReadAllBytes(MapInfo.Src)
+                Dim InStream As New MemoryStream(encData)
+                Dim DeCryptStream As New MemoryStream
+                Call Security.DecryptStreamFromMemory(InStream, MapInfo.EncPass, DeCryptStream)
+                ' extrakce z 7z
+                Call Zip.SevenZip.UnZip(DeCryptStream, InStream)
+                ' konverze na XML
+                XMLDoc.XmlResolver = Nothing
+                XMLDoc.Load(InStream)
+            Catch ex As Exception
+                LogError(Script.AppName, Script.AppVersion, "frmTransferMapsProgress", "Transfer2014", "ReadPackage", ex.Message, MapInfo.Src, False)
+                ErrorCount += 1
+                Continue For
+            End Try
             For y As Integer = FirstFilesID(i) + 1 To FirstFilesID(i + 1) - 1
                 Try
                     Call ExportMapPdfs(Files2014(y), XMLDoc, MapInfo.EncPass)
@@ -150,6 +156,7 @@ Public Class frmTransferMapsProgress
         Dim PdfMemStream As MemoryStream
         Dim DecPdfMemStream As MemoryStream
         '---
+        Try
         For Each PdfElement As XmlNode In PdfsList
             Dim file As String = PdfElement.Attributes("file").Value
             If file.EndsWith(MapName) Then
@@ -176,10 +183,12 @@ Public Class frmTransferMapsProgress
                 Next
                 ' zapis exportovaneho PDF do 
                 System.IO.File.WriteAllBytes(f.Dst, PdfsExportStream.ToArray())
-                SrcMapStream.Close()
-                PdfsExportStream.Close()
             End If
         Next
+        Finally
+            SrcMapStream.Close()
+            PdfsExportStream.Close()
+        End Try
     End Sub
     '---------------------------------------------------------------
     Private Sub WritePdfPt(ByRef PdfPt As XmlNode, ByRef BinaryWriter As BinaryWriter)
@@ -305,6 +314,7 @@ Public Class frmTransferMapsProgress
     '---------------------------------------------------------------
     Private Sub ReadPdfPts(ByRef DstPath As String, ByRef XMLDoc As XmlDocument)
         Dim SrcStream As FileStream = File.OpenRead(DstPath)
+        Try
         Dim SrcBinaryReader As BinaryReader = New BinaryReader(SrcStream)
         '---
         Dim PdfPtsList As XmlNodeList = XMLDoc.GetElementsByTagName("pdfpt")
@@ -314,8 +324,10 @@ Public Class frmTransferMapsProgress
             Call ReadPdfPt(SrcBinaryReader, PdfPtsList)
         Next
         '---
-        SrcStream.Close()
-        SrcStream.Dispose()
+        Finally
+            SrcStream.Close()
+            SrcStream.Dispose()
+        End Try
     End Sub
     '---------------------------------------------------------------
     Private Sub ReadPdfPt(ByRef BinaryReader As BinaryReader, ByRef PdfPtsList As XmlNodeList)
