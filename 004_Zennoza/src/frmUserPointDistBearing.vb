@@ -20,15 +20,15 @@ Public Class frmUserPointDistBearing
         Me.Cursor = Cursors.WaitCursor
         ' The caller must store the start cPoint in Tag before OK is clicked.
         Dim ptOld As cPoint = Me.Tag
-        ' Val reads only the leading number and always uses a period as the decimal mark, so
-        ' "12,5" gives 12 and text like "abc" gives 0, which the check below rejects.
-        Dim dist As Double = Val(txtDistance.Text)
+        ' A comma is taken as the decimal mark like a period, and Val reads only the leading
+        ' number, so "12,5" gives 12.5 and text like "abc" gives 0, which the check below rejects.
+        Dim dist As Double = Val(txtDistance.Text.Replace(",", "."))
         If dist < 0 Or dist = 0 Then
             MessageBox.Show(goPublic.GetLanguageValue(243, "", "", "", "", "", "", ""), Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Me.Cursor = Cursors.Default
             Exit Sub
         End If
-        Dim bearing As Double = Val(txtBearing.Text)
+        Dim bearing As Double = Val(txtBearing.Text.Replace(",", "."))
         ' Both 0 and 360 are accepted.
         If bearing < 0 Or bearing > 360 Then
             MessageBox.Show(goPublic.GetLanguageValue(244, "", "", "", "", "", "", ""), Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
