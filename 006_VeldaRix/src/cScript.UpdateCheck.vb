@@ -123,6 +123,7 @@ Partial Public Class cScript
         CheckFree.Cursor(Cursors.WaitCursor)
         ' Returns an empty string here, the same value as when there is no update.
         If Not Me.CreateWebService(False) Then
+            CheckFree.Cursor(Cursors.Default)
             Return ""
         End If
         Dim SoftwareUri As String = ""
@@ -157,6 +158,7 @@ Partial Public Class cScript
             Success = False
         End If
 
+        CheckFree.Cursor(Cursors.Default)
         If Success And ErrorNo = 1 Then
             Return SoftwareUri
         Else
