@@ -27,6 +27,7 @@ Partial Public Class cScript
         Dim lLength As Int32
         Dim bData As Byte()
 
+        Try
         fsFile = New FileStream(ScriptFile, FileMode.Open, FileAccess.Read)
         binReader = New BinaryReader(fsFile)
 
@@ -60,6 +61,13 @@ Partial Public Class cScript
         binReader.Close()
         fsFile.Close()
         fsFile.Dispose()
+        Catch ex As Exception
+            If binReader IsNot Nothing Then binReader.Close()
+            If fsFile IsNot Nothing Then fsFile.Close()
+            Host.WriteToDebugLog(Name(), Build(), "cScript", "RunScriptFile(ByVal ScriptFile As String)", "FileStream", ex.Message, "", False)
+            MessageBox.Show(CStr(Host.GetString(1051)), CStr(Name() + Host.GetString(1052)), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            GoTo Quit
+        End Try
 
         Dim msCompressed As MemoryStream
 
