@@ -26,8 +26,8 @@ Partial Public Class frmAbout
             reader.Close()
             reader.Dispose()
         Catch objException As Exception
-            ' On failure the product lines added above are replaced, not kept.
-            Me.txtInfo.Text = objException.Message
+            ' On failure the message is appended after the product lines added above.
+            Me.txtInfo.Text &= objException.Message
         End Try
 
         Host.Repaint(Me)
