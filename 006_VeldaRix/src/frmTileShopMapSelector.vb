@@ -12,12 +12,13 @@ Public Class frmTileShopMapSelector
     End Sub
     Public Function Init(ByVal TileShopDataPath As String) As Boolean
 
+        Dim xmlMapData As System.IO.FileStream = Nothing
         Try
             ' Clearing first keeps a repeated Init call from listing the maps twice.
             Me.cmbTileShopMap.Items.Clear()
 
             ' The file name is joined with a backslash, so "Maps" gives "Maps\TileShopData.xml".
-            Dim xmlMapData As System.IO.FileStream = New FileStream(TileShopDataPath + "\TileShopData.xml", FileMode.Open, FileAccess.Read)
+            xmlMapData = New FileStream(TileShopDataPath + "\TileShopData.xml", FileMode.Open, FileAccess.Read)
 
             ' DTDs are parsed, but with no resolver, external files they reference are not loaded.
             Dim xpMapData As XPath.XPathDocument = New XPathDocument(XmlReader.Create(xmlMapData, New XmlReaderSettings() With {.DtdProcessing = DtdProcessing.Parse, .XmlResolver = Nothing}))
@@ -63,6 +64,7 @@ Public Class frmTileShopMapSelector
 
             Return True
         Catch before As Exception
+            If xmlMapData IsNot Nothing Then xmlMapData.Close()
             Host.PrintException(Host.ErrorLog.Source, Host.ErrorLog.Target, "QSTSMS6", "frmTileShopMapSelector", "Init", before.Message, TileShopDataPath, False)
             Return False
         End Try
