@@ -239,7 +239,7 @@ Public Class frmTileShopTileSelector
         Next
         ' Strips the separator added after the last ID, e.g. IDs 4 and 7 build "4;7;" and are sent
         ' as "4;7".
-        str = str.Remove(str.Length - 1, 1)
+        If str.Length > 0 Then str = str.Remove(str.Length - 1, 1)
         If Host.ActiveShop.FinishTileOrder(str) = True Then
             Close()
         Else
