@@ -59,7 +59,7 @@ Public Class frmWelcomeScreen
         If InStr(1, e.Url.AbsoluteUri.ToUpper(), "SCRIPT_INSTALL@", CompareMethod.Text) > 0 Then
             e.Cancel = True
 
-            Dim sScriptFileURL As String = e.Url.AbsoluteUri.ToUpper().Replace("SCRIPT_INSTALL@", "").ToLower()
+            Dim sScriptFileURL As String = System.Text.RegularExpressions.Regex.Replace(e.Url.AbsoluteUri, "SCRIPT_INSTALL@", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             InstallerScriptFile = Host.TempPath + System.IO.Path.GetFileName(sScriptFileURL)
 
             Try
