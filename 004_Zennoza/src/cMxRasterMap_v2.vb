@@ -264,6 +264,7 @@ Public Class cMxRasterMap_v2 : Inherits cMap
             For P As Integer = 1 To xmlSIM.Count
                 xmlSIM.MoveNext()
                 xmlSIM.Current.MoveToNextAttribute()
+                VMapMenu.Name = Nothing
                 VMapMenu.Key = xmlSIM.Current.GetAttribute("Key", "")
                 xmlSim2 = xmlSIM.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
                 For Z As Integer = 1 To xmlSim2.Count
