@@ -335,6 +335,7 @@ Public Class cWpts
         Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, _
                    goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), _
                    CInt(goPublic.MapScreen.Ypix), g, Me.mo_PointWidth, Me.mo_PointColor, Me.mo_PointTransparency)
+        g.Dispose()
 
         'Ask user about the new waypoint
         If goPublic.Settings.ShowNewWaypointWindow = True And FromDialog = False Then
