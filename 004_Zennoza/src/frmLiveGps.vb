@@ -727,6 +727,7 @@ AddTrack:
         End If
 
         If Me.TmpSegment.ShowPoints = True Then Point.Draw(goPublic.MapScreen.ZoomFactor, goPublic.MapScreen.X1, goPublic.MapScreen.Y1, goPublic.MapScreen.X2, goPublic.MapScreen.Y2, CInt(goPublic.MapScreen.Xpix), CInt(goPublic.MapScreen.Ypix), g, Me.TmpSegment.PointWidth, Me.TmpSegment.PointColor, Me.TmpSegment.PointTransparency)
+        g.Dispose()
 
         frmMain.picMap.Refresh()
 
