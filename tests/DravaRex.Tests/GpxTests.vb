@@ -122,4 +122,19 @@ Public Class GpxTests
         Assert.IsType(Of InvalidOperationException)(err)
     End Sub
 
+    <Fact>
+    Public Sub AFileThatOpenGpxCannotReadIsLetGo()
+        Dim tmp As String = Path.GetTempFileName()
+        Try
+            File.Copy(DataFile("hand10.gpx"), tmp, True)
+            Dim err As Exception = Nothing
+            Assert.Null(New cWrapper(Nothing).OpenGpx(tmp, err))
+            ' Nothing holds the file any more: it opens for writing with no sharing.
+            Using fs As New FileStream(tmp, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            End Using
+        Finally
+            File.Delete(tmp)
+        End Try
+    End Sub
+
 End Class
