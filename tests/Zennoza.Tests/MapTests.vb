@@ -251,6 +251,20 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub DegreesMinutesAndSecondsReadWithSpacesAndCarryWhenRounded()
+        Dim P = Started()
+        Dim Lon, Lat As Double
+        ' Typed with a space after each mark.
+        Assert.True(P.WorldConverter.MathConvert(101, 100, "E15" & ChrW(176) & " 25' 13.15""", "N46" & ChrW(176) & " 33' 17""", Lon, Lat))
+        Assert.Equal(15 + (25 + 13.15 / 60) / 60, Lon, 9)
+        Assert.Equal(46 + (33 + 17 / 60) / 60, Lat, 9)
+        ' Seconds that round to 60.00 carry into the minutes, and those into the degrees.
+        Dim Tx As String = "", Ty As String = ""
+        Assert.True(P.WorldConverter.DisplayConvert(100, 101, 15.999999, 46.5, Tx, Ty))
+        Assert.Equal("E16" & ChrW(176) & "00'0.00""", Tx.Replace(",", "."))
+    End Sub
+
+    <Fact>
     Public Sub DisplayCoordinateSystemsMenuNamesTheSystems()
         Dim P = Started()
         Dim Copy As String = P.ApplicationDataFolder() & "\CoordSys.xml"
