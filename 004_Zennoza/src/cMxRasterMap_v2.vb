@@ -662,10 +662,10 @@ Public Class cMxRasterMap_v2 : Inherits cMap
                 End If
             Next
 
-            Dim BrushFill As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
-            Dim PenBorder As New Pen(Color.Yellow, 2)
+            Using BrushFill As New SolidBrush(Color.FromArgb(100, 0, 0, 0)), PenBorder As New Pen(Color.Yellow, 2)
             g.FillRectangles(BrushFill, VisibleTileAreas.ToArray)
             g.DrawRectangles(PenBorder, VisibleTileAreas.ToArray)
+            End Using
 
         Catch ex As Exception
 
