@@ -1377,6 +1377,7 @@ Namespace Global.MapTypes
 
 
                 Dim rects As New List(Of RectangleF)
+                Dim LabelFont As New Font("Microsoft Sans Serif", 10)
 
 
                 For Each mtx As MapTile In tiles
@@ -1388,13 +1389,13 @@ Namespace Global.MapTypes
                     MapScreenXYToPix(mm.Left(), mm.Bottom(), X1, Y1)
                     MapScreenXYToPix(mm.Right(), mm.Top(), X2, Y2)
 
-                    Dim size As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(mtx.GetName).ToUpper(), New Font("Microsoft Sans Serif", 10))
+                    Dim size As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(mtx.GetName).ToUpper(), LabelFont)
 
                     Dim xx = (X2 / 2) + X1 - (size.Width / 2)
                     Dim yy = (Y1 / 2) + Y2 - (size.Height / 2)
 
                     g.FillRectangle(Brushes.Yellow, xx, yy, size.Width, size.Height)
-                    g.DrawString(Path.GetFileNameWithoutExtension(mtx.GetName).ToUpper(), New Font("Microsoft Sans Serif", 10), Brushes.Red, New Point(xx, yy))
+                    g.DrawString(Path.GetFileNameWithoutExtension(mtx.GetName).ToUpper(), LabelFont, Brushes.Red, New Point(xx, yy))
 
                     rects.Add(New System.Drawing.RectangleF(X1, Y2, X2 - X1, Y1 - Y2))
 
@@ -1409,6 +1410,7 @@ Namespace Global.MapTypes
 
                 sb.Dispose()
                 pn.Dispose()
+                LabelFont.Dispose()
 
                 rects.Clear()
 
