@@ -293,11 +293,10 @@ Partial Public Class cPublic
 									If Opacity = 1 Then
 										attributes.ClearColorMatrix()
 									Else
-										' Row 3 is all zeros and row 4 adds Opacity, so every
-										' drawn pixel gets alpha = Opacity and the bitmap's own
-										' transparency is ignored. For example, numOpacity 40
-										' gives alpha 0.4 everywhere.
-										Dim OpacityMatrix As New ColorMatrix(New Single()() {New Single() {1, 0, 0, 0, 0}, New Single() {0, 1, 0, 0, 0}, New Single() {0, 0, 1, 0, 0}, New Single(4) {}, New Single() {0, 0, 0, Opacity, 1}})
+										' Row 3 scales alpha by Opacity, so each pixel keeps its
+										' own alpha multiplied by Opacity. For example,
+										' numOpacity 40 makes an opaque pixel 40 % opaque.
+										Dim OpacityMatrix As New ColorMatrix(New Single()() {New Single() {1, 0, 0, 0, 0}, New Single() {0, 1, 0, 0, 0}, New Single() {0, 0, 1, 0, 0}, New Single() {0, 0, 0, Opacity, 0}, New Single() {0, 0, 0, 0, 1}})
 										attributes.SetColorMatrix(OpacityMatrix)
 									End If
 
