@@ -332,6 +332,19 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub ElevationEastOfTheLastColumnTakesNoHeightFromTheNextRow()
+        Started()
+        Dim D = MakeDmt(NewFolder())
+        Assert.True(D.Load())
+        Try
+            ' Between the last column's nodes (400200, 300200) 220 m and (400200, 300300) 320 m.
+            Assert.Equal(270, D.GiveMeAlt(800, 400250, 300250), 6)
+        Finally
+            D.Unload()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MissingOrDamagedMapFileIsRefused()
         Dim P = Started()
         Dim Folder As String = NewFolder()
