@@ -150,6 +150,31 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub HalfOpaqueUserMapLeavesItsTransparentPartClear()
+        Dim P = Started()
+        Dim Img As String = Path.Combine(NewFolder(), "usermap.png")
+        ' Red on the left half, transparent on the right.
+        Using b As New Bitmap(40, 20), g As Graphics = Graphics.FromImage(b)
+            g.FillRectangle(Brushes.Red, 0, 0, 20, 20)
+            b.Save(Img, ImageFormat.Png)
+        End Using
+        Assert.True(P.SaveCalibrationFile(Path.ChangeExtension(Img, ".qct"), 800, 800, 0, 0, "400000", "301000", 40, 20, "402000", "300000", False))
+        SetView(P, 401000, 300500, 25)
+        Assert.True(P.LoadUserMapQCT(Img, True))
+        Dim M = CType(P.UserMaps(P.UserMaps.Count - 1), Zennoza.cUserMap)
+        Try
+            M.Opacity = 50
+            P.RedrawScreen(True, False, False, False, False)
+            Dim B As Bitmap = P.Img.Maps
+            Assert.NotEqual(B.GetPixel(145, 50).ToArgb, B.GetPixel(65, 35).ToArgb)
+            Assert.Equal(B.GetPixel(145, 50).ToArgb, B.GetPixel(135, 65).ToArgb)
+        Finally
+            P.UserMaps.Remove(M)
+            M.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TiledMapOpensAndClosesFromTheMapsMenu()
         Dim P = Started()
         ' A map's description as its package holds it (cMap.ReadQPFile). No tile is fetched: a map that
