@@ -485,6 +485,27 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub MxRasterMapListsTheTileFilesItDraws()
+        Started()
+        Dim Folder As String = NewFolder() & Path.DirectorySeparatorChar
+        ' One tile, h16.dat, in the index (h16.mxm) and no parts (h16.mxt).
+        Using w As New BinaryWriter(File.Create(Folder & "h16.mxm"))
+            w.Write(Text.Encoding.ASCII.GetBytes("h16.dat".PadRight(128, ChrW(0))))
+            w.Write(400000.0) : w.Write(300000.0) : w.Write(402000.0) : w.Write(301000.0) : w.Write(0) : w.Write(0)
+        End Using
+        File.WriteAllBytes(Folder & "h16.mxt", New Byte() {})
+        Dim Doc As New XPathDocument(New StringReader("<Map><Key>h16paths</Key><FileName>h16.mxm</FileName><DataPath>" & Folder & "</DataPath></Map>"))
+        Dim Nav As XPathNavigator = Doc.CreateNavigator()
+        Nav.MoveToFirstChild()
+        Dim M As New Zennoza.cMxRasterMap_v2
+        M.ReadQPFile("", Folder, Doc, Nav)
+        Assert.True(M.Load())
+        Assert.Equal(Folder & "h16.dat", M.GetMapTileQmsPath(0))
+        Assert.Equal(New String() {Folder & "h16.dat"}, M.GetMapQmsPaths.Cast(Of String))
+        M.Unload()
+    End Sub
+
+    <Fact>
     Public Sub GpsIconChosenInItsPickerIsSetOnThePoint()
         Started()
         Dim Pt As New Zennoza.cPoint
