@@ -92,11 +92,13 @@ Partial Public Class cPublic
         Dim myWriter As StreamWriter
         Dim myOutput As StreamReader
         Dim myError As StreamReader
+        Dim ErrorReader As System.Threading.Tasks.Task(Of String) = Nothing
         Try
             myWriter = myProc.StandardInput
             myWriter.AutoFlush = True
             myOutput = myProc.StandardOutput
             myError = myProc.StandardError
+            ErrorReader = myError.ReadToEndAsync()
         Catch ex As Exception
             LogError(Script.ProgramName, Script.FileName, "frmMainQuo/GpxRead", "ERROR BABEL A GPX FILE: ", "", ex.Message, "", ShowGUI)
             GpxX = Nothing
@@ -108,7 +110,7 @@ Partial Public Class cPublic
         Dim GpxText As String = ""
         Try
             ' ReadToEnd blocks until the converter closes its output stream. Standard error is
-            ' read only after that.
+            ' read in the background meanwhile.
             GpxText = Trim(myOutput.ReadToEnd())
         Catch ex As Exception
             LogError(Script.ProgramName, Script.FileName, "frmMainQuo/GpxRead", "ERROR BABEL A GPX FILE: ", "", ex.Message, "", ShowGUI)
@@ -120,7 +122,7 @@ Partial Public Class cPublic
 
         Dim Errori As String = ""
         Try
-            Errori = Trim(myError.ReadToEnd())
+            Errori = Trim(ErrorReader.Result)
         Catch ex As Exception
             LogError(Script.ProgramName, Script.FileName, "frmMainQuo/GpxRead", "ERROR BABEL A GPX FILE: ", "", ex.Message, "", ShowGUI)
             GpxX = Nothing
