@@ -168,12 +168,12 @@ Partial Public Class cPublic
                 GpxX = Nothing
             Else
                 If ShowGUI Then Progress.Value = 8
-                ''fornisco il decoder ASCII per scrivere i byte string to byte array
+                ''fornisco il decoder UTF-8 per scrivere i byte string to byte array
                 ''cancello la intestazione perchè viene riscritta in maniera differente tra differenti versioni di gps-babel
                 GpxText = Replace(GpxText, "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""no"" ?>", "", 1, -1, CompareMethod.Text)
                 Dim ByteArray As MemoryStream = Nothing
                 Try
-                    Dim Enc As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
+                    Dim Enc As System.Text.UTF8Encoding = New System.Text.UTF8Encoding(False)
                     Dim ByteSource() As Byte = Enc.GetBytes(GpxText)
                     ByteArray = New MemoryStream(ByteSource)
                 Catch ex As Exception
