@@ -137,7 +137,7 @@ Public Class frmGpsIcons
                 Dim fs As New IO.FileStream(ofd.FileName, IO.FileMode.Open, IO.FileAccess.Read)
                 ' CType throws for files longer than Integer.MaxValue bytes, which lands in the
                 ' Catch below and reports the error.
-                ReDim goPublic.ImageBytes(CType(fs.Length, Integer))
+                ReDim goPublic.ImageBytes(CType(fs.Length, Integer) - 1)
                 fs.Read(goPublic.ImageBytes, 0, goPublic.ImageBytes.Length)
 
                 fs.Close()
