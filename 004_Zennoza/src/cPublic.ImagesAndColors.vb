@@ -48,8 +48,6 @@ Partial Public Class cPublic
         Try
             objStream = New MemoryStream(baImage)
             objImg = Image.FromStream(objStream, True)
-            objStream.Close()
-            objStream.Dispose()
             objStream = Nothing
             Return objImg
         Catch ex As Exception
@@ -72,8 +70,6 @@ Partial Public Class cPublic
         Try
             objStream = New MemoryStream(baImage)
             objImg = Image.FromStream(objStream, True)
-            objStream.Close()
-            objStream.Dispose()
             objStream = Nothing
             Return objImg
         Catch ex As Exception
