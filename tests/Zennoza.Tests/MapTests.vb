@@ -254,6 +254,15 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub CustomZoomToTheTopOfAStepRangeKeepsThatFactor()
+        Dim P = Started()
+        SetView(P, 401000, 300500, 2)
+        ' The same box at 2 m a pixel gives 1 m, the top of CoordSys.xml's steps of 0.1 m.
+        P.DrawCustomZoom(3, 100, 0, 200, 50)
+        Assert.Equal(1, P.MapScreen.ZoomFactor, 6)
+    End Sub
+
+    <Fact>
     Public Sub PointReadsTheSameInTwoCoordinateSystems()
         Dim P = Started()
         Dim E, N, Lon, Lat As Double
