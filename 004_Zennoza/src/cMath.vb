@@ -198,8 +198,8 @@ Public Class cMath
             'clear up label
             sX = Replace(sX, Chr(176), " ", _
                         1, -1, CompareMethod.Text)
-            ' The degree sign becomes the separator and the minute mark is dropped, so exactly one
-            ' space must remain between degrees and minutes. A single number is read as decimal
+            ' The degree sign becomes the separator and the minute mark is dropped; doubled spaces
+            ' are merged below, so degrees and minutes come first. A single number is read as decimal
             ' degrees.
             sX = Replace(sX, "°", " ", _
                         1, -1, CompareMethod.Text)
@@ -212,6 +212,11 @@ Public Class cMath
                         1, -1, CompareMethod.Text)
             sY = Replace(sY, "'", "", _
                         1, -1, CompareMethod.Text)
+
+            Do While sX.Contains("  ") Or sY.Contains("  ")
+                sX = sX.Replace("  ", " ")
+                sY = sY.Replace("  ", " ")
+            Loop
 
             xA = Split(sX, " ", -1, CompareMethod.Binary)
 
