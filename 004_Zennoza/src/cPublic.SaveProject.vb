@@ -353,7 +353,13 @@ ExitFunction:
         If Result = False Then GoTo ExitFunction
 
         'Write the files
-        Dim FileStream As New FileStream(SaveFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+        Dim FileStream As FileStream = Nothing
+        Try
+            FileStream = New FileStream(SaveFile, FileMode.Create, FileAccess.Write, FileShare.Read)
+        Catch ex As Exception
+            LogError(Script.strQuo, Script.strWhere, "cPublic", "SaveProjectEx", "Error_Save", ex.Message, "", False)
+            Return False 'Error, exit
+        End Try
 
         'Binary writer
         Dim Writer As New BinaryWriter(FileStream)
