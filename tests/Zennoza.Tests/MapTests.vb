@@ -299,6 +299,25 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub DegreesAndMinutesWithASpaceAfterTheSignAreRangeChecked()
+        Dim P = Started()
+        Dim Err As String = ""
+        ' Degrees and decimal minutes (102) as typed: the degree sign becomes a space.
+        Assert.True(P.ValidateCoordinates(102, "15" & ChrW(176) & " 30'", "46" & ChrW(176) & " 15'", "X", "Y", Err))
+        Assert.False(P.ValidateCoordinates(102, "200" & ChrW(176) & " 30'", "46" & ChrW(176) & " 15'", "X", "Y", Err))
+        Assert.False(P.ValidateCoordinates(102, "15" & ChrW(176) & " 30'", "95" & ChrW(176) & " 15'", "X", "Y", Err))
+    End Sub
+
+    <Fact>
+    Public Sub DegreesAndMinutesWithASpaceAfterTheSignKeepTheMinutes()
+        Dim P = Started()
+        Dim Lon, Lat As Double
+        Assert.True(P.WorldConverter.MathConvert(102, 100, "E 015" & ChrW(176) & " 30'", "N 46" & ChrW(176) & " 15'", Lon, Lat))
+        Assert.Equal(15.5, Lon, 6)
+        Assert.Equal(46.25, Lat, 6)
+    End Sub
+
+    <Fact>
     Public Sub DisplayCoordinateSystemsMenuNamesTheSystems()
         Dim P = Started()
         Dim Copy As String = P.ApplicationDataFolder() & "\CoordSys.xml"
