@@ -675,7 +675,7 @@ Public Class cTrack
 
             ' Converts every segment in list order, and each entry takes the result of its
             ' segment's ConvertToGpx.
-            ReDim Trk.trkseg(Segments.Count)
+            ReDim Trk.trkseg(Segments.Count - 1)
 
             Dim Segment As cSegment = Nothing
             Dim GpxSegment As DravaRex.gpx11.trksegType = Nothing
