@@ -208,6 +208,26 @@ Public Class ImportExportTests
         Assert.Equal(n, P.Groups.Count)
     End Sub
 
+    <Fact>
+    Public Sub RouteAndTrackGoToGpxAndBackWithAllTheirPoints()
+        ' As a device import hands them on: converted to GPX and back in memory, with no file between.
+        Dim R As New cRoute With {.Name = "Walk"}
+        Dim S As New cSegment
+        For Each ll As Double() In {New Double() {15.64, 46.55}, New Double() {15.66, 46.56}}
+            R.Points.Add(New cPoint(ll(0), ll(1), 0, False))
+            S.Points.Add(New cPoint(ll(0), ll(1), 0, False))
+        Next
+        Dim T As New cTrack With {.Name = "Ride"}
+        T.Segments.Add(S)
+        Dim n As Integer = Logged("ConvertFromGpx")
+        Dim R2 As New cRoute, T2 As New cTrack
+        Assert.True(R2.ConvertFromGpx(R.ConvertToGpx()))
+        Assert.Equal(2, R2.Points.Count)
+        Assert.True(T2.ConvertFromGpx(T.ConvertToGpx()))
+        Assert.Equal(2, CType(Assert.Single(T2.Segments), cSegment).Points.Count)
+        Assert.Equal(n, Logged("ConvertFromGpx"))
+    End Sub
+
     ''' <summary>Runs frmImportTextDelimited as ImportFromFile shows it: semicolons, the given columns, WGS 84.</summary>
     Private Shared Function ImportText(FileName As String, Header As Boolean, Name As Integer, Note As Integer, X As Integer, Y As Integer) As Integer
         ' The unit tables' file names are hidden: the form lists the height and speed units from 1 on.
