@@ -228,6 +228,19 @@ Public Class ImportExportTests
         Assert.Equal(n, Logged("ConvertFromGpx"))
     End Sub
 
+    <Fact>
+    Public Sub TrackExportsAsDelimitedTextWithItsNameInAColumnOfItsOwn()
+        Dim S As New cSegment With {.Name = "Leg"}
+        S.Points.Add(New cPoint(15.64, 46.55, 0, False))
+        Dim T As New cTrack With {.Name = "Ride"}
+        T.Segments.Add(S)
+        Dim out As String = TempFile(".txt")
+        Using w As New StreamWriter(out)
+            T.ExportDelimitedText(w, ";", "Trips", "Layer", "")
+        End Using
+        Assert.StartsWith("Trips;Layer;Ride;Leg;;", File.ReadAllLines(out)(0))
+    End Sub
+
     ''' <summary>Runs frmImportTextDelimited as ImportFromFile shows it: semicolons, the given columns, WGS 84.</summary>
     Private Shared Function ImportText(FileName As String, Header As Boolean, Name As Integer, Note As Integer, X As Integer, Y As Integer) As Integer
         ' The unit tables' file names are hidden: the form lists the height and speed units from 1 on.
