@@ -595,6 +595,23 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub SegmentScriptForGoogleMapsWritesItsNumbersWithADecimalPoint()
+        Started()
+        Dim S As New Zennoza.cSegment
+        S.Points.Add(New Zennoza.cPoint(15.5, 46.25, 0, False))
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        ' A decimal comma, as the regional settings of many users give it.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim Script As String = String.Join(vbLf, S.GetGoogleMapsScripts().Cast(Of String)())
+            Assert.Contains("{lat: 46.25, lon: 15.5}", Script)
+            Assert.Contains("LatLng(46.25, 15.5)", Script)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DistanceUnitChosenInTheUnitsMenuShowsOnThePoints()
         Dim P = Started()
         ' The unit tables' names are hidden: two distance units as the table would give them.
