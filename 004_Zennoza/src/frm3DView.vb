@@ -199,6 +199,7 @@ Public Class frm3DView
                 VS = CType(x.Deserialize(fs), s3DViewSettings)
             Catch ex As Exception
                 goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "LoadSettings", "Settings for 3d-view could not be loaded", ex.Message, "", False)
+                If fs IsNot Nothing Then fs.Dispose()
                 GoTo SetDefaults
             End Try
 
