@@ -110,6 +110,7 @@ Public Class frmGpsImportExport
             Catch ex As Exception
                 goPublic.LogError(goPublic.Script.CodeSource, goPublic.Script.Method, goPublic.GetLanguageValue(576), goPublic.GetLanguageValue(72), goPublic.GetLanguageValue(-1), ex.Message, "", False)
                 ' A file that cannot be read falls back to the same defaults as a missing file.
+                If fs IsNot Nothing Then fs.Dispose()
                 GoTo SetDefaults
             End Try
             Try
