@@ -119,6 +119,7 @@ Public Class frmLiveGps
                 goPublic.LogError(goPublic.Script.Title, goPublic.Script.Version, "frmLiveGps", "LoadSettings", "Error", ex.Message, "", False)
                 ' Any open or parse failure falls back to the defaults below instead of keeping a
                 ' partly read structure.
+                If fs IsNot Nothing Then fs.Dispose()
                 GoTo DefaultSettings
             End Try
             Try
