@@ -140,6 +140,7 @@ Public Class frmPrepareMobile
             Me.Settings = x.Deserialize(fsr)
         Catch ex As Exception
             LogError(Script.ToString, Script.GetCodeLineNumber, "frmPrepareMobile", "LoadSettings", "MsgBox", ex.Message, "", False)
+            If fsr IsNot Nothing Then fsr.Dispose()
             Exit Sub
         End Try
 
