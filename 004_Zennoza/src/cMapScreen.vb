@@ -1344,6 +1344,7 @@ Public Class cMapScreen
             If sVersion <> mnQuoVersion Then
                 LogError(Script.Name, Script.CodeLocation, msModuleName, "OpenLoadedMapsScenario", "", gnScript_Err204_Txt, sVersion, False)
                 OpenLoadedMapsScenario = False
+                If fsLoadedMapsScenario IsNot Nothing Then fsLoadedMapsScenario.Close()
                 Exit Function
             End If
             ' The header is read completely before anything is unloaded. A short or broken header
@@ -1354,6 +1355,7 @@ Public Class cMapScreen
         Catch ex As Exception
             LogError(Script.Name, Script.CodeLocation, msModuleName, "OpenLoadedMapsScenario", "", ex.Message, "", False)
             OpenLoadedMapsScenario = False
+            If fsLoadedMapsScenario IsNot Nothing Then fsLoadedMapsScenario.Close()
             Exit Function
         End Try
         ' From here on, the current maps are gone. A read failure partway through leaves only the
@@ -1404,6 +1406,7 @@ Public Class cMapScreen
         Catch ex As Exception
             LogError(Script.Name, Script.CodeLocation, msModuleName, "OpenLoadedMapsScenario", "", ex.Message, "", False)
             OpenLoadedMapsScenario = False
+            If fsLoadedMapsScenario IsNot Nothing Then fsLoadedMapsScenario.Close()
             Exit Function
         End Try
         brLoadedMapsScenario.Close()
