@@ -330,6 +330,19 @@ Public Class ImportExportTests
         Assert.Equal({"Bridge||46.55470|15.64590", "Bad||46.50000|0.00000", "Tower||46.56010|15.65020"}, Points(LastGroup).ToArray)
     End Sub
 
+    <Fact>
+    Public Sub DelimitedTextWithoutAGroupingColumnImportsOneObject()
+        Dim f As String = TempFile(".txt")
+        File.WriteAllLines(f, {"Name;Note;Lon;Lat", "Bridge;;15.6459;46.5547", "Tower;;15.6502;46.5601"})
+        Assert.Equal(0, ImportText(f, True, 1, 2, 3, 4))
+        ' No grouping column: every row goes into the one object, which keeps its default name.
+        Dim Objects = CType(LastGroup.Layers(0), cLayer).MapObjects
+        Assert.Equal(1, Objects.Count)
+        Dim Wpts As cWpts = CType(Objects(0), cWpts)
+        Assert.Equal(2, Wpts.Points.Count)
+        Assert.NotEqual("False", Wpts.Name)
+    End Sub
+
     ''' <summary>Runs frmImportShape as ImportFromFile shows it, WGS 84, names and notes from the given columns.</summary>
     Private Shared Sub ImportShape(FileName As String, Name As Integer, Note As Integer)
         Assert.Equal(0, WhileShown(Of frmImportShape)(
