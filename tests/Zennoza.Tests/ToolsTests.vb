@@ -184,6 +184,24 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub PlugInIsLoadedHiddenWhenAScriptAsksTheHostForIt()
+        Dim List As FieldInfo = GetType(frmMain).GetField("PluginArray", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim old As Object = List.GetValue(Main)
+        Dim dll As String = Path.Combine(Path.GetDirectoryName(GetType(ToolsTests).Assembly.Location), "ExamplePlugin.dll")
+        List.SetValue(Main, New Plugin.AvailablePlugin() {New Plugin.AvailablePlugin With {.Key = "ExamplePlugin", .AssemblyPath = dll}})
+        Try
+            ' A script's cWrapper.LoadPlugin: the plug-in's window is made, Run is done, and the window is kept hidden.
+            Assert.True(P.LoadPlugin("ExamplePlugin"))
+            Dim plugin As Form = CType(CType(List.GetValue(Main), Plugin.AvailablePlugin())(0).Instance, Form)
+            Assert.False(plugin.Visible)
+            Assert.Equal(P.ApplicationDataFolder, plugin.Text)
+            plugin.Close()
+        Finally
+            List.SetValue(Main, old)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LogFileWindowShowsTheLoggedErrors()
         P.LogError("ToolsTests", "", "", "", "", "logged by the test", "", False)
         Dim log As String = Nothing
