@@ -250,6 +250,37 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub SearchDrawsAnAreaWhoseGeometryEndsWithAComma()
+        Using boxes As New MessageBoxes, data As New DataFolder
+            Dim P As cPublic = data.P
+            MakeSearchDatabase(data)
+            ' A water area: its x,y pairs shifted by the coordfactor, the list ended with a comma.
+            Dim db As New cSQLiteDb
+            Assert.True(db.ConnectToDatabase(Path.Combine(data.Folder, "trees.dat"), False, ""), db.LastErrorMessage)
+            Assert.True(db.AddData("Data", New ArrayList From {New cSQLiteColumn("DATAID", 3), New cSQLiteColumn("DATATYPEID", 1),
+                New cSQLiteColumn("VALUE_HR", "Lake"), New cSQLiteColumn("X", 1014.5), New cSQLiteColumn("Y", 1046.05),
+                New cSQLiteColumn("NOTICE", "WATER"), New cSQLiteColumn("VALUE_TYPE", "1014.5,1046.05,1014.6,1046.1,")}), db.LastErrorMessage)
+            db.DisconnectFromDatabase()
+            Assert.True(P.ReadSearchDbs())
+            Dim search As New frmSearch
+            search.Show()
+            Try
+                Find(Of CheckBox)(search, "chkDrawSearchResult").Checked = True
+                Find(Of CheckBox)(search, "chkSearchVisibleAreaOnly").Checked = False
+                Find(Of ComboBox)(search, "cmbSearchDatabase").SelectedItem = P.SearchDbs.Cast(Of cQuoSearch).Single(Function(s) s.Key = "trees")
+                boxes.Clear()
+                Find(Of TextBox)(search, "txtSearchName").Text = "Lake"
+                Assert.Equal(0, boxes.Count)
+                Assert.Equal("Lake", Assert.IsType(Of cPoint)(Assert.Single(Find(Of ListBox)(search, "lstSearchResult").Items)).Name)
+                Dim areas = P.AppGroups.Cast(Of cGroup).SelectMany(Function(g) g.Layers.Cast(Of cLayer)).SelectMany(Function(l) l.MapObjects.Cast(Of Object)).OfType(Of cArea)()
+                Assert.Equal({14.5, 14.6}, Assert.Single(areas).Points.Cast(Of cPoint).Select(Function(pt) Math.Round(pt.Longitude, 6)))
+            Finally
+                search.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NextIdFollowsTheLargestId()
         Dim file = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N") & ".db")
         Dim db As New cSQLiteDb
