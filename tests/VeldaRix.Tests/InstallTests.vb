@@ -76,4 +76,24 @@ Public Class InstallTests
         Assert.Equal("fetched map", File.ReadAllText(Path.Combine(Target, "maps", "map.txt")))
     End Sub
 
+    <Fact>
+    Public Sub UnreadableScriptFileIsRefusedAndTheNextOpenStillRuns()
+        ' An empty file ends before its version string.
+        Dim ScriptFile As String = Path.Combine(Source, "empty.qsi")
+        File.WriteAllBytes(ScriptFile, {})
+        Dim Shown As New List(Of String)
+        Drive(Sub()
+                  Dim Script As Object = New VeldaRix.cScript()
+                  Assert.True(CBool(Script.Initialize(Host)))
+                  Script.OpenFile(ScriptFile)
+                  Script.OpenFile(ScriptFile)
+              End Sub,
+              Sub(F)
+                  Shown.Add(MessageText(F))
+                  F.DialogResult = DialogResult.OK
+              End Sub)
+        ' Each open tells of the unreadable file; the first does not leave the script marked as running.
+        Assert.Equal({"T1051", "T1051"}, Shown)
+    End Sub
+
 End Class
