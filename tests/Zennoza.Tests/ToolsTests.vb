@@ -317,6 +317,27 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub MapTransferOfAPackageThatCannotBeReadEndsWithAWarning()
+        ' A mapset's package (.wpn) that does not unpack, and one of its maps (.gpn), for a storage card.
+        Dim dir As String = Path.Combine(Path.GetTempPath, "h31_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim files As New ArrayList
+        For Each name As String In {"alps.wpn", "alps.gpn"}
+            File.WriteAllBytes(Path.Combine(dir, name), {1, 2, 3})
+            files.Add(New cTransferFile(Path.Combine(dir, name), Path.Combine(dir, "card"), "alps", "pass"))
+        Next
+        Dim owner As frmMain = Main()
+        Dim boxes As Integer = BehindTheGate.MessageBoxTexts.Count
+        Dim dlg As New frmTransferMapsProgress With {.TransferFiles = files}
+        dlg.Show(owner)
+        WaitFor(Function() dlg.IsDisposed)
+        ' The transfer runs to its end and its closing message.
+        Assert.True(dlg.IsDisposed)
+        Assert.Equal(DialogResult.OK, dlg.DialogResult)
+        Assert.Equal(1, BehindTheGate.MessageBoxTexts.Count - boxes)
+    End Sub
+
+    <Fact>
     Public Sub DeactivationListsThisDeviceAsNotActivated()
         Dim f As New frmMyQuo
         f.Show(Main)
