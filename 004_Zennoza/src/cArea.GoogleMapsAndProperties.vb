@@ -33,7 +33,7 @@ Partial Public Class cArea
         ' latitude and longitude, ye and xe as the largest. xs_sum and ys_sum end as the latitude
         ' and longitude totals.
         For Each Point As cPoint In Points
-            points_list += "[" + Point.Latitude.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + Point.Longitude.ToString(System.Globalization.CultureInfo.InvariantCulture) + "]" + ","
+            points_list += "[" + Point.Latitude.ToString(Globalization.CultureInfo.InvariantCulture) + "," + Point.Longitude.ToString(Globalization.CultureInfo.InvariantCulture) + "]" + ","
             ny = Math.Min(Point.Latitude, ny)
             xe = Math.Max(Point.Longitude, xe)
             ye = Math.Max(Point.Latitude, ye)
@@ -69,17 +69,17 @@ Partial Public Class cArea
                         + mo_UniqueId.ToString + "," _
                         + points_list + "," _
                         + outline + "," _
-                        + line_alpha.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," _
+                        + line_alpha.ToString(Globalization.CultureInfo.InvariantCulture) + "," _
                         + mo_LineWidth.ToString + "," _
                         + fill + "," _
-                        + fill_alpha.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
+                        + fill_alpha.ToString(Globalization.CultureInfo.InvariantCulture) + ");")
 
         ' SouthWest gets the smallest latitude and longitude, NorthEast the largest.
-        scripts.Add("SouthWest(" + ny.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + nx.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
-        scripts.Add("NorthEast(" + ye.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + xe.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
+        scripts.Add("SouthWest(" + ny.ToString(Globalization.CultureInfo.InvariantCulture) + "," + nx.ToString(Globalization.CultureInfo.InvariantCulture) + ");")
+        scripts.Add("NorthEast(" + ye.ToString(Globalization.CultureInfo.InvariantCulture) + "," + xe.ToString(Globalization.CultureInfo.InvariantCulture) + ");")
         scripts.Add("AddBound();")
         scripts.Add("ZoomToBound();")
-        scripts.Add("SetCenter(" + xs_sum.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + ys_sum.ToString(System.Globalization.CultureInfo.InvariantCulture) + ");")
+        scripts.Add("SetCenter(" + xs_sum.ToString(Globalization.CultureInfo.InvariantCulture) + "," + ys_sum.ToString(Globalization.CultureInfo.InvariantCulture) + ");")
 
         Return scripts
     End Function

@@ -454,14 +454,14 @@ Partial Public Class cMxRasterMap
                     'Read a Map Tile
                     Dim tmpTileName As String = reader.GetAttribute(_MapTileNodeName)
                     Dim tileKey As String = reader.GetAttribute(_mapGroupID)
-                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim MetersPerPixelX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelX), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim MetersPerPixelY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelY), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim RotationX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationX), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim RotationY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationY), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft), Globalization.CultureInfo.InvariantCulture)
+                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom), Globalization.CultureInfo.InvariantCulture)
+                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight), Globalization.CultureInfo.InvariantCulture)
+                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop), Globalization.CultureInfo.InvariantCulture)
+                    Dim MetersPerPixelX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelX), Globalization.CultureInfo.InvariantCulture)
+                    Dim MetersPerPixelY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeMetersPerPixelY), Globalization.CultureInfo.InvariantCulture)
+                    Dim RotationX As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationX), Globalization.CultureInfo.InvariantCulture)
+                    Dim RotationY As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRotationY), Globalization.CultureInfo.InvariantCulture)
 
                     ' Only the last backslash-separated part of the group ID is used as the key
                     ' for the activation and subscription checks.
@@ -492,10 +492,10 @@ Partial Public Class cMxRasterMap
                 If (reader.Name = _SubtileNodeName) Then
                     'Read a SubTile
                     Dim tmpSubTileName As String = reader.GetAttribute(_MapTileNodeName)
-                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight), System.Globalization.CultureInfo.InvariantCulture)
-                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop), System.Globalization.CultureInfo.InvariantCulture)
+                    Dim Left As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeLeft), Globalization.CultureInfo.InvariantCulture)
+                    Dim Bottom As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeBottom), Globalization.CultureInfo.InvariantCulture)
+                    Dim Right As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeRight), Globalization.CultureInfo.InvariantCulture)
+                    Dim Top As Double = Convert.ToDouble(reader.GetAttribute(_mapTileNodeTop), Globalization.CultureInfo.InvariantCulture)
                     Dim StreamPosition As Integer = Convert.ToInt32(reader.GetAttribute(_subtileNodeStreamPosition))
                     Dim StreamLength As Integer = Convert.ToInt32(reader.GetAttribute(_subtileNodeStreamLength))
 

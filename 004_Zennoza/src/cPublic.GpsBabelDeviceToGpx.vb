@@ -94,7 +94,7 @@ Partial Public Class cPublic
         If ShowGUI = True Then Progress.Value = 2
         '
         Dim Output As String = ""
-        Dim ErrorReader As System.Threading.Tasks.Task(Of String) = Nothing
+        Dim ErrorReader As Task(Of String) = Nothing
         Try
             '
             ErrorReader = StreamError.ReadToEndAsync()

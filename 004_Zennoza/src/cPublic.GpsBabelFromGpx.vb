@@ -76,7 +76,7 @@ Partial Public Class cPublic
         Dim SI As System.IO.StreamWriter
         Dim SO As System.IO.StreamReader
         Dim SE As System.IO.StreamReader
-        Dim ErrTask As System.Threading.Tasks.Task(Of String) = Nothing
+        Dim ErrTask As Task(Of String) = Nothing
         Try
             SI = Proces.StandardInput
             SI.AutoFlush = True

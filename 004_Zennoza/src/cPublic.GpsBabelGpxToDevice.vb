@@ -36,7 +36,7 @@ Partial Public Class cPublic
         Dim mystreamr, myerrorsr As StreamReader
         Dim text As String
         Dim errortext As String
-        Dim errortask As Threading.Tasks.Task(Of String) = Nothing
+        Dim errortask As Task(Of String) = Nothing
         Dim failed As Boolean = False
 
         Try

@@ -92,7 +92,7 @@ Partial Public Class cPublic
         Dim myWriter As StreamWriter
         Dim myOutput As StreamReader
         Dim myError As StreamReader
-        Dim ErrorReader As System.Threading.Tasks.Task(Of String) = Nothing
+        Dim ErrorReader As Task(Of String) = Nothing
         Try
             myWriter = myProc.StandardInput
             myWriter.AutoFlush = True

@@ -103,7 +103,7 @@ Partial Public Class cPublic
             WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, lat1 - (w / 2), lon1 - (h / 2), lat2, lon2)
             WorldConverter.MathConvert(MapScreen.CrdSysId, KoordinatniIndexi.WGS84, lat1 + (w / 2), lon1 + (h / 2), lat3, lon3)
             Dim s As New ArrayList
-            Dim inv As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
             s.Add("ZoomToArea(" & lon2.ToString(inv) & ", " & lat2.ToString(inv) & ", " & lon3.ToString(inv) & ", " & lat3.ToString(inv) & ")")
             ' Visibility is checked before ShowInGoogleEarth may open the pane, so a marker is
             ' only added when the pane was already showing.

@@ -64,7 +64,7 @@ Partial Public Class cRoute
 
         Dim lsPoints As String = StringDecoder.Decode(-1086938343 Xor -1086939813)
         For Each p As cPoint In Points
-            lsPoints &= StringDecoder.Decode(-889216573 Xor -889217141) & p.Latitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode((1138681142 << 5) Xor 2078054550) & p.Longitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(1315246930 Xor 1315253558)
+            lsPoints &= StringDecoder.Decode(-889216573 Xor -889217141) & p.Latitude.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode((1138681142 << 5) Xor 2078054550) & p.Longitude.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(1315246930 Xor 1315253558)
             ' Each bound is updated with its own Min or Max call. These pair with the starting
             ' values above, so the variable a script receives depends on that pairing.
             llMinLat = Math.Min(p.Latitude, llMinLat)
@@ -93,12 +93,12 @@ Partial Public Class cRoute
         scripts.Add(StringDecoder.Decode(-310237071 Xor -310222105) & mo_UniqueId.ToString & StringDecoder.Decode(1021690252 Xor 1021699476) & lsPoints & StringDecoder.Decode(185616065 Xor 185617161) & lsLineColor & StringDecoder.Decode((Not -2139876865) Xor 2139859664) & mo_LineWidth.ToString & StringDecoder.Decode((Not 1705926330) Xor -1705927275))
         ' The two corner scripts use the bound variables as they are paired here. Swapping
         ' arguments changes which corner each script receives.
-        scripts.Add(StringDecoder.Decode(-1836118568 Xor -1836108990) & llMinLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode((1138681142 << 5) Xor 2078064222) & llMaxLon.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-524465759 Xor -524454543))
-        scripts.Add(StringDecoder.Decode(-1581006004 Xor -1580991104) & llMaxLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-424492486 Xor -424486236) & llMinLon.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-889216573 Xor -889217773))
+        scripts.Add(StringDecoder.Decode(-1836118568 Xor -1836108990) & llMinLat.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode((1138681142 << 5) Xor 2078064222) & llMaxLon.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-524465759 Xor -524454543))
+        scripts.Add(StringDecoder.Decode(-1581006004 Xor -1580991104) & llMaxLat.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-424492486 Xor -424486236) & llMinLon.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-889216573 Xor -889217773))
         scripts.Add(StringDecoder.Decode((Not 31728621) Xor -31726868))
         scripts.Add(StringDecoder.Decode(1941811202 Xor 1941802838))
         ' The centre script must stay after the bounds scripts because the list runs in order.
-        scripts.Add(StringDecoder.Decode(-1671361813 Xor -1005922720 Xor 1483465487) & llAverLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-1805143192 Xor 803457205 Xor -1148946923) & llAverLon.ToString(System.Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-1805143192 Xor 803457205 Xor -1148958963))
+        scripts.Add(StringDecoder.Decode(-1671361813 Xor -1005922720 Xor 1483465487) & llAverLat.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-1805143192 Xor 803457205 Xor -1148946923) & llAverLon.ToString(Globalization.CultureInfo.InvariantCulture) & StringDecoder.Decode(-1805143192 Xor 803457205 Xor -1148958963))
 
         Return scripts
     End Function

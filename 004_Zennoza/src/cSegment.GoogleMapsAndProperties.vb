@@ -31,7 +31,7 @@ Partial Public Class cSegment
 
         Dim pointsScript As String = "["
         For Each p As cPoint In Points
-            pointsScript &= "{lat: " & p.Latitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", lon: " & p.Longitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & "},"
+            pointsScript &= "{lat: " & p.Latitude.ToString(Globalization.CultureInfo.InvariantCulture) & ", lon: " & p.Longitude.ToString(Globalization.CultureInfo.InvariantCulture) & "},"
             minLat = Math.Min(p.Latitude, minLat)
             maxLon = Math.Max(p.Longitude, maxLon)
             maxLat = Math.Max(p.Latitude, maxLat)
@@ -55,14 +55,14 @@ Partial Public Class cSegment
         commands.Add("var l_" & mo_UniqueId.ToString & " = [" & pointsScript & ", {lineColor:" & lineColor & ", linewidth: " & mo_LineWidth.ToString & "}]")
         ' The south-west corner takes the smallest latitude and longitude, and the north-east
         ' corner takes the largest. The bounds must be built from this pair in this order.
-        commands.Add("var sw = new google.maps.LatLng(" & minLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & minLon.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")")
-        commands.Add("var ne = new google.maps.LatLng(" & maxLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & maxLon.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")")
+        commands.Add("var sw = new google.maps.LatLng(" & minLat.ToString(Globalization.CultureInfo.InvariantCulture) & ", " & minLon.ToString(Globalization.CultureInfo.InvariantCulture) & ")")
+        commands.Add("var ne = new google.maps.LatLng(" & maxLat.ToString(Globalization.CultureInfo.InvariantCulture) & "," & maxLon.ToString(Globalization.CultureInfo.InvariantCulture) & ")")
         commands.Add("var bounds = new google.maps.LatLngBounds(sw, ne)")
         commands.Add("map.fitBounds(bounds)")
         ' This runs after fitBounds, so it overrides fitBounds' centre while keeping its zoom. The
         ' centre is the mean of the points, not the middle of the box: for (0,0), (0,0) and (3,3)
         ' it is (1,1), whereas the box centre is (1.5,1.5).
-        commands.Add("map.setCenter(new google.maps.LatLng(" & centerLat.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & centerLon.ToString(System.Globalization.CultureInfo.InvariantCulture) & "))")
+        commands.Add("map.setCenter(new google.maps.LatLng(" & centerLat.ToString(Globalization.CultureInfo.InvariantCulture) & "," & centerLon.ToString(Globalization.CultureInfo.InvariantCulture) & "))")
         Return commands
 
     End Function

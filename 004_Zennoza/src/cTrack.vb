@@ -759,8 +759,8 @@ Public Class cTrack
                 AvgLongitude = AvgLongitude + Point.Longitude
                 Count += 1
 
-                GoogleMapsScript &= "{Lat:" & Point.Latitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",Lng:" _
-                     & Point.Longitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & "},"
+                GoogleMapsScript &= "{Lat:" & Point.Latitude.ToString(Globalization.CultureInfo.InvariantCulture) & ",Lng:" _
+                     & Point.Longitude.ToString(Globalization.CultureInfo.InvariantCulture) & "},"
             Next
             GoogleMapsScript = GoogleMapsScript.TrimEnd(","c) & "}"
 
@@ -773,8 +773,8 @@ Public Class cTrack
         AvgLongitude /= Count
         AvgLatitude /= Count
 
-        GoogleMapsScripts.Add("bounds.extend(new google.maps.LatLng(" & min_y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & min_x.ToString(System.Globalization.CultureInfo.InvariantCulture) & "));")
-        GoogleMapsScripts.Add("bounds.extend(new google.maps.LatLng(" & max_y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & max_x.ToString(System.Globalization.CultureInfo.InvariantCulture) & "));")
+        GoogleMapsScripts.Add("bounds.extend(new google.maps.LatLng(" & min_y.ToString(Globalization.CultureInfo.InvariantCulture) & "," & min_x.ToString(Globalization.CultureInfo.InvariantCulture) & "));")
+        GoogleMapsScripts.Add("bounds.extend(new google.maps.LatLng(" & max_y.ToString(Globalization.CultureInfo.InvariantCulture) & "," & max_x.ToString(Globalization.CultureInfo.InvariantCulture) & "));")
 
         GoogleMapsScripts.Add("for(var i=0;i<bound_partials.length;i++)bounds.union(bound_partials[i]);")
         GoogleMapsScripts.Add("map.fitBounds(bounds);")
@@ -782,7 +782,7 @@ Public Class cTrack
         ' The centre is the mean of all points across all segments. Points (10, 20) and (20, 40)
         ' give the centre (15, 30). setCenter runs after fitBounds, so it replaces the centre that
         ' fitBounds chose and keeps its zoom.
-        GoogleMapsScripts.Add("map.setCenter(new google.maps.LatLng(" & AvgLatitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & AvgLongitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & "));")
+        GoogleMapsScripts.Add("map.setCenter(new google.maps.LatLng(" & AvgLatitude.ToString(Globalization.CultureInfo.InvariantCulture) & "," & AvgLongitude.ToString(Globalization.CultureInfo.InvariantCulture) & "));")
 
 
         Return GoogleMapsScripts

@@ -881,7 +881,7 @@ Public Class cWpts
                 ' fits the view to all points.
                 For Each Pt As cPoint In Me.Points
                     PtScripts = New ArrayList
-                    PtLatLng = "new google.maps.LatLng(" & Pt.Latitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & Pt.Longitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
+                    PtLatLng = "new google.maps.LatLng(" & Pt.Latitude.ToString(Globalization.CultureInfo.InvariantCulture) & ", " & Pt.Longitude.ToString(Globalization.CultureInfo.InvariantCulture) & ")"
                     PtScripts.Add("new google.maps.Marker({position: " & PtLatLng & ", map: map, title: '" & System.Web.HttpUtility.JavaScriptStringEncode(Pt.DisplayName) & " - " & System.Web.HttpUtility.JavaScriptStringEncode(Pt.DisplayNote) & "'});")
                     goPublic.ExecuteGoogleMapsScripts(PtScripts)
                 Next
@@ -1359,11 +1359,11 @@ Public Class cWpts
         AvgLatitude /= Math.Max(1, Me.Points.Count)
         AvgLongitude /= Math.Max(1, Me.Points.Count)
 
-        sList.Add("var southWest = new google.maps.LatLng(" & MinLatitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & MinLongitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ");")
-        sList.Add("var northEast = new google.maps.LatLng(" & MaxLatitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & MaxLongitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ");")
+        sList.Add("var southWest = new google.maps.LatLng(" & MinLatitude.ToString(Globalization.CultureInfo.InvariantCulture) & ", " & MinLongitude.ToString(Globalization.CultureInfo.InvariantCulture) & ");")
+        sList.Add("var northEast = new google.maps.LatLng(" & MaxLatitude.ToString(Globalization.CultureInfo.InvariantCulture) & ", " & MaxLongitude.ToString(Globalization.CultureInfo.InvariantCulture) & ");")
         sList.Add("var bounds = new google.maps.LatLngBounds(southWest, northEast);")
         sList.Add("map.fitBounds(bounds);")
-        sList.Add("var center = new google.maps.LatLng(" & AvgLatitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & AvgLongitude.ToString(System.Globalization.CultureInfo.InvariantCulture) & ");")
+        sList.Add("var center = new google.maps.LatLng(" & AvgLatitude.ToString(Globalization.CultureInfo.InvariantCulture) & "," & AvgLongitude.ToString(Globalization.CultureInfo.InvariantCulture) & ");")
         Return sList
     End Function
 
