@@ -41,7 +41,7 @@ Public Module modPublicAliases
         End Set
     End Property
 
-    ''' <summary>Lang(id): the language value of that id (the type converters of 50_TypeConverters.vb).</summary>
+    ''' <summary>Lang(id): the language value of that id (the type converters of TypeConverters.vb).</summary>
     Public Function Lang(ByVal ID As Integer) As String
         Return goPublic.GetLanguageValue(ID)
     End Function
