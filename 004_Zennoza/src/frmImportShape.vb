@@ -162,10 +162,6 @@ Public Class frmImportShape
             End If
         Catch ex As System.Exception
             QuoMapForm.Script.LogError(QuoMapForm.Script.Script.strProductName, QuoMapForm.Script.Script.strProcName, "frmImportShape", "ImportShapeFile", "2", ex.Message, "", False)
-            Try
-                sf.Close()
-            Catch
-            End Try
             ImportShapeFile = False
             GoTo Done
         End Try
@@ -188,10 +184,6 @@ Public Class frmImportShape
                         ' Cancel returns True so the dialog closes without the failure message,
                         ' and nothing is added to the project.
                         ImportShapeFile = True
-                        Try
-                            sf.Close()
-                        Catch
-                        End Try
                         GoTo Done
                 End Select
         End Select
@@ -209,10 +201,6 @@ Public Class frmImportShape
             Shape = sf.Read
         Catch ex As System.Exception
             QuoMapForm.Script.LogError(QuoMapForm.Script.Script.strProductName, QuoMapForm.Script.Script.strProcName, "frmImportShape", "ImportShapeFile", "3", ex.Message, "", False)
-            Try
-                sf.Close()
-            Catch
-            End Try
             ImportShapeFile = False
             GoTo Done
         End Try
@@ -358,6 +346,10 @@ Public Class frmImportShape
         ImportShapeFile = True
 ' Every exit through GoTo lands here, so the progress bar, info text and cursor are always reset.
 Done:
+        Try
+            sf.Close()
+        Catch
+        End Try
         QuoMapForm.Script.SetProgressBar(0, 0, 0, True)
         QuoMapForm.Script.SetInfoText("", True)
         Me.Cursor = Cursors.Default
