@@ -75,7 +75,7 @@ Partial Public Class frmExplorer
 
         Else
 
-            If Not goPublic.Settings.MiniMapStretch Then
+            If Not goPublic.Settings.MiniMapStretch AndAlso mMiniMap.bmp IsNot Nothing Then
 
                 picMiniMap.Dock = DockStyle.None
                 picMiniMap.BackColor = Color.White

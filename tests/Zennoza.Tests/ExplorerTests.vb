@@ -232,4 +232,24 @@ Public Class ExplorerTests
         Assert.Equal(first.NameEx.Replace(" 1", " 2"), second.NameEx)
     End Sub
 
+    <Fact>
+    Public Sub MiniMapChosenBeforeItsImageIsLoadedPaintsBlank()
+        Dim x As frmExplorer = StartMain().fExplorer
+        x.Show()
+        DirectCast(x.Controls.Find("tabMiniMaps", True)(0), TabPage).Selected = True
+        Dim key As String = goPublic.Settings.MiniMapKey, stretch As Boolean = goPublic.Settings.MiniMapStretch
+        GetType(frmExplorer).GetField("mMiniMap", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(x, New MiniMapData)
+        goPublic.Settings.MiniMapKey = "h19mini"
+        goPublic.Settings.MiniMapStretch = False
+        Try
+            Using b As New Bitmap(20, 20), g As Graphics = Graphics.FromImage(b)
+                Invoke(x, "picMiniMap_Paint", x.Controls.Find("picMiniMap", True)(0), New PaintEventArgs(g, New Rectangle(0, 0, 20, 20)))
+                Assert.Equal(SystemColors.Window.ToArgb, b.GetPixel(5, 5).ToArgb)
+            End Using
+        Finally
+            goPublic.Settings.MiniMapKey = key
+            goPublic.Settings.MiniMapStretch = stretch
+        End Try
+    End Sub
+
 End Class
