@@ -181,19 +181,21 @@ Public Class frmDatabaseSearch
 
         Dim a1 As cDbAttribute : a1 = Nothing
         Dim i As Integer
+        Dim values As New Dictionary(Of String, String)
         For i = 0 To Attributes.Count - 1
             a1 = Attributes(i)
             If a1.SqlOperator = "" Then : GoTo Jump_to_next : End If
             If a1.NewValue = "" Then : GoTo Jump_to_next : End If
 
             Dim s As String = a1.NewValue
+            Dim v As String = "@p" & i.ToString
             Select Case a1.VarType
                 Case "System.DateTime"
                     Select Case a1.SqlOperator
                         Case "IS NULL", "IS NOT NULL"
-                            s = "strftime('%Y.%m.%d %H:%M:%S', " + s + ")"
+                            v = "strftime('%Y.%m.%d %H:%M:%S', " + v + ")"
                         Case Else
-                            s = "strftime('%Y.%m.%d %H:%M:%S', '" + s + "')"
+                            v = "strftime('%Y.%m.%d %H:%M:%S', " + v + ")"
                     End Select
                 Case "System.Double"
                     'change decimalseparator with .
@@ -205,12 +207,13 @@ Public Class frmDatabaseSearch
 
             'change "''" with "'"
             s = s.Replace(Chr(226) + Chr(128) + Chr(153) + Chr(39) + Chr(39), Chr(39))
+            values("@p" & i.ToString) = s
 
             Select Case a1.VarType
                 Case "System.Double"
-                    SQL = SQL & " AND Bill_dbf." + a1.Id.ToString & "" & a1.Id.ToString & " " & a1.SqlOperator & " " & s
+                    SQL = SQL & " AND Bill_dbf." + a1.Id.ToString & "" & a1.Id.ToString & " " & a1.SqlOperator & " " & v
                 Case Else
-                    SQL = SQL & " AND Bill_dbf." + a1.Id.ToString & " " & a1.SqlOperator & " " & s
+                    SQL = SQL & " AND Bill_dbf." + a1.Id.ToString & " " & a1.SqlOperator & " " & v
             End Select
 Jump_to_next:
         Next
@@ -218,6 +221,7 @@ Jump_to_next:
 
         Try
             Dim createCmd As SQLite.SQLiteCommand = New SQLite.SQLiteCommand(SQL, ConnDb)
+            For Each k As String In values.Keys : createCmd.Parameters.AddWithValue(k, values(k)) : Next
             createCmd.ExecuteReader()
         Catch x As Exception
             goPublic.LogError(goPublic.Script.BeginLog, goPublic.Script.EndLog, "System.Data", "2511", "", x.Message, SQL, False)
