@@ -169,9 +169,9 @@ Public Class frmDatabaseSearch
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        SQL = "SELECT * FROM Bill_dbf WHERE "
+        SQL = "SELECT * FROM Bill_dbf WHERE 1 = 1"
         If chkDTFrom.Checked Then
-            SQL = SQL & "Tm > " + Chr(34) & Me.dtpDateFrom.Value.ToString("yyyy-MM-dd") & " " & _
+            SQL = SQL & " AND Tm > " + Chr(34) & Me.dtpDateFrom.Value.ToString("yyyy-MM-dd") & " " & _
                               Me.dtpTimeFrom.Value.ToString("HH:mm:ss") & Chr(34)
         End If
         If chkDTTo.Checked Then

@@ -401,7 +401,7 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub DatabaseSearchRefusesAQueryWithoutFiltersAndGivesBackTheDateQuery()
+    Public Sub DatabaseSearchWithoutFiltersFindsEveryRecordFromADateTheNewerOneAndUpToADateTheOlder()
         Using boxes As New MessageBoxes
             Dim file = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N") & ".db")
             Dim db As New cSQLiteDb
@@ -417,10 +417,13 @@ Public Class DatabaseTests
                 Dim form As New frmDatabaseSearch With {.ConnDb = conn, .Attributes = New ArrayList}
                 form.Show()
                 Dim ok = Find(Of Button)(form, "btnOK")
-                ' No filter: the query ends "WHERE  ORDER BY Tm;", which the database refuses; the code says so and the dialog stays.
+                ' No filter: every record.
                 Click(ok)
-                Assert.Equal(1, boxes.Count)
-                Assert.False(form.IsDisposed)
+                Assert.Equal(0, boxes.Count)
+                Using rd = New System.Data.SQLite.SQLiteCommand(form.SQL, conn).ExecuteReader()
+                    Assert.True(rd.Read() AndAlso rd.Read())
+                    Assert.False(rd.Read())
+                End Using
 
                 ' From now on: the old record does not match.
                 Find(Of CheckBox)(form, "chkDTFrom").Checked = True
@@ -429,6 +432,17 @@ Public Class DatabaseTests
                 Using rd = New System.Data.SQLite.SQLiteCommand(form.SQL, conn).ExecuteReader()
                     Assert.True(rd.Read())
                     Assert.Equal(2, rd.GetInt32(rd.GetOrdinal("Id")))
+                    Assert.False(rd.Read())
+                End Using
+
+                ' Up to now only: the To condition is the first after WHERE.
+                Find(Of CheckBox)(form, "chkDTFrom").Checked = False
+                Find(Of CheckBox)(form, "chkDTTo").Checked = True
+                Click(ok)
+                Assert.Equal(0, boxes.Count)
+                Using rd = New System.Data.SQLite.SQLiteCommand(form.SQL, conn).ExecuteReader()
+                    Assert.True(rd.Read())
+                    Assert.Equal(1, rd.GetInt32(rd.GetOrdinal("Id")))
                     Assert.False(rd.Read())
                 End Using
                 form.Dispose()
