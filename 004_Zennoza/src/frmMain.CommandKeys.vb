@@ -57,19 +57,22 @@ Partial Public Class frmMain
     <System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")>
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal KeyData As Keys) As Boolean
 
-        ProcessKeyborad(Me, msg, KeyData)
+        If ProcessKeyborad(Me, msg, KeyData) Then Return True
+        Return MyBase.ProcessCmdKey(msg, KeyData)
 
     End Function
 
     ''' <summary>
     ''' The first block runs whichever form is active, as long as CommonFunctionsEnabled. The second
     ''' block runs only when this form is active. No key appears in both blocks, so a key press does
-    ''' at most one thing.
+    ''' at most one thing. True when either block took the key.
     ''' </summary>
     Public Function ProcessKeyborad(ByVal SenderForm As Form, ByRef msg As Message, ByVal KeyData As Keys) As Boolean
 
+        Dim Handled As Boolean = False
         If CommonFunctionsEnabled Then
             Dim aMenu As MenuCommand
+            Handled = True
 
             ' KeyData includes the modifier bits, so each case needs an exact match. Ctrl+O does
             ' not fire for Ctrl+Shift+O, and Delete fires only with no modifier held.
@@ -176,6 +179,8 @@ Partial Public Class frmMain
                         MenuBarEditMapObjects(aMenu, Nothing)
                     End If
 
+                Case Else
+                    Handled = False
             End Select
 
         End If
@@ -249,9 +254,12 @@ Partial Public Class frmMain
                 Case Keys.Control Or Keys.Space
                     MapObjectTools.DeactiveActiveMapObject(True, True)
 
+                Case Else
+                    Return Handled
             End Select
+            Return True
         End If
-        Return False
+        Return Handled
     End Function
 #End Region
 

@@ -21,4 +21,14 @@ Public Class MenuCommandTests
         Assert.Equal(wasVisible, statusBar.Visible)
     End Sub
 
+    ''' <summary>Escape, which frmMain takes for the map, is reported as handled and goes no further.</summary>
+    <Fact>
+    Public Sub KeyTheMainFormTakesIsHandled()
+        Dim f As Form = BehindTheGate.Start().GetMainForm()
+        If Not f.Visible Then f.Show()
+        Zennoza.goPublic.ActiveForm = f
+        Dim m As Message = Message.Create(f.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
+        Assert.True(f.PreProcessMessage(m))
+    End Sub
+
 End Class
