@@ -116,7 +116,7 @@ Partial Public Class frmPreferences
         ' before EndUpdate is reached.
         Dim xmlDoc As XPathDocument = New XPathDocument(profilesXmlPath)
         Dim xmlNav As XPathNavigator = xmlDoc.CreateNavigator
-        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/ApplicationProfiles/Language-" & goPublic.Settings.Language)
+        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/ApplicationProfiles/Language-" & goPublic.Settings.Language & "/*")
         Dim xmlNode As XPathNodeIterator = Nothing
         Dim profileName, countryCode As String
         Dim iAdd, iToSelect As Integer

@@ -108,6 +108,23 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub PreferencesListEveryProfileOfTheLanguage()
+        Install("Languages.xml")
+        Dim file As String = P.ApplicationDataFolder & "\ApplicationProfiles.xml"
+        Dim given As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+        Dim section As String = "Language-" & P.Settings.Language
+        IO.File.WriteAllText(file, "<ApplicationProfiles><" & section & "><ItemNo1 Text=""A"" CountryCode=""AA"" /><ItemNo2 Text=""B"" CountryCode=""BB"" /></" & section & "></ApplicationProfiles>")
+        Dim f As New frmPreferences
+        Try
+            f.Show(Main)
+            Assert.Equal(2, Find(Of ComboBox)(f, "cmbApplicationProfile").Items.Count)
+        Finally
+            f.Close()
+            If given Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, given)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LiveGpsRecordsTheSerialPortsSentencesAsATrack()
         Dim nmea As String = Path.GetTempFileName
         File.WriteAllLines(nmea, {"$GPGGA,120000.00,4603.0000,N,01430.0000,E,1,08,0.9,300.0,M,47.0,M,,*69",
