@@ -161,7 +161,7 @@ Partial Public Class frmPreferences
         Dim xmlDoc As XPathDocument = New XPathDocument(languagesPath)
         Dim xmlNav As XPathNavigator = xmlDoc.CreateNavigator
 
-        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/Languages/Language-" & goPublic.Settings.Language)  'get the current root languge text
+        Dim xmlNodes As XPathNodeIterator = xmlNav.Select("/Languages/Language-" & goPublic.Settings.Language & "/*")  'get the items of the current languge
         Dim xmlNode As XPathNodeIterator = Nothing
         Dim text, value As String
         Dim i, i_add, i_Select As Integer

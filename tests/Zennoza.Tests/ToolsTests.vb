@@ -108,19 +108,26 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
-    Public Sub PreferencesListEveryProfileOfTheLanguage()
-        Install("Languages.xml")
-        Dim file As String = P.ApplicationDataFolder & "\ApplicationProfiles.xml"
-        Dim given As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+    Public Sub PreferencesListEveryProfileAndLanguageOfTheirFiles()
         Dim section As String = "Language-" & P.Settings.Language
-        IO.File.WriteAllText(file, "<ApplicationProfiles><" & section & "><ItemNo1 Text=""A"" CountryCode=""AA"" /><ItemNo2 Text=""B"" CountryCode=""BB"" /></" & section & "></ApplicationProfiles>")
+        Dim files As New Dictionary(Of String, String) From {
+            {P.ApplicationDataFolder & "\ApplicationProfiles.xml", "<ApplicationProfiles><" & section & "><ItemNo1 Text=""A"" CountryCode=""AA"" /><ItemNo2 Text=""B"" CountryCode=""BB"" /></" & section & "></ApplicationProfiles>"},
+            {P.ApplicationDataFolder & "\Languages.xml", "<Languages><" & section & "><itemno1 Text=""A"" Value=""aa"" /><itemno2 Text=""B"" Value=""bb"" /></" & section & "></Languages>"}}
+        Dim given As New Dictionary(Of String, String)
+        For Each file As String In files.Keys
+            given(file) = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+            IO.File.WriteAllText(file, files(file))
+        Next
         Dim f As New frmPreferences
         Try
             f.Show(Main)
             Assert.Equal(2, Find(Of ComboBox)(f, "cmbApplicationProfile").Items.Count)
+            Assert.Equal(2, Find(Of ComboBox)(f, "cmbApplicationLanguage").Items.Count)
         Finally
             f.Close()
-            If given Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, given)
+            For Each file As String In given.Keys
+                If given(file) Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, given(file))
+            Next
         End Try
     End Sub
 
