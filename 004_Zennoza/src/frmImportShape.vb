@@ -220,9 +220,9 @@ Public Class frmImportShape
                         ' record in one file goes to the same list.
                         Select Case sf.ShapeFileType
                             Case ShapeFileType.NullType, ShapeFileType.PolyLineType, ShapeFileType.MultipointType, ShapeFileType.PolyLineZType, ShapeFileType.MultipointZType, ShapeFileType.PolyLineMType, ShapeFileType.MultiPointMType, ShapeFileType.MultiPointM4DType
-                                aLineShapes.Add(Shape) '<MultiPointM> : Usamos los Puntos como Lineas...
+                                aLineShapes.Add(New DictionaryEntry(Shape, j)) '<MultiPointM> : Usamos los Puntos como Lineas...
                             Case ShapeFileType.PolygonType, ShapeFileType.PolygonZType, ShapeFileType.PolygonMType
-                                aPolygonShapes.Add(Shape)
+                                aPolygonShapes.Add(New DictionaryEntry(Shape, j))
                             Case ShapeFileType.PointType, ShapeFileType.PointZType, ShapeFileType.PointMType '<MultiPointM+PointM> : Solo los Puntos sueltos van a Waypoints
                                 For k = 0 To Shape.NodeCount - 1
                                     Shape.NodeIndex = k
@@ -252,7 +252,8 @@ Public Class frmImportShape
 
         'Add shapes to layer
         For j = 0 To aLineShapes.Count - 1
-            Shape = aLineShapes.Item(j)
+            Shape = aLineShapes.Item(j).Key
+            Shape.PartIndex = aLineShapes.Item(j).Value
             'Convert the Shape
             Dim Route As New cRoute
             Dim Name As String = ""
@@ -279,7 +280,8 @@ Public Class frmImportShape
 
         'Add shapes to layer
         For j = 0 To aPolygonShapes.Count - 1
-            Shape = aPolygonShapes.Item(j)
+            Shape = aPolygonShapes.Item(j).Key
+            Shape.PartIndex = aPolygonShapes.Item(j).Value
             'Convert the Shape
             Dim Area As New cArea
             Dim Name As String = ""

@@ -383,6 +383,19 @@ Public Class ImportExportTests
         Assert.Equal(275, CType(CType(LastGroup.Layers(0), cLayer).MapObjects(0), cMapObject).Points(0).Altitude, 3)
     End Sub
 
+    <Fact>
+    Public Sub ShapefileLineOfTwoPartsImportsAsTwoRoutesOfTheirOwnPoints()
+        Dim f As String = TempFile(".shp")
+        Using w = Shapefile.OpenWrite(f, New ShapefileWriterOptions(ShapeType.PolyLine, New DbfCharacterField("NAME", 20)))
+            Dim Part = Function(Lon As Double) New LineString({New Coordinate(Lon, 46.5), New Coordinate(Lon, 46.6)})
+            w.Geometry = New MultiLineString({Part(15.1), Part(15.2)})
+            w.Fields(0).Value = "River"
+            w.Write()
+        End Using
+        ImportShape(f, 0, 0)
+        Assert.Equal({"15.10000", "15.10000", "15.20000", "15.20000"}, Points(LastGroup).Select(Function(s) s.Substring(s.LastIndexOf("|") + 1)))
+    End Sub
+
     ' ----- The older layer files (cQuo1x), written from 005's records in the order cQuo1x reads them -----
 
     Private Shared Sub WritePen(w As BinaryWriter, p As sDrawPen)
