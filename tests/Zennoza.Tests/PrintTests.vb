@@ -462,6 +462,15 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub RouteCardFillsItsLongerTokensBeforeTheShorterOnesInThem()
+        Dim Html As String = RouteCard()
+        ' The phone labels, the descent header and the ascent on the terrain model.
+        Assert.DoesNotContain("_PHONE", Html)
+        Assert.DoesNotContain("END_HEADER", Html)
+        Assert.DoesNotContain("0_DMT", Html)
+    End Sub
+
+    <Fact>
     Public Sub RouteCardIsPrintedFromTheBrowserWindow()
         Dim pc As New PageCounter
         RouteCard(Sub(b)
