@@ -93,10 +93,10 @@ Public Class frmMXMapMobileTransfer
             For i = 0 To noOfFileHeads - 1 Step 1
                 Dim NotSeenFile As String = vBinaryReader.ReadString
 
-                ' If a "mobrep" entry has no "|", PropsArray(1) throws, and the empty Catch drops
+                ' If a "mobrep" entry has no "[", PropsArray(1) throws, and the empty Catch drops
                 ' that entry.
                 If NotSeenFile.StartsWith("mobrep") Then
-                    Dim PropsArray As String() = NotSeenFile.Split("|")
+                    Dim PropsArray As String() = NotSeenFile.Split("[")
                     Try
                         lStrezeniSkeleton.Add(PropsArray(1))
                     Catch ex As Exception

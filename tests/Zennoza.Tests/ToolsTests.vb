@@ -341,6 +341,40 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub MapTransferShowsAMapWithoutTilesThatTheDeviceHoldsAsOnIt()
+        ' The device's list holds the map under the name the sync sends for a map without tiles.
+        Dim ms As New MemoryStream
+        Using w As New BinaryWriter(New IO.Compression.GZipStream(ms, IO.Compression.CompressionMode.Compress))
+            w.Write(1) : w.Write("mobrep[h33map") : w.Write("1") : w.Write("h33.qms")
+        End Using
+        Dim Soap As Byte() = Text.Encoding.UTF8.GetBytes("<Envelope xmlns='http://schemas.xmlsoap.org/soap/envelope/'><Body><PullSyncFileResponse xmlns='https://exchange.braririo.com/'><PullSyncFileResult>true</PullSyncFileResult><error/><data>" & Convert.ToBase64String(ms.ToArray) & "</data></PullSyncFileResponse></Body></Envelope>")
+        Dim Listener As New Net.HttpListener
+        Listener.Prefixes.Add("http://127.0.0.1:18741/")
+        Listener.Start()
+        Listener.BeginGetContext(Sub(r)
+                                     Dim c As Net.HttpListenerContext = Listener.EndGetContext(r)
+                                     c.Response.ContentType = "text/xml"
+                                     c.Response.OutputStream.Write(Soap, 0, Soap.Length)
+                                     c.Response.Close()
+                                 End Sub, Nothing)
+        Dim Settings As Configuration.ApplicationSettingsBase = CType(GetType(VeldaRix.cScript).Assembly.GetType("VeldaRix.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        Dim OldUrl As Object = Settings("QuoScript_com_braririo_exchange_QuoExchangeService")
+        Settings("QuoScript_com_braririo_exchange_QuoExchangeService") = "http://127.0.0.1:18741/"
+        Dim map As New cQuoMap With {.Key = "h33map", .Name = "h33", .Activated = True}
+        P.Maps.Add(map) : P.LoadedMaps.Add(map)
+        Try
+            Using f As New frmMXMapMobileTransfer("device 7", "device 7")
+                f.Show(Main)
+                Assert.Contains(CType(Find(Of Object)(f, "TreeMapsOnDevice").Nodes, IEnumerable).Cast(Of Object), Function(n) n.Key = "h33map")
+            End Using
+        Finally
+            Listener.Close()
+            P.LoadedMaps.Remove(map) : P.Maps.Remove(map)
+            Settings("QuoScript_com_braririo_exchange_QuoExchangeService") = OldUrl
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MapTransferOfAPackageThatCannotBeReadEndsWithAWarning()
         ' A mapset's package (.wpn) that does not unpack, and one of its maps (.gpn), for a storage card.
         Dim dir As String = Path.Combine(Path.GetTempPath, "h31_" & Guid.NewGuid.ToString("N"))
