@@ -464,10 +464,11 @@ Public Class PrintTests
     <Fact>
     Public Sub RouteCardFillsItsLongerTokensBeforeTheShorterOnesInThem()
         Dim Html As String = RouteCard()
-        ' The phone labels, the descent header and the ascent on the terrain model.
+        ' The phone labels, the descent header, the totals on the terrain model and the entries.
         Assert.DoesNotContain("_PHONE", Html)
         Assert.DoesNotContain("END_HEADER", Html)
-        Assert.DoesNotContain("0_DMT", Html)
+        Assert.DoesNotContain("_DMT", Html)
+        Assert.DoesNotContain("_DATA", Html)
     End Sub
 
     <Fact>
