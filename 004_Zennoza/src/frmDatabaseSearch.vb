@@ -191,12 +191,7 @@ Public Class frmDatabaseSearch
             Dim v As String = "@p" & i.ToString
             Select Case a1.VarType
                 Case "System.DateTime"
-                    Select Case a1.SqlOperator
-                        Case "IS NULL", "IS NOT NULL"
-                            v = "strftime('%Y.%m.%d %H:%M:%S', " + v + ")"
-                        Case Else
-                            v = "strftime('%Y.%m.%d %H:%M:%S', " + v + ")"
-                    End Select
+                    v = "strftime('%Y.%m.%d %H:%M:%S', " + v + ")"
                 Case "System.Double"
                     'change decimalseparator with .
                     s = s.Replace(goPublic.DecimalSeparator, ".")
