@@ -19,10 +19,6 @@ Partial Class frmInstall
         For x As Integer = 0 To ScriptData.Count - 1
             i = ScriptData.Item(x)
 
-            If i.Action = cScript.ACTION_RUN_FILE Then
-                ProcessData.Add(i)
-            End If
-
             lstResult_UpdateItemStatus(x, Host.GetText(1054), False)
             If i.Install = False Then
                 lstResult_UpdateItemStatus(x, Host.GetText(1070), False)
@@ -50,6 +46,9 @@ Partial Class frmInstall
                     System.IO.File.Copy(i.Source, i.Destination, True)
                     SetFileProperties(i.Destination, Now())
                     lstResult_UpdateItemStatus(x, Host.GetText(1068), False)
+                    If i.Action = cScript.ACTION_RUN_FILE Then
+                        ProcessData.Add(i)
+                    End If
                 Catch ex As Exception
                     Host.LogMessage(Host.Info.Name, Host.Info.Version, "frmInstall", "Copy", "Error", ex.Message, i.Source, False)
                     iErrorCount += 1
@@ -74,7 +73,8 @@ Partial Class frmInstall
 
         For x As Integer = 0 To ProcessData.Count - 1
             i = ProcessData.Item(x)
-            Process.Start(i.Destination).WaitForExit()
+            Dim p As Process = Process.Start(i.Destination)
+            If p IsNot Nothing Then p.WaitForExit()
         Next
 
         _bInstallRunning = False

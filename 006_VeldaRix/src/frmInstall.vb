@@ -161,11 +161,6 @@ Public Class frmInstall
         For x As Integer = 0 To ScriptData.Count - 1
             i = ScriptData.Item(x)
 
-            'Add the status object to be used in install later
-            If i.Action = cScript.ACTION_RUN_FILE Then
-                ProcessData.Add(i)
-            End If
-
             lstResult_UpdateItemStatus(x, Host.GetText(1054), False)
             If i.Install = True Then
 
@@ -185,6 +180,10 @@ RetryDownload:
                             Dim bSetFileProp As Boolean = SetFileProperties(i.Destination, Now())
                             If bSetFileProp = True Then
                                 lstResult_UpdateItemStatus(x, Host.GetText(1068), False)
+                                'Add the status object to be used in install later
+                                If i.Action = cScript.ACTION_RUN_FILE Then
+                                    ProcessData.Add(i)
+                                End If
                             Else
                                 iErrorCount += 1
                                 lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
@@ -228,7 +227,7 @@ RetryDownload:
             MessageBox.Show("Start " + i.Name, "Run """ + i.Name,
                             MessageBoxButtons.OK)
             Dim p As Process = Process.Start(i.Destination)
-            p.WaitForExit()
+            If p IsNot Nothing Then p.WaitForExit()
         Next
 
         _bInstallRunning = False

@@ -14,9 +14,10 @@ Public Class InstallTests
 
     ''' <summary>
     ''' Writes the script file (its version, then the length and bytes of the packed XML), opens it,
-    ''' presses Install and answers every question with Yes; gives the items that frmInstall listed.
+    ''' unticks the item named Unchecked, presses Install and answers every question with Yes; gives the
+    ''' items that frmInstall listed.
     ''' </summary>
-    Private Function RunScript(ByVal Type As String, ByVal Items As String()) As String
+    Private Function RunScript(ByVal Type As String, ByVal Items As String(), Optional ByVal Unchecked As String = "") As String
         Host.Settings.DataFolder = Target
         Dim ScriptFile As String = Path.Combine(Source, "install.qsi")
         Dim Xml As String = "<Script><Type>" & Type & "</Type><Items>" & Items.Length & "</Items>" &
@@ -36,6 +37,9 @@ Public Class InstallTests
               Sub(F)
                   If TypeOf F Is VeldaRix.frmInstall Then
                       Listed = String.Join("|", Find(Of ListView)(F, "lstResult").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                      For Each Item As ListViewItem In Find(Of ListView)(F, "lstResult").Items
+                          If Item.Text = Unchecked Then Item.Checked = False
+                      Next
                       Find(Of Button)(F, "btnInstall").PerformClick()
                   Else
                       ' "Not an administrator: install anyway?", "Start ...", "Installation finished".
@@ -45,35 +49,50 @@ Public Class InstallTests
         Return Listed
     End Function
 
+    ''' <summary>Writes an executable shell script that, run, writes "ran" to the file Marker in the data folder.</summary>
+    Private Sub WriteRunFile(ByVal Folder As String, ByVal Name As String, ByVal Marker As String)
+        File.WriteAllText(Path.Combine(Folder, Name), "#!/bin/sh" & vbLf & "echo ran > """ & Path.Combine(Target, Marker) & """" & vbLf)
+        ' Mono takes a Unix mode (here rwxr-xr-x) from the attributes' upper bits.
+        File.SetAttributes(Path.Combine(Folder, Name), CType(&H80000000 Or (&O755 << 16), FileAttributes))
+    End Sub
+
+    ''' <summary>A run item whose file is already in place, and which the user unticks (RunScript's Unchecked).</summary>
+    Private Const UncheckedRunItem As String = "<Source>{current}/setup.sh</Source><Name>setup.sh</Name><Destination>{datafolder}/setup.sh</Destination><Action>Run</Action>"
+
     <Fact>
     Public Sub InstallerScriptCopiesDeletesAndRunsItsItems()
         File.WriteAllText(Path.Combine(Source, "map.txt"), "new map")
-        File.WriteAllText(Path.Combine(Source, "run.sh"), "#!/bin/sh" & vbLf & "echo ran > """ & Path.Combine(Target, "ran.txt") & """" & vbLf)
-        ' Mono takes a Unix mode (here rwxr-xr-x) from the attributes' upper bits.
-        File.SetAttributes(Path.Combine(Source, "run.sh"), CType(&H80000000 Or (&O755 << 16), FileAttributes))
+        WriteRunFile(Source, "run.sh", "ran.txt")
+        WriteRunFile(Target, "setup.sh", "setup.txt")
         File.WriteAllText(Path.Combine(Target, "old.txt"), "old map")
         Dim Listed As String = RunScript(VeldaRix.cScript.TYPE_INSTALL_COMPONENTS, {
             "<Source>{current}/map.txt</Source><Name>map.txt</Name><Destination>{datafolder}/map.txt</Destination><Action>None</Action>",
             "<Source></Source><Name>old.txt</Name><Destination>{datafolder}/old.txt</Destination><Action>Delete</Action>",
-            "<Source>{current}/run.sh</Source><Name>run.sh</Name><Destination>{datafolder}/run.sh</Destination><Action>Run</Action>"})
-        Assert.Equal("map.txt|old.txt|run.sh", Listed)
+            "<Source>{current}/run.sh</Source><Name>run.sh</Name><Destination>{datafolder}/run.sh</Destination><Action>Run</Action>",
+            UncheckedRunItem}, "setup.sh")
+        Assert.Equal("map.txt|old.txt|run.sh|setup.sh", Listed)
         Assert.Equal(DialogResult.OK, Host.InstallResult)
         Assert.Equal("new map", File.ReadAllText(Path.Combine(Target, "map.txt")))
         Assert.False(File.Exists(Path.Combine(Target, "old.txt")))
         Assert.Equal("ran", File.ReadAllText(Path.Combine(Target, "ran.txt")).Trim())
+        ' An unticked item is not run.
+        Assert.False(File.Exists(Path.Combine(Target, "setup.txt")))
     End Sub
 
     <Fact>
     Public Sub DownloadScriptFetchesItsFilesAndSkipsThoseInPlace()
         File.WriteAllText(Path.Combine(Source, "map.txt"), "fetched map")
         File.WriteAllText(Path.Combine(Target, "kept.txt"), "kept")
+        WriteRunFile(Target, "setup.sh", "setup.txt")
         ' A "None" item whose file is already in place is left out of the list.
         Dim Listed As String = RunScript(VeldaRix.cScript.TYPE_COPY_DOWNLOAD, {
             "<Source>" & New Uri(Path.Combine(Source, "map.txt")).AbsoluteUri & "</Source><Name>map.txt</Name><Destination>{datafolder}/maps/map.txt</Destination><Action>None</Action>",
-            "<Source>{current}/missing.txt</Source><Name>kept.txt</Name><Destination>{datafolder}/kept.txt</Destination><Action>None</Action>"})
-        Assert.Equal("map.txt", Listed)
+            "<Source>{current}/missing.txt</Source><Name>kept.txt</Name><Destination>{datafolder}/kept.txt</Destination><Action>None</Action>",
+            UncheckedRunItem}, "setup.sh")
+        Assert.Equal("map.txt|setup.sh", Listed)
         Assert.Equal(DialogResult.OK, Host.InstallResult)
         Assert.Equal("fetched map", File.ReadAllText(Path.Combine(Target, "maps", "map.txt")))
+        Assert.False(File.Exists(Path.Combine(Target, "setup.txt")))
     End Sub
 
     <Fact>
