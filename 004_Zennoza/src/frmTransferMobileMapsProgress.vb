@@ -13,9 +13,11 @@ Public Class frmTransferMobileMapsProgress
     Private Cancelled As Boolean = False
     Private oMain As frmMain = Nothing
     Private _overwriteExisting As Boolean
+    ''' <summary>The extensions whose copy on the device is never replaced.</summary>
+    Private ReadOnly KeptExtensions As String() = {".mwx", ".pmd", ".pmx", ".sqlite", ".json"}
 
     ''' <summary>
-    ''' OverwriteExisting applies only to extensions outside the mustCheck list in DoTransfer.
+    ''' OverwriteExisting applies only to extensions outside KeptExtensions.
     ''' </summary>
     Public Sub New(ByVal device As QuoMtp.PortableDevice, ByVal files As List(Of String), ByVal OverwriteExisting As Boolean)
 
@@ -85,7 +87,9 @@ Public Class frmTransferMobileMapsProgress
                         End If
                     Next
 
-                    If FoundExisting Then
+                    ' Only what DoTransfer would replace is deleted: with overwrite on, and never a
+                    ' kept extension.
+                    If FoundExisting And _overwriteExisting And Not KeptExtensions.Contains(IO.Path.GetExtension(file).ToLower) Then
                         Device.DeleteFile(foundFile, currentFolder.Id)
                         deletedFiles.Add(foundFile.Id)
                     End If
@@ -160,7 +164,7 @@ Public Class frmTransferMobileMapsProgress
                     Dim ext As String = IO.Path.GetExtension(file).ToLower
                     ' These extensions are never replaced, even when _overwriteExisting is set,
                     ' and an existing copy of them is kept.
-                    Dim mustCheck As Boolean = (ext = ".mwx" Or ext = ".pmd" Or ext = ".pmx" Or ext = ".sqlite" Or ext = ".json")
+                    Dim mustCheck As Boolean = KeptExtensions.Contains(ext)
                     If Not found Then
                         Device.UploadFile(file, currentFolder.Id)
                     Else
@@ -187,6 +191,13 @@ Public Class frmTransferMobileMapsProgress
             ' This step runs once per file, including skipped ones, so the bar ends exactly at
             ' Maximum.
             pbarMain.Value += 1
+
+            ' Dr is still Cancel, as Load preset it.
+            If Cancelled Then
+                Me.Cursor = Cursors.Default
+                Me.Close()
+                Exit Sub
+            End If
 
         Next
         If success Then
