@@ -1142,8 +1142,10 @@ Namespace Global.MapTypes
             End Try
 
             Dim xmlReader As XmlReader = XmlReader.Create(tms)
+            ' ReadToFollowing leaves the reader on the first tile, so each element is handled before
+            ' Read moves on.
             xmlReader.ReadToFollowing(NameOf(MapStyle))
-            Do While xmlReader.Read()
+            Do
                 Select Case xmlReader.Name
                     Case NameOf(MapStyle)
                         Dim id As String = xmlReader.GetAttribute(NameOf(MapStyle.Id))
@@ -1165,7 +1167,7 @@ Namespace Global.MapTypes
                         End If
 
                 End Select
-            Loop
+            Loop While xmlReader.Read()
 
             UpdateMapBounds()
 
