@@ -318,6 +318,15 @@ Public Class MapTests
     End Sub
 
     <Fact>
+    Public Sub TerrainCategoryReadsTheLimitOfItsEquidistance()
+        Started()
+        Dim Limits As Type = GetType(Zennoza.cPublic).Assembly.GetType("RedLine.DmtLimits")
+        Limits.GetMethod("Initialize").Invoke(Nothing, Nothing)
+        ' Category 15 (row 1) at equidistance 50, the heading row's last column: that row's last value.
+        Assert.Equal(15.0F, Limits.GetMethod("Dmt_Category").Invoke(Nothing, New Object() {50.0F, 15, False, False, False, False}))
+    End Sub
+
+    <Fact>
     Public Sub DisplayCoordinateSystemsMenuNamesTheSystems()
         Dim P = Started()
         Dim Copy As String = P.ApplicationDataFolder() & "\CoordSys.xml"

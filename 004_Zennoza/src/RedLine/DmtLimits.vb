@@ -18,9 +18,9 @@ Module DmtLimits
 
 
 
-        ' Row 0 serves as the heading row. Its tokens are compared with the equidistance prefixed
-        ' by "_", and the value is read from row i at that position. Initialize must run before
-        ' Dmt_Category.
+        ' Row 0 serves as the heading row. Its tokens (split at "_") are compared with the
+        ' equidistance, and the value is read from row i at that position. Initialize must run
+        ' before Dmt_Category.
         DmtCategoriesText(0) = "Diferenca_a_Cota_50"
         DmtCategoriesText(1) = "Diferenca_a_Cota_15"
         DmtCategoriesText(2) = "Diferenca_a_Cota_20"
@@ -154,8 +154,8 @@ Module DmtLimits
                 upperBound = upperBound + 1
         End Select
 
-        Dim lowerKey As String = "_" & lowerBound
-        Dim upperKey As String = "_" & upperBound
+        Dim lowerKey As String = CStr(lowerBound)
+        Dim upperKey As String = CStr(upperBound)
 
 
         Dim lowerValue As String = ""
