@@ -66,9 +66,9 @@ Partial Public Class cPublic
             Impostazioni &= " -R" 'tieni solo i percorsi
         End If
         ' For example, with WptR and TrkR set, Format "kili" and file a.gps, the arguments are: -r
-        ' -w -t -i gpx -o kili -f "a.gps" -F -. The quotes keep paths with spaces intact, and "-F
+        ' -w -t -i kili -o gpx -f "a.gps" -F -. The quotes keep paths with spaces intact, and "-F
         ' -" sends the result to standard output.
-        Dim Command As String = Impostazioni & " -i gpx -o " & Format & " -f " + """" + InputFile + """" + " -F -"
+        Dim Command As String = Impostazioni & " -i " & Format & " -o gpx -f " + """" + InputFile + """" + " -F -"
         Dim myProc As New Process()
         Try
             myProc.StartInfo.FileName = ApplicationFolder() & "\BABEL\gpsbabel.exe"
