@@ -13,9 +13,9 @@ Partial Public Class cPublic
 
         Dim vDmtBase As String = IO.Path.GetFileNameWithoutExtension(Path)
         ' Only ".asc" is removed from the name, so "tile.dmt.asc" gives the target "tile.dmt" and
-        ' the zip "tile.zip".
+        ' the zip "tile.zip", and "tile.asc" gives "tile" and "tile.zip".
         Dim vTargetName As String = Me.Settings.DataFolder & "\" & IO.Path.GetFileName(Path).Replace(".asc", "")
-        Dim vZipName As String = vTargetName.Replace(".dmt", ".zip")
+        Dim vZipName As String = Me.Settings.DataFolder & "\" & IO.Path.ChangeExtension(IO.Path.GetFileName(Path).Replace(".asc", ""), ".zip")
 
         ' Ask only when both the grid and its zip exist; if either one is missing, the import
         ' simply overwrites.
@@ -143,10 +143,10 @@ Partial Public Class cPublic
 
         Dim vEpsg5514Wkt As String = CoordinateSystems.CoordinateSystemsEnum.S_JTSK.WKT
 
-        Dim vOrientation As Double = 5
-        ' East and south are the start corner plus 5, e.g. xllcorner 100 gives east 105.
-        Dim vEast As Double = vStartX + vOrientation
-        Dim vSouth As Double = vStartY + vOrientation
+        ' East and south are the start corner plus the grid's columns and rows of cells, e.g.
+        ' xllcorner 100 with 2 columns of cellsize 1 gives east 102.
+        Dim vEast As Double = vStartX + vColCount * vStep
+        Dim vSouth As Double = vStartY + vRowCount * vStep
 
         ' prepare dmtinfo xml to stream
         Dim vOutXmlStream As New MemoryStream
