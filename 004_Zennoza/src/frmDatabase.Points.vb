@@ -225,9 +225,9 @@ Partial Public Class frmDatabase
         ReportData = m_HtmlTemplate
         ' An empty YString means the display format gives the whole coordinate in XString alone.
         If YString <> "" Then
-            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString.Replace(goPublic.DecimalSeparator, "") & ", " & YString.Replace(goPublic.DecimalSeparator, ""))
+            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString & ", " & YString)
         Else
-            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString.Replace(goPublic.DecimalSeparator, ""))
+            ReportData = ReportData.Replace("CRD_POINT_TITLE", XString)
         End If
 
         ReportData = ReportData.Replace("POINT_DATE", SelectedDate.ToString)
