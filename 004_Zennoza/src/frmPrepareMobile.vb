@@ -237,6 +237,8 @@ Public Class frmPrepareMobile
         If InStr(txtMapName.Text, "<") > 0 Then bInvalidChar = True
         If InStr(txtMapName.Text, ">") > 0 Then bInvalidChar = True
         If InStr(txtMapName.Text, "]") > 0 Then bInvalidChar = True
+        If InStr(txtMapName.Text, ":") > 0 Then bInvalidChar = True
+        If InStr(txtMapName.Text, ChrW(34)) > 0 Then bInvalidChar = True
 
         If bInvalidChar Then
 
@@ -252,6 +254,8 @@ Public Class frmPrepareMobile
             m = m.Replace("<", "")
             m = m.Replace(">", "")
             m = m.Replace(ChrW(34), "")
+            m = m.Replace("[", "")
+            m = m.Replace("]", "")
             ' Assigning Text raises TextChanged again, so this handler runs once more on the
             ' cleaned value.
             Me.txtMapName.Text = m

@@ -300,7 +300,8 @@ Public Class ToolsTests
             Dialogs(Sub() P.ExportToMobile(New ArrayList),
                     Sub(f)
                         If Not TypeOf f Is frmPrepareMobile Then Return
-                        Find(Of TextBox)(f, "txtMapName").Text = name
+                        ' Characters a map name may not hold are taken out again, after a warning.
+                        Find(Of TextBox)(f, "txtMapName").Text = name & "[:]"
                         Find(Of TextBox)(f, "txtDeviceId").Text = "device 7"
                         Find(Of CheckBox)(f, "chkExportMapOnly").Checked = False
                         Click(f, "btnNext")
