@@ -366,7 +366,7 @@ Public Class cSQLiteDb
             For Each c In Columns
                 str &= c.ColumnName & "=:" & c.ColumnName & ", "
             Next
-            str &= " WHERE "
+            str &= "WHERE "
             str = str.Replace(", WHERE", " WHERE")
             str = str & IdColumnName & " = :" & IdColumnName
 
@@ -489,7 +489,7 @@ Public Class cSQLiteDb
                         str &= " " & c.ColumnName & ", "
                     Next
                     str &= " "
-                    str = str.Replace(", ", " ")
+                    str = str.Remove(str.LastIndexOf(","), 1)
                 Else
                     str &= " * "
                 End If

@@ -281,14 +281,21 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub NextIdFollowsTheLargestId()
+    Public Sub NextIdFollowsTheLargestIdAndARecordIsEditedAndReadBackByItsColumns()
         Dim file = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N") & ".db")
         Dim db As New cSQLiteDb
         Assert.True(db.ConnectToDatabase(file, True, ""), db.LastErrorMessage)
-        Assert.True(db.CreateTable("Records", New ArrayList From {New cSQLiteColumn("Id", cSQLiteColumn.eColumnType.Int, True, False, False)}), db.LastErrorMessage)
+        Assert.True(db.CreateTable("Records", New ArrayList From {New cSQLiteColumn("Id", cSQLiteColumn.eColumnType.Int, True, False, False),
+            New cSQLiteColumn("Name", cSQLiteColumn.eColumnType.Text, False, False, False)}), db.LastErrorMessage)
         db.AddData("Records", New ArrayList From {New cSQLiteColumn("Id", 41)})
         db.AddData("Records", New ArrayList From {New cSQLiteColumn("Id", 7)})
         Assert.Equal(42, db.GetNextId("Records", "Id"))
+        ' A record edited by its id, and read back column by column.
+        Assert.True(db.EditData("Records", "Id", 7, New ArrayList From {New cSQLiteColumn("Name", "Old oak")}), db.LastErrorMessage)
+        Dim view = db.GetDataView("Records", New ArrayList From {New cSQLiteColumn("Id"), New cSQLiteColumn("Name")}, "WHERE Id = 7", Nothing)
+        Assert.NotNull(view)
+        Assert.Equal({"Id", "Name"}, view.Table.Columns.Cast(Of Data.DataColumn).Select(Function(c) c.ColumnName))
+        Assert.Equal("Old oak", view(0)("Name"))
         db.DisconnectFromDatabase()
     End Sub
 
