@@ -436,9 +436,9 @@ Partial Public Class cSegment
             If mo_ProfileDmtInterpolation Then
                 ' ToString follows the current culture. The local decimal separator is swapped for
                 ' "." so the numbers parse no matter what the regional settings are.
-                Script.Add("<coordinates>" & Point.Latitude.ToString.Replace(DecimalSeparator, ".") & "," & Point.Longitude.ToString.Replace(DecimalSeparator, ".") & "," & "500.0" & "</coordinates>")
+                Script.Add("<coordinates>" & Point.Longitude.ToString.Replace(DecimalSeparator, ".") & "," & Point.Latitude.ToString.Replace(DecimalSeparator, ".") & "," & "500.0" & "</coordinates>")
             Else
-                Script.Add("<coordinates>" & Point.Latitude.ToString.Replace(DecimalSeparator, ".") & "," & Point.Longitude.ToString.Replace(DecimalSeparator, ".") & "," & Point.Altitude.ToString.Replace(DecimalSeparator, ".") & "</coordinates>")
+                Script.Add("<coordinates>" & Point.Longitude.ToString.Replace(DecimalSeparator, ".") & "," & Point.Latitude.ToString.Replace(DecimalSeparator, ".") & "," & Point.Altitude.ToString.Replace(DecimalSeparator, ".") & "</coordinates>")
             End If
         Next
         Script.Add("</LineString>")

@@ -604,10 +604,12 @@ Public Class MapTests
     End Sub
 
     <Fact>
-    Public Sub SegmentScriptForGoogleMapsWritesItsNumbersWithADecimalPoint()
+    Public Sub SegmentScriptsWriteTheirCoordinatesInTheirOrderWithADecimalPoint()
         Started()
         Dim S As New Zennoza.cSegment
         S.Points.Add(New Zennoza.cPoint(15.5, 46.25, 0, False))
+        ' The earth viewer's script (KML) takes longitude first.
+        Assert.Contains("<coordinates>15.5,46.25,", String.Join(vbLf, S.PrepareGEScript().Cast(Of String)()))
         Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         ' A decimal comma, as the regional settings of many users give it.
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
