@@ -210,10 +210,10 @@ Partial Public Class frmDatabase
 
         'get date, X1, X2
         Dim SelectedDate As Date
-        SelectedDate = GridData.SelectedRows(0).Cells("Date").Value
+        SelectedDate = GridData.Rows(RecordIndex).Cells("Date").Value
         Dim X1, X2 As Double
-        X1 = GridData.SelectedRows(0).Cells("X1").Value
-        X2 = GridData.SelectedRows(0).Cells("X2").Value
+        X1 = GridData.Rows(RecordIndex).Cells("X1").Value
+        X2 = GridData.Rows(RecordIndex).Cells("X2").Value
 
         'GET COORDINATE STRING
         Dim XString As String = ""
