@@ -442,7 +442,8 @@ Public Class cSQLiteDb
             cmd.CommandText = str
             rd = cmd.ExecuteReader
             If rd.HasRows Then
-                If rd.Read Then
+                ' An empty table gives one row whose maximum is NULL, and the id stays 0.
+                If rd.Read AndAlso Not rd.IsDBNull(rd.GetOrdinal("MX")) Then
                     id = rd.GetInt32(rd.GetOrdinal("MX"))
                 End If
 

@@ -287,6 +287,7 @@ Public Class DatabaseTests
         Assert.True(db.ConnectToDatabase(file, True, ""), db.LastErrorMessage)
         Assert.True(db.CreateTable("Records", New ArrayList From {New cSQLiteColumn("Id", cSQLiteColumn.eColumnType.Int, True, False, False),
             New cSQLiteColumn("Name", cSQLiteColumn.eColumnType.Text, False, False, False)}), db.LastErrorMessage)
+        Assert.Equal(1, db.GetNextId("Records", "Id"))
         db.AddData("Records", New ArrayList From {New cSQLiteColumn("Id", 41)})
         db.AddData("Records", New ArrayList From {New cSQLiteColumn("Id", 7)})
         Assert.Equal(42, db.GetNextId("Records", "Id"))
