@@ -64,7 +64,7 @@ Partial Public Class cPublic
             vStartX = Val(vInStream.ReadLine.Replace("xllcorner", "").Trim)
             vStartY = Val(vInStream.ReadLine.Replace("yllcorner", "").Trim)
             vStep = Val(vInStream.ReadLine.Replace("cellsize", "").Trim)
-            vNoDataVal = Val(vInStream.ReadLine.Replace("nodata_value", "").Trim)
+            vNoDataVal = Val(vInStream.ReadLine.ToLower.Replace("nodata_value", "").Trim)
         Catch excp As Exception
             LogError(Me.Script.ClassName, Me.Script.ActName, _cLogClassName, "", "Could not read drainage file header:", excp.Message, Path, False)
             Return -1

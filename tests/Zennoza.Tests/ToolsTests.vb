@@ -450,7 +450,7 @@ Public Class ToolsTests
         ' as .zip, also where the name holds no ".dmt".
         For Each name As String In {"h11.dmt", "h12"}
             Dim grid As String = Path.Combine(folder, name & ".asc")
-            File.WriteAllLines(grid, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 1", "nodata_value -9999", "1 2 ", "3 -9999 "})
+            File.WriteAllLines(grid, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 1", "NODATA_value -9999", "1 2 ", "3 -9999 "})
             Dim old As String = P.Settings.DataFolder
             P.Settings.DataFolder = folder
             Try
@@ -462,6 +462,8 @@ Public Class ToolsTests
                 P.Settings.DataFolder = old
             End Try
             Assert.Equal(8, New FileInfo(Path.Combine(folder, name)).Length)
+            ' The no-data cell, its keyword spelled as grids commonly spell it, is written as 0.
+            Assert.Equal(0S, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(folder, name)), 6))
         Next
         Assert.True(File.Exists(Path.Combine(folder, "h12.zip")))
         Dim zip As String = Path.Combine(folder, "h11.zip")
