@@ -147,6 +147,10 @@ Public Class frmTransferMobileMapsProgress
                     Case ".mwx" 'adf map download archives
                         currentFolder = folder
                 End Select
+                If currentFolder Is Nothing Then
+                    goPublic.LogError(goPublic.Script.Name, goPublic.Script.FileName, "TransferMobileMaps", "DoTransfer", "CreateDirectory", "Folder not found: " & file & " ", "", False)
+                    success = False
+                End If
             End If
 
             If currentFolder IsNot Nothing Then
