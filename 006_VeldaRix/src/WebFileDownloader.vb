@@ -41,7 +41,8 @@ Public Class WebFileDownloader
                     While iRead > 0
                         sOut.Write(bBuffer, 0, iRead)
                         lTotal += iRead
-                        RaiseEvent AmountDownloadedChanged(lTotal)
+                        ' Progress is reported against a known size only (frmInstall's bar is set to it).
+                        If lSize > 0 Then RaiseEvent AmountDownloadedChanged(lTotal)
                         iRead = sIn.Read(bBuffer, 0, bBuffer.Length)
                     End While
                 End Using
