@@ -397,6 +397,24 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub MobileMapTransferToADeviceWithoutItsMapFolderIsLoggedAsFailed()
+        ' A rendered map straight in the maps folder goes to the device's map folder, which this device
+        ' (no phone is connected) does not hold.
+        Dim old As String = P.Settings.MapsFolder
+        P.Settings.MapsFolder = Path.Combine(Path.GetTempPath, "h35maps")
+        Dim file As String = Path.Combine(P.Settings.MapsFolder, "h35_" & Guid.NewGuid.ToString("N") & ".mj")
+        Try
+            Dim dlg As New frmTransferMobileMapsProgress(New QuoMtp.PortableDevice("device 7"), New List(Of String) From {file}, True)
+            dlg.Show(Main())
+            WaitFor(Function() dlg.IsDisposed)
+            Assert.True(dlg.IsDisposed)
+        Finally
+            P.Settings.MapsFolder = old
+        End Try
+        Assert.Contains("Folder not found: " & file, System.IO.File.ReadAllText(P.ApplicationDataFolder & "\log.txt"))
+    End Sub
+
+    <Fact>
     Public Sub DeactivationListsThisDeviceAsNotActivated()
         Dim f As New frmMyQuo
         f.Show(Main)
