@@ -42,8 +42,9 @@ Public Class InstallTests
                       Next
                       Find(Of Button)(F, "btnInstall").PerformClick()
                   Else
-                      ' "Not an administrator: install anyway?", "Start ...", "Installation finished".
-                      F.DialogResult = DialogResult.Yes
+                      ' "Not an administrator: install anyway?", "Start ...", "Installation finished"; a
+                      ' failed download's "Try again?" (1059) is answered No.
+                      F.DialogResult = If(MessageText(F).StartsWith("T1059"), DialogResult.No, DialogResult.Yes)
                   End If
               End Sub)
         Return Listed
@@ -84,14 +85,31 @@ Public Class InstallTests
         File.WriteAllText(Path.Combine(Source, "map.txt"), "fetched map")
         File.WriteAllText(Path.Combine(Target, "kept.txt"), "kept")
         WriteRunFile(Target, "setup.sh", "setup.txt")
-        ' A "None" item whose file is already in place is left out of the list.
-        Dim Listed As String = RunScript(VeldaRix.cScript.TYPE_COPY_DOWNLOAD, {
-            "<Source>" & New Uri(Path.Combine(Source, "map.txt")).AbsoluteUri & "</Source><Name>map.txt</Name><Destination>{datafolder}/maps/map.txt</Destination><Action>None</Action>",
-            "<Source>{current}/missing.txt</Source><Name>kept.txt</Name><Destination>{datafolder}/kept.txt</Destination><Action>None</Action>",
-            UncheckedRunItem}, "setup.sh")
-        Assert.Equal("map.txt|setup.sh", Listed)
+        ' A file a web server sends in chunks, without its length, longer than the progress bar's range.
+        Dim Listener As New Net.HttpListener
+        Listener.Prefixes.Add("http://127.0.0.1:18743/")
+        Listener.Start()
+        Listener.BeginGetContext(Sub(r)
+                                     Dim c As Net.HttpListenerContext = Listener.EndGetContext(r)
+                                     c.Response.SendChunked = True
+                                     c.Response.OutputStream.Write(New Byte(999) {}, 0, 1000)
+                                     c.Response.Close()
+                                 End Sub, Nothing)
+        Dim Listed As String
+        Try
+            ' A "None" item whose file is already in place is left out of the list.
+            Listed = RunScript(VeldaRix.cScript.TYPE_COPY_DOWNLOAD, {
+                "<Source>" & New Uri(Path.Combine(Source, "map.txt")).AbsoluteUri & "</Source><Name>map.txt</Name><Destination>{datafolder}/maps/map.txt</Destination><Action>None</Action>",
+                "<Source>{current}/missing.txt</Source><Name>kept.txt</Name><Destination>{datafolder}/kept.txt</Destination><Action>None</Action>",
+                "<Source>http://127.0.0.1:18743/big.bin</Source><Name>big.bin</Name><Destination>{datafolder}/big.bin</Destination><Action>None</Action>",
+                UncheckedRunItem}, "setup.sh")
+        Finally
+            Listener.Close()
+        End Try
+        Assert.Equal("map.txt|big.bin|setup.sh", Listed)
         Assert.Equal(DialogResult.OK, Host.InstallResult)
         Assert.Equal("fetched map", File.ReadAllText(Path.Combine(Target, "maps", "map.txt")))
+        Assert.Equal(1000, New FileInfo(Path.Combine(Target, "big.bin")).Length)
         Assert.False(File.Exists(Path.Combine(Target, "setup.txt")))
     End Sub
 
