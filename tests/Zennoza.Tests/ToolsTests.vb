@@ -466,31 +466,32 @@ Public Class ToolsTests
         Directory.CreateDirectory(folder)
         ' The grid is written under the file's name less ".asc", and its description zipped beside it
         ' as .zip, also where the name holds no ".dmt".
-        For Each name As String In {"h11.dmt", "h12"}
-            Dim grid As String = Path.Combine(folder, name & ".asc")
-            File.WriteAllLines(grid, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 1", "NODATA_value -9999", "1 2 ", "3 -9999 "})
-            Dim old As String = P.Settings.DataFolder
-            P.Settings.DataFolder = folder
-            Try
+        Dim old As String = P.Settings.DataFolder
+        P.Settings.DataFolder = folder
+        Try
+            For Each name As String In {"h11.dmt", "h12"}
+                Dim grid As String = Path.Combine(folder, name & ".asc")
+                File.WriteAllLines(grid, {"ncols 2", "nrows 2", "xllcorner 100", "yllcorner 200", "cellsize 1", "NODATA_value -9999", "1 2 ", "3 -9999 "})
                 Dialogs(Sub() P.ImportSrtm(),
                         Sub(d)
                             If d.GetType.Name = "DialogForm" Then AcceptFileDialog(d, grid)
                         End Sub)
-            Finally
-                P.Settings.DataFolder = old
-            End Try
-            Assert.Equal(8, New FileInfo(Path.Combine(folder, name)).Length)
-            ' The no-data cell, its keyword spelled as grids commonly spell it, is written as 0.
-            Assert.Equal(0S, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(folder, name)), 6))
-        Next
+                Assert.Equal(8, New FileInfo(Path.Combine(folder, name)).Length)
+                ' The no-data cell, its keyword spelled as grids commonly spell it, is written as 0.
+                Assert.Equal(0S, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(folder, name)), 6))
+            Next
+        Finally
+            P.Settings.DataFolder = old
+        End Try
         Assert.True(File.Exists(Path.Combine(folder, "h12.zip")))
         Dim zip As String = Path.Combine(folder, "h11.zip")
         Dim packed As New MemoryStream, info As New MemoryStream
         Assert.True(P.Zip.UncompressFromFileToStream(zip, "QuoPublicCertificate", packed))
         Assert.True(P.Security.DecryptStreamFromMemory(packed, "QuoPrivatePem", info))
-        Assert.Contains("<Rows>2</Rows>", Text.Encoding.Unicode.GetString(info.ToArray))
+        Dim description As String = Text.Encoding.Unicode.GetString(info.ToArray)
+        Assert.Contains("<Rows>2</Rows>", description)
         ' The bounds reach 2 cells of 1 past the corner.
-        Assert.Contains("East=""102"" South=""202""", Text.Encoding.Unicode.GetString(info.ToArray))
+        Assert.Contains("East=""102"" South=""202""", description)
         ' A wrong password fails the unzip, and LastError says why (its callers log that message).
         Assert.False(P.Zip.UncompressFromFileToStream(zip, "QuoPrivatePem", New MemoryStream))
         Assert.NotEmpty(P.Zip.LastError.Message)
