@@ -168,7 +168,7 @@ Public Class RasterMapTests
     ''' MapTypes.NestedMxt (an Mx vector map: header, styles, tiles file, tiles of drawn primitives)
     ''' reads its header (system 700, zoom 5 to 15 m a pixel over its description's) and then takes the
     ''' names of its styles and tiles files from the header's name with extensions that are hidden
-    ''' strings (empty here): it stops there and holds no tiles.
+    ''' strings (empty here): it stops there and holds no tiles. Without its header file it is refused.
     ''' </summary>
     <Fact>
     Public Sub NestedMxtReadsItsHeaderAndStopsAtItsHiddenFileNames()
@@ -192,6 +192,8 @@ Public Class RasterMapTests
             Assert.False(M.MapHasTiles)
             ' Freeing the Mx maps' file handles (before an installer runs) passes over it.
             P.FreeMxMapHandles()
+            File.Delete(Folder & "h16mx.mxm")
+            Assert.False(M.Load())
         Finally
             Close(P, M)
         End Try

@@ -1070,13 +1070,12 @@ Namespace Global.MapTypes
             Dim eb As New MemoryStream
             Dim db As New MemoryStream
 
-            goPublic.Security.DecryptStreamFromFile(FolderPath & "\" & HeaderFileName, Password, eb)
-            goPublic.Zip.SevenZip.UnZip(eb, db)
-
-            Dim br As New BinaryReader(db)
-
             Try
 
+                goPublic.Security.DecryptStreamFromFile(FolderPath & "\" & HeaderFileName, Password, eb)
+                goPublic.Zip.SevenZip.UnZip(eb, db)
+
+                Dim br As New BinaryReader(db)
 
                 BuildInfo = br.ReadString & br.ReadSingle.ToString
                 Dim sourcename As String = br.ReadString
