@@ -1178,6 +1178,7 @@ Namespace Global.MapTypes
 
 
             If File.Exists(FolderPath & "\" & StylesFileName) = False Then Return False
+            styles.Clear()
 
             Try
 
