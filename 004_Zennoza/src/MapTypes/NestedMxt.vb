@@ -1393,8 +1393,8 @@ Namespace Global.MapTypes
 
                     Dim size As SizeF = g.MeasureString(Path.GetFileNameWithoutExtension(mtx.GetName).ToUpper(), LabelFont)
 
-                    Dim xx = (X2 / 2) + X1 - (size.Width / 2)
-                    Dim yy = (Y1 / 2) + Y2 - (size.Height / 2)
+                    Dim xx = ((X2 - X1) / 2) + X1 - (size.Width / 2)
+                    Dim yy = ((Y1 - Y2) / 2) + Y2 - (size.Height / 2)
 
                     g.FillRectangle(Brushes.Yellow, xx, yy, size.Width, size.Height)
                     g.DrawString(Path.GetFileNameWithoutExtension(mtx.GetName).ToUpper(), LabelFont, Brushes.Red, New Point(xx, yy))
