@@ -487,6 +487,7 @@ Namespace Global.MapTypes
                                     Dim tms As New MemoryStream
 
                                     goPublic.Security.DecryptStreamFromMemory(ms, EncPass, tms)
+                                    If Compressed = True Then goPublic.Zip.SevenZip.UnZip(tms, tms)
 
 
                                     Dim tbr As New BinaryReader(tms)
@@ -516,6 +517,7 @@ Namespace Global.MapTypes
 
                                 Else
 
+                                    If Compressed = True Then br = New BinaryReader(New MemoryStream(goPublic.Zip.SevenZip.UnZip(br.ReadBytes(Convert.ToInt32(length)))))
                                     For i = 0 To primitiveCount - 1
 
                                         Select Case br.ReadInt32
