@@ -1252,6 +1252,7 @@ Namespace Global.MapTypes
         Private Sub UpdateMapBounds()
 
 
+            If tiles.Count = 0 Then Exit Sub
             fullBounds = tiles(0).GetBounds()
             For Each sj As MapTile In tiles
                 Dim sjb As MapBounds = sj.GetBounds()
