@@ -130,7 +130,7 @@ Public MustInherit Class cMapObject
         Points = New ArrayList
         Segments = New ArrayList
         Content = New ArrayList
-        ' Every instance, including a copy, gets its own id.
+        ' Every instance gets its own id; Clone then gives its copy the source's id.
         mo_UniqueId = goPublic.CreateUniqueId
         mo_Expanded = True
         mo_Tag = ""

@@ -70,6 +70,7 @@ Public Class cWpts
         tWpts.Segments = goPublic.CloneMapObjects(Me.Segments)
         tWpts.Content = goPublic.CloneContent(Me.Content)
         'Public 
+        tWpts.mo_UniqueId = Me.mo_UniqueId
         tWpts.mo_Expanded = Me.mo_Expanded
         tWpts.mo_Tag = Me.mo_Tag
         tWpts.mo_IsGhost = Me.mo_IsGhost

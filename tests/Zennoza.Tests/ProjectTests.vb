@@ -132,6 +132,14 @@ Public Class ProjectTests
     End Function
 
     <Fact>
+    Public Sub ClonedMapObjectsKeepTheirUniqueId()
+        StartMain()
+        For Each mo As cMapObject In New cMapObject() {New cWpts, New cRoute, New cTrack, New cArea, New cSegment}
+            Assert.Equal(mo.UniqueId, DirectCast(mo.Clone, cMapObject).UniqueId)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub NewRoutePointsAreNumberedInTheirDefaultName()
         Dim f = StartMain()
         NewProject(f)
