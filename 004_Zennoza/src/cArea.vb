@@ -70,7 +70,6 @@ Partial Public Class cArea
         area.Segments = goPublic.CloneMapObjects(Segments)
         area.Content = goPublic.CloneContent(Content)
 
-        area.mo_UniqueId = mo_UniqueId
         area.mo_Expanded = mo_Expanded
         area.mo_Tag = mo_Tag
         area.mo_IsGhost = mo_IsGhost

@@ -130,7 +130,7 @@ Public MustInherit Class cMapObject
         Points = New ArrayList
         Segments = New ArrayList
         Content = New ArrayList
-        ' Every instance gets its own id; Clone then gives its copy the source's id.
+        ' Every instance gets its own id; a copy made by cWpts.Clone then takes its source's.
         mo_UniqueId = goPublic.CreateUniqueId
         mo_Expanded = True
         mo_Tag = ""

@@ -55,7 +55,6 @@ Partial Public Class cRoute
         route.Content = goPublic.CloneContent(Me.Content)
 
         'other private variables (other exceptions: object references - images, fonts, documents etc.
-        route.mo_UniqueId = mo_UniqueId
         route.mo_Expanded = mo_Expanded
         route.mo_Tag = mo_Tag
         route.mo_IsGhost = mo_IsGhost

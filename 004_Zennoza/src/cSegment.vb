@@ -53,7 +53,6 @@ Partial Public Class cSegment
     MapObject.Points = goPublic.ClonePoints(Points)
     MapObject.Segments = goPublic.CloneMapObjects(Segments)
     MapObject.Content = goPublic.CloneContent(Content)
-    MapObject.mo_UniqueId = mo_UniqueId
     MapObject.mo_Expanded = mo_Expanded
     MapObject.mo_Tag = mo_Tag
     MapObject.mo_IsGhost = mo_IsGhost

@@ -37,7 +37,6 @@ Public Class cTrack
         CloneObject.Points = goPublic.ClonePoints(Points)
         CloneObject.Segments = goPublic.CloneMapObjects(Segments)
         CloneObject.Content = goPublic.CloneContent(Content)
-        CloneObject.mo_UniqueId = mo_UniqueId
         CloneObject.mo_Expanded = mo_Expanded
         CloneObject.mo_Tag = mo_Tag
         CloneObject.mo_IsGhost = mo_IsGhost

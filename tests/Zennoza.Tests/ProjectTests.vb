@@ -132,11 +132,10 @@ Public Class ProjectTests
     End Function
 
     <Fact>
-    Public Sub ClonedMapObjectsKeepTheirUniqueId()
+    Public Sub ClonedWaypointsKeepTheirUniqueId()
         StartMain()
-        For Each mo As cMapObject In New cMapObject() {New cWpts, New cRoute, New cTrack, New cArea, New cSegment}
-            Assert.Equal(mo.UniqueId, DirectCast(mo.Clone, cMapObject).UniqueId)
-        Next
+        Dim w As New cWpts
+        Assert.Equal(w.UniqueId, DirectCast(w.Clone, cWpts).UniqueId)
     End Sub
 
     <Fact>
