@@ -132,6 +132,13 @@ Public Class ProjectTests
     End Function
 
     <Fact>
+    Public Sub ClonedWaypointsKeepTheirUniqueId()
+        StartMain()
+        Dim w As New cWpts
+        Assert.Equal(w.UniqueId, DirectCast(w.Clone, cWpts).UniqueId)
+    End Sub
+
+    <Fact>
     Public Sub NewRoutePointsAreNumberedInTheirDefaultName()
         Dim f = StartMain()
         NewProject(f)
