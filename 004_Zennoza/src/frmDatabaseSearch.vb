@@ -206,9 +206,9 @@ Public Class frmDatabaseSearch
 
             Select Case a1.VarType
                 Case "System.Double"
-                    SQL = SQL & " AND Bill_dbf." + a1.Id.ToString & "" & a1.Id.ToString & " " & a1.SqlOperator & " " & v
+                    SQL = SQL & " AND Bill_dbf.[" + a1.Id.ToString & "] " & a1.SqlOperator & " " & v
                 Case Else
-                    SQL = SQL & " AND Bill_dbf." + a1.Id.ToString & " " & a1.SqlOperator & " " & v
+                    SQL = SQL & " AND Bill_dbf.[" + a1.Id.ToString & "] " & a1.SqlOperator & " " & v
             End Select
 Jump_to_next:
         Next
