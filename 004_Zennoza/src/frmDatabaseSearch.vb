@@ -185,13 +185,13 @@ Public Class frmDatabaseSearch
         For i = 0 To Attributes.Count - 1
             a1 = Attributes(i)
             If a1.SqlOperator = "" Then : GoTo Jump_to_next : End If
-            If a1.NewValue = "" Then : GoTo Jump_to_next : End If
+            If a1.NewValue = "" And Not a1.SqlOperator.EndsWith("NULL") Then : GoTo Jump_to_next : End If
 
             Dim s As String = a1.NewValue
             Dim v As String = "@p" & i.ToString
             Select Case a1.VarType
                 Case "System.DateTime"
-                    v = "strftime('%Y.%m.%d %H:%M:%S', " + v + ")"
+                    v = If(a1.SqlOperator.EndsWith("NULL"), "", "strftime('%Y.%m.%d %H:%M:%S', " + v + ")")
                 Case "System.Double"
                     'change decimalseparator with .
                     s = s.Replace(goPublic.DecimalSeparator, ".")
