@@ -459,6 +459,45 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub DatabaseSearchFiltersByANumberAndByADateThatIsOrIsNotEmpty()
+        Using boxes As New MessageBoxes
+            Dim file = Path.Combine(Path.GetTempPath, "h18_" & Guid.NewGuid.ToString("N") & ".db")
+            Using conn As New System.Data.SQLite.SQLiteConnection With {.ConnectionString = "Data Source=" & file}
+                conn.Open()
+                ' The records' columns are named by the attributes' ids: 5 a number, 6 a date.
+                Dim create As New System.Data.SQLite.SQLiteCommand("CREATE TABLE Bill_dbf (Id INTEGER, Tm TEXT, [5] REAL, [6] TEXT); INSERT INTO Bill_dbf VALUES " &
+                    "(1, '2001-02-03 04:05:06', 3, NULL), (2, '2001-02-04 04:05:06', 4, '2001-02-04 04:05:06')", conn)
+                create.ExecuteNonQuery()
+                Dim number As New cDbAttribute With {.Id = 5, .Name = "Height", .VarType = "System.Double", .SqlOperator = "=", .NewValue = "3"}
+                Dim taken As New cDbAttribute With {.Id = 6, .Name = "Felled", .VarType = "System.DateTime", .SqlOperator = "", .NewValue = ""}
+                Dim form As New frmDatabaseSearch With {.ConnDb = conn, .Attributes = New ArrayList From {number, taken}}
+                form.Show()
+                Dim found = Function() As Integer
+                                Click(Find(Of Button)(form, "btnOK"))
+                                Assert.Equal(0, boxes.Count)
+                                Dim cmd As New System.Data.SQLite.SQLiteCommand(form.SQL, conn)
+                                cmd.Parameters.AddWithValue("@p0", "3")
+                                Using rd = cmd.ExecuteReader()
+                                    Assert.True(rd.Read())
+                                    Dim id As Integer = rd.GetInt32(rd.GetOrdinal("Id"))
+                                    Assert.False(rd.Read())
+                                    Return id
+                                End Using
+                            End Function
+                Assert.Equal(1, found())
+                ' A date that is empty, or not, needs no value, and a value typed anyway is not used.
+                number.SqlOperator = ""
+                taken.SqlOperator = "IS NULL"
+                Assert.Equal(1, found())
+                taken.SqlOperator = "IS NOT NULL"
+                taken.NewValue = "2001-02-04"
+                Assert.Equal(2, found())
+                form.Dispose()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DatabaseWhoseProjectFileHoldsNoGroupsIsNotOpened()
         Using boxes As New MessageBoxes, data As New DataFolder
             Dim P As cPublic = data.P
