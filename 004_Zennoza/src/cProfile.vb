@@ -81,10 +81,10 @@ Public Class cProfile
    ''' </summary>
    Public Sub Redraw(ByVal Xpix As Integer, ByVal Ypix As Integer, ByVal ProfileData As ArrayList)
 
+      ' A zero size, as a minimized window has, keeps the previous chart.
+      If Xpix < 1 Or Ypix < 1 Then Return
       ' Each redraw allocates a new bitmap, so the previous one is released first.
       If Not (myGraphBitMap Is Nothing) Then myGraphBitMap.Dispose()
-
-      If Xpix < 1 Or Ypix < 1 Then Return
       myGraphBitMap = New Bitmap(Xpix, Ypix, Imaging.PixelFormat.Format32bppPArgb)
 
       Dim SingleProfile As frmProfile.sProfileData = Nothing

@@ -353,6 +353,17 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub ProfileChartRedrawnAtNoSizeKeepsItsLastPicture()
+        StartMain()
+        Dim chart As New cProfile(0, 1000, 0, 100, 5, 5, False, False)
+        chart.Redraw(400, 300, Nothing)
+        ' A minimized window's client size.
+        chart.Redraw(0, 0, Nothing)
+        Assert.Equal(400, chart.Image.Width)
+        chart.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub RouteMenuReversesTheRoutesPoints()
         Dim f = StartMain()
         NewProject(f)
