@@ -232,7 +232,8 @@ Public Class cProfile
          For I As Integer = 0 To ProfileData.Count - 1
 
             SingleProfile = ProfileData.Item(I)
-            If Not (SingleProfile.Points Is Nothing) Then
+            ' As in the scans above, a profile without points is left out: it has no line to draw.
+            If Not (SingleProfile.Points Is Nothing) AndAlso SingleProfile.Points.Count > 0 Then
 
                ' Slot 0 is the bottom-left corner, slots 1 to Count hold the route, and the last
                ' slot drops back to the baseline so the fill closes along the X axis. PREV has no

@@ -364,6 +364,24 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub ProfileWithoutPointsIsLeftOutOfTheChartWithItsGradeLine()
+        Dim f = StartMain()
+        NewProject(f)
+        Dim seg = Draw("cTrack", 14.5, 46.0, 14.51, 46.01)
+        Dim keep As Boolean = goPublic.Settings.DrawGradeConsideredAsLevelOnProfile
+        goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = True
+        Try
+            Dim chart As New cProfile(0, 1000, 0, 100, 5, 5, True, True)
+            chart.Redraw(400, 300, New ArrayList From {New frmProfile.sProfileData With {.MapObject = seg, .Points = New ArrayList}})
+            ' The axes, drawn after the profiles, meet at the plot's bottom left corner.
+            Assert.Equal(Color.Black.ToArgb, chart.Image.GetPixel(70, 250).ToArgb)
+            chart.Dispose()
+        Finally
+            goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = keep
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RouteMenuReversesTheRoutesPoints()
         Dim f = StartMain()
         NewProject(f)
