@@ -992,7 +992,12 @@ SetDefaults:
             ' from it; it is closed only after b.Dispose.
             Dim fs As New System.IO.FileStream(Tmp, IO.FileMode.Open)
             Dim b As New System.Drawing.Bitmap(fs)
-            b.Save(dlg.FileName, ImgFormat)
+            Try
+                b.Save(dlg.FileName, ImgFormat)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, goPublic.Script.ProductName + goPublic.GetLanguageValue(205), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                goPublic.LogError(goPublic.Script.ProductName, goPublic.Script.CurrentModule, "frm3DView", "btnSave_Click", "", ex.Message, dlg.FileName, False)
+            End Try
             b.Dispose() : b = Nothing
             fs.Close() : fs.Dispose() : fs = Nothing
 

@@ -230,6 +230,31 @@ Public Class ReliefTests
     End Sub
 
     <Fact>
+    Public Sub ThreeDViewSavedWhereNoFileCanBeWrittenSaysSoAndGoesOn()
+        Dim P = BehindTheGate.Start()
+        Dim F = Open3DView()
+        Dim Answer As New Timer With {.Interval = 100}
+        AddHandler Answer.Tick, Sub()
+                                    Dim D = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = "DialogForm" AndAlso x.Visible)
+                                    If D Is Nothing Then Return
+                                    Answer.Stop()
+                                    ' /proc takes no new file, not even from root.
+                                    BehindTheGate.AcceptFileDialog(D, "/proc/h56.bmp")
+                                End Sub
+        Try
+            F.Create3DView(400150, 300150, True)
+            Dim Told As Integer = BehindTheGate.MessageBoxTexts.Count
+            Answer.Start()
+            MapTests.Raise(Member(F, "btnSave"), "OnClick", EventArgs.Empty)
+            Assert.Equal(Told + 1, BehindTheGate.MessageBoxTexts.Count)
+            Assert.Equal(Cursors.Default, F.Cursor)
+        Finally
+            Answer.Dispose()
+            Close3DView()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ThreeDSettingsAreKeptForTheNextOpeningAndADamagedFileGivesTheDefaults()
         Try
             Dim F = Open3DView()
