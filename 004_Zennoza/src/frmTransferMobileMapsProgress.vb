@@ -102,11 +102,14 @@ Public Class frmTransferMobileMapsProgress
 
     Public Sub DoTransfer()
 
-        Me.Cursor = Cursors.WaitCursor
-        lbInfo.Text = goPublic.GetLanguageValue(955)  'copying files
-        pbarMain.Minimum = 0
-        ' An empty list gives Maximum 0, both loops do nothing, and "Transfer complete." is shown.
-        pbarMain.Maximum = TransferFiles.Count
+        Invoke(New MethodInvoker(
+            Sub()
+                Me.Cursor = Cursors.WaitCursor
+                lbInfo.Text = goPublic.GetLanguageValue(955)  'copying files
+                pbarMain.Minimum = 0
+                ' An empty list gives Maximum 0, both loops do nothing, and "Transfer complete." is shown.
+                pbarMain.Maximum = TransferFiles.Count
+            End Sub))
 
         ' Deletion finishes before any upload starts, so it never removes a file uploaded in this
         ' run.
@@ -118,7 +121,7 @@ Public Class frmTransferMobileMapsProgress
 
         For Each file As String In TransferFiles
 
-            lbInfo.Text = "Copy file: " & System.IO.Path.GetFileName(file)
+            Invoke(New MethodInvoker(Sub() lbInfo.Text = "Copy file: " & System.IO.Path.GetFileName(file)))
             'resolve subfolders < /Phone/Vectormaps/..Mx_images/ >
             Dim dirs() = IO.Path.GetDirectoryName(file).ToLower.Replace(goPublic.Settings.MapsFolder.ToLower, "").Replace("/", "\").Trim("\").Split("\")
 
@@ -194,26 +197,32 @@ Public Class frmTransferMobileMapsProgress
 
             ' This step runs once per file, including skipped ones, so the bar ends exactly at
             ' Maximum.
-            pbarMain.Value += 1
+            Invoke(New MethodInvoker(Sub() pbarMain.Value += 1))
 
             ' Dr is still Cancel, as Load preset it.
             If Cancelled Then
-                Me.Cursor = Cursors.Default
-                Me.Close()
+                Invoke(New MethodInvoker(
+                    Sub()
+                        Me.Cursor = Cursors.Default
+                        Me.Close()
+                    End Sub))
                 Exit Sub
             End If
 
         Next
         If success Then
-            MessageBox.Show("Transfer complete.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show("Transfer complete.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)))
         Else
-            MessageBox.Show("Transfer completed with errors.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show("Transfer completed with errors.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)))
         End If
         ' The Closed handler copies Dr into DialogResult. It must be OK before Close, because Load
         ' preset Cancel for any other way of closing.
         Dr = System.Windows.Forms.DialogResult.OK
-        Me.Cursor = Cursors.Default
-        Me.Close()
+        Invoke(New MethodInvoker(
+            Sub()
+                Me.Cursor = Cursors.Default
+                Me.Close()
+            End Sub))
     End Sub
 
     Private Sub Localize()
@@ -224,9 +233,6 @@ Public Class frmTransferMobileMapsProgress
     End Sub
 
     Private Sub TransferMobileMapsProgress_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' DoTransfer runs on a worker thread and sets control properties directly. Turning off
-        ' this check stops the cross-thread InvalidOperationException.
-        Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
         Dr = System.Windows.Forms.DialogResult.Cancel
         Cancelled = False
         oMain = goPublic.GetMainForm()

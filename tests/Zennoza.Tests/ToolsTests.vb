@@ -405,9 +405,13 @@ Public Class ToolsTests
         Dim file As String = Path.Combine(P.Settings.MapsFolder, "h35_" & Guid.NewGuid.ToString("N") & ".mj")
         Try
             Dim dlg As New frmTransferMobileMapsProgress(New QuoMtp.PortableDevice("device 7"), New List(Of String) From {file}, True)
+            ' The transfer runs on a thread of its own; the window's label is set on the window's thread.
+            Dim threads As New HashSet(Of Integer)
+            AddHandler Find(Of Label)(dlg, "lbInfo").TextChanged, Sub() threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
             dlg.Show(Main())
             WaitFor(Function() dlg.IsDisposed)
             Assert.True(dlg.IsDisposed)
+            Assert.Equal({Threading.Thread.CurrentThread.ManagedThreadId}, threads)
         Finally
             P.Settings.MapsFolder = old
         End Try
