@@ -6,12 +6,15 @@ Partial Class frmInstall
     ''' statuses, cancel request and closing result as Download.
     ''' </summary>
     Public Sub Copy()
-        Me.Cursor = Cursors.WaitCursor
-        Me.ControlBox = False
+        Invoke(New MethodInvoker(
+            Sub()
+                Me.Cursor = Cursors.WaitCursor
+                Me.ControlBox = False
 
-        ProgressAll.Minimum = 0
-        ProgressAll.Maximum = ScriptData.Count
-        ProgressAll.Value = 0
+                ProgressAll.Minimum = 0
+                ProgressAll.Maximum = ScriptData.Count
+                ProgressAll.Value = 0
+            End Sub))
 
         Dim Result As DialogResult = Windows.Forms.DialogResult.None
         Dim i As New cScript.sScriptData
@@ -23,8 +26,8 @@ Partial Class frmInstall
             If i.Install = False Then
                 lstResult_UpdateItemStatus(x, Host.GetText(1070), False)
             ElseIf i.Action = cScript.FILE_DELETE Then
-                lbInfo.Text = Host.GetText(1056, i.Name)
-                lbInfo.Refresh()
+                Invoke(New MethodInvoker(Sub() lbInfo.Text = Host.GetText(1056, i.Name)))
+                Invoke(New MethodInvoker(AddressOf lbInfo.Refresh))
                 Try
                     SetFileProperties(i.Destination)
                     System.IO.File.Delete(i.Destination)
@@ -40,8 +43,8 @@ Partial Class frmInstall
                 iErrorCount += 1
                 lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
             Else
-                lbInfo.Text = Host.GetText(1056, i.Name)
-                lbInfo.Refresh()
+                Invoke(New MethodInvoker(Sub() lbInfo.Text = Host.GetText(1056, i.Name)))
+                Invoke(New MethodInvoker(AddressOf lbInfo.Refresh))
                 Try
                     System.IO.File.Copy(i.Source, i.Destination, True)
                     SetFileProperties(i.Destination, Now())
@@ -58,17 +61,17 @@ Partial Class frmInstall
 
             If _bCancelRequest = True Then
                 _bCancelRequest = False
-                Result = MessageBox.Show(Host.GetText(1061),
-                                         Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                Result = Invoke(New Func(Of DialogResult)(Function() MessageBox.Show(Host.GetText(1061),
+                                         Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)))
                 If Result = Windows.Forms.DialogResult.Yes Then
                     _Result = Windows.Forms.DialogResult.Cancel
-                    Me.Close()
+                    Invoke(New MethodInvoker(AddressOf Close))
                     Exit Sub
                 End If
             End If
 
-            ProgressAll.Value = x + 1
-            ProgressAll.Refresh()
+            Invoke(New MethodInvoker(Sub() ProgressAll.Value = x + 1))
+            Invoke(New MethodInvoker(AddressOf ProgressAll.Refresh))
         Next
 
         For x As Integer = 0 To ProcessData.Count - 1
@@ -80,18 +83,21 @@ Partial Class frmInstall
         _bInstallRunning = False
         _bCancelRequest = False
 
-        btnCancel.Enabled = False
-        lbInfo.Text = Host.GetText(1071)
-        Me.Cursor = Cursors.Default
+        Invoke(New MethodInvoker(
+            Sub()
+                btnCancel.Enabled = False
+                lbInfo.Text = Host.GetText(1071)
+                Me.Cursor = Cursors.Default
+            End Sub))
         If iErrorCount < 1 Then
             _Result = Windows.Forms.DialogResult.OK
-            MessageBox.Show(Host.GetText(1063), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show(Host.GetText(1063), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)))
         Else
             _Result = Windows.Forms.DialogResult.Cancel
-            MessageBox.Show(Host.GetText(1064), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show(Host.GetText(1064), Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)))
         End If
 
-        Me.Close()
+        Invoke(New MethodInvoker(AddressOf Close))
     End Sub
 
 End Class

@@ -61,7 +61,6 @@ Public Class frmInstall
         Me.DialogResult = _Result
     End Sub
     Private Sub btnInstall_Click(sender As Object, e As EventArgs) Handles btnInstall.Click
-        Control.CheckForIllegalCrossThreadCalls = False
         If IsAdministrator() = False Then
             Dim R As DialogResult = MessageBox.Show(Host.GetText(1290),
                                                     Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -148,12 +147,15 @@ Public Class frmInstall
 
 #Region " Form Functions"
     Public Sub Download()
-        Me.Cursor = Cursors.WaitCursor
-        Me.ControlBox = False
+        Invoke(New MethodInvoker(
+            Sub()
+                Me.Cursor = Cursors.WaitCursor
+                Me.ControlBox = False
 
-        ProgressAll.Minimum = 0
-        ProgressAll.Maximum = ScriptData.Count
-        ProgressAll.Value = 0
+                ProgressAll.Minimum = 0
+                ProgressAll.Maximum = ScriptData.Count
+                ProgressAll.Value = 0
+            End Sub))
 
         Dim Result As DialogResult = Windows.Forms.DialogResult.None
         Dim i As New cScript.sScriptData
@@ -164,8 +166,8 @@ Public Class frmInstall
             lstResult_UpdateItemStatus(x, Host.GetText(1054), False)
             If i.Install = True Then
 
-                lbInfo.Text = Host.GetText(1056, i.Name)
-                lbInfo.Refresh()
+                Invoke(New MethodInvoker(Sub() lbInfo.Text = Host.GetText(1056, i.Name)))
+                Invoke(New MethodInvoker(AddressOf lbInfo.Refresh))
 
                 If CheckFileExists(i.Destination) = True Then
                     Dim bCheckDestination As Boolean = CheckDestinationFolder(i.Destination)
@@ -189,8 +191,8 @@ RetryDownload:
                                 lstResult_UpdateItemStatus(x, Host.GetText(1069), True)
                             End If
                         Else
-                            Result = MessageBox.Show(Host.GetText(1059, i.Name),
-                                                     Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                            Result = Invoke(New Func(Of DialogResult)(Function() MessageBox.Show(Host.GetText(1059, i.Name),
+                                                     Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)))
                             If Result = Windows.Forms.DialogResult.Yes Then
                                 GoTo RetryDownload
                             Else
@@ -208,24 +210,24 @@ RetryDownload:
 
             If _bCancelRequest = True Then
                 _bCancelRequest = False
-                Result = MessageBox.Show(Host.GetText(1061),
-                                         Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                Result = Invoke(New Func(Of DialogResult)(Function() MessageBox.Show(Host.GetText(1061),
+                                         Host.Info.Name + Host.GetText(1060), MessageBoxButtons.YesNo, MessageBoxIcon.Question)))
                 If Result = Windows.Forms.DialogResult.Yes Then
                     _Result = Windows.Forms.DialogResult.Cancel
-                    Me.Close()
+                    Invoke(New MethodInvoker(AddressOf Close))
                     Exit Sub
                 End If
             End If
 
-            ProgressAll.Value = x + 1
-            ProgressAll.Refresh()
+            Invoke(New MethodInvoker(Sub() ProgressAll.Value = x + 1))
+            Invoke(New MethodInvoker(AddressOf ProgressAll.Refresh))
 
         Next
         'Execute the programs (ex: xps)
         For x As Integer = 0 To ProcessData.Count - 1
             i = ProcessData.Item(x)
-            MessageBox.Show("Start " + i.Name, "Run """ + i.Name,
-                            MessageBoxButtons.OK)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show("Start " + i.Name, "Run """ + i.Name,
+                            MessageBoxButtons.OK)))
             Dim p As Process = Process.Start(i.Destination)
             If p IsNot Nothing Then p.WaitForExit()
         Next
@@ -233,32 +235,39 @@ RetryDownload:
         _bInstallRunning = False
         _bCancelRequest = False
 
-        btnCancel.Enabled = False
-        lbInfo.Text = Host.GetText(1071)
-        Me.Cursor = Cursors.Default
+        Invoke(New MethodInvoker(
+            Sub()
+                btnCancel.Enabled = False
+                lbInfo.Text = Host.GetText(1071)
+                Me.Cursor = Cursors.Default
+            End Sub))
         If iErrorCount < 1 Then
             _Result = Windows.Forms.DialogResult.OK
-            MessageBox.Show(Host.GetText(1063),
-                            Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show(Host.GetText(1063),
+                            Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Information)))
         Else
             _Result = Windows.Forms.DialogResult.Cancel
-            MessageBox.Show(Host.GetText(1064),
-                            Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Invoke(New MethodInvoker(Sub() MessageBox.Show(Host.GetText(1064),
+                            Host.Info.Name + Host.GetText(1060), MessageBoxButtons.OK, MessageBoxIcon.Warning)))
         End If
 
-        Me.Close()
+        Invoke(New MethodInvoker(AddressOf Close))
     End Sub
     Private Sub Downloader_FileDownloadSizeObtained(ByVal e As Long) Handles Downloader.FileDownloadSizeObtained
+        ' The downloader reports from the install's thread (Download); the bar is set on the window's thread.
+        If InvokeRequired Then Invoke(New Action(Of Long)(AddressOf Downloader_FileDownloadSizeObtained), e) : Exit Sub
         'set up your progressbar here. 
         ProgressOne.Minimum = 0
         ProgressOne.Maximum = Convert.ToInt64(e)
         ProgressOne.Value = 0
     End Sub
     Private Sub Downloader_AmountDownloadedChanged(ByVal e As Long) Handles Downloader.AmountDownloadedChanged
+        If InvokeRequired Then Invoke(New Action(Of Long)(AddressOf Downloader_AmountDownloadedChanged), e) : Exit Sub
         ProgressOne.Value = Convert.ToInt32(e)
         Application.DoEvents()
     End Sub
     Private Sub Downloader_FileDownloadComplete() Handles Downloader.FileDownloadComplete
+        If InvokeRequired Then Invoke(New MethodInvoker(AddressOf Downloader_FileDownloadComplete)) : Exit Sub
         ProgressOne.Value = ProgressOne.Maximum
     End Sub
     Private Sub Downloader_FileDownloadFailed(ByVal ex As System.Exception) Handles Downloader.FileDownloadFailed
@@ -299,6 +308,8 @@ RetryDownload:
     End Function
 
     Private Function CheckFileExists(ByVal e As String) As Boolean
+        ' Download and Copy call this from the install's thread; the question is asked on the window's thread.
+        If InvokeRequired Then Return Invoke(New Func(Of String, Boolean)(AddressOf CheckFileExists), e)
         'File doesn't exist, so it can be downloaded
         If System.IO.File.Exists(e) = False Then Return True
 
@@ -331,6 +342,8 @@ RetryDownload:
     End Function
 
     Private Sub lstResult_UpdateItemStatus(ByVal e As Integer, ByVal txt As String, Optional ByVal UseErrorColor As Boolean = False)
+        ' Download and Copy call this from the install's thread; the list is changed on the window's thread.
+        If InvokeRequired Then Invoke(New Action(Of Integer, String, Boolean)(AddressOf lstResult_UpdateItemStatus), e, txt, UseErrorColor) : Exit Sub
         With lstResult.Items(e)
             If .SubItems.Count < 2 Then
                 .SubItems.Add(txt)

@@ -11,6 +11,8 @@ Public Class InstallTests
     Private ReadOnly Host As New JobHost()
     Private ReadOnly Source As String = Directory.CreateDirectory(Path.Combine(Host.AppDataFolder, "source")).FullName
     Private ReadOnly Target As String = Directory.CreateDirectory(Path.Combine(Host.AppDataFolder, "data")).FullName
+    ''' <summary>The threads on which RunScript's windows were answered and frmInstall's list changed its selection.</summary>
+    Private ReadOnly Threads As New HashSet(Of Integer)
 
     ''' <summary>
     ''' Writes the script file (its version, then the length and bytes of the packed XML), opens it,
@@ -35,7 +37,9 @@ Public Class InstallTests
                   Script.OpenFile(ScriptFile)
               End Sub,
               Sub(F)
+                  Threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
                   If TypeOf F Is VeldaRix.frmInstall Then
+                      AddHandler Find(Of ListView)(F, "lstResult").SelectedIndexChanged, Sub() Threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
                       Listed = String.Join("|", Find(Of ListView)(F, "lstResult").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                       For Each Item As ListViewItem In Find(Of ListView)(F, "lstResult").Items
                           If Item.Text = Unchecked Then Item.Checked = False
@@ -73,6 +77,8 @@ Public Class InstallTests
             UncheckedRunItem}, "setup.sh")
         Assert.Equal("map.txt|old.txt|run.sh|setup.sh", Listed)
         Assert.Equal(DialogResult.OK, Host.InstallResult)
+        ' The install runs on a thread of its own and hands its list and questions to the window's thread.
+        Assert.Single(Threads)
         Assert.Equal("new map", File.ReadAllText(Path.Combine(Target, "map.txt")))
         Assert.False(File.Exists(Path.Combine(Target, "old.txt")))
         Assert.Equal("ran", File.ReadAllText(Path.Combine(Target, "ran.txt")).Trim())
@@ -108,6 +114,7 @@ Public Class InstallTests
         End Try
         Assert.Equal("map.txt|big.bin|setup.sh", Listed)
         Assert.Equal(DialogResult.OK, Host.InstallResult)
+        Assert.Single(Threads)
         Assert.Equal("fetched map", File.ReadAllText(Path.Combine(Target, "maps", "map.txt")))
         Assert.Equal(1000, New FileInfo(Path.Combine(Target, "big.bin")).Length)
         Assert.False(File.Exists(Path.Combine(Target, "setup.txt")))
