@@ -365,14 +365,12 @@ Public Class ProjectTests
 
     <Fact>
     Public Sub ProfileWithoutPointsIsLeftOutOfTheChartWithItsGradeLine()
-        Dim f = StartMain()
-        NewProject(f)
-        Dim seg = Draw("cTrack", 14.5, 46.0, 14.51, 46.01)
+        StartMain()
         Dim keep As Boolean = goPublic.Settings.DrawGradeConsideredAsLevelOnProfile
         goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = True
         Try
             Dim chart As New cProfile(0, 1000, 0, 100, 5, 5, True, True)
-            chart.Redraw(400, 300, New ArrayList From {New frmProfile.sProfileData With {.MapObject = seg, .Points = New ArrayList}})
+            chart.Redraw(400, 300, New ArrayList From {New frmProfile.sProfileData With {.MapObject = New cTrack, .Points = New ArrayList}})
             ' The axes, drawn after the profiles, meet at the plot's bottom left corner.
             Assert.Equal(Color.Black.ToArgb, chart.Image.GetPixel(70, 250).ToArgb)
             chart.Dispose()

@@ -231,7 +231,6 @@ Public Class ReliefTests
 
     <Fact>
     Public Sub ThreeDViewSavedWhereNoFileCanBeWrittenSaysSoAndGoesOn()
-        Dim P = BehindTheGate.Start()
         Dim F = Open3DView()
         Dim Answer As New Timer With {.Interval = 100}
         AddHandler Answer.Tick, Sub()
