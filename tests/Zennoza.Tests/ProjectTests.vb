@@ -360,6 +360,33 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub ProfileChartRedrawnAtNoSizeKeepsItsLastPicture()
+        StartMain()
+        Dim chart As New cProfile(0, 1000, 0, 100, 5, 5, False, False)
+        chart.Redraw(400, 300, Nothing)
+        ' A minimized window's client size.
+        chart.Redraw(0, 0, Nothing)
+        Assert.Equal(400, chart.Image.Width)
+        chart.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ProfileWithoutPointsIsLeftOutOfTheChartWithItsGradeLine()
+        StartMain()
+        Dim keep As Boolean = goPublic.Settings.DrawGradeConsideredAsLevelOnProfile
+        goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = True
+        Try
+            Dim chart As New cProfile(0, 1000, 0, 100, 5, 5, True, True)
+            chart.Redraw(400, 300, New ArrayList From {New frmProfile.sProfileData With {.MapObject = New cTrack, .Points = New ArrayList}})
+            ' The axes, drawn after the profiles, meet at the plot's bottom left corner.
+            Assert.Equal(Color.Black.ToArgb, chart.Image.GetPixel(70, 250).ToArgb)
+            chart.Dispose()
+        Finally
+            goPublic.Settings.DrawGradeConsideredAsLevelOnProfile = keep
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RouteMenuReversesTheRoutesPoints()
         Dim f = StartMain()
         NewProject(f)
