@@ -204,12 +204,7 @@ Public Class frmDatabaseSearch
             s = s.Replace(Chr(226) + Chr(128) + Chr(153) + Chr(39) + Chr(39), Chr(39))
             values("@p" & i.ToString) = s
 
-            Select Case a1.VarType
-                Case "System.Double"
-                    SQL = SQL & " AND Bill_dbf.[" + a1.Id.ToString & "] " & a1.SqlOperator & " " & v
-                Case Else
-                    SQL = SQL & " AND Bill_dbf.[" + a1.Id.ToString & "] " & a1.SqlOperator & " " & v
-            End Select
+            SQL = SQL & " AND Bill_dbf.[" + a1.Id.ToString & "] " & a1.SqlOperator & " " & v
 Jump_to_next:
         Next
         SQL = SQL & " ORDER BY Tm;"
